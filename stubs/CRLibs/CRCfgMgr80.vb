@@ -1,0 +1,70 @@
+' Stand-in for the company library CRCfgMgr80 (configuration manager): the application and
+' connection settings come from CRCfg80.ini, shipped next to the program ("key=value" lines).
+Imports System.IO
+
+Namespace CRCfgMgr80
+
+    Friend Module Configuracao
+
+        Private mValores As Dictionary(Of String, String)
+
+        ' The value of a key of CRCfg80.ini ("" when absent); Nothing when the file is missing.
+        Friend Function Valor(ByVal Chave As String) As String
+            If mValores Is Nothing Then
+                Dim arq As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CRCfg80.ini")
+                If Not File.Exists(arq) Then Return Nothing
+                mValores = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+                For Each l As String In File.ReadAllLines(arq)
+                    Dim p As Integer = l.IndexOf("="c)
+                    If p > 0 AndAlso Not l.StartsWith(";") Then mValores(l.Substring(0, p).Trim) = l.Substring(p + 1).Trim
+                Next
+            End If
+            Return If(mValores.ContainsKey(Chave), mValores(Chave), "")
+        End Function
+
+    End Module
+
+    Public Class CRCfgAplicativo
+        Public Property CR_DirSistema As String = ""
+        Public Property CR_DirTemp As String = ""
+        Public Property CR_TipoPessoaDefault As String = ""
+        Public Property CR_ConfEncerraModulo As Short
+        Public Property CR_MostraTituloToolbar As String = ""
+    End Class
+
+    Public Class CRCfgConexao
+        Public Property CR_DefaultUserID As String = ""
+    End Class
+
+    ' A registered connection: data source, database kind and access method, and the user and
+    ' password of its connection string.
+    Public Class CRRegConexao
+        Public Property FonteDados As String = ""
+        Public Property UserID As String = ""
+        Public Property UserPWD As String = ""
+        Public Property TipoBD As Short
+        Public Property Metodo As Short
+    End Class
+
+    Public Class CRGerenciadorConfiguracao
+
+        ' Nothing when the settings file is missing. Empty directories default to the program's
+        ' folder and the system's temporary folder.
+        Public Function CR_CarregaCfgAplicativo(ByVal Versao As String) As CRCfgAplicativo
+            If Valor("DirSistema") Is Nothing Then Return Nothing
+            Return New CRCfgAplicativo With {
+                .CR_DirSistema = If(Valor("DirSistema") = "", AppDomain.CurrentDomain.BaseDirectory, Valor("DirSistema")),
+                .CR_DirTemp = If(Valor("DirTemp") = "", Path.GetTempPath, Valor("DirTemp")),
+                .CR_TipoPessoaDefault = Valor("TipoPessoaDefault"),
+                .CR_ConfEncerraModulo = Val(Valor("ConfEncerraModulo")),
+                .CR_MostraTituloToolbar = Valor("MostraTituloToolbar")}
+        End Function
+
+        Public Function CR_CarregaCfgConexao(ByVal Versao As String) As CRCfgConexao
+            If Valor("UsuarioPadrao") Is Nothing Then Return Nothing
+            Return New CRCfgConexao With {.CR_DefaultUserID = Valor("UsuarioPadrao")}
+        End Function
+
+    End Class
+
+End Namespace
