@@ -306,6 +306,31 @@ Namespace ADODB
             End Get
         End Property
 
+        ' The late binder reaches a Field's value through these operators (the ones the code uses).
+        Public Shared Operator =(a As Field, b As Object) As Object
+            Return a.Value = b
+        End Operator
+
+        Public Shared Operator =(a As Object, b As Field) As Object
+            Return a = b.Value
+        End Operator
+
+        Public Shared Operator <>(a As Field, b As Object) As Object
+            Return a.Value <> b
+        End Operator
+
+        Public Shared Operator <>(a As Object, b As Field) As Object
+            Return a <> b.Value
+        End Operator
+
+        Public Shared Operator *(a As Field, b As Object) As Object
+            Return a.Value * b
+        End Operator
+
+        Public Shared Operator *(a As Object, b As Field) As Object
+            Return a * b.Value
+        End Operator
+
         Public Overrides Function ToString() As String
             Return Convert.ToString(Value)
         End Function
