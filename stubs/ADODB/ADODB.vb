@@ -191,6 +191,10 @@ Namespace ADODB
             While (max <= 0 OrElse mRows.Count < max) AndAlso rd.Read()
                 Dim v(rd.FieldCount - 1) As Object
                 rd.GetValues(v)
+                ' Values VB cannot convert (inet, time, uuid ...) come as text, as a text driver gives them.
+                For i = 0 To v.Length - 1
+                    If Not TypeOf v(i) Is IConvertible AndAlso Not TypeOf v(i) Is Byte() Then v(i) = v(i).ToString()
+                Next
                 mRows.Add(v)
             End While
             mPos = 0
