@@ -1,6 +1,7 @@
 -- Rows the program itself needs to start (load after schema.sql): the installation parameters
 -- that CR_fSistemaInicializado and CR_f76LeParamInicializacao read. "0" keys each table by the
 -- current company (not shared under "000"); 15 and 16 hold the program's own default, 1.
+SET client_encoding = 'UTF8';
 INSERT INTO PARAMETRO_INSTALACAO (parInsNroSequencial, parInsNomeParametro, parInsConteudoParam) VALUES
  (1, 'Lotação compartilhada', '0'),
  (2, 'Centro de custo compartilhado', '0'),
