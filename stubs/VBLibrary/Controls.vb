@@ -673,9 +673,11 @@ Namespace VBLibrary
                 Return mStrip
             End Get
             Set(ByVal value As ToolStrip)
-                If mStrip IsNot Nothing Then RemoveHandler mStrip.ItemClicked, AddressOf Clicked
                 mStrip = value
-                If value IsNot Nothing Then AddHandler value.ItemClicked, AddressOf Clicked
+                AddHandler value.ItemAdded, Sub(s, e) AddHandler e.Item.Click, AddressOf Clicked
+                For Each i As ToolStripItem In value.Items
+                    AddHandler i.Click, AddressOf Clicked
+                Next
             End Set
         End Property
 
@@ -685,8 +687,8 @@ Namespace VBLibrary
             End Get
         End Property
 
-        Private Sub Clicked(ByVal sender As Object, ByVal e As ToolStripItemClickedEventArgs)
-            If e.ClickedItem.Enabled Then RaiseEvent ButtonClick(New VB6Button(e.ClickedItem))
+        Private Sub Clicked(ByVal sender As Object, ByVal e As EventArgs)
+            RaiseEvent ButtonClick(New VB6Button(CType(sender, ToolStripItem)))
         End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit

@@ -11,6 +11,7 @@ Namespace VBLibrary
         Inherits Form
 
         Friend Shared ReadOnly Loaded As New List(Of VB6Form)
+        Private Shared mActive As VB6Form
         Public Shadows Event Activate()
         Public Event QueryUnload(ByRef Cancel As Short, ByRef UnloadMode As Short)
         Public Event Unload(ByRef Cancel As Short)
@@ -133,7 +134,9 @@ Namespace VBLibrary
             End If
             If MDIChild AndAlso MdiParent Is Nothing AndAlso VB6MdiForm.Current IsNot Nothing AndAlso Not VB6MdiForm.Current.IsDisposed Then MdiParent = VB6MdiForm.Current
             MyBase.Show()
-            If Not IsDisposed Then MyBase.Activate()
+            If IsDisposed Then Return
+            MyBase.Activate()
+            RaiseActivate()
         End Sub
 
         ' Draws a line in twips, kept like AutoRedraw output.
@@ -169,12 +172,23 @@ Namespace VBLibrary
             End If
         End Sub
 
+        ' VB6 Activate: when the form becomes the active one of the program (an MDI form passes it
+        ' to its active child). Raised on show too, as no window manager may report activation.
         Protected Overrides Sub OnActivated(ByVal e As EventArgs)
             MyBase.OnActivated(e)
-            If Not IsMdiChild Then RaiseEvent Activate()
+            If IsMdiChild Then Return
+            Dim c As VB6Form = TryCast(ActiveMdiChild, VB6Form)
+            If c IsNot Nothing Then c.RaiseActivate() Else RaiseActivate()
+        End Sub
+
+        Protected Overrides Sub OnShown(ByVal e As EventArgs)
+            MyBase.OnShown(e)
+            RaiseActivate()
         End Sub
 
         Friend Sub RaiseActivate()
+            If mActive Is Me Then Return
+            mActive = Me
             RaiseEvent Activate()
         End Sub
 
