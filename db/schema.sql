@@ -24,3 +24,20 @@ CREATE TABLE faucontip (ip VARCHAR, Maquina VARCHAR, Usuario VARCHAR);
 CREATE TABLE PARAMETRO_EMPRESA (parEmpCodEmpresa VARCHAR, parEmpNroSequencial INTEGER, parEmpConteudoParam VARCHAR);
 CREATE TABLE PARAMETRO_FILIAL (parFilCodEmpresa VARCHAR, parFilNroFilial INTEGER, parFilNroSequencial INTEGER, parFilConteudoParam VARCHAR);
 CREATE TABLE MASCARA_EDICAO (masNroCampo INTEGER, masCampoDesemp VARCHAR, masEdicaoFormat VARCHAR, masEdicaoMask VARCHAR);
+
+-- company-library stand-ins
+-- The user's access level (0: no restriction), as the program's SQL names it.
+ALTER TABLE SIS_USUARIO ADD COLUMN IF NOT EXISTS usrNvlAcesso INTEGER DEFAULT 0;
+-- Module options; profiles' modules with their privilege string (consult, include, alter,
+-- delete); the branches, work units and person types profiles allow.
+CREATE TABLE IF NOT EXISTS SIS_OPCAO_MODULO (cfgNroModulo INTEGER, cfgNroOpcao INTEGER, cfgTipo INTEGER, cfgValorString VARCHAR, cfgValorInt INTEGER, cfgValorDec NUMERIC, cfgValorData DATE);
+CREATE TABLE IF NOT EXISTS SIS_PERFIL_MODULO (CodPerfil VARCHAR, NroModulo INTEGER, Privilegio VARCHAR);
+CREATE TABLE IF NOT EXISTS SIS_PERFIL_FILIAL (CodPerfil VARCHAR, CodEmpresa VARCHAR, NroFilial INTEGER);
+CREATE TABLE IF NOT EXISTS SIS_PERFIL_LOTACAO (CodPerfil VARCHAR, CodEmpresa VARCHAR, NroFilial INTEGER, CodLotacao VARCHAR);
+CREATE TABLE IF NOT EXISTS SIS_PERFIL_TIPOPESSOA (CodPerfil VARCHAR, CodTipoPessoa VARCHAR);
+-- A user's individual privilege on a resource of a module; the audit trail; customised programs
+-- of a module; value bands.
+CREATE TABLE SIS_USUARIO_RECURSO (CodUsuario VARCHAR, NroModulo INTEGER, CodRecurso VARCHAR, Privilegio VARCHAR);
+CREATE TABLE SIS_AUDITORIA (DataHora TIMESTAMP, CodUsuario VARCHAR, CodEmpresa VARCHAR, NroModulo INTEGER, NroEstacao INTEGER, Texto VARCHAR);
+CREATE TABLE SIS_CUSTOMIZACAO (NroModulo INTEGER, Identificacao VARCHAR, Titulo VARCHAR, Executavel VARCHAR, LinhaComando VARCHAR, Liberada INTEGER);
+CREATE TABLE SIS_TABELA_FAIXA (CodTabela VARCHAR, DataVigencia DATE, ValorInicial NUMERIC, ValorFinal NUMERIC, Valor NUMERIC);

@@ -111,25 +111,26 @@ Namespace CRSegMgr80
             Const Ativas As String = " FROM EMPRESA WHERE empReserva IS NULL OR empReserva <> '1'"
             mUsuario = Sessao.UserID
             If Sessao.Nivel = 0 Then
-                mEmp = Lista("SELECT empCodEmpresa" & Ativas & " ORDER BY 1").Select(Function(r) r(0)).ToList
+                mEmp = Lista(1, "SELECT empCodEmpresa" & Ativas & " ORDER BY 1").Select(Function(r) r(0)).ToList
                 mFil = New List(Of String())
                 mLot = New List(Of String())
                 mTpp = New List(Of String)
                 mRestr = 0
                 Exit Sub
             End If
-            mEmp = Lista("SELECT DISTINCT CodEmpresa FROM SIS_PERFIL_EMPRESA" & Perfis, mUsuario).Select(Function(r) r(0)).ToList
-            mFil = Lista("SELECT DISTINCT CodEmpresa, NroFilial FROM SIS_PERFIL_FILIAL" & Perfis & ", 2", mUsuario)
-            mLot = Lista("SELECT DISTINCT CodEmpresa, NroFilial, CodLotacao FROM SIS_PERFIL_LOTACAO" & Perfis & ", 2, 3", mUsuario)
-            mTpp = Lista("SELECT DISTINCT CodTipoPessoa FROM SIS_PERFIL_TIPOPESSOA" & Perfis, mUsuario).Select(Function(r) r(0)).ToList
+            mEmp = Lista(1, "SELECT DISTINCT CodEmpresa FROM SIS_PERFIL_EMPRESA" & Perfis, mUsuario).Select(Function(r) r(0)).ToList
+            mFil = Lista(2, "SELECT DISTINCT CodEmpresa, NroFilial FROM SIS_PERFIL_FILIAL" & Perfis & ", 2", mUsuario)
+            mLot = Lista(3, "SELECT DISTINCT CodEmpresa, NroFilial, CodLotacao FROM SIS_PERFIL_LOTACAO" & Perfis & ", 2, 3", mUsuario)
+            mTpp = Lista(1, "SELECT DISTINCT CodTipoPessoa FROM SIS_PERFIL_TIPOPESSOA" & Perfis, mUsuario).Select(Function(r) r(0)).ToList
             mRestr = If(mLot.Count > 0, 3, If(mFil.Count > 0, 2, If(mEmp.Count = Val(Le(Nothing, "SELECT COUNT(*)" & Ativas)), 0, 1)))
         End Sub
 
-        Private Shared Function Lista(ByVal SQL As String, ByVal ParamArray Valores() As Object) As List(Of String())
+        ' The rows of a query as text of its first n columns.
+        Private Shared Function Lista(ByVal n As Integer, ByVal SQL As String, ByVal ParamArray Valores() As Object) As List(Of String())
             Dim rs As ADODB.Recordset = Abre(Nothing, SQL, Valores)
             Lista = New List(Of String())
             Do While Not rs.EOF
-                Lista.Add(Enumerable.Range(0, rs.Fields.Count).Select(Function(i) Trim("" & rs.Fields(i).Value)).ToArray)
+                Lista.Add(Enumerable.Range(0, n).Select(Function(i) Trim("" & rs.Fields(i).Value)).ToArray)
                 rs.MoveNext()
             Loop
             rs.Close()
