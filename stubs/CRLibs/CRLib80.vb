@@ -49,7 +49,7 @@ Namespace CRLib80
 
         ' "1.234,56" or "1234.56" as an SQL number 1234.56; empty gives 0.
         Public Function CR_DesformatVlr(ByVal Valor As String) As String
-            Return Trim(Str(Val(Normaliza(Valor))))
+            Return Val(Normaliza(Valor)).ToString(CultureInfo.InvariantCulture)
         End Function
 
         Public Function CR_fDesformatVlr(ByVal Valor As Object) As String
