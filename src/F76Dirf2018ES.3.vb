@@ -1,4 +1,3 @@
-#If Win32 Then
 
 Partial Friend Class f76Dirf2018ES
 	Inherits VBLibrary.VB6Form
@@ -10,16 +9,11 @@ Partial Friend Class f76Dirf2018ES
 	'
 	'-------------------------------------------------------------------------
 
-    Private sCodEmpUnif As String
 
 
     'VARIÁVEIS PARA EMPRESA UNIFICADA
-    Dim tbEmpUnif() As String
 
     'VARIÁVEIS PARA CAPTURAR OS PARAMETROS DE FILIAL
-    Dim tbEmp() As String 'Código da Empresa
-    Dim tbFil() As Short 'Numero da filial
-    Dim tbFilUni() As Short 'Conteudo do Filial
 
     ''' <summary>
     ''' Returns True (-1 as Short) when a setting is missing or an error occurs, and False (0) only
@@ -248,4 +242,3 @@ TrataErro:
     End Function
 
 End Class
-#End If

@@ -5,7 +5,6 @@ Imports VBLibrary
 Partial Friend Class f76Rais2008
     Inherits VBLibrary.VB6Form
 
-    Private dtEntrada As Object
 
     ''' <summary>
     ''' Fills oRais admission date, admission type and previous company/branch, plus dtEntrada and

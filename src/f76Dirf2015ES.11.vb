@@ -7,21 +7,14 @@ Partial Friend Class f76Dirf2015ES
 	'vetor global - valores global - totaliza dirf valores para um mesmo CPF, se houver
 	
 	'para quebra de pagamento
-	Private filialAnt As Short
 	''' <summary>
 	''' Keys of the held payee. A change in branch, retention code or CPF/CGC in the current record
 	''' triggers the write.
 	''' </summary>
-	Private codRetAnt As String
-	Private codPesAnt As Integer
     'variável define o tipo de beneficiário
-	Private nomeAnt As String
-    Private identifAtu As String
-    Private matrExtAnt As Integer
 	
 	
 	'máscara para CPF (global) - caso seja utilizado
-	Private CPFFormat As String
 
 	''' <summary>
 	''' Returns 0 on success or when the record is only accumulated, and -1 on a failed write or an

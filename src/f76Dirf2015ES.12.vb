@@ -7,15 +7,6 @@ Imports VBLibrary.VB6ArrayMethods
 
 Partial Friend Class f76Dirf2015ES
     Inherits VBLibrary.VB6Form
-    Private numero As String
-    Private complem As String
-    Private bairro As String
-    Private cep As String
-    Private cidade As String
-    Private estado As String
-    Private dddtelef As String
-    Private Telefone As String
-    Private Fax As String
     ''' <summary>
     ''' Error handling is suspended so that closing a recordset that is Nothing or not open does not
     ''' stop the unload. The counter at the end is still decremented once per unload.

@@ -23,7 +23,6 @@ Partial Friend Class f76Dirf2015ES
 	Public WithEvents Label1 As VBLibrary.VB6Label
 
 	'Declaração de variáveis do módulo
-	Dim RegDirf01Tx As String
 	'-------------------------------------------------------------------------------------------------
 	'Geração dos registros de BENEFICIÁRIOS DE PLANO PRIVADO ASSISTÊNCIA MÉDICA - TPSE / DTPSE
 	'-------------------------------------------------------------------------------------------------

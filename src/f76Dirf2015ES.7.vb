@@ -5,9 +5,6 @@ Partial Friend Class f76Dirf2015ES
 
 	Private dtInicio As Object
 	Private DtFinal As Object
-	Private dddTelefResp As String
-	Private nroTelefResp As String
-	Private nrofaxResp As String
 	
     Private Sub cmdPLst_Click(ByRef Index As Short)
 		MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbHourglass

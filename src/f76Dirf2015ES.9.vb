@@ -8,7 +8,6 @@ Imports VBLibrary
 Partial Friend Class f76Dirf2015ES
 	Inherits VB6Form
 
-    Dim RegDirf99Tx As String
 
     '**********************************************************************************
     'Nome.............: fGeraReg3

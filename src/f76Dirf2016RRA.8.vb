@@ -7,8 +7,6 @@ Imports ADODB
 Partial Friend Class f76Dirf2016RRA
 	Inherits VBLibrary.VB6Form
 
-    Dim tipoFilial As String 'Tipo da Filial na MovCad (Empresa = 0, Filial 1, 2, 3...)
-    Dim cpfRespCNPJ As String 'CPF do Responsável no caso de Filiais (se Tipo da Filial = 1)
 
     Private Sub cmdPLst_Click(ByRef Index As Short)
         Me.MousePointer = VBRUN.MousePointerConstants.vbHourglass

@@ -7,8 +7,6 @@ Imports VBLibrary
 Partial Friend Class f76Rais2008
 	Inherits VB6Form
 
-    Dim vrCodGrupo As Short
-    Dim cboColab As String
 
     Private Function fGetRemun() As Short
         Dim i As Short

@@ -5,16 +5,7 @@ Imports VBLibrary.VB6FileMethods
 Partial Friend Class f76Rais2008
 	Inherits VBLibrary.VB6Form
 	
-	Private Reg1Tx As String
-	Private Reg2Tx As String
 	
-    Private CGCMask As String
-    Private CeiFormat As String
-    Private CEImask As String
-    Private CPFFormat As String
-    Private CPFMask As String
-	Private CodMnIBGEformat As String
-	Private CodMnIBGEmask As String
 	
     ''' <summary>
     ''' Writes one record line of the given type and returns 0, or -1 if the error handler gives up.

@@ -39,8 +39,6 @@ Partial Friend Class f76Rais2008
 	Public WithEvents lblEspelho As VBLibrary.VB6Label
 	Public WithEvents ShpEspelho As VBLibrary.VB6Shape
 	Public WithEvents Shape3 As VBLibrary.VB6Shape
-	Dim cargoFF As String
-	Dim sCodEmp As String
 	Private Function fGetSalFichaFinanc(ByRef pdtFimPesq As Object) As Short
 		'pesquisa O SAL._CONTRATUAL NAS FICHAS FINANC DURANTE A VIGENCIA DO SAL_CONTRAT.
 		Dim dsetfih As ADODB.Recordset

@@ -3,16 +3,7 @@ Option Explicit On
 Partial Friend Class f76Rais2008
     Inherits VBLibrary.VB6Form
 
-    Private rua As String
-    Private numero As String
-    Private complem As String
-    Private bairro As String
-    Private cep As String
-    Private cdmunic As String
-    Private cidade As String
-    Private estado As String
 
-    Private NroTelefoneGrp As String
 
     ''' <summary>
     ''' Resolves the unified company for the report. Company parameter 30 of the current company

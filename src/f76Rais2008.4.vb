@@ -1,20 +1,5 @@
 Partial Class f76Rais2008
     Inherits VBLibrary.VB6Form
-    Private grpAtivEcon As String
-    Private grpNroProp As String
-    Private grpPag13Sal As String
-    Private grpPartPAT As String
-    Private grpVincAc5SM As String
-    Private grpPorcServProp As String
-    Private grpPorcRefConv As String
-    Private grpPorcRefTransp As String
-    Private grpPorcAlimConv As String
-    Private grpIndEncer As String
-    Private grpCNPJSindPatrContrAssoc As String
-    Private gprValorSindPatrContrAssoc As String
-    Private gprValorSindPatrContrSind As String
-    Private gprValorSindPatrContrAssist As String
-    Private gprValorSindPatrContrConfed As String
 
     ''' <summary>
     ''' Loads parameters 20 to 68 of one social-security guide for company sCodEmp into the grp/gpr

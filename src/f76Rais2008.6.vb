@@ -3,11 +3,7 @@ Imports VBLibrary
 Partial Friend Class f76Rais2008
     Inherits VBLibrary.VB6Form
 
-    Dim RsFun As Short
-    Dim DDDTelefone As String
-    Dim NroTelefone As String
 
-    Dim Reg0Tx As String
 
     '-------------------------------------------------------------------------------------------------------------------------------
     Private Sub cmdOK_Click()

@@ -4,9 +4,6 @@ Partial Friend Class f76Rais2008
     Inherits VBLibrary.VB6Form
 
 #Region "Variáveis do bloco de Declarações"
-    Private dtInicio, DtFinal As Object
-    Private Reg9Tx As String
-    Private iNroPrefixo As Short
 #End Region
 
 #Region "Formata Valor - Campo numérico"

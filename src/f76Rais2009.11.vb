@@ -4,7 +4,6 @@ Option Explicit On
 Partial Friend Class f76Rais2009
     Inherits VBLibrary.VB6Form
 
-    Private NroTelefone As String
     'Mascaras de CNPJ, CPF e CEI
 
     '===============================================================================================

@@ -6,13 +6,6 @@ Imports VBLibrary
 Partial Friend Class f76Rais2009
 	Inherits VBLibrary.VB6Form
 	
-	Private numero As String
-	Private complem As String
-	Private bairro As String
-	Private cep As String
-	Private cdmunic As String
-	Private cidade As String
-	Private estado As String
 	
 	''' <summary>
 	''' Returns 0 when the unification tables are loaded and -1 after any failure, which has already

@@ -1,10 +1,6 @@
 Partial Class f77Rais2011
 
     Inherits VBLibrary.VB6Form
-    Dim CGCMask As String
-    Dim CEImask As String
-    Dim CPFMask As String
-    Dim CodMnIBGEmask As String
     Public WithEvents CRTBAR1 As CRToolBar80.CRTBAR
     Public WithEvents lblEspelho As VBLibrary.VB6Label
     Public WithEvents ShpEspelho As VBLibrary.VB6Shape

@@ -8,7 +8,6 @@ Partial Friend Class f77Rais2011
 #Region "VBstuff generated"
 #End Region
 
-  Dim sCodEmp As String
 
   '-------------------------------------------------------------------------------
   ' Mostra o salario contratual na data de fim da pesquisa - ratCodPessoa, ratNroFilial

@@ -7,7 +7,6 @@ Imports VBLibrary.VB6ArrayMethods
 Partial Friend Class f77Rais2011
 	Inherits VBLibrary.VB6Form
 
-	Private NroTelefoneGrp As String
 
 	''' <summary>
 	''' Builds the unified group for the logged-in company. It fills tbEmpUnif with the companies

@@ -6,19 +6,9 @@ Partial Friend Class f77Rais2011
     Inherits VBLibrary.VB6Form
 
     'Armazenar os Grupos utilizados para preenchimento das dados do Cabeçalho do Registro 10
-    Dim grpAtivEcon As String
-    Dim grpNroProp As String
-    Dim grpMesDtBase As String
 
-    Dim grpPartPAT As String
 
-    Dim grpVincAc5SM As String
-    Dim grpPorcAdmCozinha As String
-    Dim grpPorcRefConv As String
-    Dim grpPorcCestaAlim As String
-    Dim grpPorcAlimConv As String
 
-    Dim grpDtEncerr As String
 
     'Grupos para os dados de sindicatos (Registro 50)
 

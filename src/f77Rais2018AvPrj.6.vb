@@ -1,4 +1,3 @@
-#If Win32 Then
 Imports ADODB
 Imports CR77Misc
 Imports LibProc77
@@ -11,45 +10,13 @@ Partial Friend Class f77Rais2018AvPrj
 	Inherits VBLibrary.VB6Form
 
 #Region "Código gerado pelo Windows Form Designer "
-    Public opTpProc As VBLibrary.VB6ControlArray(Of VBLibrary.VB6OptionButton)
 
-    Public opTpPess As VBLibrary.VB6ControlArray(Of VBLibrary.VB6OptionButton)
 
-    Public opRaisRetif As VBLibrary.VB6ControlArray(Of VBLibrary.VB6OptionButton) 'RAIS Original ou Retificadora
 
-    Public WithEvents txCreaRetif As VBLibrary.VB6TextBox
-    Public WithEvents txeDtRetif As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeDtGeracao As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCPF As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCGC As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCEI As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeDtNascResp As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCpfRespEntrega As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeEndCep As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCodMunIBGE As VBLibrary.VB6MaskEdBox
-    Public WithEvents txNomeResp As VBLibrary.VB6TextBox
-    Public WithEvents txEmailResp As VBLibrary.VB6TextBox
-    Public WithEvents txEndRua As VBLibrary.VB6TextBox
-    Public WithEvents txEndNumero As VBLibrary.VB6TextBox
-    Public WithEvents txEndComplem As VBLibrary.VB6TextBox
-    Public WithEvents txEndBairro As VBLibrary.VB6TextBox
-    Public WithEvents txEndCidade As VBLibrary.VB6TextBox
-    Public WithEvents txEndEstado As VBLibrary.VB6TextBox
-    Public WithEvents PL1 As CRPLst80.PL
 #End Region
 
-	Private dsetrai As Recordset
 
-    Dim Sql As String
-	Dim RsFun As Short
-	Dim UltTipo As Short
-	Dim DDDTelefone As String
-	Dim NroTelefone As String
-	Dim vrNrSeq As Integer
-    Private vrRegDisq As Integer
 
-    Private Reg0 As TD_Rais0_2012
-    Private Reg0Tx As String
 
     Private Sub cmdPLst_Click(ByRef Index As Short)
         Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbHourglass
@@ -246,4 +213,3 @@ TrataErro:
     End Function
 
 End Class
-#End If
