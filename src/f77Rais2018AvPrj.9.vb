@@ -14,7 +14,7 @@ Partial Friend Class f77Rais2018AvPrj
 
         Dim vValor As Double
 
-        vValor = CR_fFormataValor(pValor)
+        vValor = oLib.CR_fFormataValor(pValor)
 
         ' Zero is returned as nine zeros, and any error in the handler below gives the same
         ' result.
@@ -75,7 +75,7 @@ Trata_Erro:
         Exit Function
 
 TrataErro:
-        Select Case CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Reg-9")
+        Select Case oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Reg-9")
             Case 4  'Tenta Novamente
                 Resume
             Case 5  'Continua
@@ -136,10 +136,10 @@ ErrorHandler:
         vsql = vsql & " WHERE hafTipoAfastamento=tafTipoAfastamento"
         vsql = vsql & " AND tafAfetaRais=1"
         vsql = vsql & " AND hafCodPessoa=" & PCodPessoa
-        vsql = vsql & " AND hafDataInicioAfast <= " & CR_FormatData(pDtFimAfa, HSIS.BDClasse)
+        vsql = vsql & " AND hafDataInicioAfast <= " & oLib.CR_FormatData(pDtFimAfa, HSIS.BDClasse)
         ' Selects periods that overlap the report window: started by its end and not returned
         ' before its start.
-        vsql = vsql & " AND (hafDataRetorno is Null or hafDataRetorno >=" & CR_FormatData(pDtIniAfa, HSIS.BDClasse) & ")"
+        vsql = vsql & " AND (hafDataRetorno is Null or hafDataRetorno >=" & oLib.CR_FormatData(pDtIniAfa, HSIS.BDClasse) & ")"
         ' Ascending start order is needed so a continuation row comes right after the period it
         ' extends.
         vsql = vsql & " ORDER BY hafDataInicioAfast ASC"
@@ -285,8 +285,8 @@ ErrorHandlerErro:
         'Partindo do princípio que existe saida
         Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
         Sql = Sql & " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "' and hmvNroFilial = " & dsetrat.Fields("ratNroFilial").Value
-        Sql = Sql & " AND hmvDataMovimentacao <= " & CR_FormatData(DtFinal, HSIS.BDClasse)
-        Sql = Sql & " AND hmvDataMovimentacao >=" & CR_FormatData(dtInicio, HSIS.BDClasse)
+        Sql = Sql & " AND hmvDataMovimentacao <= " & oLib.CR_FormatData(DtFinal, HSIS.BDClasse)
+        Sql = Sql & " AND hmvDataMovimentacao >=" & oLib.CR_FormatData(dtInicio, HSIS.BDClasse)
         Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
         Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
         ' Newest first, so the latest exit movement within the window is used.
@@ -330,7 +330,7 @@ osair:
 
 ErrorHandler:
 
-        Select Case CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Saída Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        Select Case oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Saída Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
             Case 4  'Tenta Novamente
                 Resume
             Case 5  'Continua

@@ -101,7 +101,7 @@ Partial Friend Class fManadArqMg1002
         End Select
 		' Global parameters 40 to 43 name the user fields to read. A non-numeric parameter, a
 		' missing user field or a zero or empty value leaves the export field blank.
-		vlParamGlobal = CR_fGetParamGlobal(40)
+		vlParamGlobal = oModObj.CR_fGetParamGlobal(40)
 		If VB6Methods.IsNumeric6(Trim(vlParamGlobal)) Then
 			If oEstCUs.BuscaValorCmpUsr(dsethd.Fields("fihCodPessoa").Value, CShort(Val(Trim(vlParamGlobal)))) Then
 				If oEstCUs.VcuValorInt <> 0 Then
@@ -109,7 +109,7 @@ Partial Friend Class fManadArqMg1002
 				End If
 			End If
 		End If
-		vlParamGlobal = CR_fGetParamGlobal(41)
+		vlParamGlobal = oModObj.CR_fGetParamGlobal(41)
 		If VB6Methods.IsNumeric6(Trim(vlParamGlobal)) Then
 			If oEstCUs.BuscaValorCmpUsr(dsethd.Fields("fihCodPessoa").Value, CShort(Val(Trim(vlParamGlobal)))) Then
 				If oEstCUs.VcuValorInt <> 0 Then
@@ -117,7 +117,7 @@ Partial Friend Class fManadArqMg1002
 				End If
 			End If
 		End If
-		vlParamGlobal = CR_fGetParamGlobal(42)
+		vlParamGlobal = oModObj.CR_fGetParamGlobal(42)
 		If VB6Methods.IsNumeric6(Trim(vlParamGlobal)) Then
 			If oEstCUs.BuscaValorCmpUsr(dsethd.Fields("fihCodPessoa").Value, CShort(Val(Trim(vlParamGlobal)))) Then
 				If oEstCUs.VcuString <> "" Then
@@ -125,7 +125,7 @@ Partial Friend Class fManadArqMg1002
 				End If
 			End If
 		End If
-		vlParamGlobal = CR_fGetParamGlobal(43)
+		vlParamGlobal = oModObj.CR_fGetParamGlobal(43)
 		If VB6Methods.IsNumeric6(Trim(vlParamGlobal)) Then
 			If oEstCUs.BuscaValorCmpUsr(dsethd.Fields("fihCodPessoa").Value, CShort(Val(Trim(vlParamGlobal)))) Then
 				If oEstCUs.VcuData <> "" Then

@@ -279,7 +279,7 @@ Friend Class oCompRendOcor
 
 		Exit Sub
 Montar_Erro: 
-		CR_TrataErros(Err.Number, Err.Description, 0, "Método: MontaSet")
+		oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: MontaSet")
 		mvarRetorno = 2
 
 	End Sub
@@ -324,12 +324,12 @@ Montar_Erro:
 		pDescCmd = pDescCmd & CStr(mcpoNroMatrExterno) & ","
 		' NomeBenef and Ocorrencia go through CR_fCheckTexto instead of the quote doubling
 		' used for the other text columns.
-		pDescCmd = pDescCmd & "'" & CR_fCheckTexto(mcpoNomeBenef) & "',"
+		pDescCmd = pDescCmd & "'" & oLib.CR_fCheckTexto(mcpoNomeBenef) & "',"
 		pDescCmd = pDescCmd & "'" & Replace(mcpoCodEmpresaAtu, "'", "''") & "',"
 		pDescCmd = pDescCmd & CStr(mcpoNroFilialAtu) & ","
 		pDescCmd = pDescCmd & "'" & Replace(mcpoCodTipoPessoaAtu, "'", "''") & "',"
 		pDescCmd = pDescCmd & CStr(mcpoNroMatrExternoAtu) & ","
-		pDescCmd = pDescCmd & "'" & CR_fCheckTexto(mcpoOcorrencia) & "')"
+		pDescCmd = pDescCmd & "'" & oLib.CR_fCheckTexto(mcpoOcorrencia) & "')"
 
 		' Retorno becomes 0 only after Execute returns. Any error the provider raises, such as
 		' a rejected row, jumps to Salvar_Erro and sets Retorno to 2.
@@ -339,7 +339,7 @@ Salvar_Fim:
 		Exit Sub
 
 Salvar_Erro: 
-		CR_TrataErros(Err.Number, Err.Description, 0, "Método: Salva")
+		oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: Salva")
 		mvarRetorno = 2
 
 		Resume Salvar_Fim
@@ -493,7 +493,7 @@ Salvar_Erro:
 		Exit Sub
 
 MoveDados_Erro: 
-		CR_TrataErros(Err.Number, Err.Description, 0, "Método: MoveDados")
+		oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: MoveDados")
 		mvarRetorno = 2
 
 	End Sub
@@ -523,7 +523,7 @@ MoveDados_Erro:
 		Exit Sub
 
 Excluir_Erro: 
-		CR_TrataErros(Err.Number, Err.Description, 0, "Método: Exclui")
+		oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: Exclui")
 		mvarRetorno = 2
 
 	End Sub

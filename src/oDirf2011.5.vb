@@ -48,7 +48,7 @@ Public Sub Exclui(ByVal pModo As Short)
 	Exit Sub
 	
 TrataErro: 
-	CR_TrataErros((Err.Number), (Err.Description), 0, "Método: Exclui")
+	oErr.CR_TrataErros((Err.Number), (Err.Description), 0, "Método: Exclui")
 	mvarRetorno = 2
 	Exit Sub
 End Sub

@@ -67,7 +67,7 @@ Public Sub ExcluiGeral()
 	Exit Sub
 	
 TrataErro: 
-	CR_TrataErros((Err.Number), (Err.Description), 0, "Método: ExcluiGeralOcorr")
+	oErr.CR_TrataErros((Err.Number), (Err.Description), 0, "Método: ExcluiGeralOcorr")
 	mvarRetorno = 2
 	Exit Sub
 End Sub
@@ -277,7 +277,7 @@ End Sub
 
 TrataErro:
 
-        CR_TrataErros((Err.Number), (Err.Description), 0, "Método: MontaSet")
+        oErr.CR_TrataErros((Err.Number), (Err.Description), 0, "Método: MontaSet")
         mvarRetorno = 2
         Exit Sub
 
@@ -333,7 +333,7 @@ LimpaRecorset:
 	Exit Function
 	
 TrataErro: 
-	CR_TrataErros((Err.Number), (Err.Description), 0, "Método: BuscaChave")
+	oErr.CR_TrataErros((Err.Number), (Err.Description), 0, "Método: BuscaChave")
 	' Clearing the flag makes Salva refuse until a lookup succeeds.
 	mvarBuscaChave = False
 	BuscaChave = False
@@ -438,7 +438,7 @@ SaiSalva:
 	Exit Sub
 	
 TrataErro: 
-	CR_TrataErros((Err.Number), (Err.Description), 0, "Método: Salva")
+	oErr.CR_TrataErros((Err.Number), (Err.Description), 0, "Método: Salva")
 	mvarRetorno = 2
 	' Resume clears the error state before leaving.
 	Resume SaiSalva
@@ -548,7 +548,7 @@ End Sub
 
 TrataErro:
 
-        CR_TrataErros((Err.Number), (Err.Description), 0, "Método: MoveDados")
+        oErr.CR_TrataErros((Err.Number), (Err.Description), 0, "Método: MoveDados")
         mvarRetorno = 2
         Exit Sub
 
@@ -577,7 +577,7 @@ Public Sub Exclui()
 	Exit Sub
 	
 TrataErro: 
-	CR_TrataErros((Err.Number), (Err.Description), 0, "Método: Exclui")
+	oErr.CR_TrataErros((Err.Number), (Err.Description), 0, "Método: Exclui")
 	mvarRetorno = 2
 	Exit Sub
 End Sub

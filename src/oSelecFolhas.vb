@@ -534,7 +534,7 @@ Friend Class oSelecFolhas
         If mvarTotalSet = False Then
             ssql = ssql & " AND pclDataCompetencia=" & mpclDataCompetencia
             ssql = ssql & " AND pclCodFolha=" & "'" & fSqlTexto(mpclCodFolha) & "'"
-            ssql = ssql & " AND pclDtInicVigencia=" & CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
+            ssql = ssql & " AND pclDtInicVigencia=" & oLib.CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
             ssql = ssql & " AND pclCaracFolha=" & mpclCaracFolha
         Else
             ssql = ssql & " AND pclCodFolha=" & "'" & fSqlTexto(mpclCodFolha) & "'"
@@ -590,7 +590,7 @@ Friend Class oSelecFolhas
 
 Trata_Erro:
 
-        CR_TrataErros(Err.Number, Err.Description, 0, "Método: MontaSet")
+        oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: MontaSet")
         mvarRetorno = 2
         Exit Sub
 
@@ -629,7 +629,7 @@ Fecha:
 
 Trata_Erro:
 
-        CR_TrataErros(Err.Number, Err.Description, 0, "Método: BuscaFolha")
+        oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: BuscaFolha")
         Resume Fecha
 
 
@@ -669,7 +669,7 @@ Fecha:
 
 Trata_Erro:
 
-        CR_TrataErros(Err.Number, Err.Description, 0, "Método: BuscaFolha")
+        oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: BuscaFolha")
         Resume Fecha
 
 
@@ -696,7 +696,7 @@ Trata_Erro:
         ssql = ssql & " WHERE pclCodEmpresa =" & "'" & fSqlTexto(mpclCodEmpresa) & "'"
         ssql = ssql & " AND pclDataCompetencia=" & mpclDataCompetencia
         ssql = ssql & " AND pclCodFolha=" & "'" & fSqlTexto(mpclCodFolha) & "'"
-        ssql = ssql & " AND pclDtInicVigencia=" & CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
+        ssql = ssql & " AND pclDtInicVigencia=" & oLib.CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
         ssql = ssql & " AND pclCaracFolha=" & mpclCaracFolha
         ssql = ssql & " AND pclValidFolha=" & mpclValidFolha
 
@@ -771,7 +771,7 @@ Trata_Erro:
             ssql = ssql & "'" & fSqlTexto(mpclCodEmpresa) & "',"
             ssql = ssql & "'" & fSqlTexto(mpclCodFolha) & "',"
             ssql = ssql & mpclDataCompetencia & ","
-            ssql = ssql & CR_FormatDataEdit(mpclDtInicVigencia, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclDtInicVigencia, mvarTipoBanco, "") & ","
             ssql = ssql & mpclCaracFolha & ","
             ssql = ssql & mpclValidFolha & ","
             ' A date that is blank after Trim is stored as NULL. sMoveDados turns NULL dates back
@@ -779,17 +779,17 @@ Trata_Erro:
             If Trim(mpclDtFimVigencia) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclDtFimVigencia, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclDtFimVigencia, mvarTipoBanco, "") & ","
             End If
             If Trim(mpclDataPagto) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclDataPagto, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclDataPagto, mvarTipoBanco, "") & ","
             End If
             If Trim(mpclDataCompetComplem) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclDataCompetComplem, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclDataCompetComplem, mvarTipoBanco, "") & ","
             End If
             ' Reserva must hold only the free text on entry. This overwrites it with the packed
             ' value, and it stays packed until the row is read again.
@@ -810,28 +810,28 @@ Trata_Erro:
             If Trim(mpclESDtAcordo) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtAcordo, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtAcordo, mvarTipoBanco, "") & ","
             End If
 
 
             If Trim(mpclESDtEfAcConv) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtEfAcConv, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtEfAcConv, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & "'" & fSqlTexto(mpclESDscAcConv) & "',"
 
             If Trim(mpclESDtLei) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtLei, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtLei, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & "'" & fSqlTexto(mpclESNrLei) & "',"
 
             If Trim(mpclESDtEfLei) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtEfLei, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtEfLei, mvarTipoBanco, "") & ","
             End If
 
 
@@ -842,7 +842,7 @@ Trata_Erro:
             If Trim(mpclESInicVigenciaCons) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESInicVigenciaCons, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESInicVigenciaCons, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & mpclESCaracFolhaCons & ","
             ssql = ssql & mpclESValidFolhaCons & ","
@@ -856,7 +856,7 @@ Trata_Erro:
             If Trim(mpclESInicVigenciaCons1) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESInicVigenciaCons1, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESInicVigenciaCons1, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & mpclESCaracFolhaCons1 & ","
             ssql = ssql & mpclESValidFolhaCons1 & ","
@@ -865,28 +865,28 @@ Trata_Erro:
             If Trim(mpclESDtAcordo1) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtAcordo1, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtAcordo1, mvarTipoBanco, "") & ","
             End If
 
 
             If Trim(mpclESDtEfAcConv1) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtEfAcConv1, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtEfAcConv1, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & "'" & fSqlTexto(mpclESDscAcConv1) & "',"
 
             If Trim(mpclESDtLei1) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtLei1, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtLei1, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & "'" & fSqlTexto(mpclESNrLei1) & "',"
 
             If Trim(mpclESDtEfLei1) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtEfLei1, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtEfLei1, mvarTipoBanco, "") & ","
             End If
 
             ssql = ssql & "'" & fSqlTexto(mpclEScompAcConv1) & "',"
@@ -899,7 +899,7 @@ Trata_Erro:
             If Trim(mpclESInicVigenciaCons2) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESInicVigenciaCons2, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESInicVigenciaCons2, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & mpclESCaracFolhaCons2 & ","
             ssql = ssql & mpclESValidFolhaCons2 & ","
@@ -908,28 +908,28 @@ Trata_Erro:
             If Trim(mpclESDtAcordo2) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtAcordo2, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtAcordo2, mvarTipoBanco, "") & ","
             End If
 
 
             If Trim(mpclESDtEfAcConv2) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtEfAcConv2, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtEfAcConv2, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & "'" & fSqlTexto(mpclESDscAcConv2) & "',"
 
             If Trim(mpclESDtLei2) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtLei2, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtLei2, mvarTipoBanco, "") & ","
             End If
             ssql = ssql & "'" & fSqlTexto(mpclESNrLei2) & "',"
 
             If Trim(mpclESDtEfLei2) = "" Then
                 ssql = ssql & "NULL,"
             Else
-                ssql = ssql & CR_FormatDataEdit(mpclESDtEfLei2, mvarTipoBanco, "") & ","
+                ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtEfLei2, mvarTipoBanco, "") & ","
             End If
 
             ssql = ssql & "'" & fSqlTexto(mpclEScompAcConv2) & "',"
@@ -944,29 +944,29 @@ Trata_Erro:
                 If Trim(mpclDtFimVigencia) = "" Then
                     ssql = ssql & " SET pclDtFimVigencia = NULL,"
                 Else
-                    ssql = ssql & " SET pclDtFimVigencia =" & CR_FormatDataEdit(mpclDtFimVigencia, mvarTipoBanco, "") & ","
+                    ssql = ssql & " SET pclDtFimVigencia =" & oLib.CR_FormatDataEdit(mpclDtFimVigencia, mvarTipoBanco, "") & ","
                 End If
                 If Trim(mpclDataPagto) = "" Then
                     ssql = ssql & " pclDataPagto = NULL,"
                 Else
-                    ssql = ssql & " pclDataPagto=" & CR_FormatDataEdit(mpclDataPagto, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclDataPagto=" & oLib.CR_FormatDataEdit(mpclDataPagto, mvarTipoBanco, "") & ","
                 End If
                 If Trim(mpclDataCompetComplem) = "" Then
                     ssql = ssql & " pclDataCompetComplem = NULL,"
                 Else
-                    ssql = ssql & " pclDataCompetComplem =" & CR_FormatDataEdit(mpclDataCompetComplem, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclDataCompetComplem =" & oLib.CR_FormatDataEdit(mpclDataCompetComplem, mvarTipoBanco, "") & ","
                 End If
                 ssql = ssql & " pclESTpAcordo = " & mpclESTpAcordo & ","
 
                 If Trim(mpclESDtAcordo) = "" Then
                     ssql = ssql & " pclESDtAcordo = NULL,"
                 Else
-                    ssql = ssql & " pclESDtAcordo =" & CR_FormatDataEdit(mpclESDtAcordo, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtAcordo =" & oLib.CR_FormatDataEdit(mpclESDtAcordo, mvarTipoBanco, "") & ","
                 End If
                 If Trim(mpclESDtEfAcConv) = "" Then
                     ssql = ssql & " pclESDtEfAcConv = NULL,"
                 Else
-                    ssql = ssql & " pclESDtEfAcConv =" & CR_FormatDataEdit(mpclESDtEfAcConv, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtEfAcConv =" & oLib.CR_FormatDataEdit(mpclESDtEfAcConv, mvarTipoBanco, "") & ","
                 End If
 
                 ssql = ssql & "pclESDscAcConv ='" & CR77Lib.oLib.CR_fCheckTexto(CStr(mpclESDscAcConv)) & "',"
@@ -974,14 +974,14 @@ Trata_Erro:
                 If Trim(mpclESDtLei) = "" Then
                     ssql = ssql & " pclESDtLei = NULL,"
                 Else
-                    ssql = ssql & " pclESDtLei =" & CR_FormatDataEdit(mpclESDtLei, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtLei =" & oLib.CR_FormatDataEdit(mpclESDtLei, mvarTipoBanco, "") & ","
                 End If
                 ssql = ssql & "pclESNrLei ='" & fSqlTexto(mpclESNrLei) & "',"
 
                 If Trim(mpclESDtEfLei) = "" Then
                     ssql = ssql & " pclESDtEfLei = NULL,"
                 Else
-                    ssql = ssql & " pclESDtEfLei =" & CR_FormatDataEdit(mpclESDtEfLei, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtEfLei =" & oLib.CR_FormatDataEdit(mpclESDtEfLei, mvarTipoBanco, "") & ","
                 End If
 
                 ssql = ssql & "pclESCodFolhaCons ='" & fSqlTexto(mpclESCodFolhaCons) & "',"
@@ -991,7 +991,7 @@ Trata_Erro:
                 If Trim(mpclESInicVigenciaCons) = "" Then
                     ssql = ssql & " pclESInicVigenciaCons = NULL,"
                 Else
-                    ssql = ssql & " pclESInicVigenciaCons =" & CR_FormatDataEdit(mpclESInicVigenciaCons, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESInicVigenciaCons =" & oLib.CR_FormatDataEdit(mpclESInicVigenciaCons, mvarTipoBanco, "") & ","
                 End If
                 ssql = ssql & "pclESCaracFolhaCons =" & mpclESCaracFolhaCons & ","
                 ssql = ssql & "pclESValidFolhaCons =" & mpclESValidFolhaCons & ","
@@ -1007,7 +1007,7 @@ Trata_Erro:
                 If Trim(mpclESInicVigenciaCons1) = "" Then
                     ssql = ssql & " pclESInicVigenciaCons1 = NULL,"
                 Else
-                    ssql = ssql & " pclESInicVigenciaCons1 =" & CR_FormatDataEdit(mpclESInicVigenciaCons1, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESInicVigenciaCons1 =" & oLib.CR_FormatDataEdit(mpclESInicVigenciaCons1, mvarTipoBanco, "") & ","
                 End If
                 ssql = ssql & "pclESCaracFolhaCons1 =" & mpclESCaracFolhaCons1 & ","
                 ssql = ssql & "pclESValidFolhaCons1 =" & mpclESValidFolhaCons1 & ","
@@ -1017,12 +1017,12 @@ Trata_Erro:
                 If Trim(mpclESDtAcordo1) = "" Then
                     ssql = ssql & " pclESDtAcordo1 = NULL,"
                 Else
-                    ssql = ssql & " pclESDtAcordo1 =" & CR_FormatDataEdit(mpclESDtAcordo1, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtAcordo1 =" & oLib.CR_FormatDataEdit(mpclESDtAcordo1, mvarTipoBanco, "") & ","
                 End If
                 If Trim(mpclESDtEfAcConv1) = "" Then
                     ssql = ssql & " pclESDtEfAcConv1 = NULL,"
                 Else
-                    ssql = ssql & " pclESDtEfAcConv1 =" & CR_FormatDataEdit(mpclESDtEfAcConv1, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtEfAcConv1 =" & oLib.CR_FormatDataEdit(mpclESDtEfAcConv1, mvarTipoBanco, "") & ","
                 End If
 
                 ssql = ssql & "pclESDscAcConv1 ='" & CR77Lib.oLib.CR_fCheckTexto(CStr(mpclESDscAcConv1)) & "',"
@@ -1030,14 +1030,14 @@ Trata_Erro:
                 If Trim(mpclESDtLei1) = "" Then
                     ssql = ssql & " pclESDtLei1 = NULL,"
                 Else
-                    ssql = ssql & " pclESDtLei1 =" & CR_FormatDataEdit(mpclESDtLei1, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtLei1 =" & oLib.CR_FormatDataEdit(mpclESDtLei1, mvarTipoBanco, "") & ","
                 End If
                 ssql = ssql & "pclESNrLei1 ='" & fSqlTexto(mpclESNrLei1) & "',"
 
                 If Trim(mpclESDtEfLei1) = "" Then
                     ssql = ssql & " pclESDtEfLei1 = NULL,"
                 Else
-                    ssql = ssql & " pclESDtEfLei1 =" & CR_FormatDataEdit(mpclESDtEfLei1, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtEfLei1 =" & oLib.CR_FormatDataEdit(mpclESDtEfLei1, mvarTipoBanco, "") & ","
                 End If
 
                 ssql = ssql & "pclEScompAcConv1 ='" & fSqlTexto(mpclEScompAcConv1) & "',"
@@ -1050,7 +1050,7 @@ Trata_Erro:
                 If Trim(mpclESInicVigenciaCons2) = "" Then
                     ssql = ssql & " pclESInicVigenciaCons2 = NULL,"
                 Else
-                    ssql = ssql & " pclESInicVigenciaCons2 =" & CR_FormatDataEdit(mpclESInicVigenciaCons2, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESInicVigenciaCons2 =" & oLib.CR_FormatDataEdit(mpclESInicVigenciaCons2, mvarTipoBanco, "") & ","
                 End If
                 ssql = ssql & "pclESCaracFolhaCons2 =" & mpclESCaracFolhaCons2 & ","
                 ssql = ssql & "pclESValidFolhaCons2 =" & mpclESValidFolhaCons2 & ","
@@ -1060,12 +1060,12 @@ Trata_Erro:
                 If Trim(mpclESDtAcordo2) = "" Then
                     ssql = ssql & " pclESDtAcordo2 = NULL,"
                 Else
-                    ssql = ssql & " pclESDtAcordo2 =" & CR_FormatDataEdit(mpclESDtAcordo2, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtAcordo2 =" & oLib.CR_FormatDataEdit(mpclESDtAcordo2, mvarTipoBanco, "") & ","
                 End If
                 If Trim(mpclESDtEfAcConv2) = "" Then
                     ssql = ssql & " pclESDtEfAcConv2 = NULL,"
                 Else
-                    ssql = ssql & " pclESDtEfAcConv2 =" & CR_FormatDataEdit(mpclESDtEfAcConv2, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtEfAcConv2 =" & oLib.CR_FormatDataEdit(mpclESDtEfAcConv2, mvarTipoBanco, "") & ","
                 End If
 
                 ssql = ssql & "pclESDscAcConv2 ='" & CR77Lib.oLib.CR_fCheckTexto(CStr(mpclESDscAcConv2)) & "',"
@@ -1073,14 +1073,14 @@ Trata_Erro:
                 If Trim(mpclESDtLei2) = "" Then
                     ssql = ssql & " pclESDtLei2 = NULL,"
                 Else
-                    ssql = ssql & " pclESDtLei2 =" & CR_FormatDataEdit(mpclESDtLei2, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtLei2 =" & oLib.CR_FormatDataEdit(mpclESDtLei2, mvarTipoBanco, "") & ","
                 End If
                 ssql = ssql & "pclESNrLei2 ='" & fSqlTexto(mpclESNrLei2) & "',"
 
                 If Trim(mpclESDtEfLei2) = "" Then
                     ssql = ssql & " pclESDtEfLei2 = NULL,"
                 Else
-                    ssql = ssql & " pclESDtEfLei2 =" & CR_FormatDataEdit(mpclESDtEfLei2, mvarTipoBanco, "") & ","
+                    ssql = ssql & " pclESDtEfLei2 =" & oLib.CR_FormatDataEdit(mpclESDtEfLei2, mvarTipoBanco, "") & ","
                 End If
 
                 ssql = ssql & "pclEScompAcConv2 ='" & fSqlTexto(mpclEScompAcConv2) & "',"
@@ -1102,7 +1102,7 @@ Trata_Erro:
             ssql = ssql & " WHERE pclCodEmpresa =" & "'" & fSqlTexto(mpclCodEmpresa) & "'"
             ssql = ssql & " AND pclDataCompetencia=" & mpclDataCompetencia
             ssql = ssql & " AND pclCodFolha=" & "'" & fSqlTexto(mpclCodFolha) & "'"
-            ssql = ssql & " AND pclDtInicVigencia=" & CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
+            ssql = ssql & " AND pclDtInicVigencia=" & oLib.CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
             ssql = ssql & " AND pclCaracFolha=" & mpclCaracFolha
             ssql = ssql & " AND pclValidFolha=" & mpclValidFolha
 
@@ -1125,7 +1125,7 @@ Fecha:
 
 Trata_Erro:
 
-        CR_TrataErros(Err.Number, Err.Description, 0, "Método: Salva")
+        oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: Salva")
         mvarRetorno = 2
         Resume Fecha
         Resume
@@ -1510,7 +1510,7 @@ Trata_Erro:
 
 Trata_Erro:
 
-        CR_TrataErros(Err.Number, Err.Description, 0, "Método: MoveDados")
+        oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: MoveDados")
         mvarRetorno = 2
         Exit Sub
 
@@ -1538,7 +1538,7 @@ Trata_Erro:
         ssql = ssql & " WHERE pclCodEmpresa =" & "'" & fSqlTexto(mpclCodEmpresa) & "'"
         ssql = ssql & " AND pclDataCompetencia=" & mpclDataCompetencia
         ssql = ssql & " AND pclCodFolha=" & "'" & fSqlTexto(mpclCodFolha) & "'"
-        ssql = ssql & " AND pclDtInicVigencia=" & CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
+        ssql = ssql & " AND pclDtInicVigencia=" & oLib.CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
         ssql = ssql & " AND pclCaracFolha=" & mpclCaracFolha
         ssql = ssql & " AND pclValidFolha=" & mpclValidFolha
 
@@ -1551,8 +1551,8 @@ Trata_Erro:
         ssql = "DELETE FROM MEMORIA_CALCULO"
         ssql = ssql & " WHERE memTipoFolhaSecund='" & fSqlTexto(mpclCodFolha) & "'"
         ssql = ssql & " AND memDataCompet=" & mpclDataCompetencia
-        ssql = ssql & " AND memDtInicVigencia=" & CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
-        ssql = ssql & " AND memDtFimVigencia=" & CR_FormatData(mpclDtFimVigencia, mvarTipoBanco)
+        ssql = ssql & " AND memDtInicVigencia=" & oLib.CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
+        ssql = ssql & " AND memDtFimVigencia=" & oLib.CR_FormatData(mpclDtFimVigencia, mvarTipoBanco)
         ssql = ssql & " AND memCaracFolha=" & mpclCaracFolha
 
         mvarCn.Execute(ssql)
@@ -1565,8 +1565,8 @@ Trata_Erro:
             ssql = ssql & " WHERE movCodEmpresa=" & "'" & fSqlTexto(mpclCodEmpresa) & "'"
             ssql = ssql & " AND movTipoFolhaSecund='" & fSqlTexto(mpclCodFolha) & "'"
             ssql = ssql & " AND movDataCompetencia=" & mpclDataCompetencia
-            ssql = ssql & " AND movDtInicVigencial=" & CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
-            ssql = ssql & " AND movDtFimVigencia=" & CR_FormatData(mpclDtFimVigencia, mvarTipoBanco)
+            ssql = ssql & " AND movDtInicVigencial=" & oLib.CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
+            ssql = ssql & " AND movDtFimVigencia=" & oLib.CR_FormatData(mpclDtFimVigencia, mvarTipoBanco)
             mvarCn.Execute(ssql)
         End If
 
@@ -1578,7 +1578,7 @@ Trata_Erro:
 
 Trata_Erro:
 
-        CR_TrataErros(Err.Number, Err.Description, 0, "Método: Exclui")
+        oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: Exclui")
 
         ' Undoes whatever deletes ran before the error, except with TipoBanco 2, where no
         ' transaction was opened.
@@ -1653,7 +1653,7 @@ Trata_Erro:
         ssql = ssql & " WHERE pclCodEmpresa =" & "'" & fSqlTexto(mpclCodEmpresa) & "'"
         ssql = ssql & " AND pclDataCompetencia=" & mpclDataCompetencia
         ssql = ssql & " AND pclCodFolha=" & "'" & fSqlTexto(mpclCodFolha) & "'"
-        ssql = ssql & " AND pclDtInicVigencia=" & CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
+        ssql = ssql & " AND pclDtInicVigencia=" & oLib.CR_FormatData(mpclDtInicVigencia, mvarTipoBanco)
         ssql = ssql & " AND pclCaracFolha=" & mpclCaracFolha
         ssql = ssql & " AND pclValidFolha=" & mpclValidFolha
 
@@ -1684,23 +1684,23 @@ Trata_Erro:
         ssql = ssql & "'" & fSqlTexto(mpclCodEmpresa) & "',"
         ssql = ssql & "'" & fSqlTexto(mpclCodFolha) & "',"
         ssql = ssql & mpclDataCompetencia & ","
-        ssql = ssql & CR_FormatDataEdit(mpclDtInicVigencia, mvarTipoBanco, "") & ","
+        ssql = ssql & oLib.CR_FormatDataEdit(mpclDtInicVigencia, mvarTipoBanco, "") & ","
         ssql = ssql & mpclCaracFolha & ","
         ssql = ssql & mpclValidFolha & ","
         If Trim(mpclDtFimVigencia) = "" Then
             ssql = ssql & "NULL,"
         Else
-            ssql = ssql & CR_FormatDataEdit(mpclDtFimVigencia, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclDtFimVigencia, mvarTipoBanco, "") & ","
         End If
         If Trim(mpclDataPagto) = "" Then
             ssql = ssql & "NULL,"
         Else
-            ssql = ssql & CR_FormatDataEdit(mpclDataPagto, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclDataPagto, mvarTipoBanco, "") & ","
         End If
         If Trim(mpclDataCompetComplem) = "" Then
             ssql = ssql & "NULL,"
         Else
-            ssql = ssql & CR_FormatDataEdit(mpclDataCompetComplem, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclDataCompetComplem, mvarTipoBanco, "") & ","
         End If
         ' Same packing as Salva. Reserva is left holding the packed value.
         sAuxResv = mpclReserva
@@ -1716,28 +1716,28 @@ Trata_Erro:
         If Trim(mpclESDtAcordo) = "" Then
             ssql = ssql & "NULL,"
         Else
-            ssql = ssql & CR_FormatDataEdit(mpclESDtAcordo, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtAcordo, mvarTipoBanco, "") & ","
         End If
 
 
         If Trim(mpclESDtEfAcConv) = "" Then
             ssql = ssql & "NULL,"
         Else
-            ssql = ssql & CR_FormatDataEdit(mpclESDtEfAcConv, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtEfAcConv, mvarTipoBanco, "") & ","
         End If
         ssql = ssql & "'" & fSqlTexto(mpclESDscAcConv) & "',"
 
         If Trim(mpclESDtLei) = "" Then
             ssql = ssql & "NULL,"
         Else
-            ssql = ssql & CR_FormatDataEdit(mpclESDtLei, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtLei, mvarTipoBanco, "") & ","
         End If
         ssql = ssql & "'" & fSqlTexto(mpclESNrLei) & "',"
 
         If Trim(mpclESDtEfLei) = "" Then
             ssql = ssql & "NULL,"
         Else
-            ssql = ssql & CR_FormatDataEdit(mpclESDtEfLei, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclESDtEfLei, mvarTipoBanco, "") & ","
         End If
 
         ssql = ssql & "'" & fSqlTexto(mpclESCodFolhaCons) & "',"
@@ -1747,7 +1747,7 @@ Trata_Erro:
         If Trim(mpclDtInicVigencia) = "" Then
             ssql = ssql & "NULL,"
         Else
-            ssql = ssql & CR_FormatDataEdit(mpclDtInicVigencia, mvarTipoBanco, "") & ","
+            ssql = ssql & oLib.CR_FormatDataEdit(mpclDtInicVigencia, mvarTipoBanco, "") & ","
         End If
         ssql = ssql & mpclESCaracFolhaCons & ","
         ssql = ssql & mpclESValidFolhaCons & ")"
@@ -1767,7 +1767,7 @@ Fecha:
 
 Trata_Erro:
 
-        CR_TrataErros(Err.Number, Err.Description, 0, "Método: Salva")
+        oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: Salva")
         mvarRetorno = 2
         Resume Fecha
 
