@@ -1,7 +1,6 @@
 Imports VB = Microsoft.VisualBasic
 Imports VBLibrary
 Imports System.Data.Common
-Imports System.Data.IDbConnection
 Imports System.Data.SqlClient
 Imports CRCnxMgr80.basCnx
 Imports CREmpMgr80.basEmp
