@@ -6,7 +6,7 @@ Imports Microsoft.Win32
 
 Module CR77LibView
   ' Guarda form MDI do Sistema
-  Public FMDI As VBLibrary.VB6MdiForm
+  Public FMDI As MDIRotAnual
   Public FMDINroTela As Short = 0
   Public Delegate Sub CR_sExibeMsgDelegate(pModo As Short, pMsg As String)
   Public Function CR_f76CarregaEmpresasUsuario() As Boolean
