@@ -213,7 +213,7 @@ vbalSQLError:
 			.BD = CR77LibLogin.HSIS.BDConexao
 			.TipoBanco = CR77LibLogin.HSIS.BDClasse
 		End With
-		If CR77Lib.oSegMgr.CR_Restricao = eTpRestricao.eExterno Then
+		If CR77Lib.oSegMgr.CR_Restricao = 0 Then
 			chkGlobal.Enabled = True
 		Else 
 			chkGlobal.Enabled = False
@@ -221,8 +221,8 @@ vbalSQLError:
         sCodEmp = CR77LibLogin.HSIS.CodEmpresa
 
 		lblRacaCor.Caption = ""
-		opTpPess(eTpPess.Colaborador).Value = True
-		sCarregaTpPess(lstTpPes, eTpPess.Usuarios)
+		opTpPess(0).Value = True
+		sCarregaTpPess(lstTpPes, 4)
         ' The mirror report controls appear only for this customer ID.
         If CR77LibLogin.HSIS.CustomID = "CST0004" Then
             lblEspelho.Visible = True
@@ -236,7 +236,7 @@ vbalSQLError:
         Dim iRet As Short
         ' Each mask must load. The first failure disables generation and ends the load, skipping
         ' the audit entry and the counter increment below.
-        iRet = CR77Lib.oModObj.CR_fGetMascEdicao(CR77Lib.eModMasc.CEPCGC, "global", CGCMask, CGCFormat)
+        iRet = CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat)
         If iRet > 0 Then
             CR77Lib.oErr.CR_Msg(30, MsgBoxStyle.Information, "Crítica")
             cmdGeraRAIS.Enabled = False
@@ -245,7 +245,7 @@ vbalSQLError:
             txeCGC.Mask = CGCMask
         End If
 
-        iRet = CR77Lib.oModObj.CR_fGetMascEdicao(CR77Lib.eModMasc.InsPrevSocial, "global", CEImask, CeiFormat)
+        iRet = CR77Lib.oModObj.CR_fGetMascEdicao(5, "global", CEImask, CeiFormat)
         If iRet > 0 Then
             CR77Lib.oErr.CR_Msg(31, MsgBoxStyle.Information, "Crítica")
             cmdGeraRAIS.Enabled = False
@@ -254,7 +254,7 @@ vbalSQLError:
             txeCEI.Mask = CEImask
         End If
 
-        iRet = CR77Lib.oModObj.CR_fGetMascEdicao(CR77Lib.eModMasc.CPF, "global", CPFMask, CPFFormat)
+        iRet = CR77Lib.oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat)
         If iRet > 0 Then
             CR77Lib.oErr.CR_Msg(32, MsgBoxStyle.Information, "Crítica")
             cmdGeraRAIS.Enabled = False
@@ -264,7 +264,7 @@ vbalSQLError:
             txeCpfRespEntrega.Mask = CPFMask
         End If
 
-        iRet = CR77Lib.oModObj.CR_fGetMascEdicao(CR77Lib.eModMasc.CodMnIBGE, "global", CodMnIBGEmask, CodMnIBGEformat)
+        iRet = CR77Lib.oModObj.CR_fGetMascEdicao(12, "global", CodMnIBGEmask, CodMnIBGEformat)
         If iRet > 0 Then
             CR77Lib.oErr.CR_Msg(34, MsgBoxStyle.Information, "Crítica")
             cmdGeraRAIS.Enabled = False
@@ -327,7 +327,7 @@ vbalSQLError:
 306:        If dsetFil.EOF Then
                 ' Without unified processing, a missing branch fails at once with no retry.
                 If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
-308:                rCte = CR77Lib.oErr.CR_Msg(MGS.eMsg.msgFilialInexistente, MsgBoxStyle.Critical, "Crítica")
+308:                rCte = CR77Lib.oErr.CR_Msg(378, MsgBoxStyle.Critical, "Crítica")
                     b = CShort(-1)
                     GoTo Sai
 312:            Else
@@ -356,17 +356,17 @@ vbalSQLError:
 426:            iI = InStr(sTel, "-")
 428:            If iI = 0 Then
 430:                sMSG = "RAIS Filial: " & CStr(PNroFilial)
-431:                rCte = CR77Lib.oErr.CR_Msg(MGS.eMsg.msgTelefoneInexistente, MsgBoxStyle.Critical, sMSG)
+431:                rCte = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
                     b = CShort(-1)
                     GoTo Sai
 432:            ElseIf VBLibrary.VB6Methods.IsNumeric6(Mid(sTel, 1, iI - 1)) = False Then
 433:                sMSG = "RAIS Filial: " & CStr(PNroFilial)
-434:                rCte = CR77Lib.oErr.CR_Msg(MGS.eMsg.msgTelefoneInexistente, MsgBoxStyle.Critical, sMSG)
+434:                rCte = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
                     b = CShort(-1)
                     GoTo Sai
 435:            ElseIf VBLibrary.VB6Methods.IsNumeric6(Mid(sTel, iI + 1)) = False Then
 436:                sMSG = "RAIS Filial: " & CStr(PNroFilial)
-437:                rCte = CR77Lib.oErr.CR_Msg(MGS.eMsg.msgTelefoneInexistente, MsgBoxStyle.Critical, sMSG)
+437:                rCte = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
                     b = CShort(-1)
                     GoTo Sai
 440:            Else

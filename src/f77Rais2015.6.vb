@@ -178,7 +178,7 @@ trata_erro:
     Private Sub chkGlobal_Click() Handles chkGlobal.Click
         If chkGlobal.Value = 1 Then 'Global
             If chkProcUnif.Value = 1 Then 'Unif
-                CR77Lib.oErr.CR_Msg(561, 16, General77.CR_LerDescrMsg)
+                CR77Lib.oErr.CR_Msg(561, 16, "Crítica")
                 chkGlobal.Value = 0
             End If
         End If
@@ -187,7 +187,7 @@ trata_erro:
     Private Sub chkProcUnif_Click() Handles chkProcUnif.Click
         If chkProcUnif.Value = 1 Then 'Unif
             If chkGlobal.Value = 1 Then 'Global
-                CR77Lib.oErr.CR_Msg(561, 16, General77.CR_LerDescrMsg)
+                CR77Lib.oErr.CR_Msg(561, 16, "Crítica")
                 chkProcUnif.Value = 0
             End If
         End If
