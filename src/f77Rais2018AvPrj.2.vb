@@ -75,6 +75,7 @@ Partial Friend Class f77Rais2018AvPrj
     Dim vtVincHorDia(12) As Double
     Dim vtVincTpSal(12) As String
     Dim sVincAnt As String = ""
+    Dim sCodEmpAnt As String = "", sNroFilAnt As String = ""
     '
     'Variaveis do grupo do campo de DDD do telefone
     Dim DDDTelefoneGrp As String = ""

@@ -10,6 +10,7 @@ Partial Friend Class f77Rais2018AvPrj
 	''' success and -1 when the write fails or the error handler does not resume.
 	''' </summary>
 	Private Function fGeraReg2() As Short
+		Dim g_iTrat As Short
 		On Error GoTo TrataErro
 		
 		' Both counters go up before any field is built. A record that later fails or is abandoned
