@@ -203,6 +203,7 @@ Trata_Erro:
 	''' must have it positioned.
 	''' </summary>
 	Private Function fGravaOccor(ByRef pTpOrg As Short) As Short
+		Const strVazio As String = ""
 		On Error GoTo Trata_Erro
 		With oDrfOcor
             'niveis = Origem
