@@ -201,12 +201,12 @@ Sair:
         rsReembolso = Nothing
         Exit Function
 TrataErro:
-        ' GERAR retries the failing statement. RESUMENEXT continues after it. Any other result
+        ' vbRetry retries the failing statement. vbIgnore continues after it. Any other result
         ' returns False through the cleanup at Sair.
         iCodErr = CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Busca Reembolsos")
         Select Case iCodErr
-            Case CR_ERRO.GERAR : Resume
-            Case CR_ERRO.RESUMENEXT : Resume Next
+            Case vbRetry : Resume
+            Case vbIgnore : Resume Next
         End Select
         fBuscaReembolsos = False
         Resume Sair

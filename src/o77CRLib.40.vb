@@ -347,12 +347,12 @@ ErrorHandler:
 		Dim nRetErro As Short
 		nRetErro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Histórico de Exames Toxicológicos")
 		
-		' End_Retry reruns the statement that failed, and End_Ignore carries on with the statement
+		' vbRetry reruns the statement that failed, and vbIgnore carries on with the statement
 		' after it. Any other answer closes the recordset and returns "".
 		Select Case nRetErro
-			Case End_Retry
+			Case vbRetry
 				Resume
-			Case End_Ignore
+			Case vbIgnore
 				Resume Next
 			Case Else
 				Resume ExitFunction
@@ -418,9 +418,9 @@ ErrorHandler:
 		nRetErro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Histórico de Exames Toxicológicos")
 		
 		Select Case nRetErro
-			Case End_Retry
+			Case vbRetry
 				Resume
-			Case End_Ignore
+			Case vbIgnore
 				Resume Next
 			Case Else
 				Resume ExitFunction
