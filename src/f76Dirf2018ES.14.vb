@@ -46,7 +46,7 @@ Partial Friend Class f76Dirf2018ES
         End If
 
 
-        R1 = BDConexao.Execute(Sql, , 0)
+        R1 = HSIS.BDConexao.Execute(Sql, , 0)
 
         ' No branch, or a NULL maximum, means there is nothing to size the arrays with. The user
         ' gets message 149 and the function returns -1.
@@ -81,7 +81,7 @@ Partial Friend Class f76Dirf2018ES
         ' order.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
-        R1 = BDConexao.Execute(Sql, , 0)
+        R1 = HSIS.BDConexao.Execute(Sql, , 0)
 
         Do While Not R1.EOF
 
@@ -92,7 +92,7 @@ Partial Friend Class f76Dirf2018ES
             ' Case below reads them.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 
-            rr = BDConexao.Execute(Sql, , 0)
+            rr = HSIS.BDConexao.Execute(Sql, , 0)
 
             ' A branch with no rows for 14 or 15 fails only when the option needing that value is
             ' selected. Otherwise the branch is skipped without storing anything.

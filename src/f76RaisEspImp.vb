@@ -206,7 +206,7 @@ TrataErro:
         ' define o caminho do arquivo de Help e o contexto para esta janela
         setaHelpContextID(Me)
 
-        CR_oRegConexao = f76ImpressaoVB.ObjDadosComuns
+        CR_oRegConexao = oCnxMgr.CR_BDRegConexao
         oModObj.CR_sCarregaFiliais(cbFilial, 0)
 
         ' If either mask fails to load, printing stays disabled. The rest of the setup is also
