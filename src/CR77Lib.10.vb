@@ -397,7 +397,7 @@ Module CR77LibConfig
                 End With
             Else
                 ' Err.Raise transfers control to Err_Config because On Error is active.
-                Err.Raise(1005, , "Busca Configurações", HSIS.Tabela, )
+                Err.Raise(1005, , "Busca Configurações", "MITADEX", )
                 GoTo Erro_Busca_Config
             End If
 
@@ -408,7 +408,7 @@ Module CR77LibConfig
             If Not xCfgCon Is Nothing Then
                 HSIS.DefaultUserName = xCfgCon.CR_DefaultUserID
             Else
-                Err.Raise(1005, , "Busca Configurações", HSIS.Tabela, )
+                Err.Raise(1005, , "Busca Configurações", "MITADEX", )
                 GoTo Erro_Busca_Config
             End If
         End With

@@ -7,6 +7,13 @@ Imports Microsoft.Win32
 Module CR77LibLogin
   Public oLogin As New CRLgnMgr80.CRGerenciadorLogin
   Public HSIS As TD_MITADEX
+  ' ZENTATRA is the name some pieces use for HSIS; ZENTATRAOrigem* are its BDClasse values.
+  Public ReadOnly Property ZENTATRA As TD_MITADEX
+    Get
+      Return HSIS
+    End Get
+  End Property
+  Public Const ZENTATRAOrigemOracle As Short = 1, ZENTATRAOrigemSQLServer As Short = 2, ZENTATRAOrigemMySQLServer As Short = 3, ZENTATRAOrigemPLUSServer As Short = 4
   Public oConexaoAtiva As CRCnxMgr80.TD_ConexaoAtiva
 
   Public HConexLoginAtivo As CRLgnMgr80.CRGerenciadorLogin.TD_ConexLoginAtivo

@@ -174,8 +174,8 @@ Module RALib
 
 
             With SegRecurso
-                .NroModulo = HSIS.NroModulo()
-                .CodUsuario = HSIS.UsrNome()
+                .NroModulo = HSIS.NroModulo
+                .CodUsuario = HSIS.UsrNome
 
                 'Executar uma buscar para verificar a existencia dos recursos desta TELA
 

@@ -32,6 +32,7 @@ Module RAMain
         ReDim asCommand(0)
 
         sComCommand = Command()
+        gsCommand = sComCommand
 
         If InStr(sComCommand, "\") > 0 Then
             asCommand = sComCommand.Split("\")
