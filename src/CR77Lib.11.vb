@@ -72,6 +72,20 @@ TrataErro:
         Return True
     End Function
 
+    ''' <summary>
+    ''' Appends one input parameter per value to pCmd, in order, typed after the value: text,
+    ''' Double (numeric) or whole number.
+    ''' </summary>
+    Public Sub CR_sAddParam(ByVal pCmd As ADODB.Command, ByVal ParamArray pValores() As Object)
+        For Each v As Object In pValores
+            If TypeOf v Is String Then
+                pCmd.Parameters.Append(pCmd.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, Math.Max(1, Len(v)), v))
+            Else
+                pCmd.Parameters.Append(pCmd.CreateParameter("", If(TypeOf v Is Double, ADODB.DataTypeEnum.adNumeric, ADODB.DataTypeEnum.adInteger), ADODB.ParameterDirectionEnum.adParamInput, 0, v))
+            End If
+        Next
+    End Sub
+
 End Module
 
 Friend Class CR77LibEntrada
