@@ -820,17 +820,17 @@ Gera_Arq:
                     '                                        'para consistir o Reg.k100
                     RegK300.VL_PROV_DESC = fAjustaValor(RegK300.VL_PROV_DESC)
 
-                    RegK300x = RegK300.REG.Value & Chr$(124) & _
-                    RegK300.CNPJ.Value & Chr$(124) & _
-                    RegK300.IND_FL.Value & Chr$(124) & _
-                    RegK300.COD_REG_TRAB & Chr$(124) & _
+                    RegK300x = RegK300.REG.Value & Chr(124) & _
+                    RegK300.CNPJ.Value & Chr(124) & _
+                    RegK300.IND_FL.Value & Chr(124) & _
+                    RegK300.COD_REG_TRAB & Chr(124) & _
                     RegK300.DT_COMP.Value
 
-                    RegK300x = RegK300x & Chr$(124) & _
-                                RegK300.COD_RUBRICA & Chr$(124) & _
-                                RegK300.VL_PROV_DESC & Chr$(124) & _
-                                RegK300.IND_PROV_DESC.Value & Chr$(124) & _
-                                RegK300.IND_BASE_IRRF.Value & Chr$(124) & _
+                    RegK300x = RegK300x & Chr(124) & _
+                                RegK300.COD_RUBRICA & Chr(124) & _
+                                RegK300.VL_PROV_DESC & Chr(124) & _
+                                RegK300.IND_PROV_DESC.Value & Chr(124) & _
+                                RegK300.IND_BASE_IRRF.Value & Chr(124) & _
                                 RegK300.IND_BASE_PS.Value
 
                     ' One sequence number is shared by K300 and K250, so the saved rows keep the
@@ -950,22 +950,22 @@ Proximo_Reg:
                 RegK250.VL_BASE_IRRF = fAjustaValor(RegK250.VL_BASE_IRRF)
                 RegK250.VL_BASE_PS = fAjustaValor(RegK250.VL_BASE_PS)
 
-                RegK250x = RegK250.REG.Value & Chr$(124) & _
-                RegK250.CNPJ.Value & Chr$(124) & _
-                RegK250.IND_FL.Value & Chr$(124) & _
-                RegK250.COD_LTC & Chr$(124) & _
+                RegK250x = RegK250.REG.Value & Chr(124) & _
+                RegK250.CNPJ.Value & Chr(124) & _
+                RegK250.IND_FL.Value & Chr(124) & _
+                RegK250.COD_LTC & Chr(124) & _
                 RegK250.COD_REG_TRAB
 
-                RegK250x = RegK250x & Chr$(124) & _
-                RegK250.DT_COMP.Value & Chr$(124) & _
-                RegK250.DT_PGTO.Value & Chr$(124) & _
-                RegK250.COD_CBO.Value & Chr$(124) & _
-                RegK250.DESC_CARGO & Chr$(124) & _
+                RegK250x = RegK250x & Chr(124) & _
+                RegK250.DT_COMP.Value & Chr(124) & _
+                RegK250.DT_PGTO.Value & Chr(124) & _
+                RegK250.COD_CBO.Value & Chr(124) & _
+                RegK250.DESC_CARGO & Chr(124) & _
                 RegK250.QTD_DEP_IR
 
-                RegK250x = RegK250x & Chr$(124) & _
-                            RegK250.QTD_DEP_SF & Chr$(124) & _
-                            RegK250.VL_BASE_IRRF & Chr$(124) & _
+                RegK250x = RegK250x & Chr(124) & _
+                            RegK250.QTD_DEP_SF & Chr(124) & _
+                            RegK250.VL_BASE_IRRF & Chr(124) & _
                             RegK250.VL_BASE_PS
 
                 vrNrSeq = vrNrSeq + 1
