@@ -343,9 +343,8 @@ Partial Friend Class f76Dirf2007ES
 			.DedPrevPriv13 = CDbl(vtDirfGlo(13, 7) + vtDirfAux(13, 7))
 			.DedPrevPriv14 = CDbl(vtDirfGlo(14, 7) + vtDirfAux(14, 7))
 			
-			' Salva runs only when BuscaChave(0) is True. Otherwise nothing is written and the
-			' function still returns True.
-			If .BuscaChave(0) Then
+			' Salva(1) inserts, so it runs only when BuscaChave finds no row for the key.
+			If Not .BuscaChave() Then
                 Call .Salva(1)
 			End If
 		End With
