@@ -26,7 +26,7 @@ Module CR77LibView
 
   End Function
 
-  Public Function CR_fSetProgresso(ByRef pCap As String, ByRef pModo As Short, ByRef pProc As String, ByRef pTitulo As String, ByRef pPerc As Short) As Boolean
+  Public Function CR_fSetProgresso(ByRef pCap As String, ByRef pModo As Short, ByRef pProc As String, Optional ByRef pTitulo As String = "", Optional ByRef pPerc As Short = 0) As Boolean
     'pModo = 0--> processo sem percentual / 1--> processo com percentual / 2 --> Fixa processo
 
     On Error Resume Next

@@ -213,11 +213,11 @@ Partial Friend Class f77ComprovRendimentosRRA2013
 						End If
 					End If
 
-					' An existing key is saved with Salva(1), and a new key with Salva().
+					' An existing key is updated with Salva(0), and a new key inserted with Salva(1).
 					If .BuscaChave Then
-						.Salva(1)
+						.Salva(0)
 					Else
-						.Salva()
+						.Salva(1)
 					End If
 
 					bNovo = False

@@ -436,7 +436,7 @@ L0:
 
         'CARREGA DADOS COMBOS
         sCarregaTpFol(lstTpFol)
-        oModObj.CR_sCarregaFiliais(cbFilial)
+        oModObj.CR_sCarregaFiliais(cbFilial, 0)
 
         'INICIALIZA VARIÁVEL DE DADOS DO RESPONSAVEL
         ReDim vtResp(0)
