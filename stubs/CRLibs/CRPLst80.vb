@@ -149,7 +149,7 @@ Namespace CRPLst80
                 End If
                 mLista.Items.Clear()
                 Do While Not rs.EOF
-                    Dim oItem As New ListViewItem("" & rs.Fields(0).Value)
+                    Dim oItem As New ListViewItem(CStr("" & rs.Fields(0).Value))
                     For i = 1 To mLista.Columns.Count - 1
                         oItem.SubItems.Add("" & rs.Fields(i).Value)
                     Next

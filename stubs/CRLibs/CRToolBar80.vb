@@ -31,11 +31,11 @@ Namespace CRToolBar80
             For Each sKey In Split("INCLUI ALTERA EXCLUI SALVA CANCELA CONSULTA IMPRIME SAI")
                 Dim oImg As New Bitmap(16, 16)
                 Using g = Graphics.FromImage(oImg)
-                    g.DrawString(Left(sKey, 1), SystemFonts.DefaultFont, Brushes.Navy, 2, 1)
+                    g.DrawString(Mid(sKey, 1, 1), SystemFonts.DefaultFont, Brushes.Navy, 2, 1)
                 End Using
                 Dim oBotao As New ToolStripButton(StrConv(sKey, VbStrConv.ProperCase), oImg) With {
                     .Name = sKey, .Available = (sKey = "SAI"), .TextImageRelation = TextImageRelation.ImageAboveText}
-                AddHandler oBotao.Click, Sub() RaiseEvent Clicado(New VBLibrary.VB6Button(oBotao))
+                AddHandler oBotao.Click, Sub() If oBotao.Enabled And oBotao.Available Then RaiseEvent Clicado(New VBLibrary.VB6Button(oBotao))
                 mBarra.Items.Add(oBotao)
             Next
             Controls.Add(mBarra)
