@@ -215,9 +215,9 @@ Carga_err:
                 RegDirf01.Dir01IdSocioOst = "1"
             End If
             If .opTpProc(0).Value Then ' se Empresa
-                RegDirf01.Dir01NomEmp = Left(HSIS.NomeEmpresa, 60)
+                RegDirf01.Dir01NomEmp = Strings.Left(HSIS.NomeEmpresa, 60)
             Else
-                RegDirf01.Dir01NomEmp = Left(nomeFilial, 60)
+                RegDirf01.Dir01NomEmp = Strings.Left(nomeFilial, 60)
             End If
             If Me.opTpProc(0).Value Then ' se Empresa
                 RegDirf01.Dir01CpfRespEst = GetTextBoxValue(txeCpfRespEst)
@@ -246,13 +246,13 @@ Carga_err:
             End If
             RegDirf01.Dir01NroRecibo = .txNroRecibo.Text
             RegDirf01.Dir01CpfResp = GetTextBoxValue(txeCPF)
-            RegDirf01.Dir01NomeResp = Left(.txNomeResp.Text, 60)
+            RegDirf01.Dir01NomeResp = Strings.Left(.txNomeResp.Text, 60)
             ' The Left calls cut the values to the field sizes of the RESPO record.
-            RegDirf01.Dir01DDDResp = Left(dddTelefResp, 2)
-            RegDirf01.Dir01TelefoneResp = Left(nroTelefResp, 9)
-            RegDirf01.Dir01RamalResp = Left(.txRamalResp.Text, 6)
-            RegDirf01.Dir01FaxResp = Left(nrofaxResp, 9)
-            RegDirf01.Dir01E_mailResp = Left(.txEmailResp.Text, 50)
+            RegDirf01.Dir01DDDResp = Strings.Left(dddTelefResp, 2)
+            RegDirf01.Dir01TelefoneResp = Strings.Left(nroTelefResp, 9)
+            RegDirf01.Dir01RamalResp = Strings.Left(.txRamalResp.Text, 6)
+            RegDirf01.Dir01FaxResp = Strings.Left(nrofaxResp, 9)
+            RegDirf01.Dir01E_mailResp = Strings.Left(.txEmailResp.Text, 50)
 
             ' The header field order is AnoRef, AnoRet, SEI, receipt, then a fixed literal.
             RegDirf01Tx = "Dirf|" & RegDirf01.Dir01AnoRef & "|" & RegDirf01.Dir01AnoRet & "|" & RegDirf01.Dir01SEI

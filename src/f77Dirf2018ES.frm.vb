@@ -43,7 +43,7 @@ Partial Class f76Dirf2018ES
                 vCodExpr = oModObj.CR_f77GetExprGrupamento(P_EmpRubrica, vrCodGrupo, 207)
                 ' The BPFDEC line is laid out as code, identification, name cut to 60 characters
                 ' after fElimEsp, an empty field, a fixed "S", and the N/S field added below.
-                RegDirf02Tx = "BPFDEC|" & oDrf.Identificacao & "|" & Left(fElimEsp(oDrf.NomeBenef), 60) & "||"
+                RegDirf02Tx = "BPFDEC|" & oDrf.Identificacao & "|" & Strings.Left(fElimEsp(oDrf.NomeBenef), 60) & "||"
                 RegDirf02Tx = RegDirf02Tx & "S" & "|"
                 ' The last field of the BPFDEC line is "N" when the expression is empty or is
                 ' exactly one of "1" to "4". Any other non-empty expression, meaning the compound
@@ -59,7 +59,7 @@ Partial Class f76Dirf2018ES
             Else
                 ' Any TipoPessoa other than 1 gets BPJDEC, with the name cut to 150 characters and
                 ' no further fields.
-                RegDirf02Tx = "BPJDEC|" & oDrf.Identificacao & "|" & Left(fElimEsp(oDrf.NomeBenef), 150) & "|"
+                RegDirf02Tx = "BPJDEC|" & oDrf.Identificacao & "|" & Strings.Left(fElimEsp(oDrf.NomeBenef), 150) & "|"
             End If
 
             ' A result of -1 stops output for this beneficiary, so none of the value lines below
@@ -79,19 +79,19 @@ Partial Class f76Dirf2018ES
                 ' "0000000123450". The layout holds only for non-negative amounts below
                 ' 100,000,000,000, since a minus sign or a twelfth integer digit would take one of
                 ' the 11 leading places.
-                RegDirf02.Dir02Rend01 = Left(Format(.Rend01, "00000000000.00"), 11) & Right(Format(.Rend01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.Rend02, "00000000000.00"), 11) & Right(Format(.Rend02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.Rend03, "00000000000.00"), 11) & Right(Format(.Rend03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.Rend04, "00000000000.00"), 11) & Right(Format(.Rend04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.Rend05, "00000000000.00"), 11) & Right(Format(.Rend05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.Rend06, "00000000000.00"), 11) & Right(Format(.Rend06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.Rend07, "00000000000.00"), 11) & Right(Format(.Rend07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.Rend08, "00000000000.00"), 11) & Right(Format(.Rend08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.Rend09, "00000000000.00"), 11) & Right(Format(.Rend09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.Rend10, "00000000000.00"), 11) & Right(Format(.Rend10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.Rend11, "00000000000.00"), 11) & Right(Format(.Rend11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.Rend12, "00000000000.00"), 11) & Right(Format(.Rend12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.Rend13, "00000000000.00"), 11) & Right(Format(.Rend13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.Rend01, "00000000000.00"), 11) & Strings.Right(Format(.Rend01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.Rend02, "00000000000.00"), 11) & Strings.Right(Format(.Rend02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.Rend03, "00000000000.00"), 11) & Strings.Right(Format(.Rend03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.Rend04, "00000000000.00"), 11) & Strings.Right(Format(.Rend04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.Rend05, "00000000000.00"), 11) & Strings.Right(Format(.Rend05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.Rend06, "00000000000.00"), 11) & Strings.Right(Format(.Rend06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.Rend07, "00000000000.00"), 11) & Strings.Right(Format(.Rend07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.Rend08, "00000000000.00"), 11) & Strings.Right(Format(.Rend08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.Rend09, "00000000000.00"), 11) & Strings.Right(Format(.Rend09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.Rend10, "00000000000.00"), 11) & Strings.Right(Format(.Rend10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.Rend11, "00000000000.00"), 11) & Strings.Right(Format(.Rend11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.Rend12, "00000000000.00"), 11) & Strings.Right(Format(.Rend12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.Rend13, "00000000000.00"), 11) & Strings.Right(Format(.Rend13, "00000000000.00"), 2)
             End With
 
             ' fFmtVlr13x2 always receives the 13-digit string built above, with the separator
@@ -128,19 +128,19 @@ Partial Class f76Dirf2018ES
         ' or ESPO as the code.
         If (oDrf.DedPrevOfic14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.DedPrevOfic01, "00000000000.00"), 11) & Right(Format(.DedPrevOfic01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.DedPrevOfic02, "00000000000.00"), 11) & Right(Format(.DedPrevOfic02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.DedPrevOfic03, "00000000000.00"), 11) & Right(Format(.DedPrevOfic03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.DedPrevOfic04, "00000000000.00"), 11) & Right(Format(.DedPrevOfic04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.DedPrevOfic05, "00000000000.00"), 11) & Right(Format(.DedPrevOfic05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.DedPrevOfic06, "00000000000.00"), 11) & Right(Format(.DedPrevOfic06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.DedPrevOfic07, "00000000000.00"), 11) & Right(Format(.DedPrevOfic07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.DedPrevOfic08, "00000000000.00"), 11) & Right(Format(.DedPrevOfic08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.DedPrevOfic09, "00000000000.00"), 11) & Right(Format(.DedPrevOfic09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.DedPrevOfic10, "00000000000.00"), 11) & Right(Format(.DedPrevOfic10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.DedPrevOfic11, "00000000000.00"), 11) & Right(Format(.DedPrevOfic11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.DedPrevOfic12, "00000000000.00"), 11) & Right(Format(.DedPrevOfic12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.DedPrevOfic13, "00000000000.00"), 11) & Right(Format(.DedPrevOfic13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.DedPrevOfic01, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.DedPrevOfic02, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.DedPrevOfic03, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.DedPrevOfic04, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.DedPrevOfic05, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.DedPrevOfic06, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.DedPrevOfic07, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.DedPrevOfic08, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.DedPrevOfic09, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.DedPrevOfic10, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.DedPrevOfic11, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.DedPrevOfic12, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.DedPrevOfic13, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevOfic13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -171,19 +171,19 @@ Partial Class f76Dirf2018ES
         ' The dependants deduction block follows the same layout, with RTDP or ESDP.
         If (oDrf.DedDp14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.DedDp01, "00000000000.00"), 11) & Right(Format(.DedDp01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.DedDp02, "00000000000.00"), 11) & Right(Format(.DedDp02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.DedDp03, "00000000000.00"), 11) & Right(Format(.DedDp03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.DedDp04, "00000000000.00"), 11) & Right(Format(.DedDp04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.DedDp05, "00000000000.00"), 11) & Right(Format(.DedDp05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.DedDp06, "00000000000.00"), 11) & Right(Format(.DedDp06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.DedDp07, "00000000000.00"), 11) & Right(Format(.DedDp07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.DedDp08, "00000000000.00"), 11) & Right(Format(.DedDp08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.DedDp09, "00000000000.00"), 11) & Right(Format(.DedDp09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.DedDp10, "00000000000.00"), 11) & Right(Format(.DedDp10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.DedDp11, "00000000000.00"), 11) & Right(Format(.DedDp11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.DedDp12, "00000000000.00"), 11) & Right(Format(.DedDp12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.DedDp13, "00000000000.00"), 11) & Right(Format(.DedDp13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.DedDp01, "00000000000.00"), 11) & Strings.Right(Format(.DedDp01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.DedDp02, "00000000000.00"), 11) & Strings.Right(Format(.DedDp02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.DedDp03, "00000000000.00"), 11) & Strings.Right(Format(.DedDp03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.DedDp04, "00000000000.00"), 11) & Strings.Right(Format(.DedDp04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.DedDp05, "00000000000.00"), 11) & Strings.Right(Format(.DedDp05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.DedDp06, "00000000000.00"), 11) & Strings.Right(Format(.DedDp06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.DedDp07, "00000000000.00"), 11) & Strings.Right(Format(.DedDp07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.DedDp08, "00000000000.00"), 11) & Strings.Right(Format(.DedDp08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.DedDp09, "00000000000.00"), 11) & Strings.Right(Format(.DedDp09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.DedDp10, "00000000000.00"), 11) & Strings.Right(Format(.DedDp10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.DedDp11, "00000000000.00"), 11) & Strings.Right(Format(.DedDp11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.DedDp12, "00000000000.00"), 11) & Strings.Right(Format(.DedDp12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.DedDp13, "00000000000.00"), 11) & Strings.Right(Format(.DedDp13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -215,19 +215,19 @@ Partial Class f76Dirf2018ES
         ' written here.
         If (oDrf.IR14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.IR01, "00000000000.00"), 11) & Right(Format(.IR01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.IR02, "00000000000.00"), 11) & Right(Format(.IR02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.IR03, "00000000000.00"), 11) & Right(Format(.IR03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.IR04, "00000000000.00"), 11) & Right(Format(.IR04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.IR05, "00000000000.00"), 11) & Right(Format(.IR05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.IR06, "00000000000.00"), 11) & Right(Format(.IR06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.IR07, "00000000000.00"), 11) & Right(Format(.IR07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.IR08, "00000000000.00"), 11) & Right(Format(.IR08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.IR09, "00000000000.00"), 11) & Right(Format(.IR09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.IR10, "00000000000.00"), 11) & Right(Format(.IR10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.IR11, "00000000000.00"), 11) & Right(Format(.IR11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.IR12, "00000000000.00"), 11) & Right(Format(.IR12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.IR13, "00000000000.00"), 11) & Right(Format(.IR13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.IR01, "00000000000.00"), 11) & Strings.Right(Format(.IR01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.IR02, "00000000000.00"), 11) & Strings.Right(Format(.IR02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.IR03, "00000000000.00"), 11) & Strings.Right(Format(.IR03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.IR04, "00000000000.00"), 11) & Strings.Right(Format(.IR04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.IR05, "00000000000.00"), 11) & Strings.Right(Format(.IR05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.IR06, "00000000000.00"), 11) & Strings.Right(Format(.IR06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.IR07, "00000000000.00"), 11) & Strings.Right(Format(.IR07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.IR08, "00000000000.00"), 11) & Strings.Right(Format(.IR08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.IR09, "00000000000.00"), 11) & Strings.Right(Format(.IR09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.IR10, "00000000000.00"), 11) & Strings.Right(Format(.IR10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.IR11, "00000000000.00"), 11) & Strings.Right(Format(.IR11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.IR12, "00000000000.00"), 11) & Strings.Right(Format(.IR12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.IR13, "00000000000.00"), 11) & Strings.Right(Format(.IR13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -259,19 +259,19 @@ Partial Class f76Dirf2018ES
         ' nature read from group 207 below.
         If (oDrf.DedPrevPriv14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.DedPrevPriv01, "00000000000.00"), 11) & Right(Format(.DedPrevPriv01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.DedPrevPriv02, "00000000000.00"), 11) & Right(Format(.DedPrevPriv02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.DedPrevPriv03, "00000000000.00"), 11) & Right(Format(.DedPrevPriv03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.DedPrevPriv04, "00000000000.00"), 11) & Right(Format(.DedPrevPriv04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.DedPrevPriv05, "00000000000.00"), 11) & Right(Format(.DedPrevPriv05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.DedPrevPriv06, "00000000000.00"), 11) & Right(Format(.DedPrevPriv06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.DedPrevPriv07, "00000000000.00"), 11) & Right(Format(.DedPrevPriv07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.DedPrevPriv08, "00000000000.00"), 11) & Right(Format(.DedPrevPriv08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.DedPrevPriv09, "00000000000.00"), 11) & Right(Format(.DedPrevPriv09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.DedPrevPriv10, "00000000000.00"), 11) & Right(Format(.DedPrevPriv10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.DedPrevPriv11, "00000000000.00"), 11) & Right(Format(.DedPrevPriv11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.DedPrevPriv12, "00000000000.00"), 11) & Right(Format(.DedPrevPriv12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.DedPrevPriv13, "00000000000.00"), 11) & Right(Format(.DedPrevPriv13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.DedPrevPriv01, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.DedPrevPriv02, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.DedPrevPriv03, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.DedPrevPriv04, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.DedPrevPriv05, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.DedPrevPriv06, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.DedPrevPriv07, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.DedPrevPriv08, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.DedPrevPriv09, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.DedPrevPriv10, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.DedPrevPriv11, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.DedPrevPriv12, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.DedPrevPriv13, "00000000000.00"), 11) & Strings.Right(Format(.DedPrevPriv13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -369,19 +369,19 @@ Partial Class f76Dirf2018ES
                 With oDrfDet
                     ' Visual Basic names are not case sensitive, so oDrfDet.RtPa01 and .RTPA01
                     ' refer to the same member of oDrfDet.
-                    RegDirf02.Dir02Rend01 = Left(Format(oDrfDet.RtPa01, "00000000000.00"), 11) & Right(Format(.RTPA01, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend02 = Left(Format(oDrfDet.RtPa02, "00000000000.00"), 11) & Right(Format(.RTPA02, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend03 = Left(Format(oDrfDet.RtPa03, "00000000000.00"), 11) & Right(Format(.RTPA03, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend04 = Left(Format(oDrfDet.RtPa04, "00000000000.00"), 11) & Right(Format(.RTPA04, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend05 = Left(Format(oDrfDet.RtPa05, "00000000000.00"), 11) & Right(Format(.RTPA05, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend06 = Left(Format(oDrfDet.RtPa06, "00000000000.00"), 11) & Right(Format(.RTPA06, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend07 = Left(Format(oDrfDet.RtPa07, "00000000000.00"), 11) & Right(Format(.RTPA07, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend08 = Left(Format(oDrfDet.RtPa08, "00000000000.00"), 11) & Right(Format(.RTPA08, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend09 = Left(Format(oDrfDet.RtPa09, "00000000000.00"), 11) & Right(Format(.RTPA09, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend10 = Left(Format(oDrfDet.RtPa10, "00000000000.00"), 11) & Right(Format(.RTPA10, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend11 = Left(Format(oDrfDet.RtPa11, "00000000000.00"), 11) & Right(Format(.RTPA11, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend12 = Left(Format(oDrfDet.RtPa12, "00000000000.00"), 11) & Right(Format(.RTPA12, "00000000000.00"), 2)
-                    RegDirf02.Dir02Rend13 = Left(Format(oDrfDet.RtPa13, "00000000000.00"), 11) & Right(Format(.RTPA13, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend01 = Strings.Left(Format(oDrfDet.RtPa01, "00000000000.00"), 11) & Strings.Right(Format(.RTPA01, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend02 = Strings.Left(Format(oDrfDet.RtPa02, "00000000000.00"), 11) & Strings.Right(Format(.RTPA02, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend03 = Strings.Left(Format(oDrfDet.RtPa03, "00000000000.00"), 11) & Strings.Right(Format(.RTPA03, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend04 = Strings.Left(Format(oDrfDet.RtPa04, "00000000000.00"), 11) & Strings.Right(Format(.RTPA04, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend05 = Strings.Left(Format(oDrfDet.RtPa05, "00000000000.00"), 11) & Strings.Right(Format(.RTPA05, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend06 = Strings.Left(Format(oDrfDet.RtPa06, "00000000000.00"), 11) & Strings.Right(Format(.RTPA06, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend07 = Strings.Left(Format(oDrfDet.RtPa07, "00000000000.00"), 11) & Strings.Right(Format(.RTPA07, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend08 = Strings.Left(Format(oDrfDet.RtPa08, "00000000000.00"), 11) & Strings.Right(Format(.RTPA08, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend09 = Strings.Left(Format(oDrfDet.RtPa09, "00000000000.00"), 11) & Strings.Right(Format(.RTPA09, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend10 = Strings.Left(Format(oDrfDet.RtPa10, "00000000000.00"), 11) & Strings.Right(Format(.RTPA10, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend11 = Strings.Left(Format(oDrfDet.RtPa11, "00000000000.00"), 11) & Strings.Right(Format(.RTPA11, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend12 = Strings.Left(Format(oDrfDet.RtPa12, "00000000000.00"), 11) & Strings.Right(Format(.RTPA12, "00000000000.00"), 2)
+                    RegDirf02.Dir02Rend13 = Strings.Left(Format(oDrfDet.RtPa13, "00000000000.00"), 11) & Strings.Right(Format(.RTPA13, "00000000000.00"), 2)
                 End With
 
                 RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -436,19 +436,19 @@ Partial Class f76Dirf2018ES
         ' them. Each block is written only when its own annual total (field 14) is nonzero.
         If (oDrf.ParcIsentaAposent14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.ParcIsentaAposent01, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.ParcIsentaAposent02, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.ParcIsentaAposent03, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.ParcIsentaAposent04, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.ParcIsentaAposent05, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.ParcIsentaAposent06, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.ParcIsentaAposent07, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.ParcIsentaAposent08, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.ParcIsentaAposent09, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.ParcIsentaAposent10, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.ParcIsentaAposent11, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.ParcIsentaAposent12, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.ParcIsentaAposent13, "00000000000.00"), 11) & Right(Format(.ParcIsentaAposent13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.ParcIsentaAposent01, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.ParcIsentaAposent02, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.ParcIsentaAposent03, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.ParcIsentaAposent04, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.ParcIsentaAposent05, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.ParcIsentaAposent06, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.ParcIsentaAposent07, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.ParcIsentaAposent08, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.ParcIsentaAposent09, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.ParcIsentaAposent10, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.ParcIsentaAposent11, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.ParcIsentaAposent12, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.ParcIsentaAposent13, "00000000000.00"), 11) & Strings.Right(Format(.ParcIsentaAposent13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -481,19 +481,19 @@ Partial Class f76Dirf2018ES
         ' The allowances block uses code RIDAC, with no ES variant.
         If (oDrf.DiariasAjudaCusto14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.DiariasAjudaCusto01, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.DiariasAjudaCusto02, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.DiariasAjudaCusto03, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.DiariasAjudaCusto04, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.DiariasAjudaCusto05, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.DiariasAjudaCusto06, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.DiariasAjudaCusto07, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.DiariasAjudaCusto08, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.DiariasAjudaCusto09, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.DiariasAjudaCusto10, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.DiariasAjudaCusto11, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.DiariasAjudaCusto12, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.DiariasAjudaCusto13, "00000000000.00"), 11) & Right(Format(.DiariasAjudaCusto13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.DiariasAjudaCusto01, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.DiariasAjudaCusto02, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.DiariasAjudaCusto03, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.DiariasAjudaCusto04, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.DiariasAjudaCusto05, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.DiariasAjudaCusto06, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.DiariasAjudaCusto07, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.DiariasAjudaCusto08, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.DiariasAjudaCusto09, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.DiariasAjudaCusto10, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.DiariasAjudaCusto11, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.DiariasAjudaCusto12, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.DiariasAjudaCusto13, "00000000000.00"), 11) & Strings.Right(Format(.DiariasAjudaCusto13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -524,19 +524,19 @@ Partial Class f76Dirf2018ES
         ' The contract-termination indemnity block uses code RIIRP.
         If (oDrf.IndenRescContrTrab14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.IndenRescContrTrab01, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.IndenRescContrTrab02, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.IndenRescContrTrab03, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.IndenRescContrTrab04, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.IndenRescContrTrab05, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.IndenRescContrTrab06, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.IndenRescContrTrab07, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.IndenRescContrTrab08, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.IndenRescContrTrab09, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.IndenRescContrTrab10, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.IndenRescContrTrab11, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.IndenRescContrTrab12, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.IndenRescContrTrab13, "00000000000.00"), 11) & Right(Format(.IndenRescContrTrab13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.IndenRescContrTrab01, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.IndenRescContrTrab02, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.IndenRescContrTrab03, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.IndenRescContrTrab04, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.IndenRescContrTrab05, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.IndenRescContrTrab06, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.IndenRescContrTrab07, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.IndenRescContrTrab08, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.IndenRescContrTrab09, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.IndenRescContrTrab10, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.IndenRescContrTrab11, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.IndenRescContrTrab12, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.IndenRescContrTrab13, "00000000000.00"), 11) & Strings.Right(Format(.IndenRescContrTrab13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -567,19 +567,19 @@ Partial Class f76Dirf2018ES
         ' The pecuniary-bonus block uses code RIAP.
         If (oDrf.AbonoPecuniario14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.AbonoPecuniario01, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.AbonoPecuniario02, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.AbonoPecuniario03, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.AbonoPecuniario04, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.AbonoPecuniario05, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.AbonoPecuniario06, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.AbonoPecuniario07, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.AbonoPecuniario08, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.AbonoPecuniario09, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.AbonoPecuniario10, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.AbonoPecuniario11, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.AbonoPecuniario12, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.AbonoPecuniario13, "00000000000.00"), 11) & Right(Format(.AbonoPecuniario13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.AbonoPecuniario01, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.AbonoPecuniario02, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.AbonoPecuniario03, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.AbonoPecuniario04, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.AbonoPecuniario05, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.AbonoPecuniario06, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.AbonoPecuniario07, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.AbonoPecuniario08, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.AbonoPecuniario09, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.AbonoPecuniario10, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.AbonoPecuniario11, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.AbonoPecuniario12, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.AbonoPecuniario13, "00000000000.00"), 11) & Strings.Right(Format(.AbonoPecuniario13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -610,19 +610,19 @@ Partial Class f76Dirf2018ES
         ' The pension block tested on PensaoAposRefor uses code RIMOG.
         If (oDrf.PensaoAposRefor14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.PensaoAposRefor01, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.PensaoAposRefor02, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.PensaoAposRefor03, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.PensaoAposRefor04, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.PensaoAposRefor05, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.PensaoAposRefor06, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.PensaoAposRefor07, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.PensaoAposRefor08, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.PensaoAposRefor09, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.PensaoAposRefor10, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.PensaoAposRefor11, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.PensaoAposRefor12, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.PensaoAposRefor13, "00000000000.00"), 11) & Right(Format(.PensaoAposRefor13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.PensaoAposRefor01, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.PensaoAposRefor02, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.PensaoAposRefor03, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.PensaoAposRefor04, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.PensaoAposRefor05, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.PensaoAposRefor06, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.PensaoAposRefor07, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.PensaoAposRefor08, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.PensaoAposRefor09, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.PensaoAposRefor10, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.PensaoAposRefor11, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.PensaoAposRefor12, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.PensaoAposRefor13, "00000000000.00"), 11) & Strings.Right(Format(.PensaoAposRefor13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -653,19 +653,19 @@ Partial Class f76Dirf2018ES
         ' The block tested on VoluntarioFifa uses code RIVC.
         If (oDrf.VoluntarioFifa14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.VoluntarioFifa01, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.VoluntarioFifa02, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.VoluntarioFifa03, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.VoluntarioFifa04, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.VoluntarioFifa05, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.VoluntarioFifa06, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.VoluntarioFifa07, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.VoluntarioFifa08, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.VoluntarioFifa09, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.VoluntarioFifa10, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.VoluntarioFifa11, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.VoluntarioFifa12, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.VoluntarioFifa13, "00000000000.00"), 11) & Right(Format(.VoluntarioFifa13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.VoluntarioFifa01, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.VoluntarioFifa02, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.VoluntarioFifa03, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.VoluntarioFifa04, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.VoluntarioFifa05, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.VoluntarioFifa06, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.VoluntarioFifa07, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.VoluntarioFifa08, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.VoluntarioFifa09, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.VoluntarioFifa10, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.VoluntarioFifa11, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.VoluntarioFifa12, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.VoluntarioFifa13, "00000000000.00"), 11) & Strings.Right(Format(.VoluntarioFifa13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -696,19 +696,19 @@ Partial Class f76Dirf2018ES
         ' The block tested on MedicoResidente uses code RIBMR.
         If (oDrf.MedicoResidente14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.MedicoResidente01, "00000000000.00"), 11) & Right(Format(.MedicoResidente01, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend02 = Left(Format(.MedicoResidente02, "00000000000.00"), 11) & Right(Format(.MedicoResidente02, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend03 = Left(Format(.MedicoResidente03, "00000000000.00"), 11) & Right(Format(.MedicoResidente03, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend04 = Left(Format(.MedicoResidente04, "00000000000.00"), 11) & Right(Format(.MedicoResidente04, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend05 = Left(Format(.MedicoResidente05, "00000000000.00"), 11) & Right(Format(.MedicoResidente05, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend06 = Left(Format(.MedicoResidente06, "00000000000.00"), 11) & Right(Format(.MedicoResidente06, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend07 = Left(Format(.MedicoResidente07, "00000000000.00"), 11) & Right(Format(.MedicoResidente07, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend08 = Left(Format(.MedicoResidente08, "00000000000.00"), 11) & Right(Format(.MedicoResidente08, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend09 = Left(Format(.MedicoResidente09, "00000000000.00"), 11) & Right(Format(.MedicoResidente09, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend10 = Left(Format(.MedicoResidente10, "00000000000.00"), 11) & Right(Format(.MedicoResidente10, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend11 = Left(Format(.MedicoResidente11, "00000000000.00"), 11) & Right(Format(.MedicoResidente11, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend12 = Left(Format(.MedicoResidente12, "00000000000.00"), 11) & Right(Format(.MedicoResidente12, "00000000000.00"), 2)
-                RegDirf02.Dir02Rend13 = Left(Format(.MedicoResidente13, "00000000000.00"), 11) & Right(Format(.MedicoResidente13, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.MedicoResidente01, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente01, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend02 = Strings.Left(Format(.MedicoResidente02, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente02, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend03 = Strings.Left(Format(.MedicoResidente03, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente03, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend04 = Strings.Left(Format(.MedicoResidente04, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente04, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend05 = Strings.Left(Format(.MedicoResidente05, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente05, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend06 = Strings.Left(Format(.MedicoResidente06, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente06, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend07 = Strings.Left(Format(.MedicoResidente07, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente07, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend08 = Strings.Left(Format(.MedicoResidente08, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente08, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend09 = Strings.Left(Format(.MedicoResidente09, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente09, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend10 = Strings.Left(Format(.MedicoResidente10, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente10, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend11 = Strings.Left(Format(.MedicoResidente11, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente11, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend12 = Strings.Left(Format(.MedicoResidente12, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente12, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend13 = Strings.Left(Format(.MedicoResidente13, "00000000000.00"), 11) & Strings.Right(Format(.MedicoResidente13, "00000000000.00"), 2)
             End With
 
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
@@ -741,7 +741,7 @@ Partial Class f76Dirf2018ES
         ' this line.
         If (oDrf.LucrosDividPagos1996 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.LucrosDividPagos1996, "00000000000.00"), 11) & Right(Format(.LucrosDividPagos1996, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.LucrosDividPagos1996, "00000000000.00"), 11) & Strings.Right(Format(.LucrosDividPagos1996, "00000000000.00"), 2)
             End With
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
             RegDirf02Tx = "RIL96" & "|" & RegDirf02.Dir02Rend01 & "|"
@@ -753,7 +753,7 @@ Partial Class f76Dirf2018ES
         ' Also a single annual amount, which gives a code followed by one value.
         If (oDrf.VlrPagTitualSocioEPP <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.VlrPagTitualSocioEPP, "00000000000.00"), 11) & Right(Format(.VlrPagTitualSocioEPP, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.VlrPagTitualSocioEPP, "00000000000.00"), 11) & Strings.Right(Format(.VlrPagTitualSocioEPP, "00000000000.00"), 2)
             End With
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
             RegDirf02Tx = "RIPTS" & "|" & RegDirf02.Dir02Rend01 & "|"
@@ -765,10 +765,10 @@ Partial Class f76Dirf2018ES
         ' Left$ cuts the description to 60 characters, with no fElimEsp applied to it.
         If (oDrf.OutrRendIsentos14 <> 0) Then
             With oDrf
-                RegDirf02.Dir02Rend01 = Left(Format(.OutrRendIsentos14, "00000000000.00"), 11) & Right(Format(.OutrRendIsentos14, "00000000000.00"), 2)
+                RegDirf02.Dir02Rend01 = Strings.Left(Format(.OutrRendIsentos14, "00000000000.00"), 11) & Strings.Right(Format(.OutrRendIsentos14, "00000000000.00"), 2)
             End With
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
-            RegDirf02Tx = "RIO" & "|" & RegDirf02.Dir02Rend01 & "|" & Left$(oDrf.OutrRendIsentosDenom, 60) & "|"
+            RegDirf02Tx = "RIO" & "|" & RegDirf02.Dir02Rend01 & "|" & Strings.Left$(oDrf.OutrRendIsentosDenom, 60) & "|"
             lRet = fGravaDirf(RegDirf02Tx)
 
             If (lRet = -1) Then Exit Function

@@ -19,7 +19,7 @@ Partial Friend Class f77Rais2015
 		
 		' 1234.5 formats as "001234.50"; the first 6 and last 2 characters give "00123450",
 		' whatever the decimal separator is.
-		fFmtVlr6x2 = Left(VBLibrary.VB6Methods.Format6(vrValor, "000000.00", 0, 0), 6) & Right(VBLibrary.VB6Methods.Format6(vrValor, "000000.00", 0, 0), 2)
+		fFmtVlr6x2 = Strings.Left(VBLibrary.VB6Methods.Format6(vrValor, "000000.00", 0, 0), 6) & Strings.Right(VBLibrary.VB6Methods.Format6(vrValor, "000000.00", 0, 0), 2)
 		Exit Function
 		
 L0: 

@@ -86,36 +86,36 @@ Partial Class f77Rais2015
 			Reg0.Rais00TpInscrResp.Value = "1"
 			' Left-pads to 14 digits, e.g. "12345" gives "00000000012345". Longer input keeps only
 			' the rightmost 14.
-			Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCGC), 14)
+			Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCGC), 14)
             
 		ElseIf opTpPess(1).Value Then 
 			Reg0.Rais00TpInscrResp.Value = "3"
-			Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCEI), 14)
+			Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCEI), 14)
             
 		Else
 			Reg0.Rais00TpInscrResp.Value = "4"
-			Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF), 14)
+			Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF), 14)
 		End If
 		
 		Reg0.Rais00NomeResp.Value = oLib.CR_fEliminaAcentos(txNomeResp.Text, True)
 		Reg0.Rais00EndResp.Value = oLib.CR_fEliminaAcentos(txEndRua.Text, True)
-		Reg0.Rais00EndNroResp.Value = Right("000000" & txEndNumero.Text, 6)
+		Reg0.Rais00EndNroResp.Value = Strings.Right("000000" & txEndNumero.Text, 6)
 		Reg0.Rais00EndComplResp.Value = oLib.CR_fEliminaAcentos(txEndComplem.Text, True)
 		Reg0.Rais00BaiResp.Value = oLib.CR_fEliminaAcentos(txEndBairro.Text, True)
-		Reg0.Rais00CepResp.Value = Right("00000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeEndCep), 8)
+		Reg0.Rais00CepResp.Value = Strings.Right("00000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeEndCep), 8)
 		
-		Reg0.Rais00CdMunResp.Value = Right("0000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCodMunIBGE), 7)
+		Reg0.Rais00CdMunResp.Value = Strings.Right("0000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCodMunIBGE), 7)
 		Reg0.Rais00NmMun.Value = oLib.CR_fEliminaAcentos(txEndCidade.Text, True)
 		Reg0.Rais00UFResp.Value = txEndEstado.Text
 		
 		' A longer area code keeps its last two digits, e.g. "011" gives "11". Shorter values are
 		' not padded.
 		If Len6(DDDTelefone) > 2 Then
-			Reg0.Rais00DDDTelFax.Value = Right(DDDTelefone, 2)
+			Reg0.Rais00DDDTelFax.Value = Strings.Right(DDDTelefone, 2)
 		Else
 			Reg0.Rais00DDDTelFax.Value = DDDTelefone
 		End If
-		Reg0.Rais00NroTelFax.Value = Right("000000000" & NroTelefone, 9)
+		Reg0.Rais00NroTelFax.Value = Strings.Right("000000000" & NroTelefone, 9)
 		
 		' Option 0 marks the file as not a correction: flag "2", with the correction date and CREA
 		' zero-filled.
@@ -127,7 +127,7 @@ Partial Class f77Rais2015
 			Reg0.Rais00Retifica.Value = "1"
 			' Dates are written as DDMMYYYY, e.g. day 5, month 3, year 2015 gives "05032015".
 			Reg0.Rais00DtRetif.Value = Format6(Day(txeDtRetif.Text), "00") & Format6(Month(txeDtRetif.Text), "00") & Format6(Year(txeDtRetif.Text), "0000")
-			Reg0.Rais00CreaRetif.Value = Right("000000000000" & txCreaRetif.Text, 12)
+			Reg0.Rais00CreaRetif.Value = Strings.Right("000000000000" & txCreaRetif.Text, 12)
 		End If
 		
 		Reg0.Rais00DtGeracao.Value = Format6(Day(txeDtGeracao.Text), "00") & Format6(Month(txeDtGeracao.Text), "00") & Format6(Year(txeDtGeracao.Text), "0000")
@@ -136,7 +136,7 @@ Partial Class f77Rais2015
 		' Blank fillers keep the record at its fixed length.
 		Reg0.Rais00Fill01.Value = Space(24)
 		
-		Reg0.Rais00CpfRespEntrega.Value = Right("00000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega), 11)
+		Reg0.Rais00CpfRespEntrega.Value = Strings.Right("00000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega), 11)
 		Reg0.Rais00DtNascResp.Value = CRLib80.CRBiblioteca.GetTextBoxValue(txeDtNascResp)
 		Reg0.Rais00Fill02.Value = Space(159)
 		

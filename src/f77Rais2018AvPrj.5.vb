@@ -102,19 +102,19 @@ Partial Friend Class f77Rais2018AvPrj
                 Case 60
                     ' CNPJ values are cut to their first 14 characters after trimming. Sequences
                     ' 62, 64 and 66 do the same.
-                    grpCNPJSindPatrContrAssoc = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
+                    grpCNPJSindPatrContrAssoc = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
                 Case 61
                     gprValorSindPatrContrAssoc = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 62
-                    gprCNPJSindPatrContrSind = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
+                    gprCNPJSindPatrContrSind = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
                 Case 63
                     gprValorSindPatrContrSind = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 64
-                    gprCNPJSindPatrContrAssist = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
+                    gprCNPJSindPatrContrAssist = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
                 Case 65
                     gprValorSindPatrContrAssist = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 66
-                    gprCNPJSindPatrContrConfed = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
+                    gprCNPJSindPatrContrConfed = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
                 Case 67
                     gprValorSindPatrContrConfed = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 68

@@ -110,36 +110,36 @@ Partial Friend Class f77Rais2018AvPrj
             Reg0.Rais00TpInscrResp.Value = "1" 'CNPJ
             ' Left-pads to 14 and keeps only the rightmost 14 characters, so "12345" becomes
             ' "00000000012345" and longer input loses its leading characters.
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCGC), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCGC), 14)
         ElseIf opTpPess(1).Value Then
             Reg0.Rais00TpInscrResp.Value = "3" 'CEI
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCEI), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCEI), 14)
         ElseIf (opTpPess(2).Value) Then
             Reg0.Rais00TpInscrResp.Value = "4" 'CAEPF
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CR77Lib.oModObj.GetTextBoxValue(txeCPF), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CR77Lib.oModObj.GetTextBoxValue(txeCPF), 14)
         Else
             ' With no option chosen, the CPF box is still sent as a CAEPF, type "4".
             Reg0.Rais00TpInscrResp.Value = "4" 'Na dúvida, CAEPF - Cadastro de Atividade Econômica da Pessoa Física
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & (CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF)), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & (CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF)), 14)
         End If
         Reg0.Rais00NomeResp.Value = CR77Lib.oLib.CR_fEliminaAcentos(txNomeResp.Text, True)
         Reg0.Rais00EndResp.Value = CR77Lib.oLib.CR_fEliminaAcentos(txEndRua.Text, True)
         ' Padded with zeros rather than spaces, so "12" becomes "000012".
-        Reg0.Rais00EndNroResp.Value = Right(("000000" & txEndNumero.Text), 6)
+        Reg0.Rais00EndNroResp.Value = Strings.Right(("000000" & txEndNumero.Text), 6)
         Reg0.Rais00EndComplResp.Value = CR77Lib.oLib.CR_fEliminaAcentos(txEndComplem.Text, True)
         Reg0.Rais00BaiResp.Value = CR77Lib.oLib.CR_fEliminaAcentos(txEndBairro.Text, True)
-        Reg0.Rais00CepResp.Value = Right("00000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeEndCep), 8)
-        Reg0.Rais00CdMunResp.Value = Right("0000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCodMunIBGE), 7)
+        Reg0.Rais00CepResp.Value = Strings.Right("00000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeEndCep), 8)
+        Reg0.Rais00CdMunResp.Value = Strings.Right("0000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCodMunIBGE), 7)
         Reg0.Rais00NmMun.Value = CR77Lib.oLib.CR_fEliminaAcentos(txEndCidade.Text, True)
         Reg0.Rais00UFResp.Value = txEndEstado.Text
         ' Keeps only the last two digits of the area code, so "011" becomes "11". Shorter values
         ' are passed through unpadded.
         If VB6Methods.Len6(DDDTelefone) > 2 Then
-            Reg0.Rais00DDDTelFax.Value = Right(DDDTelefone, 2)
+            Reg0.Rais00DDDTelFax.Value = Strings.Right(DDDTelefone, 2)
         Else
             Reg0.Rais00DDDTelFax.Value = DDDTelefone
         End If
-        Reg0.Rais00NroTelFax.Value = Right("000000000" & NroTelefone, 9)
+        Reg0.Rais00NroTelFax.Value = Strings.Right("000000000" & NroTelefone, 9)
         'Rais Original ou Retificadora
 		If opRaisRetif(0).Value Then
 			'Rais Original
@@ -154,7 +154,7 @@ Partial Friend Class f77Rais2018AvPrj
 			' Written as ddmmyyyy. CDate on an unparsable box raises an error and jumps to
 			' TrataErro.
 			Reg0.Rais00DtRetif.Value = VB6Methods.Format6(Day(CDate(txeDtRetif.Text)), "00") & VB6Methods.Format6(Month(CDate(txeDtRetif.Text)), "00") & VB6Methods.Format6(Year(CDate(txeDtRetif.Text)), "0000")
-			Reg0.Rais00CreaRetif.Value = Right("000000000000" & txCreaRetif.Text, 12)
+			Reg0.Rais00CreaRetif.Value = Strings.Right("000000000000" & txCreaRetif.Text, 12)
 		End If
 		Reg0.Rais00DtGeracao.Value = VB6Methods.Format6(Day(CDate(txeDtGeracao.Text)), "00") & VB6Methods.Format6(Month(CDate(txeDtGeracao.Text)), "00") & VB6Methods.Format6(Year(CDate(txeDtGeracao.Text)), "0000")
         Reg0.Rais00EmailResp.Value = txEmailResp.Text
@@ -162,7 +162,7 @@ Partial Friend Class f77Rais2018AvPrj
         ' The filler widths, 24 and 191, keep the later fields at their fixed positions. The
         ' closing "1" marks the last position of the record.
         Reg0.Rais00Fill01.Value = Space(24)
-        Reg0.Rais00CpfRespEntrega.Value = Right("00000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega), 11)
+        Reg0.Rais00CpfRespEntrega.Value = Strings.Right("00000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega), 11)
         Reg0.Rais00DtNascResp.Value = CRLib80.CRBiblioteca.GetTextBoxValue(txeDtNascResp)
         Reg0.Rais00Fill02.Value = Space(191)
         Reg0.Rais00UltPos.Value = "1"

@@ -94,7 +94,7 @@ Partial Friend Class fManadArqMg1002
 		Cod_Suframa = CR77Lib.oModObj.CR_fPesqPrFil(CInt(dsethd.Fields("FilNroFilial").Value), 70)
 		' The value is padded or cut to exactly 9 characters, so "12345" becomes "12345" plus four
 		' spaces.
-		Reg0000.SUFRAMA.Value = Left(Trim(Cod_Suframa) & Space(9), 9)
+		Reg0000.SUFRAMA.Value = Strings.Left(Trim(Cod_Suframa) & Space(9), 9)
 		
 		Cod_Suframa = CR77Lib.oModObj.CR_fPesqPrFil(CInt(dsethd.Fields("FilNroFilial").Value), 71)
 		Reg0000.IND_CENTER.Value = Trim(Cod_Suframa)
