@@ -270,7 +270,7 @@ Partial Friend Class f76Dirf2018ES
         sExSG108 = oModObj.CR_fGetNomeSubGrupo(P_EmpRubrica, vrCodGrupo, 108)
 
         If chkGlobal.Value = 1 Then
-            sListaEmp = oSegMgr.CR_GetStrRestricao("", 0, crEnumTipoRestricao.crEnumTipoRestricao_Emp)
+            sListaEmp = oSegMgr.CR_GetStrRestricao("", 0, crEnumTipoRestricao.cr0RestricaoEmpresa)
             ' The trailing comma lets the last company code be cut like the others.
             sListaEmp = sListaEmp & ","
         End If

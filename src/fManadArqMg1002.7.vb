@@ -171,7 +171,7 @@ Partial Friend Class fManadArqMg1002
 L0: 
 		' Handler result 4 retries the failing statement and 5 skips it. Any other result returns
 		' -1.
-		Select Case CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração MANAD Reg. K050")
+		Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração MANAD Reg. K050")
 			Case 4
 				Resume 
 			Case 5
@@ -294,7 +294,7 @@ L0:
 		Return 0
 		
 L0: 
-		Select Case CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração MANAD Reg. K100")
+		Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração MANAD Reg. K100")
 			Case 4
 				Resume 
 			Case 5
