@@ -57,6 +57,14 @@ TrataErro:
     End Sub
 
     ''' <summary>
+    ''' Makes pArqHelp the help file of the application, which setaHelpContextID and ShowHelp read.
+    ''' Version, window and product only name the window of the HTML Help viewer.
+    ''' </summary>
+    Public Sub f76AjustaHelp(ByVal pArqHelp As String, ByVal pVersao As String, ByVal pJanela As String, ByVal pProduto As String)
+        App6.HelpFile = pArqHelp
+    End Sub
+
+    ''' <summary>
     ''' Milliseconds since the system started, as kernel32 GetTickCount.
     ''' </summary>
     Public Function GetTickCount() As Integer
