@@ -34,7 +34,7 @@ Namespace CRToolBar80
                     g.DrawString(Mid(sKey, 1, 1), SystemFonts.DefaultFont, Brushes.Navy, 2, 1)
                 End Using
                 Dim oBotao As New ToolStripButton(StrConv(sKey, VbStrConv.ProperCase), oImg) With {
-                    .Name = sKey, .Available = (sKey = "SAI"), .TextImageRelation = TextImageRelation.ImageAboveText}
+                    .Name = sKey, .Tag = "Key" & vbCr & sKey & vbLf, .Available = (sKey = "SAI"), .TextImageRelation = TextImageRelation.ImageAboveText}
                 AddHandler oBotao.Click, Sub() If oBotao.Enabled And oBotao.Available Then RaiseEvent Clicado(New VBLibrary.VB6Button(oBotao))
                 mBarra.Items.Add(oBotao)
             Next
