@@ -70,7 +70,10 @@ Namespace CRPLst80
         Public Property TituloCol2 As String = ""
         Public Property TituloCol3 As String = ""
 
-        Private mRetorno() As String = {"", "", ""}
+        Public ReadOnly Property Retorno1 As String = ""
+        Public ReadOnly Property Retorno2 As String = ""
+        Public ReadOnly Property Retorno3 As String = ""
+
         Private mLista As ListView
 
         Public Property InvisibleAtRuntime As Boolean
@@ -80,24 +83,6 @@ Namespace CRPLst80
             Set(ByVal Value As Boolean)
                 Visible = Not Value
             End Set
-        End Property
-
-        Public ReadOnly Property Retorno1 As String
-            Get
-                Return mRetorno(0)
-            End Get
-        End Property
-
-        Public ReadOnly Property Retorno2 As String
-            Get
-                Return mRetorno(1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Retorno3 As String
-            Get
-                Return mRetorno(2)
-            End Get
         End Property
 
         ' The column set (Campo3, column titles, orders) holds for one Ativa: forms set it anew
@@ -110,7 +95,7 @@ Namespace CRPLst80
             Dim cmdCancela As New Button With {.Text = "Cancela", .DialogResult = DialogResult.Cancel}
             Dim bEscolheu As Boolean
 
-            mRetorno = {"", "", ""}
+            _Retorno1 = "" : _Retorno2 = "" : _Retorno3 = ""
             mLista = New ListView With {.View = View.Details, .FullRowSelect = True, .MultiSelect = False, .HideSelection = False, .Dock = DockStyle.Fill}
             Dim aTitulos() As String = {If(TituloCol1 = "", "Código", TituloCol1), If(TituloCol2 = "", "Descrição", TituloCol2), TituloCol3}
             For i = 0 To If(Campo3 = "" Or InStr(Trim(Sql), " ") = 0, 1, 2)
@@ -124,9 +109,10 @@ Namespace CRPLst80
                 oJanela.AcceptButton = cmdOK
                 oJanela.CancelButton = cmdCancela
                 If oJanela.ShowDialog() = DialogResult.OK And mLista.SelectedItems.Count > 0 Then
-                    For i = 0 To mLista.Columns.Count - 1
-                        mRetorno(i) = mLista.SelectedItems(0).SubItems(i).Text
-                    Next
+                    With mLista.SelectedItems(0).SubItems
+                        _Retorno1 = .Item(0).Text : _Retorno2 = .Item(1).Text
+                        If .Count > 2 Then _Retorno3 = .Item(2).Text
+                    End With
                     bEscolheu = True
                 End If
                 RaiseEvent Change(Indice, bEscolheu)

@@ -16,20 +16,8 @@ Namespace CRRelMgr80
 
         Private mFormulas As New SortedDictionary(Of Integer, String)
         Private mConexao As String = ""
-        Private mCodErro As Integer
-        Private mMsgErro As String = ""
-
         Public ReadOnly Property CodErro As Integer
-            Get
-                Return mCodErro
-            End Get
-        End Property
-
-        Public ReadOnly Property MsgErro As String
-            Get
-                Return mMsgErro
-            End Get
-        End Property
+        Public ReadOnly Property MsgErro As String = ""
 
         Public Sub SetFormula(ByVal Formula As String, ByVal Indice As Integer)
             mFormulas(Indice) = Formula
@@ -72,8 +60,8 @@ Namespace CRRelMgr80
                 IO.File.WriteAllText(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetFileNameWithoutExtension(Replace(ReportFileName, "\", "/")) & ".txt"), oTexto.ToString())
                 Return True
             Catch ex As Exception
-                mCodErro = Err.Number
-                mMsgErro = ex.Message
+                _CodErro = Err.Number
+                _MsgErro = ex.Message
                 Return False
             End Try
         End Function
