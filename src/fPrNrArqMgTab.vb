@@ -339,8 +339,8 @@ Trata_Erros:
         '' Inserir erros não catalogados acima
         Erro = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Portaria INSS/DIREP 42/2003")
         Select Case Erro
-            Case CRTrataErros.CRTratarReturn : Resume
-            Case CRTrataErros.CRTratarNext : Resume Next
+            Case vbRetry : Resume
+            Case vbIgnore : Resume Next
         End Select
         ' Any other outcome closes the open file and resets the progress bar before leaving.
         Resume FimRot
