@@ -286,17 +286,17 @@ Partial Module CR77Lib
                 Dim hlpProvider As New System.Windows.Forms.HelpProvider()
                 hlpProvider.HelpNamespace = App6.HelpFile
                 hlpProvider.SetHelpKeyword(pForm, pForm.HelpContextID)
-                hlpProvider.SetHelpNavigator(pForm, HelpNavigator.TopicId)
+                hlpProvider.SetHelpNavigator(pForm, Windows.Forms.HelpNavigator.TopicId)
             End If
         End If
     End Sub
     Public Sub ShowHelp(ByRef pForm As VBLibrary.VB6Form)
         If App6.HelpFile.Trim() <> "" Then
             If System.IO.File.Exists(App6.HelpFile) = True Then
-                Dim hNavigator As HelpNavigator
+                Dim hNavigator As Windows.Forms.HelpNavigator
                 hNavigator = Nothing
-                hNavigator = HelpNavigator.TopicId
-                Help.ShowHelp(pForm, App6.HelpFile, hNavigator, pForm.HelpContextID & "")
+                hNavigator = Windows.Forms.HelpNavigator.TopicId
+                Windows.Forms.Help.ShowHelp(pForm, App6.HelpFile, hNavigator, pForm.HelpContextID & "")
             End If
         End If
     End Sub
@@ -424,7 +424,7 @@ Module CR77LibConfig
 
         '--- Pesquisando o arquivo de senha ---
         If Dir6(HSIS.DiretorioRoot & "Bin\HSeg" & IIf(HSIS.VERSAO = "7.7", "77", "80") & ".cnx") = "" Then
-            MessageBox.Show("Arquivo de segurança não encontrado" & vbCrLf & vbCrLf & "Caminho do arquivo de segurança: " & vbCrLf & HSIS.DiretorioRoot & "Bin\HSeg" & IIf(HSIS.VERSAO = "7.7", "77", "80") & ".cnx", "Busca Configurações", Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Windows.Forms.MessageBox.Show("Arquivo de segurança não encontrado" & vbCrLf & vbCrLf & "Caminho do arquivo de segurança: " & vbCrLf & HSIS.DiretorioRoot & "Bin\HSeg" & IIf(HSIS.VERSAO = "7.7", "77", "80") & ".cnx", "Busca Configurações", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             Exit Function
         End If
         '------------------------------------------------

@@ -97,15 +97,15 @@ TrataErro:
 End Module
 
 Friend Class CR77LibEntrada
-    Implements IMessageFilter
+    Implements Windows.Forms.IMessageFilter
 
     Public Tick As Integer = Environment.TickCount
 
     Public Sub New()
-        Application.AddMessageFilter(Me)
+        Windows.Forms.Application.AddMessageFilter(Me)
     End Sub
 
-    Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+    Public Function PreFilterMessage(ByRef m As Windows.Forms.Message) As Boolean Implements Windows.Forms.IMessageFilter.PreFilterMessage
         ' WM_KEYFIRST..WM_KEYLAST and WM_MOUSEFIRST..WM_MOUSELAST
         If (m.Msg >= &H100 And m.Msg <= &H109) Or (m.Msg >= &H200 And m.Msg <= &H20E) Then Tick = Environment.TickCount
         Return False

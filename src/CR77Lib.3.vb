@@ -659,10 +659,10 @@ L2:
             Dim p As Process = Process.Start(psi)
             Dim sOutput As IntPtr = p.Handle
 
-            Application.DoEvents()
+            Windows.Forms.Application.DoEvents()
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message & vbNewLine & ex.StackTrace, "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Windows.Forms.MessageBox.Show(ex.Message & vbNewLine & ex.StackTrace, "Aviso", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
         End Try
 
     End Sub

@@ -95,7 +95,7 @@ CR_f77AbreConexao_P1:
                         ' property 86. Otherwise the application ends here after the message.
                         If HSIS.BDConexao.Provider.ToUpper <> "SQLOLEDB.1" Then
                             If HSIS.BDConexao.Properties(86).Value.ToString.ToUpper.IndexOf("LANGUAGE=US_ENGLISH") = -1 Then
-                                MessageBox.Show("Para o correto funcionamento do sistema é necessário ajustar o idioma informado no cadastro da ODBC para 'Inglês' (English).", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                Windows.Forms.MessageBox.Show("Para o correto funcionamento do sistema é necessário ajustar o idioma informado no cadastro da ODBC para 'Inglês' (English).", "Aviso", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
                                 End
                             End If
 
@@ -124,13 +124,13 @@ CR_f77AbreConexao_Erro:
 
         ' This error and the one below end the attempt after a specific message, without a retry.
         If Err.Number = -2147217843 Then
-            MessageBox.Show("O logon é de um domínio não confiável e não pode ser usado com autenticação do Windows." & vbCrLf & vbCrLf & "O usuário deve ser cadastrado no banco de dados ou a fonte de dados deve ser configurada sem autenticação integrada do Windows", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Windows.Forms.MessageBox.Show("O logon é de um domínio não confiável e não pode ser usado com autenticação do Windows." & vbCrLf & vbCrLf & "O usuário deve ser cadastrado no banco de dados ou a fonte de dados deve ser configurada sem autenticação integrada do Windows", "Aviso", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             Resume CR_f77AbreConexao_Fim
         End If
 
 
         If Err.Number = -2147467259 Then
-            MessageBox.Show("Nome da Fonte de Dados cadastrada no Mitadex não corresponde com nenhuma ODBC existente." & vbCrLf & vbCrLf & "Verifique se o nome da fonte de dados informado no cadastrado está igual a ODBC selecionada e tente novamente.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Windows.Forms.MessageBox.Show("Nome da Fonte de Dados cadastrada no Mitadex não corresponde com nenhuma ODBC existente." & vbCrLf & vbCrLf & "Verifique se o nome da fonte de dados informado no cadastrado está igual a ODBC selecionada e tente novamente.", "Aviso", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             Resume CR_f77AbreConexao_Fim
         End If
 

@@ -58,7 +58,7 @@ Partial Module CR77Lib
         oGrd = pNomeGrid
         oXcel = VBLibrary.VB6Methods.CreateObject6("Excel.Application", "")
         oXcelLivro = oXcel.Workbooks.Add
-        Clipboard.Clear()
+        Windows.Forms.Clipboard.Clear()
         With oGrd
             lCol = .Cols
             lLin = .Rows
@@ -66,7 +66,7 @@ Partial Module CR77Lib
             .Row = 0
             .ColSel = .Cols - 1
             .RowSel = .Rows - 1
-            Clipboard.SetText(oGrd.DataGridView.GetClipboardContent().GetText)
+            Windows.Forms.Clipboard.SetText(oGrd.DataGridView.GetClipboardContent().GetText)
         End With
         With oXcel.ActiveWorkbook.ActiveSheet
             .Range("A1", .Cells(lLin, lCol)).Select()

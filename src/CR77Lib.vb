@@ -500,7 +500,7 @@ ErrorBas:
 
         i = 0
 
-        Call f76AjustaHelp(HSIS.HelpFile, "8.00", "", Application.ProductName)
+        Call f76AjustaHelp(HSIS.HelpFile, "8.00", "", Windows.Forms.Application.ProductName)
 
 ExitHere:
         CR_f76SetCaminhoAjuda = HSIS.HelpFile

@@ -177,19 +177,19 @@ TrataErro:
 
       If Not Achou Then
         FMDI.BackgroundImage = VBLibrary.VB6Methods.LoadPicture6(ArqImagem, Nothing, Nothing, Nothing, Nothing)
-        FMDI.BackgroundImageLayout = ImageLayout.Stretch
+        FMDI.BackgroundImageLayout = Windows.Forms.ImageLayout.Stretch
       End If
     End If
   End Function
 
   Private Function GetAspectRadio() As String
     Dim Largura, Altura As Integer
-    If Screen.PrimaryScreen.Primary Then
-      Largura = Screen.PrimaryScreen.Bounds.Width
-      Altura = Screen.PrimaryScreen.Bounds.Height
+    If Windows.Forms.Screen.PrimaryScreen.Primary Then
+      Largura = Windows.Forms.Screen.PrimaryScreen.Bounds.Width
+      Altura = Windows.Forms.Screen.PrimaryScreen.Bounds.Height
     Else
-      Largura = Screen.AllScreens(1).Bounds.Width
-      Altura = Screen.AllScreens(1).Bounds.Height
+      Largura = Windows.Forms.Screen.AllScreens(1).Bounds.Width
+      Altura = Windows.Forms.Screen.AllScreens(1).Bounds.Height
     End If
 
     Dim Mmc As Long = LCM(Altura, Largura)
@@ -235,7 +235,7 @@ TrataErro:
     Dim exe = "BIN\stg.bat"
 
     If Not fCriaVerificaInic() Then
-      MessageBox.Show("Gravador de tela não está disponível no momento! Contate o suporte.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
+      Windows.Forms.MessageBox.Show("Gravador de tela não está disponível no momento! Contate o suporte.", "Aviso", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
       Exit Sub
     End If
 

@@ -37,7 +37,7 @@ Partial Class f77Rais2015
     ''' The order of these declarations does not put a control on a tab page. Each control's parent
     ''' container is set where it is added to a Controls collection.
     ''' </summary>
-    Public WithEvents SSTab1_TabPage0 As TabPage
+    Public WithEvents SSTab1_TabPage0 As Windows.Forms.TabPage
     Public WithEvents Frame12 As VB6Frame
     Public WithEvents txDenomGrupo As VB6TextBox
     Public WithEvents cmdPLst_004 As VB6CommandButton
@@ -69,7 +69,7 @@ Partial Class f77Rais2015
     Public WithEvents txeAnoRef As VB6MaskEdBox
     Public WithEvents Label3 As VB6Label
     Public WithEvents Shape1 As VB6Shape
-    Public WithEvents SSTab1_TabPage1 As TabPage
+    Public WithEvents SSTab1_TabPage1 As Windows.Forms.TabPage
     Public WithEvents Frame10 As VB6Frame
     Public WithEvents opSindical_001 As VB6OptionButton
     Public WithEvents opSindical_000 As VB6OptionButton
@@ -91,7 +91,7 @@ Partial Class f77Rais2015
     Public WithEvents Label12 As VB6Label
     Public WithEvents lblRacaCor As VB6Label
     Public WithEvents Label6 As VB6Label
-    Public WithEvents SSTab1_TabPage2 As TabPage
+    Public WithEvents SSTab1_TabPage2 As Windows.Forms.TabPage
     Public WithEvents txTelefone As VB6TextBox
     Public WithEvents txEndEstado As VB6TextBox
 End Class

@@ -24,7 +24,7 @@ Module RAMain
         HSIS.VERSAO = App6.Major & "." & App6.Minor
 
         VisualBasic6_Support.EnsureVB6LibraryInitialization()
-        Application.EnableVisualStyles()
+        Windows.Forms.Application.EnableVisualStyles()
 
         Dim asCommand() As String
         Dim sComCommand As String

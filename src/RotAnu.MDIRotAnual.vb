@@ -153,7 +153,7 @@ Trata_Erro:
 
         CR_s76SetMDI(Me)
 
-        MyBase.WindowState = FormWindowState.Maximized
+        MyBase.WindowState = Windows.Forms.FormWindowState.Maximized
 
         ' The flag is cleared first. Only a failed load sets it, and QueryUnload then skips the
         ' closing confirmation.
@@ -876,11 +876,11 @@ hErro:
     ' /// </sumary>
     '=========================================================================
     Private Sub GetPosMonitor()
-        If Screen.AllScreens.Count >= 2 Then
+        If Windows.Forms.Screen.AllScreens.Count >= 2 Then
 
             ' Only the horizontal centre is checked, against the width of AllScreens(0). With a
             ' width of 1920, a form at X 1500 and 1000 wide has its centre at 2000, which gives 1.
-            If (Me.Location.X + (Me.Size.Width \ 2)) > (Screen.AllScreens(0).Bounds.Width) Then
+            If (Me.Location.X + (Me.Size.Width \ 2)) > (Windows.Forms.Screen.AllScreens(0).Bounds.Width) Then
                 FMDINroTela = 1
             Else
                 FMDINroTela = 0

@@ -372,7 +372,7 @@ Erro:
 
         ' Only Enter triggers this check, and the message does not block. sImprime checks the CPF
         ' again before printing.
-        If KeyCode <> Keys.Return Then Exit Sub
+        If KeyCode <> Windows.Forms.Keys.Return Then Exit Sub
 
         CPFNumericAux = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF))
         If VBLibrary.VB6Methods.Len6(CPFNumericAux) = 11 Then
@@ -397,7 +397,7 @@ Erro:
 
         Dim CPFNumericAux As String = ""
 
-        If KeyCode <> Keys.Return Then Exit Sub
+        If KeyCode <> Windows.Forms.Keys.Return Then Exit Sub
 
         ' Same rule as the contributor CPF: 11 digits plus a valid check digit.
         CPFNumericAux = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCPFAnalistResp))
