@@ -23,7 +23,6 @@ Partial Module CR77Lib
             .CR_DirSistema = HSIS.DiretorioRoot
         End With
         CR_vModulo(HSIS.NroModulo).Nome = "Rotinas Anuais/Especiais"
-        oAudit.CR_aUserID = UCase(HSIS.UsrNome)
 
         CR_f77BootUp = True
         Exit Function
