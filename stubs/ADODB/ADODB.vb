@@ -253,6 +253,12 @@ Namespace ADODB
             End Get
         End Property
 
+        Friend ReadOnly Property FieldCount As Integer
+            Get
+                Return If(mNames Is Nothing, 0, mNames.Length)
+            End Get
+        End Property
+
         ' The field of the current row, by position or by name in any case.
         Friend Function GetField(Index As Object) As Field
             Dim i As Integer
@@ -276,6 +282,12 @@ Namespace ADODB
         Default Public ReadOnly Property Item(Index As Object) As Field
             Get
                 Return mRs.GetField(Index)
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return mRs.FieldCount
             End Get
         End Property
     End Class
@@ -445,6 +457,7 @@ Namespace ADODB
             Select Case Type
                 Case DataTypeEnum.adSmallInt : Return New NpgsqlParameter With {.Value = CShort(Value)}
                 Case DataTypeEnum.adInteger : Return New NpgsqlParameter With {.Value = CInt(Value)}
+                Case DataTypeEnum.adNumeric : Return New NpgsqlParameter With {.Value = CDec(Value)}
             End Select
             Return New NpgsqlParameter With {.Value = CStr(Value), .NpgsqlDbType = NpgsqlDbType.Unknown}
         End Function
