@@ -1,4 +1,3 @@
-#If Win32 Then
 Imports ADODB
 Imports CR77Misc
 Imports LibProc77
@@ -11,45 +10,13 @@ Partial Friend Class f77Rais2018AvPrj
 	Inherits VBLibrary.VB6Form
 
 #Region "Código gerado pelo Windows Form Designer "
-    Public opTpProc As VBLibrary.VB6ControlArray(Of VBLibrary.VB6OptionButton)
 
-    Public opTpPess As VBLibrary.VB6ControlArray(Of VBLibrary.VB6OptionButton)
 
-    Public opRaisRetif As VBLibrary.VB6ControlArray(Of VBLibrary.VB6OptionButton) 'RAIS Original ou Retificadora
 
-    Public WithEvents txCreaRetif As VBLibrary.VB6TextBox
-    Public WithEvents txeDtRetif As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeDtGeracao As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCPF As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCGC As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCEI As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeDtNascResp As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCpfRespEntrega As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeEndCep As VBLibrary.VB6MaskEdBox
-    Public WithEvents txeCodMunIBGE As VBLibrary.VB6MaskEdBox
-    Public WithEvents txNomeResp As VBLibrary.VB6TextBox
-    Public WithEvents txEmailResp As VBLibrary.VB6TextBox
-    Public WithEvents txEndRua As VBLibrary.VB6TextBox
-    Public WithEvents txEndNumero As VBLibrary.VB6TextBox
-    Public WithEvents txEndComplem As VBLibrary.VB6TextBox
-    Public WithEvents txEndBairro As VBLibrary.VB6TextBox
-    Public WithEvents txEndCidade As VBLibrary.VB6TextBox
-    Public WithEvents txEndEstado As VBLibrary.VB6TextBox
-    Public WithEvents PL1 As CRPLst80.PL
 #End Region
 
-	Private dsetrai As Recordset
 
-    Dim Sql As String
-	Dim RsFun As Short
-	Dim UltTipo As Short
-	Dim DDDTelefone As String
-	Dim NroTelefone As String
-	Dim vrNrSeq As Integer
-    Private vrRegDisq As Integer
 
-    Private Reg0 As TD_Rais0_2012
-    Private Reg0Tx As String
 
     Private Sub cmdPLst_Click(ByRef Index As Short)
         Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbHourglass
@@ -143,36 +110,36 @@ Partial Friend Class f77Rais2018AvPrj
             Reg0.Rais00TpInscrResp.Value = "1" 'CNPJ
             ' Left-pads to 14 and keeps only the rightmost 14 characters, so "12345" becomes
             ' "00000000012345" and longer input loses its leading characters.
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCGC), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCGC), 14)
         ElseIf opTpPess(1).Value Then
             Reg0.Rais00TpInscrResp.Value = "3" 'CEI
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCEI), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCEI), 14)
         ElseIf (opTpPess(2).Value) Then
             Reg0.Rais00TpInscrResp.Value = "4" 'CAEPF
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CR77Lib.oModObj.GetTextBoxValue(txeCPF), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CR77Lib.oModObj.GetTextBoxValue(txeCPF), 14)
         Else
             ' With no option chosen, the CPF box is still sent as a CAEPF, type "4".
             Reg0.Rais00TpInscrResp.Value = "4" 'Na dúvida, CAEPF - Cadastro de Atividade Econômica da Pessoa Física
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & (CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF)), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & (CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF)), 14)
         End If
         Reg0.Rais00NomeResp.Value = CR77Lib.oLib.CR_fEliminaAcentos(txNomeResp.Text, True)
         Reg0.Rais00EndResp.Value = CR77Lib.oLib.CR_fEliminaAcentos(txEndRua.Text, True)
         ' Padded with zeros rather than spaces, so "12" becomes "000012".
-        Reg0.Rais00EndNroResp.Value = Right(("000000" & txEndNumero.Text), 6)
+        Reg0.Rais00EndNroResp.Value = Strings.Right(("000000" & txEndNumero.Text), 6)
         Reg0.Rais00EndComplResp.Value = CR77Lib.oLib.CR_fEliminaAcentos(txEndComplem.Text, True)
         Reg0.Rais00BaiResp.Value = CR77Lib.oLib.CR_fEliminaAcentos(txEndBairro.Text, True)
-        Reg0.Rais00CepResp.Value = Right("00000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeEndCep), 8)
-        Reg0.Rais00CdMunResp.Value = Right("0000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCodMunIBGE), 7)
+        Reg0.Rais00CepResp.Value = Strings.Right("00000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeEndCep), 8)
+        Reg0.Rais00CdMunResp.Value = Strings.Right("0000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCodMunIBGE), 7)
         Reg0.Rais00NmMun.Value = CR77Lib.oLib.CR_fEliminaAcentos(txEndCidade.Text, True)
         Reg0.Rais00UFResp.Value = txEndEstado.Text
         ' Keeps only the last two digits of the area code, so "011" becomes "11". Shorter values
         ' are passed through unpadded.
         If VB6Methods.Len6(DDDTelefone) > 2 Then
-            Reg0.Rais00DDDTelFax.Value = Right(DDDTelefone, 2)
+            Reg0.Rais00DDDTelFax.Value = Strings.Right(DDDTelefone, 2)
         Else
             Reg0.Rais00DDDTelFax.Value = DDDTelefone
         End If
-        Reg0.Rais00NroTelFax.Value = Right("000000000" & NroTelefone, 9)
+        Reg0.Rais00NroTelFax.Value = Strings.Right("000000000" & NroTelefone, 9)
         'Rais Original ou Retificadora
 		If opRaisRetif(0).Value Then
 			'Rais Original
@@ -187,7 +154,7 @@ Partial Friend Class f77Rais2018AvPrj
 			' Written as ddmmyyyy. CDate on an unparsable box raises an error and jumps to
 			' TrataErro.
 			Reg0.Rais00DtRetif.Value = VB6Methods.Format6(Day(CDate(txeDtRetif.Text)), "00") & VB6Methods.Format6(Month(CDate(txeDtRetif.Text)), "00") & VB6Methods.Format6(Year(CDate(txeDtRetif.Text)), "0000")
-			Reg0.Rais00CreaRetif.Value = Right("000000000000" & txCreaRetif.Text, 12)
+			Reg0.Rais00CreaRetif.Value = Strings.Right("000000000000" & txCreaRetif.Text, 12)
 		End If
 		Reg0.Rais00DtGeracao.Value = VB6Methods.Format6(Day(CDate(txeDtGeracao.Text)), "00") & VB6Methods.Format6(Month(CDate(txeDtGeracao.Text)), "00") & VB6Methods.Format6(Year(CDate(txeDtGeracao.Text)), "0000")
         Reg0.Rais00EmailResp.Value = txEmailResp.Text
@@ -195,7 +162,7 @@ Partial Friend Class f77Rais2018AvPrj
         ' The filler widths, 24 and 191, keep the later fields at their fixed positions. The
         ' closing "1" marks the last position of the record.
         Reg0.Rais00Fill01.Value = Space(24)
-        Reg0.Rais00CpfRespEntrega.Value = Right("00000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega), 11)
+        Reg0.Rais00CpfRespEntrega.Value = Strings.Right("00000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega), 11)
         Reg0.Rais00DtNascResp.Value = CRLib80.CRBiblioteca.GetTextBoxValue(txeDtNascResp)
         Reg0.Rais00Fill02.Value = Space(191)
         Reg0.Rais00UltPos.Value = "1"
@@ -246,4 +213,3 @@ TrataErro:
     End Function
 
 End Class
-#End If
