@@ -34,7 +34,9 @@ Namespace CRLicMgr80
             Return Val(Le(CR_BDConexao, "SELECT COUNT(mteCodPessoa) FROM MATRICULA_EXTERNA WHERE mteCandidato = 0 AND mteUltSituacao <> '3'"))
         End Function
 
+        ' Refuses, telling the user that the module is not licensed.
         Public Function CR_VerificaLicenca(ByVal NroPessoas As Integer, ByVal NroEstacao As Short, ByRef Licenca As CRLicencaUso) As Boolean
+            Call New CRErro80.CRGerenciadorDeErros().CR_Msg(1039, MsgBoxStyle.Critical, "Licença de Uso")
             Return False
         End Function
 
