@@ -17,6 +17,7 @@ Namespace VBLibrary
         Public Event Unload(ByRef Cancel As Short)
 
         Private mInitializing, mLoaded, mInLoad, mUnloaded, mByCode As Boolean
+        Private mQueried As Integer
         Private mPointer As VBRUN.MousePointerConstants
         Private mToolTip As ToolTip
         Private ReadOnly mLines As New List(Of Single())
@@ -192,11 +193,22 @@ Namespace VBLibrary
             RaiseEvent Activate()
         End Sub
 
-        ' QueryUnload, then Unload; False when either cancels.
+        ' QueryUnload (asked once per closing), then Unload; False when either cancels.
+        Private Function RaiseQueryUnload(ByVal mode As Short) As Boolean
+            If mQueried = 0 Then
+                Dim cancel As Short = 0
+                RaiseEvent QueryUnload(cancel, mode)
+                mQueried = If(cancel = 0, 1, 2)
+            End If
+            Return mQueried = 1
+        End Function
+
         Private Function RaiseUnload(ByVal mode As Short) As Boolean
+            Dim ok As Boolean = RaiseQueryUnload(mode)
+            mQueried = 0
+            If Not ok Then Return False
             Dim cancel As Short = 0
-            RaiseEvent QueryUnload(cancel, mode)
-            If cancel = 0 Then RaiseEvent Unload(cancel)
+            RaiseEvent Unload(cancel)
             mUnloaded = (cancel = 0)
             Return mUnloaded
         End Function
@@ -223,7 +235,10 @@ Namespace VBLibrary
 
         Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
             MyBase.OnFormClosing(e)
-            If e.Cancel OrElse mUnloaded Then Return
+            ' As in VB6, the MDI form's QueryUnload comes before its children's.
+            Dim p As VB6Form = TryCast(MdiParent, VB6Form)
+            If e.CloseReason = CloseReason.MdiFormClosing AndAlso p IsNot Nothing AndAlso Not p.RaiseQueryUnload(If(p.mByCode, 1S, 0S)) Then e.Cancel = True
+            If e.Cancel OrElse mUnloaded Then mQueried = 0 : Return
             Dim mode As Short
             Select Case e.CloseReason
                 Case CloseReason.WindowsShutDown : mode = 2
