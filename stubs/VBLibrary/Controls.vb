@@ -20,7 +20,7 @@ Namespace VBLibrary
         Inherits Label
 
         Public Property Appearance As VB6AppearanceConstants
-        Public Property BackStyle As VB6BackStyleConstants = VB6BackStyleConstants.vbTransparent + 1
+        Public Property BackStyle As VB6BackStyleConstants = CType(1, VB6BackStyleConstants)
 
         Public Overrides Property BackColor As Color
             Get
