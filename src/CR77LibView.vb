@@ -6,7 +6,7 @@ Imports Microsoft.Win32
 
 Module CR77LibView
   ' Guarda form MDI do Sistema
-  Public FMDI As VBLibrary.VB6MdiForm
+  Public FMDI As MDIRotAnual
   Public FMDINroTela As Short = 0
   Public Delegate Sub CR_sExibeMsgDelegate(pModo As Short, pMsg As String)
   Public Function CR_f76CarregaEmpresasUsuario() As Boolean
@@ -26,7 +26,7 @@ Module CR77LibView
 
   End Function
 
-  Public Function CR_fSetProgresso(ByRef pCap As String, ByRef pModo As Short, ByRef pProc As String, ByRef pTitulo As String, ByRef pPerc As Short) As Boolean
+  Public Function CR_fSetProgresso(ByRef pCap As String, ByRef pModo As Short, ByRef pProc As String, Optional ByRef pTitulo As String = "", Optional ByRef pPerc As Short = 0) As Boolean
     'pModo = 0--> processo sem percentual / 1--> processo com percentual / 2 --> Fixa processo
 
     On Error Resume Next
@@ -177,19 +177,19 @@ TrataErro:
 
       If Not Achou Then
         FMDI.BackgroundImage = VBLibrary.VB6Methods.LoadPicture6(ArqImagem, Nothing, Nothing, Nothing, Nothing)
-        FMDI.BackgroundImageLayout = ImageLayout.Stretch
+        FMDI.BackgroundImageLayout = Windows.Forms.ImageLayout.Stretch
       End If
     End If
   End Function
 
   Private Function GetAspectRadio() As String
     Dim Largura, Altura As Integer
-    If Screen.PrimaryScreen.Primary Then
-      Largura = Screen.PrimaryScreen.Bounds.Width
-      Altura = Screen.PrimaryScreen.Bounds.Height
+    If Windows.Forms.Screen.PrimaryScreen.Primary Then
+      Largura = Windows.Forms.Screen.PrimaryScreen.Bounds.Width
+      Altura = Windows.Forms.Screen.PrimaryScreen.Bounds.Height
     Else
-      Largura = Screen.AllScreens(1).Bounds.Width
-      Altura = Screen.AllScreens(1).Bounds.Height
+      Largura = Windows.Forms.Screen.AllScreens(1).Bounds.Width
+      Altura = Windows.Forms.Screen.AllScreens(1).Bounds.Height
     End If
 
     Dim Mmc As Long = LCM(Altura, Largura)
@@ -235,7 +235,7 @@ TrataErro:
     Dim exe = "BIN\stg.bat"
 
     If Not fCriaVerificaInic() Then
-      MessageBox.Show("Gravador de tela não está disponível no momento! Contate o suporte.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
+      Windows.Forms.MessageBox.Show("Gravador de tela não está disponível no momento! Contate o suporte.", "Aviso", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
       Exit Sub
     End If
 
