@@ -150,3 +150,19 @@ CREATE TABLE GRUPAMENTO_CONTABILIZACAO (
     gcoCodEmpresa VARCHAR, gcoCodGrupo INTEGER, gcoCodSubGrupo INTEGER, gcoCodPlanoContas VARCHAR,
     gcoCodContaEstrutMestra VARCHAR);
 
+-- Code tables (characteristics): looked up by code in cadCodDetAssunto; the pick list shows the
+-- first two columns of the bare tables, code and description.
+CREATE TABLE CDRETIR (cadCodDetAssunto VARCHAR, cadDenominacao VARCHAR);
+CREATE TABLE ESTADO (cadCodDetAssunto VARCHAR, cadDenominacao VARCHAR);
+CREATE TABLE RACACOR (cadCodDetAssunto VARCHAR, cadDenominacao VARCHAR);
+CREATE TABLE CODRECEB (cadCodDetAssunto VARCHAR);
+CREATE TABLE MAOOBRA (cadCodDetAssunto VARCHAR);
+CREATE TABLE TPLOGRAD (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
+CREATE TABLE GRAUINST (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
+CREATE TABLE MOVRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
+CREATE TABLE RACAURES (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
+CREATE TABLE TPADRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
+CREATE TABLE TPDEFIC (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
+CREATE TABLE TPSLRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
+CREATE TABLE VINCRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
+
