@@ -166,3 +166,160 @@ CREATE TABLE TPDEFIC (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
 CREATE TABLE TPSLRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
 CREATE TABLE VINCRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
 
+-- Tables the jobs write
+CREATE TABLE BENEF_EXT_HEADER (
+    behCodEmpresa VARCHAR, behAnoRef INTEGER, behNroFilial INTEGER, behCodRetencao VARCHAR, behCodBenefExt INTEGER,
+    behNomeBenef VARCHAR, behTipoPessoa INTEGER, behCPF VARCHAR, behCGC VARCHAR);
+CREATE TABLE BENEF_EXT_DETALHE (
+    bedCodEmpresa VARCHAR, bedAnoRef INTEGER, bedNroFilial INTEGER, bedCodRetencao VARCHAR, bedCodBenefExt INTEGER,
+    bedMesRef INTEGER, bedCodigoRubrica INTEGER, bedValor NUMERIC);
+CREATE TABLE DIRF (
+    drfCodEmpresa VARCHAR, drfNroFilial INTEGER, drfCodRetencao VARCHAR, drfTipoPessoa INTEGER,
+    drfIdentificacao VARCHAR, drfNomeBenef VARCHAR, drfRend01 NUMERIC, drfDed01 NUMERIC, drfDedDp01 NUMERIC,
+    drfDedPrevOfic01 NUMERIC, drfDedPensaoAl01 NUMERIC, drfDedPrevPriv01 NUMERIC, drfIR01 NUMERIC, drfRend02 NUMERIC,
+    drfDed02 NUMERIC, drfDedDp02 NUMERIC, drfDedPrevOfic02 NUMERIC, drfDedPensaoAl02 NUMERIC,
+    drfDedPrevPriv02 NUMERIC, drfIR02 NUMERIC, drfRend03 NUMERIC, drfDed03 NUMERIC, drfDedDp03 NUMERIC,
+    drfDedPrevOfic03 NUMERIC, drfDedPensaoAl03 NUMERIC, drfDedPrevPriv03 NUMERIC, drfIR03 NUMERIC, drfRend04 NUMERIC,
+    drfDed04 NUMERIC, drfDedDp04 NUMERIC, drfDedPrevOfic04 NUMERIC, drfDedPensaoAl04 NUMERIC,
+    drfDedPrevPriv04 NUMERIC, drfIR04 NUMERIC, drfRend05 NUMERIC, drfDed05 NUMERIC, drfDedDp05 NUMERIC,
+    drfDedPrevOfic05 NUMERIC, drfDedPensaoAl05 NUMERIC, drfDedPrevPriv05 NUMERIC, drfIR05 NUMERIC, drfRend06 NUMERIC,
+    drfDed06 NUMERIC, drfDedDp06 NUMERIC, drfDedPrevOfic06 NUMERIC, drfDedPensaoAl06 NUMERIC,
+    drfDedPrevPriv06 NUMERIC, drfIR06 NUMERIC, drfRend07 NUMERIC, drfDed07 NUMERIC, drfDedDp07 NUMERIC,
+    drfDedPrevOfic07 NUMERIC, drfDedPensaoAl07 NUMERIC, drfDedPrevPriv07 NUMERIC, drfIR07 NUMERIC, drfRend08 NUMERIC,
+    drfDed08 NUMERIC, drfDedDp08 NUMERIC, drfDedPrevOfic08 NUMERIC, drfDedPensaoAl08 NUMERIC,
+    drfDedPrevPriv08 NUMERIC, drfIR08 NUMERIC, drfRend09 NUMERIC, drfDed09 NUMERIC, drfDedDp09 NUMERIC,
+    drfDedPrevOfic09 NUMERIC, drfDedPensaoAl09 NUMERIC, drfDedPrevPriv09 NUMERIC, drfIR09 NUMERIC, drfRend10 NUMERIC,
+    drfDed10 NUMERIC, drfDedDp10 NUMERIC, drfDedPrevOfic10 NUMERIC, drfDedPensaoAl10 NUMERIC,
+    drfDedPrevPriv10 NUMERIC, drfIR10 NUMERIC, drfRend11 NUMERIC, drfDed11 NUMERIC, drfDedDp11 NUMERIC,
+    drfDedPrevOfic11 NUMERIC, drfDedPensaoAl11 NUMERIC, drfDedPrevPriv11 NUMERIC, drfIR11 NUMERIC, drfRend12 NUMERIC,
+    drfDed12 NUMERIC, drfDedDp12 NUMERIC, drfDedPrevOfic12 NUMERIC, drfDedPensaoAl12 NUMERIC,
+    drfDedPrevPriv12 NUMERIC, drfIR12 NUMERIC, drfRend13 NUMERIC, drfDed13 NUMERIC, drfDedDp13 NUMERIC,
+    drfDedPrevOfic13 NUMERIC, drfDedPensaoAl13 NUMERIC, drfDedPrevPriv13 NUMERIC, drfIR13 NUMERIC, drfRend14 NUMERIC,
+    drfDed14 NUMERIC, drfDedDp14 NUMERIC, drfDedPrevOfic14 NUMERIC, drfDedPensaoAl14 NUMERIC,
+    drfDedPrevPriv14 NUMERIC, drfIR14 NUMERIC, drfDiariasAjudaCusto01 NUMERIC, drfDiariasAjudaCusto02 NUMERIC,
+    drfDiariasAjudaCusto03 NUMERIC, drfDiariasAjudaCusto04 NUMERIC, drfDiariasAjudaCusto05 NUMERIC,
+    drfDiariasAjudaCusto06 NUMERIC, drfDiariasAjudaCusto07 NUMERIC, drfDiariasAjudaCusto08 NUMERIC,
+    drfDiariasAjudaCusto09 NUMERIC, drfDiariasAjudaCusto10 NUMERIC, drfDiariasAjudaCusto11 NUMERIC,
+    drfDiariasAjudaCusto12 NUMERIC, drfDiariasAjudaCusto13 NUMERIC, drfDiariasAjudaCusto14 NUMERIC,
+    drfIndenRescContrTrab01 NUMERIC, drfIndenRescContrTrab02 NUMERIC, drfIndenRescContrTrab03 NUMERIC,
+    drfIndenRescContrTrab04 NUMERIC, drfIndenRescContrTrab05 NUMERIC, drfIndenRescContrTrab06 NUMERIC,
+    drfIndenRescContrTrab07 NUMERIC, drfIndenRescContrTrab08 NUMERIC, drfIndenRescContrTrab09 NUMERIC,
+    drfIndenRescContrTrab10 NUMERIC, drfIndenRescContrTrab11 NUMERIC, drfIndenRescContrTrab12 NUMERIC,
+    drfIndenRescContrTrab13 NUMERIC, drfIndenRescContrTrab14 NUMERIC, drfAbonoPecuniario01 NUMERIC,
+    drfAbonoPecuniario02 NUMERIC, drfAbonoPecuniario03 NUMERIC, drfAbonoPecuniario04 NUMERIC,
+    drfAbonoPecuniario05 NUMERIC, drfAbonoPecuniario06 NUMERIC, drfAbonoPecuniario07 NUMERIC,
+    drfAbonoPecuniario08 NUMERIC, drfAbonoPecuniario09 NUMERIC, drfAbonoPecuniario10 NUMERIC,
+    drfAbonoPecuniario11 NUMERIC, drfAbonoPecuniario12 NUMERIC, drfAbonoPecuniario13 NUMERIC,
+    drfAbonoPecuniario14 NUMERIC, drfPensaoAposRefor01 NUMERIC, drfPensaoAposRefor02 NUMERIC,
+    drfPensaoAposRefor03 NUMERIC, drfPensaoAposRefor04 NUMERIC, drfPensaoAposRefor05 NUMERIC,
+    drfPensaoAposRefor06 NUMERIC, drfPensaoAposRefor07 NUMERIC, drfPensaoAposRefor08 NUMERIC,
+    drfPensaoAposRefor09 NUMERIC, drfPensaoAposRefor10 NUMERIC, drfPensaoAposRefor11 NUMERIC,
+    drfPensaoAposRefor12 NUMERIC, drfPensaoAposRefor13 NUMERIC, drfPensaoAposRefor14 NUMERIC,
+    drfParcIsentaAposent01 NUMERIC, drfParcIsentaAposent02 NUMERIC, drfParcIsentaAposent03 NUMERIC,
+    drfParcIsentaAposent04 NUMERIC, drfParcIsentaAposent05 NUMERIC, drfParcIsentaAposent06 NUMERIC,
+    drfParcIsentaAposent07 NUMERIC, drfParcIsentaAposent08 NUMERIC, drfParcIsentaAposent09 NUMERIC,
+    drfParcIsentaAposent10 NUMERIC, drfParcIsentaAposent11 NUMERIC, drfParcIsentaAposent12 NUMERIC,
+    drfParcIsentaAposent13 NUMERIC, drfParcIsentaAposent14 NUMERIC, drfLucrosDividPagos1996 NUMERIC,
+    drfVlrPagTitualSocioEPP NUMERIC, drfOutrRendIsentosDenom VARCHAR, drfOutrRendIsentos01 NUMERIC,
+    drfOutrRendIsentos02 NUMERIC, drfOutrRendIsentos03 NUMERIC, drfOutrRendIsentos04 NUMERIC,
+    drfOutrRendIsentos05 NUMERIC, drfOutrRendIsentos06 NUMERIC, drfOutrRendIsentos07 NUMERIC,
+    drfOutrRendIsentos08 NUMERIC, drfOutrRendIsentos09 NUMERIC, drfOutrRendIsentos10 NUMERIC,
+    drfOutrRendIsentos11 NUMERIC, drfOutrRendIsentos12 NUMERIC, drfOutrRendIsentos13 NUMERIC,
+    drfOutrRendIsentos14 NUMERIC, drfMedicoResidente01 NUMERIC, drfMedicoResidente02 NUMERIC,
+    drfMedicoResidente03 NUMERIC, drfMedicoResidente04 NUMERIC, drfMedicoResidente05 NUMERIC,
+    drfMedicoResidente06 NUMERIC, drfMedicoResidente07 NUMERIC, drfMedicoResidente08 NUMERIC,
+    drfMedicoResidente09 NUMERIC, drfMedicoResidente10 NUMERIC, drfMedicoResidente11 NUMERIC,
+    drfMedicoResidente12 NUMERIC, drfMedicoResidente13 NUMERIC, drfMedicoResidente14 NUMERIC,
+    drfVoluntarioFifa01 NUMERIC, drfVoluntarioFifa02 NUMERIC, drfVoluntarioFifa03 NUMERIC,
+    drfVoluntarioFifa04 NUMERIC, drfVoluntarioFifa05 NUMERIC, drfVoluntarioFifa06 NUMERIC,
+    drfVoluntarioFifa07 NUMERIC, drfVoluntarioFifa08 NUMERIC, drfVoluntarioFifa09 NUMERIC,
+    drfVoluntarioFifa10 NUMERIC, drfVoluntarioFifa11 NUMERIC, drfVoluntarioFifa12 NUMERIC,
+    drfVoluntarioFifa13 NUMERIC, drfVoluntarioFifa14 NUMERIC, drfCodPessoa INTEGER, drfNroMatrExterno INTEGER);
+CREATE TABLE DIRF_DETALHE (
+    drfCodEmpresa VARCHAR, drfNroFilial INTEGER, drfCodRetencao VARCHAR, drfTipoPessoa INTEGER,
+    drfIdentificacao VARCHAR, drfCodPessoa INTEGER, drfNroMatrExterno INTEGER, drfNomeBenef VARCHAR,
+    drfTpDet INTEGER, drfNrRRA INTEGER, drfNrOcr INTEGER, drfDepCPF VARCHAR, drfDepDtNascto DATE, drfDepNome VARCHAR,
+    drfDepRelacao VARCHAR, drfRTPA01 NUMERIC, drfRTPA02 NUMERIC, drfRTPA03 NUMERIC, drfRTPA04 NUMERIC,
+    drfRTPA05 NUMERIC, drfRTPA06 NUMERIC, drfRTPA07 NUMERIC, drfRTPA08 NUMERIC, drfRTPA09 NUMERIC, drfRTPA10 NUMERIC,
+    drfRTPA11 NUMERIC, drfRTPA12 NUMERIC, drfRTPA13 NUMERIC, drfRTPA14 NUMERIC);
+CREATE TABLE DIRF_RRA (
+    drfCodEmpresa VARCHAR, drfNroFilial INTEGER, drfCodRetencao VARCHAR, drfTipoPessoa INTEGER,
+    drfIdentificacao VARCHAR, drfNomeBenef VARCHAR, drfNrRRA INTEGER, drfDeclPagador INTEGER, drfNroProcesso VARCHAR,
+    drfIdTpAdv INTEGER, drfInscrAdv VARCHAR, drfNomeAdv VARCHAR, drfNatureza VARCHAR, drfRTRT01 NUMERIC,
+    drfRTPO01 NUMERIC, drfRTPA01 NUMERIC, drfRTIRF01 NUMERIC, drfRIMOG01 NUMERIC, drfRIP6501 NUMERIC,
+    drfDAJUD01 NUMERIC, drfQTMESES01 NUMERIC, drfRTRT02 NUMERIC, drfRTPO02 NUMERIC, drfRTPA02 NUMERIC,
+    drfRTIRF02 NUMERIC, drfRIMOG02 NUMERIC, drfRIP6502 NUMERIC, drfDAJUD02 NUMERIC, drfQTMESES02 NUMERIC,
+    drfRTRT03 NUMERIC, drfRTPO03 NUMERIC, drfRTPA03 NUMERIC, drfRTIRF03 NUMERIC, drfRIMOG03 NUMERIC,
+    drfRIP6503 NUMERIC, drfDAJUD03 NUMERIC, drfQTMESES03 NUMERIC, drfRTRT04 NUMERIC, drfRTPO04 NUMERIC,
+    drfRTPA04 NUMERIC, drfRTIRF04 NUMERIC, drfRIMOG04 NUMERIC, drfRIP6504 NUMERIC, drfDAJUD04 NUMERIC,
+    drfQTMESES04 NUMERIC, drfRTRT05 NUMERIC, drfRTPO05 NUMERIC, drfRTPA05 NUMERIC, drfRTIRF05 NUMERIC,
+    drfRIMOG05 NUMERIC, drfRIP6505 NUMERIC, drfDAJUD05 NUMERIC, drfQTMESES05 NUMERIC, drfRTRT06 NUMERIC,
+    drfRTPO06 NUMERIC, drfRTPA06 NUMERIC, drfRTIRF06 NUMERIC, drfRIMOG06 NUMERIC, drfRIP6506 NUMERIC,
+    drfDAJUD06 NUMERIC, drfQTMESES06 NUMERIC, drfRTRT07 NUMERIC, drfRTPO07 NUMERIC, drfRTPA07 NUMERIC,
+    drfRTIRF07 NUMERIC, drfRIMOG07 NUMERIC, drfRIP6507 NUMERIC, drfDAJUD07 NUMERIC, drfQTMESES07 NUMERIC,
+    drfRTRT08 NUMERIC, drfRTPO08 NUMERIC, drfRTPA08 NUMERIC, drfRTIRF08 NUMERIC, drfRIMOG08 NUMERIC,
+    drfRIP6508 NUMERIC, drfDAJUD08 NUMERIC, drfQTMESES08 NUMERIC, drfRTRT09 NUMERIC, drfRTPO09 NUMERIC,
+    drfRTPA09 NUMERIC, drfRTIRF09 NUMERIC, drfRIMOG09 NUMERIC, drfRIP6509 NUMERIC, drfDAJUD09 NUMERIC,
+    drfQTMESES09 NUMERIC, drfRTRT10 NUMERIC, drfRTPO10 NUMERIC, drfRTPA10 NUMERIC, drfRTIRF10 NUMERIC,
+    drfRIMOG10 NUMERIC, drfRIP6510 NUMERIC, drfDAJUD10 NUMERIC, drfQTMESES10 NUMERIC, drfRTRT11 NUMERIC,
+    drfRTPO11 NUMERIC, drfRTPA11 NUMERIC, drfRTIRF11 NUMERIC, drfRIMOG11 NUMERIC, drfRIP6511 NUMERIC,
+    drfDAJUD11 NUMERIC, drfQTMESES11 NUMERIC, drfRTRT12 NUMERIC, drfRTPO12 NUMERIC, drfRTPA12 NUMERIC,
+    drfRTIRF12 NUMERIC, drfRIMOG12 NUMERIC, drfRIP6512 NUMERIC, drfDAJUD12 NUMERIC, drfQTMESES12 NUMERIC,
+    drfRTRT13 NUMERIC, drfRTPO13 NUMERIC, drfRTPA13 NUMERIC, drfRTIRF13 NUMERIC, drfRIMOG13 NUMERIC,
+    drfRIP6513 NUMERIC, drfDAJUD13 NUMERIC, drfQTMESES13 NUMERIC, drfRTRT14 NUMERIC, drfRTPO14 NUMERIC,
+    drfRTPA14 NUMERIC, drfRTIRF14 NUMERIC, drfRIMOG14 NUMERIC, drfRIP6514 NUMERIC, drfDAJUD14 NUMERIC,
+    drfQTMESES14 NUMERIC, drfCodPessoa INTEGER, drfNroMatrExterno INTEGER, drfVrPgAdv NUMERIC);
+CREATE TABLE DIRF_OCORR (
+    dfoCodEmpresa VARCHAR, dfoNroFilial INTEGER, dfoCodRetencao VARCHAR, dfoCodPessoa INTEGER,
+    dfoCodTipoPessoa VARCHAR, dfoCodAgrupMatr VARCHAR, dfoNroMatrExterno INTEGER, dfoNomeBenef VARCHAR,
+    dfoCodEmpresaAtu VARCHAR, dfoNroFilialAtu INTEGER, dfoCodTipoPessoaAtu VARCHAR, dfoNroMatrExternoAtu INTEGER,
+    dfoOcorrencia VARCHAR);
+CREATE TABLE COMPR_REND_PAGOS (
+    cprCodEmpresa VARCHAR, cprNroFilial INTEGER, cprCodRetencao VARCHAR, cprCPF VARCHAR, cprCodPessoa INTEGER,
+    cprNomeBenef VARCHAR, cprCodGrupo INTEGER, cprCodCampo INTEGER, cprCodSubGrupo INTEGER, cprValor NUMERIC,
+    cprNroSeqSGrupo INTEGER, cprNomeSubGrupo VARCHAR, cprCPFDepend VARCHAR, cprDedDep NUMERIC,
+    cprNroFilialCentral INTEGER);
+CREATE TABLE COMPR_REND_PAGOS_RRA (
+    cprCodEmpresa VARCHAR, cprNroFilial INTEGER, cprCodRetencao VARCHAR, cprCPF VARCHAR, cprCodPessoa INTEGER,
+    cprNomeBenef VARCHAR, cprNrRRA INTEGER, cprDeclPagador INTEGER, cprNroProcesso VARCHAR, cprIdTpAdv INTEGER,
+    cprInscrAdv VARCHAR, cprNomeAdv VARCHAR, cprNatureza VARCHAR, cprObservacao VARCHAR, cprRTRT NUMERIC,
+    cprRTPO NUMERIC, cprRTPA NUMERIC, cprRTIRF NUMERIC, cprRIMOG NUMERIC, cprRIP65 NUMERIC, cprDAJUD NUMERIC,
+    cprQTMESES NUMERIC, cprNroFilialCentral INTEGER);
+CREATE TABLE COMPR_REND_OCORR (
+    cpoCodEmpresa VARCHAR, cpoNroFilial INTEGER, cpoCodRetencao VARCHAR, cpoCodPessoa INTEGER,
+    cpoCodTipoPessoa VARCHAR, cpoCodAgrupMatr VARCHAR, cpoNroMatrExterno INTEGER, cpoNomeBenef VARCHAR,
+    cpoCodEmpresaAtu VARCHAR, cpoNroFilialAtu INTEGER, cpoCodTipoPessoaAtu VARCHAR, cpoNroMatrExternoAtu INTEGER,
+    cpoOcorrencia VARCHAR);
+CREATE TABLE RAIS (
+    raiCodEmpresa VARCHAR, raiNroFilial INTEGER, raiCodPessoa INTEGER, raiCodEmpresaAnt VARCHAR,
+    raiNroFilialAnt INTEGER, raiNegativa INTEGER, raiTpMov VARCHAR, raiPisPasep VARCHAR, raiNome VARCHAR,
+    raiDtNasc VARCHAR, raiNacion VARCHAR, raiAnoCheg VARCHAR, raiGrauInstr VARCHAR, raiCPF VARCHAR,
+    raiNumCart VARCHAR, raiSerieCart VARCHAR, raiDtAdm VARCHAR, raiTpAdm VARCHAR, raiSalContr NUMERIC,
+    raiTipoSal VARCHAR, raiHoras VARCHAR, raiCBO VARCHAR, raiVincEmpr VARCHAR, raiOpcao VARCHAR, raiMesOpcao VARCHAR,
+    raiAnoOpcao VARCHAR, raiCausaDeslig VARCHAR, raiDtDeslig VARCHAR, raiRemJan NUMERIC, raiRemFev NUMERIC,
+    raiRemMar NUMERIC, raiRemAbr NUMERIC, raiRemMai NUMERIC, raiRemJun NUMERIC, raiRemJul NUMERIC, raiRemAgo NUMERIC,
+    raiRemSet NUMERIC, raiRemOut NUMERIC, raiRemNov NUMERIC, raiRemDez NUMERIC, raiRemAd13 NUMERIC,
+    raiMesAd13 VARCHAR, raiRem13Sal NUMERIC, raiMes13Sal VARCHAR, raiMatric INTEGER, raiRacaCor VARCHAR,
+    raiDeficFisico VARCHAR, raiIndAlvara VARCHAR, raiSexo VARCHAR, raiAvPrevioInd NUMERIC, raiCodVinc INTEGER,
+    raiInscrPrinc VARCHAR, raiInscrVinc VARCHAR, raiCodGRPS INTEGER, raiIdVinc5SM INTEGER, raiIdVincAc5SM INTEGER,
+    raiMotAf1 VARCHAR, raiDtIniAf1 VARCHAR, raiDtFimAf1 VARCHAR, raiMotAf2 VARCHAR, raiDtIniAf2 VARCHAR,
+    raiDtFimAf2 VARCHAR, raiMotAf3 VARCHAR, raiDtIniAf3 VARCHAR, raiDtFimAf3 VARCHAR, raiQtdeDiasAf INTEGER,
+    raiResFerias NUMERIC, raiResHorExtras NUMERIC, raiResHorExtrasM INTEGER, raiResAcrSalar NUMERIC,
+    raiResAcrSalarM INTEGER, raiResOutrAcrSalar NUMERIC, raiResOutrAcrSalarM INTEGER, raiResMultaFGTS NUMERIC,
+    raiCNPJContrAssociativa1 VARCHAR, raiValorContrAssociativa1 NUMERIC, raiCNPJContrAssociativa2 VARCHAR,
+    raiValorContrAssociativa2 NUMERIC, raiCNPJContrSindical VARCHAR, raiValorContrSindical NUMERIC,
+    raiCNPJContrAssistencial VARCHAR, raiValorContrAssistencial NUMERIC, raiCNPJContrConfederativa VARCHAR,
+    raiValorContrConfederativa NUMERIC, raiCodMunicipioTrabalho VARCHAR, raiHorasTrabJan NUMERIC,
+    raiHorasTrabFev NUMERIC, raiHorasTrabMar NUMERIC, raiHorasTrabAbr NUMERIC, raiHorasTrabMai NUMERIC,
+    raiHorasTrabJun NUMERIC, raiHorasTrabJul NUMERIC, raiHorasTrabAgo NUMERIC, raiHorasTrabSet NUMERIC,
+    raiHorasTrabOut NUMERIC, raiHorasTrabNov NUMERIC, raiHorasTrabDez NUMERIC, raiIndSindicalizado VARCHAR,
+    raiVincAprGrav VARCHAR, raiIdTrabParcial VARCHAR, raiIdTeletrabalho VARCHAR, raiIdTrabInterm VARCHAR);
+CREATE TABLE RAIS_TRAB (ratCodEmpresa VARCHAR, ratNroFilial INTEGER, ratCodPessoa INTEGER, ratOrigem VARCHAR);
+CREATE TABLE INSTRNRFOL (infCodEmpresa VARCHAR, infTipo VARCHAR, infNroReg INTEGER, infTexto VARCHAR);
+CREATE TABLE INSTRNRCAD (
+    incCodEmpresa VARCHAR, incTipo VARCHAR, incNroReg INTEGER, incTexto1 VARCHAR, incTexto2 VARCHAR,
+    incTexto3 VARCHAR, incTexto4 VARCHAR);
+CREATE TABLE INSTRNRTAB (intCodEmpresa VARCHAR, intTipo VARCHAR, intNroReg INTEGER, intTexto VARCHAR);
+CREATE TABLE MANAD (
+    manCodEmpresa VARCHAR, manChavePrincipal VARCHAR, manNroSequencia INTEGER, manChaveAux1 VARCHAR,
+    manChaveAux2 VARCHAR, manChaveAux3 VARCHAR, manChaveAux4 VARCHAR, manRegParte1 VARCHAR, manRegParte2 VARCHAR);
