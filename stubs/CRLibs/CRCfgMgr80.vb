@@ -49,15 +49,20 @@ Namespace CRCfgMgr80
     Public Class CRGerenciadorConfiguracao
 
         ' Nothing when the settings file is missing. Empty directories default to the program's
-        ' folder and the system's temporary folder.
+        ' folder and the system's temporary folder; both end with a separator, as the program
+        ' appends names to them.
         Public Function CR_CarregaCfgAplicativo(ByVal Versao As String) As CRCfgAplicativo
             If Valor("DirSistema") Is Nothing Then Return Nothing
             Return New CRCfgAplicativo With {
-                .CR_DirSistema = If(Valor("DirSistema") = "", AppDomain.CurrentDomain.BaseDirectory, Valor("DirSistema")),
-                .CR_DirTemp = If(Valor("DirTemp") = "", Path.GetTempPath, Valor("DirTemp")),
+                .CR_DirSistema = Pasta(If(Valor("DirSistema") = "", AppDomain.CurrentDomain.BaseDirectory, Valor("DirSistema"))),
+                .CR_DirTemp = Pasta(If(Valor("DirTemp") = "", Path.GetTempPath, Valor("DirTemp"))),
                 .CR_TipoPessoaDefault = Valor("TipoPessoaDefault"),
                 .CR_ConfEncerraModulo = Val(Valor("ConfEncerraModulo")),
                 .CR_MostraTituloToolbar = Valor("MostraTituloToolbar")}
+        End Function
+
+        Private Shared Function Pasta(ByVal Dir As String) As String
+            Return If(Dir.EndsWith("/") OrElse Dir.EndsWith("\"), Dir, Dir & Path.DirectorySeparatorChar)
         End Function
 
         Public Function CR_CarregaCfgConexao(ByVal Versao As String) As CRCfgConexao
