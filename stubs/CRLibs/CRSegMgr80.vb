@@ -170,9 +170,9 @@ Namespace CRSegMgr80
         Public Function CR_GetStrRestricao(ByVal CodEmp As String, ByVal NroFilial As Integer, ByVal Tipo As crEnumTipoRestricao) As String
             Carrega()
             Select Case CInt(Tipo)
-                Case 0 : Return Join(mEmp.ToArray, ",")
-                Case 1 : Return Join(Filiais(CodEmp).ToArray, ",")
-                Case 2 : Return Join(Lotacoes(CodEmp, CStr(NroFilial)).ToArray, ",")
+                Case 0 : Return String.Join(",", mEmp)
+                Case 1 : Return String.Join(",", Filiais(CodEmp))
+                Case 2 : Return String.Join(",", Lotacoes(CodEmp, CStr(NroFilial)))
             End Select
             Return ""
         End Function
