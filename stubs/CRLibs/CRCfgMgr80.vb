@@ -48,12 +48,12 @@ Namespace CRCfgMgr80
 
     Public Class CRGerenciadorConfiguracao
 
-        ' Nothing when the settings file is missing. Empty directories default to the program's
-        ' folder and the system's temporary folder.
+        ' Nothing when the settings file is missing. An empty system directory is left to the program
+        ' (its own folder); an empty temporary directory is the system's.
         Public Function CR_CarregaCfgAplicativo(ByVal Versao As String) As CRCfgAplicativo
             If Valor("DirSistema") Is Nothing Then Return Nothing
             Return New CRCfgAplicativo With {
-                .CR_DirSistema = If(Valor("DirSistema") = "", AppDomain.CurrentDomain.BaseDirectory, Valor("DirSistema")),
+                .CR_DirSistema = Valor("DirSistema"),
                 .CR_DirTemp = If(Valor("DirTemp") = "", Path.GetTempPath, Valor("DirTemp")),
                 .CR_TipoPessoaDefault = Valor("TipoPessoaDefault"),
                 .CR_ConfEncerraModulo = Val(Valor("ConfEncerraModulo")),

@@ -50,6 +50,14 @@ Namespace CRPLst80
 
     Public Class PL
         Inherits UserControl
+        Implements System.ComponentModel.ISupportInitialize
+
+        ' The designers wrap the control in BeginInit/EndInit; there is nothing to defer.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
 
         Public Event Change(ByVal Indice As Short, ByVal Status As Boolean)
         Public Event TrapError(ByVal Tipo As Short, ByVal CodErro As Integer, ByVal Descricao As String, ByVal OndeOcorreu As String)

@@ -22,6 +22,14 @@ Namespace CRToolBar80
 
     Public Class CRTBAR
         Inherits UserControl
+        Implements System.ComponentModel.ISupportInitialize
+
+        ' The designers wrap the control in BeginInit/EndInit; there is nothing to defer.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
 
         Public Event Clicado(ByVal Button As VBLibrary.VB6Button)
 
