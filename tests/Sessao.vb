@@ -1,0 +1,49 @@
+Imports RotAnu.CR77Lib
+Imports RotAnu.CR77LibLogin
+
+' What the program does once its licence and key checks have passed (here they refuse, and that stays):
+' RAMain.Main's steps up to the licence check, then CR_f77BootUp, the main window object (CR_s76SetMDI,
+' without its Load, which runs the key checks), and the state CR_f77IniciaEmpresa and cbEmpresa_Click leave
+' for the company chosen. The session's rows: user TESTE (level 0), company 901 with branch 1.
+Public Module Sessao
+    Public Const Empresa As String = "901"
+    Public Const Usuario As String = "TESTE"
+    Private mIniciada As Boolean
+
+    Public Sub Inicia()
+        If mIniciada Then Return
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "rotanu-testes-registro"))
+        VBLibrary.VB6SpecialMethods.InitializeLibrary()
+        HSIS.NroModulo = 13
+        HSIS.NroChaveModKey = 0
+        HSIS.VERSAO = VisualBasic6_Support.App6.Major & "." & VisualBasic6_Support.App6.Minor
+        gsCommand = ""
+        HConexLoginAtivo.UserID = Usuario
+        Assert.True(CR77LibConfig.CR_f77BuscaConfiguracao())
+        Assert.True(CR_f77AbreConexao(0, False, 0, False, "", ""))
+        Executa("DELETE FROM SIS_USUARIO WHERE Codigo = '" & Usuario & "'",
+                "INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('" & Usuario & "', 0, 0)",
+                "DELETE FROM EMPRESA WHERE empCodEmpresa = '" & Empresa & "'",
+                "INSERT INTO EMPRESA (empCodEmpresa, empRazaoSocial) VALUES ('" & Empresa & "', 'EMPRESA DE TESTE')",
+                "DELETE FROM FILIAL WHERE filCodEmpresa = '" & Empresa & "'",
+                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 1, '11222333000181')")
+        Assert.True(CR_f77Login(False, False, ""))
+        Assert.True(CR_f77BootUp())
+        CR77LibView.CR_s76SetMDI(New MDIRotAnual)
+        ' the company, as CR_f77IniciaEmpresa sets it after its activation-key check, and cbEmpresa_Click after that
+        HSIS.CodEmpresa = Empresa
+        HSIS.NomeEmpresa = "EMPRESA DE TESTE"
+        Assert.True(CR_f76LeParamInicializacao())
+        oModObj.CR_CodEmpresa = HSIS.CodEmpresa
+        oLogin.CR_CodEmpresa = HSIS.CodEmpresa
+        oModObj.CR_NroWSAtual = HSIS.NroEstacao
+        oModObj.CR_TipoRestricao = oSegMgr.CR_TipoRestricao(HSIS.CodEmpresa)
+        mIniciada = True
+    End Sub
+
+    Public Sub Executa(ParamArray sqls As String())
+        For Each s In sqls
+            HSIS.BDConexao.Execute(s)
+        Next
+    End Sub
+End Module
