@@ -325,3 +325,19 @@ CREATE TABLE INSTRNRTAB (intCodEmpresa VARCHAR, intTipo VARCHAR, intNroReg INTEG
 CREATE TABLE MANAD (
     manCodEmpresa VARCHAR, manChavePrincipal VARCHAR, manNroSequencia INTEGER, manChaveAux1 VARCHAR,
     manChaveAux2 VARCHAR, manChaveAux3 VARCHAR, manChaveAux4 VARCHAR, manRegParte1 VARCHAR, manRegParte2 VARCHAR);
+
+-- company-library stand-ins
+-- The user's access level (0: no restriction), as the program's SQL names it.
+ALTER TABLE SIS_USUARIO ADD COLUMN IF NOT EXISTS usrNvlAcesso INTEGER DEFAULT 0;
+-- Module options; profiles' modules with their privilege string (consult, include, alter,
+-- delete); the work units and person types profiles allow (branches: SIS_PERFIL_FILIAL above).
+CREATE TABLE IF NOT EXISTS SIS_OPCAO_MODULO (cfgNroModulo INTEGER, cfgNroOpcao INTEGER, cfgTipo INTEGER, cfgValorString VARCHAR, cfgValorInt INTEGER, cfgValorDec NUMERIC, cfgValorData DATE);
+CREATE TABLE IF NOT EXISTS SIS_PERFIL_MODULO (CodPerfil VARCHAR, NroModulo INTEGER, Privilegio VARCHAR);
+CREATE TABLE IF NOT EXISTS SIS_PERFIL_LOTACAO (CodPerfil VARCHAR, CodEmpresa VARCHAR, NroFilial INTEGER, CodLotacao VARCHAR);
+CREATE TABLE IF NOT EXISTS SIS_PERFIL_TIPOPESSOA (CodPerfil VARCHAR, CodTipoPessoa VARCHAR);
+-- A user's individual privilege on a resource of a module; the audit trail; customised programs
+-- of a module; value bands.
+CREATE TABLE SIS_USUARIO_RECURSO (CodUsuario VARCHAR, NroModulo INTEGER, CodRecurso VARCHAR, Privilegio VARCHAR);
+CREATE TABLE SIS_AUDITORIA (DataHora TIMESTAMP, CodUsuario VARCHAR, CodEmpresa VARCHAR, NroModulo INTEGER, NroEstacao INTEGER, Texto VARCHAR);
+CREATE TABLE SIS_CUSTOMIZACAO (NroModulo INTEGER, Identificacao VARCHAR, Titulo VARCHAR, Executavel VARCHAR, LinhaComando VARCHAR, Liberada INTEGER);
+CREATE TABLE SIS_TABELA_FAIXA (CodTabela VARCHAR, DataVigencia DATE, ValorInicial NUMERIC, ValorFinal NUMERIC, Valor NUMERIC);
