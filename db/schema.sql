@@ -13,7 +13,7 @@ CREATE TABLE FILIAL (
     filEndNumero VARCHAR, filEndComplem VARCHAR, filEndBairro VARCHAR, filEndCEP VARCHAR, filEndCidade VARCHAR,
     filEndEstado VARCHAR, filTelefone VARCHAR, filFax VARCHAR, filCodMunIBGE VARCHAR, filCEINumero VARCHAR,
     filCAEPFNumero VARCHAR, filInscrEstadual VARCHAR, filInscrMunicipal VARCHAR);
-CREATE TABLE SIS_USUARIO (Codigo VARCHAR, Situacao INTEGER, DataAcessoAnt DATE, HoraAcessoAnt VARCHAR, EstacaoAcessoAnt VARCHAR, TentativasSemSucessoAnt INTEGER);
+CREATE TABLE SIS_USUARIO (Codigo VARCHAR, Situacao INTEGER, usrNvlAcesso INTEGER DEFAULT 0, DataAcessoAnt DATE, HoraAcessoAnt VARCHAR, EstacaoAcessoAnt VARCHAR, TentativasSemSucessoAnt INTEGER);
 CREATE TABLE SIS_ADMIN (UserID VARCHAR, DataAcessoAnt DATE, HoraAcessoAnt VARCHAR, EstacaoAcessoAnt VARCHAR, TentativasSemSucessoAnt INTEGER);
 -- The code inserts into the next two without a column list: the order counts.
 CREATE TABLE SIS_ESTACAO_TRABALHO (NomeEstacao VARCHAR, NroEstacao INTEGER);
@@ -327,14 +327,12 @@ CREATE TABLE MANAD (
     manChaveAux2 VARCHAR, manChaveAux3 VARCHAR, manChaveAux4 VARCHAR, manRegParte1 VARCHAR, manRegParte2 VARCHAR);
 
 -- company-library stand-ins
--- The user's access level (0: no restriction), as the program's SQL names it.
-ALTER TABLE SIS_USUARIO ADD COLUMN IF NOT EXISTS usrNvlAcesso INTEGER DEFAULT 0;
 -- Module options; profiles' modules with their privilege string (consult, include, alter,
 -- delete); the work units and person types profiles allow (branches: SIS_PERFIL_FILIAL above).
-CREATE TABLE IF NOT EXISTS SIS_OPCAO_MODULO (cfgNroModulo INTEGER, cfgNroOpcao INTEGER, cfgTipo INTEGER, cfgValorString VARCHAR, cfgValorInt INTEGER, cfgValorDec NUMERIC, cfgValorData DATE);
-CREATE TABLE IF NOT EXISTS SIS_PERFIL_MODULO (CodPerfil VARCHAR, NroModulo INTEGER, Privilegio VARCHAR);
-CREATE TABLE IF NOT EXISTS SIS_PERFIL_LOTACAO (CodPerfil VARCHAR, CodEmpresa VARCHAR, NroFilial INTEGER, CodLotacao VARCHAR);
-CREATE TABLE IF NOT EXISTS SIS_PERFIL_TIPOPESSOA (CodPerfil VARCHAR, CodTipoPessoa VARCHAR);
+CREATE TABLE SIS_OPCAO_MODULO (cfgNroModulo INTEGER, cfgNroOpcao INTEGER, cfgTipo INTEGER, cfgValorString VARCHAR, cfgValorInt INTEGER, cfgValorDec NUMERIC, cfgValorData DATE);
+CREATE TABLE SIS_PERFIL_MODULO (CodPerfil VARCHAR, NroModulo INTEGER, Privilegio VARCHAR);
+CREATE TABLE SIS_PERFIL_LOTACAO (CodPerfil VARCHAR, CodEmpresa VARCHAR, NroFilial INTEGER, CodLotacao VARCHAR);
+CREATE TABLE SIS_PERFIL_TIPOPESSOA (CodPerfil VARCHAR, CodTipoPessoa VARCHAR);
 -- A user's individual privilege on a resource of a module; the audit trail; customised programs
 -- of a module; value bands.
 CREATE TABLE SIS_USUARIO_RECURSO (CodUsuario VARCHAR, NroModulo INTEGER, CodRecurso VARCHAR, Privilegio VARCHAR);

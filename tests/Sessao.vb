@@ -18,22 +18,25 @@ Public Module Sessao
         HSIS.NroChaveModKey = 0
         HSIS.VERSAO = VisualBasic6_Support.App6.Major & "." & VisualBasic6_Support.App6.Minor
         gsCommand = ""
+        ' the command line /ROTANU/1/TESTE/0, as RAMain.Main reads it
+        HConexLoginAtivo.FonteDados = "ROTANU"
+        HConexLoginAtivo.NroEstacao = 1
         HConexLoginAtivo.UserID = Usuario
-        Assert.True(CR77LibConfig.CR_f77BuscaConfiguracao())
-        Assert.True(CR_f77AbreConexao(0, False, 0, False, "", ""))
+        Assert.True(CR77LibConfig.CR_f77BuscaConfiguracao(), "configuração")
+        Assert.True(CR_f77AbreConexao(0, False, 0, False, "", ""), "conexão")
         Executa("DELETE FROM SIS_USUARIO WHERE Codigo = '" & Usuario & "'",
                 "INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('" & Usuario & "', 0, 0)",
                 "DELETE FROM EMPRESA WHERE empCodEmpresa = '" & Empresa & "'",
                 "INSERT INTO EMPRESA (empCodEmpresa, empRazaoSocial) VALUES ('" & Empresa & "', 'EMPRESA DE TESTE')",
                 "DELETE FROM FILIAL WHERE filCodEmpresa = '" & Empresa & "'",
                 "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 1, '11222333000181')")
-        Assert.True(CR_f77Login(False, False, ""))
-        Assert.True(CR_f77BootUp())
+        Assert.True(CR_f77Login(False, False, ""), "login")
+        Assert.True(CR_f77BootUp(), "boot-up")
         CR77LibView.CR_s76SetMDI(New MDIRotAnual)
         ' the company, as CR_f77IniciaEmpresa sets it after its activation-key check, and cbEmpresa_Click after that
         HSIS.CodEmpresa = Empresa
         HSIS.NomeEmpresa = "EMPRESA DE TESTE"
-        Assert.True(CR_f76LeParamInicializacao())
+        Assert.True(CR_f76LeParamInicializacao(), "parâmetros de inicialização")
         oModObj.CR_CodEmpresa = HSIS.CodEmpresa
         oLogin.CR_CodEmpresa = HSIS.CodEmpresa
         oModObj.CR_NroWSAtual = HSIS.NroEstacao
