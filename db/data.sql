@@ -19,3 +19,5 @@ INSERT INTO PARAMETRO_INSTALACAO (parInsNroSequencial, parInsNomeParametro, parI
  (14, 'Numeração de matrícula única', '0'),
  (15, 'Controle de matrícula', '1'),
  (16, 'Matrícula por agrupamento', '1');
+-- The installation's default user (UsuarioPadrao in CRCfg80.ini), so that the program can sign in.
+INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('ADMIN', 0, 0);
