@@ -21,3 +21,6 @@ INSERT INTO PARAMETRO_INSTALACAO (parInsNroSequencial, parInsNomeParametro, parI
  (16, 'Matrícula por agrupamento', '1');
 -- The installation's default user (UsuarioPadrao in CRCfg80.ini), so that the program can sign in.
 INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('ADMIN', 0, 0);
+-- The database's version: the program reads its service pack from it ("SP" up to ")") when a
+-- form keeps user fields (o76EstrutExtCadastro), and shows it in the session information.
+INSERT INTO DB_VERSAO (dbvVersao, dbvDataGeracao) VALUES ('8000SP00', CURRENT_DATE);

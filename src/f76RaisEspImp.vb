@@ -106,7 +106,7 @@ Friend Class f76RaisEspImp
             .SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 0)
             .SetFormula("maskImpCPF= '" & maskImpCPF & "'", 1)
             .SetFormula("maskImpFilial= '" & maskImpFilial & "'", 2)
-            .SetFormula("AnoBase= '" & f77Rais2015AvPrj.txeAnoRef.Text & "'", 3)
+            .SetFormula("AnoBase= '" & f77Rais2018AvPrj.txeAnoRef.Text & "'", 3)
 
             If OptOrdem.Item(0).Value = True Then
                 .SetFormula("OrdemEmissao= 'ALFA'", 4)
