@@ -57,6 +57,7 @@ Public Class RaisTests
             "DELETE FROM ESTADO WHERE cadCodDetAssunto IN ('R9', 'SP')",
             "DELETE FROM RACACOR WHERE cadCodDetAssunto = 'R98'",
             "DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global'",
+            "DELETE FROM PARAMETRO_EMPRESA WHERE parEmpCodEmpresa = '901'",
             "DELETE FROM PARAMETRO_FILIAL WHERE parFilCodEmpresa = '901'",
             "DELETE FROM RGL_GRUPO_HORARIO WHERE CodGrupo = 'R9'",
             "DELETE FROM TIPOFOLHA WHERE tflCodFolha = 'R91'",
@@ -146,10 +147,28 @@ Public Class RaisTests
     Private Const Pagas As String = "9 9 9 9 9 9 9 9 9 9 9 9 9 2 9 2 1 1 1 1 9 1 2 4 4 2 4 4 2 4 4 3 8 8 2 8 2 8 2 8 14 8 14 8 14 8 14 8 14 8 7 3 3 3 3 3 3 3 3 3 3 3 3 1 1 1 1 1 1 39 1"
     Private Const Zeros As String = "|00000000|00000000|00|00000000|00|00000000|00|00000000|00000000000000|00000000|00000000000000|00000000|00000000000000|00000000|00000000000000|00000000|00000000000000|00000000|0000000|000|000|000|000|000|000|000|000|000|000|000|000|1|2|"
 
-    <Fact>
-    Public Sub GeraOArquivoDoAnoComOsDoisColaboradores()
+    ' Unified: company 901 gathers itself (its branch 1 as 1); the global option excludes it.
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub GeraOArquivoDoAnoComOsDoisColaboradores(ByVal unificada As Boolean)
         Using d As New Dialogos With {.Arquivo = Arquivo}
-            Abre(d, "2018", "52998224725").cmdGeraRAIS.PerformClick()
+            Dim f = Abre(d, "2018", "52998224725")
+            f.opTpPess(3).Value = True
+            Assert.True(f.frCAEPF.Visible And Not f.frCNPJ.Visible)
+            f.opTpPess(0).Value = True
+            Assert.True(f.frCNPJ.Visible And Not f.frCAEPF.Visible)
+            If unificada Then
+                Sessao.Executa("INSERT INTO PARAMETRO_EMPRESA VALUES ('901', 30, '901')", "INSERT INTO PARAMETRO_FILIAL VALUES ('901', 1, 39, '1')")
+                f.chkGlobal.Value = 1
+                f.chkProcUnif.Value = 1
+                Assert.Equal({"Crítica: As opções global e de processamento unificado não podem ser marcadas juntas."}, d.Vistas)
+                Assert.Equal(0, CInt(f.chkProcUnif.Value))
+                f.chkGlobal.Value = 0
+                f.chkProcUnif.Value = 1
+                d.Vistas.Clear()
+            End If
+            f.cmdGeraRAIS.PerformClick()
             Assert.Empty(d.Vistas)
         End Using
         Dim r = File.ReadAllLines(Arquivo)

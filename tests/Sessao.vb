@@ -11,9 +11,9 @@ Public Module Sessao
     Private mIniciada As Boolean
 
     Public Sub Inicia()
+        VBLibrary.VB6SpecialMethods.InitializeLibrary() ' on every test's thread: the program's regional settings
         If mIniciada Then Return
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "rotanu-testes-registro"))
-        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         HSIS.NroModulo = 13
         HSIS.NroChaveModKey = 0
         HSIS.VERSAO = VisualBasic6_Support.App6.Major & "." & VisualBasic6_Support.App6.Minor
