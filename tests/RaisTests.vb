@@ -28,7 +28,8 @@ Public Class RaisTests
             "INSERT INTO RGL_GRUPO_HORARIO VALUES ('000', 'R9', 44)",
             "INSERT INTO TIPOFOLHA (tflCodFolha, tflCodEmpresa, tflTipoFolha) VALUES ('R91', '000', 1)",
             "INSERT INTO GPRS (grpCodEmpresa, grpCodGrps, grpTipoRecolhimento) VALUES ('901', 1, '1')",
-            "INSERT INTO GRUPAMENTO_RUBRICA VALUES (1, 1, 1, '901', 9, 9101)",
+            "INSERT INTO GRUPAMENTO_RUBRICA VALUES (1, 1, 1, '901', 9, 9101), (13, 1, 1, '901', 9, 9113)",
+            "INSERT INTO SINDICATO VALUES ('R9', '12345678000195')",
             "INSERT INTO CES_CARGO VALUES ('R9A', '901', 'ANALISTA', '252105'), ('R9B', '901', 'AUXILIAR', '411005')",
             "INSERT INTO TPADRAIS VALUES ('R9', '2')", "INSERT INTO TPSLRAIS VALUES ('R9', '1')",
             "INSERT INTO VINCRAIS VALUES ('R9', '10')", "INSERT INTO RACAURES VALUES ('R9', '11')",
@@ -45,8 +46,9 @@ Public Class RaisTests
             Dim pessoa = If(m > 9, 90101, 90102), d = "'2018-" & m.ToString("00") & "-01'"
             If m > 4 And m < 10 Then Continue For
             Sessao.Executa(
-                "INSERT INTO FICHAFINANC_HEADER (fihCodEmpresa, fihNroFilial, fihCodPessoa, fihDataCompet, fihTipoFolha, fihTipoFolhaSecund, fihDtInicVigencia, fihDataPagto, fihCaracFolha, fihCodGRPS, fihCodSindicato, fihCodHorario, fihHorasDia, fihTipoSalario, fihCodCargo, fihSalario) VALUES ('901', 1, " & pessoa & ", " & (201800 + m) & ", '1', 'R91', " & d & ", " & d & ", 1, 1, '', 'R91', 8, '1', 'R9A', 2500)",
-                "INSERT INTO FICHAFINANC_DETALHE VALUES (" & If(m = 10, 1250, If(m > 10, 2500, 3000)) & ", " & pessoa & ", " & (201800 + m) & ", '1', 'R91', " & d & ", 1, 9101, 0)")
+                "INSERT INTO FICHAFINANC_HEADER (fihCodEmpresa, fihNroFilial, fihCodPessoa, fihDataCompet, fihTipoFolha, fihTipoFolhaSecund, fihDtInicVigencia, fihDataPagto, fihCaracFolha, fihCodGRPS, fihCodSindicato, fihCodHorario, fihHorasDia, fihTipoSalario, fihCodCargo, fihSalario) VALUES ('901', 1, " & pessoa & ", " & (201800 + m) & ", '1', 'R91', " & d & ", " & d & ", 1, 1, 'R9', 'R91', 8, '1', 'R9A', 2500)",
+                "INSERT INTO FICHAFINANC_DETALHE VALUES (" & If(m = 10, 1250, If(m > 10, 2500, 3000)) & ", " & pessoa & ", " & (201800 + m) & ", '1', 'R91', " & d & ", 1, 9101, 0)",
+                "INSERT INTO FICHAFINANC_DETALHE VALUES (" & If(m = 3, 100, 0) & ", " & pessoa & ", " & (201800 + m) & ", '1', 'R91', " & d & ", 1, 9113, 0)")
         Next
     End Sub
 
@@ -69,7 +71,7 @@ Public Class RaisTests
         For Each t In {"GRUPO grp", "GPRS grp", "GRUPAMENTO_RUBRICA grr", "CES_CARGO ", "FICHAFINANC_HEADER fih", "MATRICULA_EXTERNA mte", "RAIS rai", "RAIS_TRAB rat"}
             Sessao.Executa("DELETE FROM " & Replace(t, " ", " WHERE ") & "CodEmpresa = '901'")
         Next
-        For Each t In {"TIPO_PESSOA tppCodTipoPessoa", "TIPO_AFASTAMENTO tafTipoAfastamento", "RGL_HORARIO CodGrupo"}
+        For Each t In {"TIPO_PESSOA tppCodTipoPessoa", "TIPO_AFASTAMENTO tafTipoAfastamento", "RGL_HORARIO CodGrupo", "SINDICATO sinCodSindicato"}
             Sessao.Executa("DELETE FROM " & Replace(t, " ", " WHERE ") & " = 'R9'")
         Next
         For Each t In {"PESSOA_PESS pes", "PESSOA_FUNC pfu", "PESSOA_FIS_FUNC pff", "PESSOA_FISICA pfi", "SELECAO_RESCISAO rsc", "HIST_AFASTAMENTO haf"}
@@ -145,7 +147,8 @@ Public Class RaisTests
     End Function
 
     Private Const Pagas As String = "9 9 9 9 9 9 9 9 9 9 9 9 9 2 9 2 1 1 1 1 9 1 2 4 4 2 4 4 2 4 4 3 8 8 2 8 2 8 2 8 14 8 14 8 14 8 14 8 14 8 7 3 3 3 3 3 3 3 3 3 3 3 3 1 1 1 1 1 1 39 1"
-    Private Const Zeros As String = "|00000000|00000000|00|00000000|00|00000000|00|00000000|00000000000000|00000000|00000000000000|00000000|00000000000000|00000000|00000000000000|00000000|00000000000000|00000000|0000000|000|000|000|000|000|000|000|000|000|000|000|000|1|2|"
+    Private Const Res As String = "|00000000|00000000|00|00000000|00|00000000|00|00000000|", Par As String = "00000000000000|00000000|"
+    Private Const Horas As String = "0000000|000|000|000|000|000|000|000|000|000|000|000|000|1|2|"
 
     ' Unified: company 901 gathers itself (its branch 1 as 1); the global option excludes it.
     <Theory>
@@ -179,11 +182,12 @@ Public Class RaisTests
                      Campos(r(1), "6 14 2 1 52 40 6 21 19 8 7 30 2 2 9 45 7 4 4 2 1 1 2 12 4 1 1 1 6 6 3 3 3 3 3 3 1 8 14 9 14 9 14 9 14 9 1 1 14 1 2 85 44 1"))
         ' Ana: admitted 15/10/2018 (type 2), contract 2500 from the payroll, CBO of her post, paid from October.
         Assert.Equal("000003|11222333000181|00|2|12056412547|ANA LUCIA|05031990|10|0000|00|52998224725|00012345|00012|15102018|02|000250000|1|44|252105|10|00|0000|" &
-                     "000000000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|000125000|000250000|000250000|000000000|00|000000000|00|2|2|0|2|000000000|2|00|0000|0000|00|0000|0000|00|0000|0000|000" & Zeros & "1|2|2|||1",
+                     "000000000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|000125000|000250000|000250000|000000000|00|000000000|00|2|2|0|2|000000000|2|00|0000|0000|00|0000|0000|00|0000|0000|000" & Res & Par & Par & Par & Par & Par & Horas & "1|2|2|||1",
                      Campos(r(2), "6 14 2 1 11 52 8 2 4 2 11 8 5 8 2 9 1 2 6 2 2 4 " & Pagas))
-        ' Bruno: dismissed 30/04 (cause 11), away 05/02 to 20/02 (16 days), contract 3000 from the salary history.
+        ' Bruno: dismissed 30/04 (cause 11), away 05/02 to 20/02 (16 days), contract 3000 from the salary history,
+        ' union dues of 100 in March.
         Assert.Equal("000004|11222333000181|00|2|17033259504|BRUNO|21071985|10|0000|00|11144477735|00654321|00007|01022015|00|000300000|1|44|411005|10|11|3004|" &
-                     "000300000|000300000|000300000|000300000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|00|000000000|00|8|2|0|2|000000000|1|40|0502|2002|00|0000|0000|00|0000|0000|016" & Zeros & "2|1|2|||1",
+                     "000300000|000300000|000300000|000300000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|000000000|00|000000000|00|8|2|0|2|000000000|1|40|0502|2002|00|0000|0000|00|0000|0000|016" & Res & Par & Par & "12345678000195|00010000|" & Par & Par & Horas & "2|1|2|||1",
                      Campos(r(3), "6 14 2 1 11 52 8 2 4 2 11 8 5 8 2 9 1 2 6 2 2 4 " & Pagas))
         Assert.Equal("000005|11222333000181|00|9|000001|000002||1", Campos(r(4), "6 14 2 1 6 6 548 1"))
         Dim rs = HSIS.BDConexao.Execute("SELECT COUNT(*) AS n FROM RAIS_TRAB, RAIS WHERE ratCodEmpresa = '901' AND ratOrigem = 'C' AND raiCodEmpresa = ratCodEmpresa AND raiCodPessoa = ratCodPessoa")
