@@ -3,7 +3,7 @@ Imports RotAnu.CR77LibLogin
 
 ' What the program does once its licence and key checks have passed (here they refuse, and that stays):
 ' RAMain.Main's steps up to the licence check, then CR_f77BootUp, the main window object (CR_s76SetMDI,
-' without its Load, which runs the key checks), and the state CR_f77IniciaEmpresa and cbEmpresa_Click leave
+' shown without its Load, which runs the key checks), and the state CR_f77IniciaEmpresa and cbEmpresa_Click leave
 ' for the company chosen. The session's rows: user TESTE (level 0), company 901 with branch 1.
 Public Module Sessao
     Public Const Empresa As String = "901"
@@ -11,9 +11,10 @@ Public Module Sessao
     Private mIniciada As Boolean
 
     Public Sub Inicia()
+        ' the program's pt-BR settings, on the thread each test runs on
+        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         If mIniciada Then Return
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "rotanu-testes-registro"))
-        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         HSIS.NroModulo = 13
         HSIS.NroChaveModKey = 0
         HSIS.VERSAO = VisualBasic6_Support.App6.Major & "." & VisualBasic6_Support.App6.Minor
@@ -29,7 +30,7 @@ Public Module Sessao
                 "DELETE FROM EMPRESA WHERE empCodEmpresa = '" & Empresa & "'",
                 "INSERT INTO EMPRESA (empCodEmpresa, empRazaoSocial) VALUES ('" & Empresa & "', 'EMPRESA DE TESTE')",
                 "DELETE FROM FILIAL WHERE filCodEmpresa = '" & Empresa & "'",
-                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 1, '11222333000181')")
+                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 0, '11222333000181')")
         Assert.True(CR_f77Login(False, False, ""), "login")
         Assert.True(CR_f77BootUp(), "boot-up")
         CR77LibView.CR_s76SetMDI(New MDIRotAnual)
@@ -41,6 +42,13 @@ Public Module Sessao
         oLogin.CR_CodEmpresa = HSIS.CodEmpresa
         oModObj.CR_NroWSAtual = HSIS.NroEstacao
         oModObj.CR_TipoRestricao = oSegMgr.CR_TipoRestricao(HSIS.CodEmpresa)
+        ' The main window shown as after its Load (which runs the key checks, so its handler is left out):
+        ' the forms its menus open show inside it.
+        Const Oculto = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static
+        Dim oEventos = CType(GetType(ComponentModel.Component).GetProperty("Events", Oculto).GetValue(CR77LibView.FMDI), ComponentModel.EventHandlerList)
+        Dim oLoad = GetType(Windows.Forms.Form).GetField("LoadEvent", Oculto).GetValue(Nothing)
+        oEventos.RemoveHandler(oLoad, oEventos(oLoad))
+        CR77LibView.FMDI.Show()
         mIniciada = True
     End Sub
 

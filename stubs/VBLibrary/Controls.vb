@@ -158,9 +158,25 @@ Namespace VBLibrary
         ' VB6 display format of FormattedText ("" for none).
         Public Property Format As String = ""
 
+        Private mMascara As Boolean
+
+        ' Mono's MaskedTextBox empties the text when Mask is set; VB6 keeps it, as .NET does.
+        Public Shadows Property Mask As String
+            Get
+                Return MyBase.Mask
+            End Get
+            Set(ByVal value As String)
+                Dim s As String = If(MyBase.Mask = "", Text, ClipText)
+                mMascara = True
+                MyBase.Mask = value
+                Text = s
+                mMascara = False
+            End Set
+        End Property
+
         Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
             MyBase.OnTextChanged(e)
-            If Not Quiet(Me) Then RaiseEvent Change()
+            If Not mMascara AndAlso Not Quiet(Me) Then RaiseEvent Change()
         End Sub
 
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
