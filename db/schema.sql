@@ -167,8 +167,8 @@ CREATE TABLE TPSLRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
 CREATE TABLE VINCRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
 
 -- Tables the jobs write
--- BENEF_EXT_*: the classes fBenefExt saves them through (oBenefExtHd, oBenefExtDt) are not in the tree; the
--- columns are the properties fBenefExt sets on them, named as the DIRF and income-statement SQL names them.
+-- BENEF_EXT_*: fBenefExt saves them through oBenefExtHd and oBenefExtDt; the columns are the properties it
+-- sets on them, named as the DIRF and income-statement SQL names them.
 CREATE TABLE BENEF_EXT_HEADER (
     behCodEmpresa VARCHAR, behAnoRef INTEGER, behNroFilial INTEGER, behCodRetencao VARCHAR, behCodBenefExt INTEGER,
     behNomeBenef VARCHAR, behTipoPessoa INTEGER, behCPF VARCHAR, behCGC VARCHAR);

@@ -129,8 +129,9 @@ Public Class BenefExtTests
         End Using
     End Sub
 
-    ' A legal person's CNPJ, shown again in a new window through the beneficiary pick list; the rubric list, a line saved again over itself, and
-    ' cmdGrava's checks of month and rubric; an unknown number isn't found.
+    ' A legal person's CNPJ, shown again in a new window through the beneficiary pick list; the rubric
+    ' list, a line saved again over itself, and cmdGrava's checks of month and rubric; an unknown number
+    ' isn't found.
     <Fact>
     Public Sub LinhaGravadaDeNovoSubstituiAAnteriorEMesOuRubricaInvalidosSaoRecusados()
         Using d As New Dialogos With {.OutraJanela = AddressOf Escolhe}
