@@ -42,6 +42,8 @@ Public Class RaisTests
             "INSERT INTO SELECAO_RESCISAO VALUES (90102, '2018-04-30', 0, 30)",
             "INSERT INTO HIST_AFASTAMENTO VALUES ('R9', 90102, '2018-02-05', '2018-02-20', '40')",
             "INSERT INTO RGL_HISTORICO_SALARIAL VALUES (90102, '2017-05-01', 3000, 'R9B', '901')")
+        ' Payroll (group 9): Bruno 3000 a month from January to April, union dues of 100 in March; Ana 1250 in
+        ' October, 2500 in November and December.
         For m = 1 To 12
             Dim pessoa = If(m > 9, 90101, 90102), d = "'2018-" & m.ToString("00") & "-01'"
             If m > 4 And m < 10 Then Continue For
