@@ -106,8 +106,9 @@ Namespace CRPLst80
             _Retorno1 = "" : _Retorno2 = "" : _Retorno3 = ""
             mLista = New ListView With {.View = View.Details, .FullRowSelect = True, .MultiSelect = False, .HideSelection = False, .Dock = DockStyle.Fill}
             Dim aTitulos() As String = {If(TituloCol1 = "", "Código", TituloCol1), If(TituloCol2 = "", "Descrição", TituloCol2), TituloCol3}
-            For i = 0 To If(Campo3 = "" Or InStr(Trim(Sql), " ") = 0, 1, 2)
-                mLista.Columns.Add(aTitulos(i), If(i = 0, 100, 200))
+            Dim nUltima As Integer = If(Campo3 = "" Or InStr(Trim(Sql), " ") = 0, 1, 2)
+            For i = 0 To nUltima
+                mLista.Columns.Add(aTitulos(i), If(i = 0, 100, 390 \ nUltima))
             Next
             If Carrega(0) Then
                 AddHandler mLista.ItemActivate, Sub() oJanela.DialogResult = DialogResult.OK
@@ -116,7 +117,7 @@ Namespace CRPLst80
                 oJanela.Controls.AddRange({mLista, oBotoes})
                 oJanela.AcceptButton = cmdOK
                 oJanela.CancelButton = cmdCancela
-                If oJanela.ShowDialog() = DialogResult.OK And mLista.SelectedItems.Count > 0 Then
+                If oJanela.ShowDialog(FindForm()) = DialogResult.OK And mLista.SelectedItems.Count > 0 Then
                     With mLista.SelectedItems(0).SubItems
                         _Retorno1 = .Item(0).Text : _Retorno2 = .Item(1).Text
                         If .Count > 2 Then _Retorno3 = .Item(2).Text

@@ -869,10 +869,17 @@ Namespace VBLibrary
             Return DataGridView.Rows(r).Cells(c)
         End Function
 
+        ' Fixed cells, and all cells with HighLight never, show no selection.
         Private Sub Restyle()
+            Dim nunca As Boolean = (HighLight = MSFlexGridLib.HighLightSettings.flexHighlightNever)
             For r As Integer = 0 To DataGridView.RowCount - 1
                 For c As Integer = 0 To DataGridView.ColumnCount - 1
-                    Cell(r, c).Style.BackColor = If(r < mFixedRows OrElse c < mFixedCols, SystemColors.Control, Color.Empty)
+                    Dim fixo As Boolean = r < mFixedRows OrElse c < mFixedCols
+                    With Cell(r, c).Style
+                        .BackColor = If(fixo, SystemColors.Control, Color.Empty)
+                        .SelectionBackColor = If(fixo, SystemColors.Control, If(nunca, SystemColors.Window, Color.Empty))
+                        .SelectionForeColor = If(fixo OrElse nunca, SystemColors.ControlText, Color.Empty)
+                    End With
                 Next
             Next
         End Sub
