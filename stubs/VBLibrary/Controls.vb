@@ -871,14 +871,14 @@ Namespace VBLibrary
 
         ' Fixed cells, and all cells with HighLight never, show no selection.
         Private Sub Restyle()
-            Dim nunca As Boolean = (HighLight = MSFlexGridLib.HighLightSettings.flexHighlightNever)
+            Dim never As Boolean = (HighLight = MSFlexGridLib.HighLightSettings.flexHighlightNever)
             For r As Integer = 0 To DataGridView.RowCount - 1
                 For c As Integer = 0 To DataGridView.ColumnCount - 1
-                    Dim fixo As Boolean = r < mFixedRows OrElse c < mFixedCols
+                    Dim fixedCell As Boolean = r < mFixedRows OrElse c < mFixedCols
                     With Cell(r, c).Style
-                        .BackColor = If(fixo, SystemColors.Control, Color.Empty)
-                        .SelectionBackColor = If(fixo, SystemColors.Control, If(nunca, SystemColors.Window, Color.Empty))
-                        .SelectionForeColor = If(fixo OrElse nunca, SystemColors.ControlText, Color.Empty)
+                        .BackColor = If(fixedCell, SystemColors.Control, Color.Empty)
+                        .SelectionBackColor = If(fixedCell, SystemColors.Control, If(never, SystemColors.Window, Color.Empty))
+                        .SelectionForeColor = If(fixedCell OrElse never, SystemColors.ControlText, Color.Empty)
                     End With
                 Next
             Next
