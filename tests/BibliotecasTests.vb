@@ -61,6 +61,19 @@ Public Class BibliotecasTests
         Assert.Equal({dia, dia, #2/1/2018#, DBNull.Value}, {rs.Fields(0).Value, rs.Fields(1).Value, rs.Fields(2).Value, rs.Fields(3).Value})
     End Sub
 
+    ' CRLibFAD80: a module option read from SIS_OPCAO_MODULO steers the program: with the multi-station option 9/11
+    ' on, CR_f77GetIDEstacao takes the station from the user's name (OPER: 10234) and leaves the station table alone.
+    <Fact>
+    Public Sub OpcaoDoModuloLidaDaTabela()
+        Executa("INSERT INTO SIS_OPCAO_MODULO (cfgNroModulo, cfgNroOpcao, cfgValorString) VALUES (9, 11, '1')")
+        Try
+            Assert.Equal(10234S, CR_f77GetIDEstacao("OPER", "ESTACAO-Z"))
+            Assert.Equal(0L, Valor("SELECT COUNT(*) FROM SIS_ESTACAO_TRABALHO WHERE NomeEstacao = 'ESTACAO-Z'"))
+        Finally
+            Executa("DELETE FROM SIS_OPCAO_MODULO WHERE cfgNroModulo = 9 AND cfgNroOpcao = 11")
+        End Try
+    End Sub
+
     ' CRLgnMgr80 and CRSegMgr80: CR_f77Login signs in a user of SIS_USUARIO with the union of its profiles'
     ' privileges in the module; CR_f76ChecaUsrPriv grants what that holds and denies the rest with message 470. An
     ' inactive user is refused.
