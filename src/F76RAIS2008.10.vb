@@ -83,7 +83,7 @@ Partial Friend Class f76Rais2008
                             Else
                                 ' Only the first character of the history movement code is used.
                                 ' The contract admission code is used whole.
-                                oRais.TpAdm = Left(vrCodRAIS, 1)
+                                oRais.TpAdm = Strings.Left(vrCodRAIS, 1)
                             End If
                         Else
                             oRais.TpAdm = "0"
@@ -140,7 +140,7 @@ Partial Friend Class f76Rais2008
                             If Trim(vrCodRAIS) = "" Then
                                 oRais.TpAdm = "0"
                             Else
-                                oRais.TpAdm = Left(vrCodRAIS, 1)
+                                oRais.TpAdm = Strings.Left(vrCodRAIS, 1)
                             End If
                         Else
                             oRais.TpAdm = "0"

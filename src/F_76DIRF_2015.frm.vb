@@ -6,6 +6,7 @@ Imports VBLibrary.VB6ArrayMethods
 Imports VBLibrary.VB6FileMethods
 Imports VBLibrary.VB6Methods
 Imports VBLibrary.VB6VariantMethods
+Imports VBLibrary.VBRUN.CheckBoxConstants
 Imports VB = Microsoft.VisualBasic
 Partial Friend Class f76Dirf2015RRA
     Inherits VBLibrary.VB6Form

@@ -298,12 +298,12 @@ Rotina_Erro:
 	'*********************************************************
 	Private Sub txeAnoRef_LostFocus() Handles txeAnoRef.LostFocus
 
-		If CR77LibLogin.HSIS.GetTextBoxValue(txeAnoRef) <> "" Then
+		If CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) <> "" Then
 			' For year 2007 the search period becomes "01/01/2007" to "31/12/2007". A blank year
 			' clears both dates.
-			dtInicio = "01/01/" & CR77LibLogin.HSIS.GetTextBoxValue(txeAnoRef)
+			dtInicio = "01/01/" & CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef)
 			dtInicio = VBLibrary.VB6Methods.Format6(dtInicio, "dd/mm/yyyy", 0, 0)
-			DtFinal = "31/12/" & CR77LibLogin.HSIS.GetTextBoxValue(txeAnoRef)
+			DtFinal = "31/12/" & CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef)
 			DtFinal = VBLibrary.VB6Methods.Format6(DtFinal, "dd/mm/yyyy", 0, 0)
 		Else
 			dtInicio = ""
@@ -332,7 +332,7 @@ Rotina_Erro:
 		'eFunctionKey 13 = Enter
 		If KeyCode = 13 Then
 
-			CPFstr = CR77LibLogin.HSIS.GetTextBoxValue(txeCPF)
+			CPFstr = CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF)
 			' A length other than 11 gets the same message as a failed check digit, and focus
 			' stays in the box.
 			If VBLibrary.VB6Methods.Len6(CPFstr) = 11 Then
@@ -369,7 +369,7 @@ Rotina_Erro:
 		'eFunctionKey 13 = Enter
 		If KeyCode = 13 Then
 
-			CPFstr = CR77LibLogin.HSIS.GetTextBoxValue(txeCpfRespEst)
+			CPFstr = CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEst)
 			' Same rule as txeCPF: 11 characters and a valid check digit, otherwise focus stays.
 			If VBLibrary.VB6Methods.Len6(CPFstr) = 11 Then
 				If Not CR77Lib.oLib.CR_fCalcDgCPF((CPFstr)) Then

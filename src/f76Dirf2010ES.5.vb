@@ -203,9 +203,9 @@ On Error GoTo l_Erro
     End If
 
     If opTpProc(0).Value = True Then 'Tipo de Procedimento: Matriz
-        RegDirf01.Dir01NomEmp = Left(HSIS.NomeEmpresa, 60)
+        RegDirf01.Dir01NomEmp = Strings.Left(HSIS.NomeEmpresa, 60)
     Else                                 'Tipo de Procedimento: Filial
-        RegDirf01.Dir01NomEmp = Left(nomeFilial, 60)
+        RegDirf01.Dir01NomEmp = Strings.Left(nomeFilial, 60)
     End If
 
     If opTpProc(0).Value = True Then 'Tipo de Procedimento: Matriz
@@ -236,14 +236,14 @@ On Error GoTo l_Erro
 
     RegDirf01.Dir01NroRecibo = txNroRecibo.Text
     RegDirf01.Dir01CpfResp = CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF)
-    RegDirf01.Dir01NomeResp = Left(txNomeResp.Text, 60)
+    RegDirf01.Dir01NomeResp = Strings.Left(txNomeResp.Text, 60)
     ' Truncation keeps each value within its field width: 2 for area code, 8 for phone and fax, 6
     ' for extension, 50 for e-mail.
-    RegDirf01.Dir01DDDResp = Left(dddTelefResp, 2)
-    RegDirf01.Dir01TelefoneResp = Left(nroTelefResp, 8)
-    RegDirf01.Dir01RamalResp = Left(txRamalResp.Text, 6)
-    RegDirf01.Dir01FaxResp = Left(nrofaxResp, 8)
-    RegDirf01.Dir01E_mailResp = Left(txEmailResp.Text, 50)
+    RegDirf01.Dir01DDDResp = Strings.Left(dddTelefResp, 2)
+    RegDirf01.Dir01TelefoneResp = Strings.Left(nroTelefResp, 8)
+    RegDirf01.Dir01RamalResp = Strings.Left(txRamalResp.Text, 6)
+    RegDirf01.Dir01FaxResp = Strings.Left(nrofaxResp, 8)
+    RegDirf01.Dir01E_mailResp = Strings.Left(txEmailResp.Text, 50)
 
     ' The records are written in a fixed order: header, responsible person, then declarant. The
     ' first failed write stops the routine with -1, so later records are never written.

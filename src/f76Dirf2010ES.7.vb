@@ -28,7 +28,7 @@ Partial Friend Class f76Dirf2010ES
 Trata_Erro:
 
         Dim iRetorno As Short
-        iRetorno = CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg3 - " & cgcDecl)
+        iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg3 - " & cgcDecl)
         Select Case iRetorno
             Case 4
                 Resume
@@ -58,7 +58,7 @@ Trata_Erro:
 Trata_Erro:
 
         Dim iRetorno As Short
-        iRetorno = CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg9")
+        iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg9")
         Select Case iRetorno
             Case 4
                 Resume
@@ -87,7 +87,7 @@ Trata_Erro:
 Trata_Erro:
 
         Dim iRetorno As Short
-        iRetorno = CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - CódigoReceita")
+        iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - CódigoReceita")
         Select Case iRetorno
             Case 4
                 Resume
@@ -115,7 +115,7 @@ Trata_Erro:
 Trata_Erro:
 
         Dim iRetorno As Short
-        iRetorno = CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Registro Final")
+        iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Registro Final")
         Select Case iRetorno
             Case 4
                 Resume
@@ -143,7 +143,7 @@ Trata_Erro:
 Trata_Erro:
 
         Dim iRetorno As Short
-        iRetorno = CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Ind. Pagto Plano Privado Ass. Médica")
+        iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Ind. Pagto Plano Privado Ass. Médica")
         Select Case iRetorno
             Case 4
                 Resume
@@ -170,7 +170,7 @@ Trata_Erro:
         Exit Function
 
 Trata_Erro:
-        piRetorno = CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF")
+        piRetorno = oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF")
         Select Case piRetorno
             Case 4
                 Resume
@@ -251,7 +251,7 @@ Trata_Saida:
 
 Trata_Erro:
         Dim iRetorno As Short
-        iRetorno = CR_TrataErros(Err.Number, ErrorToString(), 0, "Ocorrências DIRF")
+        iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Ocorrências DIRF")
         Select Case iRetorno
             Case 4
                 Resume

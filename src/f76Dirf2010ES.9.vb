@@ -202,8 +202,8 @@ TrataErro:
 			fFmtVlr13x2 = ""
 			Exit Function
 		End If
-		c1 = Right(pValor, 3)
-		c2 = Left(pValor, 10)
+		c1 = Strings.Right(pValor, 3)
+		c2 = Strings.Left(pValor, 10)
 		Retorno = True
 		vlrFinal = ""
 		For Contador = 1 To 10

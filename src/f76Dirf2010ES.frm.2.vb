@@ -459,7 +459,7 @@ TrataErro:
         End Select
         Exit Sub
 TrataErro:
-        Dim RetErro As Short = oErr.CR_ExibeErros(Err.Number, Err.Description, MB_ICONERROR, "Operação", 0)
+        Dim RetErro As Short = oErr.CR_ExibeErros(Err.Number, Err.Description, vbCritical, "Operação", 0)
     End Sub
     '----------------------------------------------------------------------
     'Objetivo   : Evento  - Form_Activate
@@ -470,7 +470,7 @@ TrataErro:
     Private Sub Form_Activate() Handles Me.Activate
         ' The CPF format is reloaded on every activation. A failed lookup shows a message, but
         ' CPFFormat is still assigned.
-        If oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat) > 0 Then oErr.CR_Msg(32, MB_ICONERROR, "Crítica")
+        If oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat) > 0 Then oErr.CR_Msg(32, vbCritical, "Crítica")
         txeCPF.Format = CPFFormat
     End Sub
     '----------------------------------------------------------------------

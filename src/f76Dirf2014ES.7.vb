@@ -214,9 +214,9 @@ L1:
         End If
 
         If opTpProc(0).Value = True Then  'Processamento - Eletrônico - EMPRESA
-            RegDirf01.Dir01NomEmp = Left(CR77LibLogin.HSIS.NomeEmpresa, 60)
+            RegDirf01.Dir01NomEmp = Strings.Left(CR77LibLogin.HSIS.NomeEmpresa, 60)
         Else  'Filial
-            RegDirf01.Dir01NomEmp = Left(nomeFilial, 60)
+            RegDirf01.Dir01NomEmp = Strings.Left(nomeFilial, 60)
         End If
 
         If opTpProc(0).Value = True Then  'Processamento - Eletrônico - EMPRESA
@@ -250,12 +250,12 @@ L1:
 
         RegDirf01.Dir01CpfResp = CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF)
         ' The Left calls cut each value to its field width.
-        RegDirf01.Dir01NomeResp = Left(txNomeResp.Text, 60)
-        RegDirf01.Dir01DDDResp = Left(dddTelefResp, 2)
-        RegDirf01.Dir01TelefoneResp = Left(nroTelefResp, 9)
-        RegDirf01.Dir01RamalResp = Left(txRamalResp.Text, 6)
-        RegDirf01.Dir01FaxResp = Left(nrofaxResp, 9)
-        RegDirf01.Dir01E_mailResp = Left(txEmailResp.Text, 50)
+        RegDirf01.Dir01NomeResp = Strings.Left(txNomeResp.Text, 60)
+        RegDirf01.Dir01DDDResp = Strings.Left(dddTelefResp, 2)
+        RegDirf01.Dir01TelefoneResp = Strings.Left(nroTelefResp, 9)
+        RegDirf01.Dir01RamalResp = Strings.Left(txRamalResp.Text, 6)
+        RegDirf01.Dir01FaxResp = Strings.Left(nrofaxResp, 9)
+        RegDirf01.Dir01E_mailResp = Strings.Left(txEmailResp.Text, 50)
 
 
         'REGISTRO 1 GERADO PARA TODOS OS ORGAOS (EMP ELET E NAO ELET)

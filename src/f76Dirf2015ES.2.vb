@@ -1,5 +1,6 @@
 Partial Friend Class f76Dirf2015ES
 	Inherits VBLibrary.VB6Form
+	Private Const eERRO As Short = -1
 
 	Public WithEvents Label7 As VBLibrary.VB6Label
 	Public WithEvents Label6 As VBLibrary.VB6Label
@@ -41,7 +42,7 @@ Partial Friend Class f76Dirf2015ES
 
 		' Drops the decimal separator by joining the 11 integer digits and 2 decimals, e.g. 1234.5
 		' gives "00000001234.50" and then "0000000123450", whatever separator the locale uses.
-		stVlr = Left(Format6(vtRegBenef(1).Valor, "00000000000.00"), 11) & Right(Format6(vtRegBenef(1).Valor, "00000000000.00"), 2)
+		stVlr = Strings.Left(Format6(vtRegBenef(1).Valor, "00000000000.00"), 11) & Strings.Right(Format6(vtRegBenef(1).Valor, "00000000000.00"), 2)
 		stVlr = fFmtVlr13x2(stVlr)
 		
 		RegDirf01Tx = "TPSE|"
@@ -105,7 +106,7 @@ TrataErro:
 		End If
 		RegDirf01Tx = RegDirf01Tx & fElimEsp(vtRegBenef(i).Nome) & "|"
 		RegDirf01Tx = RegDirf01Tx & vtRegBenef(i).RelDepend & "|"
-		sValor = Left(Format6(vtRegBenef(i).Valor, "00000000000.00"), 11) & Right(Format6(vtRegBenef(i).Valor, "00000000000.00"), 2)
+		sValor = Strings.Left(Format6(vtRegBenef(i).Valor, "00000000000.00"), 11) & Strings.Right(Format6(vtRegBenef(i).Valor, "00000000000.00"), 2)
 		sValor = fFmtVlr13x2(sValor)
 		RegDirf01Tx = RegDirf01Tx & sValor & "|"
 		RsFun = fGravaDirf((RegDirf01Tx))

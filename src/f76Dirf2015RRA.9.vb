@@ -25,7 +25,7 @@ Partial Friend Class f76Dirf2015RRA
             If opRegRec.Item(0).Value = True Then
                 filialAtu = CShort(dsethea.Fields("fihNroFilial").Value)
             Else
-                filialAtu = CShort(vtRegRec.Item(CInt(dsethea.Fields("fihNroFilial").Value)))
+                filialAtu = CShort(vtRegRec(CInt(dsethea.Fields("fihNroFilial").Value)))
             End If
             If pTpPess = 1 Then
                 ' A null or blank identifier becomes "", which still takes part in the key match

@@ -265,7 +265,7 @@ Exit_Function:
             oOcor.NroMatrExternoAtu = matrExtAnt
 
             oOcor.Ocorrencia = pMens
-            oOcor.Salva(SalvaEnumerador.Salva)
+            oOcor.Salva(1)
             If oOcor.Retorno <> 0 Then
                 fGravaOccorDepPAlim = -1
                 Exit Function
@@ -354,7 +354,7 @@ Exit_Function:
                 oOcor.Ocorrencia = "CPF Inválido - Benef.Externo"
             End If
 
-            oOcor.Salva(SalvaEnumerador.Salva)
+            oOcor.Salva(1)
             If oOcor.Retorno <> 0 Then
                 fGravaOccor = -1
                 Exit Function

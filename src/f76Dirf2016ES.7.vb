@@ -148,11 +148,11 @@ Partial Friend Class f76Dirf2016ES
 				
 				' Drops the decimal separator, for example 1234.5 -> "00000001234.50" ->
 				' "00000001234" & "50" = "0000000123450".
-				RegReemb = Left(Format(VlrRealizadoAnoAtual, "00000000000.00"), 11) & Right(Format(VlrRealizadoAnoAtual, "00000000000.00"), 2)
+				RegReemb = Strings.Left(Format(VlrRealizadoAnoAtual, "00000000000.00"), 11) & Strings.Right(Format(VlrRealizadoAnoAtual, "00000000000.00"), 2)
 				RegReemb = fFmtVlr13x2(RegReemb)
 				RegDirf01Tx = RegDirf01Tx & RegReemb & "|"
 				
-				RegReemb = Left(Format(VlrRealizadoAnoAnterior, "00000000000.00"), 11) & Right(Format(VlrRealizadoAnoAnterior, "00000000000.00"), 2)
+				RegReemb = Strings.Left(Format(VlrRealizadoAnoAnterior, "00000000000.00"), 11) & Strings.Right(Format(VlrRealizadoAnoAnterior, "00000000000.00"), 2)
 				RegReemb = fFmtVlr13x2(RegReemb)
 				RegDirf01Tx = RegDirf01Tx & RegReemb & "|"
 				
@@ -193,11 +193,11 @@ NaoFazNada:
 			RegDirf01Tx = RegDirf01Tx & finTpInscrPrestAnt & "|"
 			RegDirf01Tx = RegDirf01Tx & fElimEsp(finNomePrest) & "|"
 			
-			RegReemb = Left(Format(VlrRealizadoAnoAtual, "00000000000.00"), 11) & Right(Format(VlrRealizadoAnoAtual, "00000000000.00"), 2)
+			RegReemb = Strings.Left(Format(VlrRealizadoAnoAtual, "00000000000.00"), 11) & Strings.Right(Format(VlrRealizadoAnoAtual, "00000000000.00"), 2)
 			RegReemb = fFmtVlr13x2(RegReemb)
 			RegDirf01Tx = RegDirf01Tx & RegReemb & "|"
 			
-			RegReemb = Left(Format(VlrRealizadoAnoAnterior, "00000000000.00"), 11) & Right(Format(VlrRealizadoAnoAnterior, "00000000000.00"), 2)
+			RegReemb = Strings.Left(Format(VlrRealizadoAnoAnterior, "00000000000.00"), 11) & Strings.Right(Format(VlrRealizadoAnoAnterior, "00000000000.00"), 2)
 			RegReemb = fFmtVlr13x2(RegReemb)
 			RegDirf01Tx = RegDirf01Tx & RegReemb & "|"
 			

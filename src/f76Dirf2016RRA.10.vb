@@ -212,7 +212,7 @@ Partial Class f76Dirf2016RRA
                 ' is written even though RTPA14 is nonzero.
                 oDrfDet.MontaSet()
                 'Monta Detalhes do Reg 02
-                Do While (oDrfDet.Retorno = ACA_SUCESSO)
+                Do While (oDrfDet.Retorno = 0)
                     With oDrf
                         ' Amounts come from the current detail row and not from oDrfRRA, so each
                         ' dependant gets its own monthly values.

@@ -2,6 +2,8 @@ Imports VBLibrary.VB6Methods
 Imports VBLibrary.VB6FileMethods
 Imports VBLibrary.VB6ArrayMethods
 Imports VBLibrary.VB6VariantMethods
+Imports VBLibrary.VBRUN.CheckBoxConstants
+Imports VBLibrary.VBRUN.MousePointerConstants
 
 Partial Friend Class f76Dirf2016RRA
     Inherits VBLibrary.VB6Form

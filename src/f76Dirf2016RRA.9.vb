@@ -1,3 +1,4 @@
+Imports VB6 = Microsoft.VisualBasic.Strings
 Imports VBLibrary.ModFuncoesSIC
 Imports VBLibrary.ModFuncoes
 Imports VBLibrary.VB6Files
@@ -39,7 +40,7 @@ Partial Friend Class f76Dirf2016RRA
     On Error GoTo EXIT_FUNCTION
 
     'Testar filial estrita
-    If opSitEst(3).Value And vtSitEst.Item(oDrf.NroFilial) = "E" Then
+    If opSitEst(3).Value And vtSitEst(oDrf.NroFilial) = "E" Then
       ' Option 3, together with an E flag for this branch in vtSitEst, skips the beneficiary
       ' without writing a single line. The return is 0, the same value given after a full write,
       ' so this case cannot be told apart from success by the return code.

@@ -249,11 +249,11 @@ DedDepErr:
 
         If opTpProc(0).Value = True Then
 
-            RegDirf01.Dir01NomEmp = Left(CR77LibLogin.HSIS.NomeEmpresa, 60)
+            RegDirf01.Dir01NomEmp = Strings.Left(CR77LibLogin.HSIS.NomeEmpresa, 60)
 
         Else
 
-            RegDirf01.Dir01NomEmp = Left(nomeFilial, 60)
+            RegDirf01.Dir01NomEmp = Strings.Left(nomeFilial, 60)
 
         End If
 
@@ -299,12 +299,12 @@ DedDepErr:
         RegDirf01.Dir01CpfResp = CRBiblioteca.GetTextBoxValue(txeCPF)
         ' The Left calls cap each field at its fixed width: name 60, area code 2, phone and fax 9,
         ' extension 6, e-mail 50.
-        RegDirf01.Dir01NomeResp = Left(txNomeResp.Text, 60)
-        RegDirf01.Dir01DDDResp = Left(dddTelefResp, 2)
-        RegDirf01.Dir01TelefoneResp = Left(nroTelefResp, 9)
-        RegDirf01.Dir01RamalResp = Left(txRamalResp.Text, 6)
-        RegDirf01.Dir01FaxResp = Left(nrofaxResp, 9)
-        RegDirf01.Dir01E_mailResp = Left(txEmailResp.Text, 50)
+        RegDirf01.Dir01NomeResp = Strings.Left(txNomeResp.Text, 60)
+        RegDirf01.Dir01DDDResp = Strings.Left(dddTelefResp, 2)
+        RegDirf01.Dir01TelefoneResp = Strings.Left(nroTelefResp, 9)
+        RegDirf01.Dir01RamalResp = Strings.Left(txRamalResp.Text, 6)
+        RegDirf01.Dir01FaxResp = Strings.Left(nrofaxResp, 9)
+        RegDirf01.Dir01E_mailResp = Strings.Left(txEmailResp.Text, 50)
 
 
         '  Começa a gravar o registro

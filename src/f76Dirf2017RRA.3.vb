@@ -40,7 +40,7 @@ Partial Friend Class f76Dirf2017RRA
 		
 		' Builds the 13-digit amount without a decimal point: 1234.5 gives "00000001234.50", whose
 		' first 11 and last 2 characters make "0000000123450".
-		sValor = Left(VB6Methods.Format6(vtRegBenef(1).Valor, "00000000000.00", 0, 0), 11) & Right(VB6Methods.Format6(vtRegBenef(1).Valor, "00000000000.00", 0, 0), 2)
+		sValor = Strings.Left(VB6Methods.Format6(vtRegBenef(1).Valor, "00000000000.00", 0, 0), 11) & Strings.Right(VB6Methods.Format6(vtRegBenef(1).Valor, "00000000000.00", 0, 0), 2)
 		
 		sValor = fFmtVlr13x2(sValor)
 		RegDirf01Tx = "TPSE|"
@@ -84,9 +84,9 @@ TrataErro:
 		' to ExitRot and returns -1.
 		errs = oErr.CR_TrataErros(VB.Err.Number, ErrorToString(), 0, "Geração DIRF - Inf. Beneficiários Plano Privado Ass. Médica")
 		Select Case errs
-			Case CR_Errs.Cr_RESUME
+			Case vbRetry
 				Resume 
-			Case CR_Errs.CR_RESUME_NEXT
+			Case vbIgnore
 				Resume Next 
 		End Select
 ExitRot: 
@@ -113,7 +113,7 @@ ExitRot:
 		RegDirf01Tx = RegDirf01Tx & fElimEsp(vtRegBenef(i).Nome) & "|"
 		RegDirf01Tx = RegDirf01Tx & vtRegBenef(i).RelDepend & "|"
 		
-		sValor = Left(VB6Methods.Format6(vtRegBenef(i).Valor, "00000000000.00", 0, 0), 11) & Right(VB6Methods.Format6(vtRegBenef(i).Valor, "00000000000.00", 0, 0), 2)
+		sValor = Strings.Left(VB6Methods.Format6(vtRegBenef(i).Valor, "00000000000.00", 0, 0), 11) & Strings.Right(VB6Methods.Format6(vtRegBenef(i).Valor, "00000000000.00", 0, 0), 2)
 		
 		sValor = fFmtVlr13x2(sValor)
 		RegDirf01Tx = RegDirf01Tx & sValor & "|"
@@ -164,9 +164,9 @@ ExitRot:
 TrataErro:
 		errs = oErr.CR_TrataErros(VB.Err.Number, ErrorToString(), 0, "Geração DIRF - Inf. Operadora Plano Privado Ass. Médica")
 		Select Case errs
-			Case CR_Errs.Cr_RESUME
+			Case vbRetry
 				Resume 
-			Case CR_Errs.CR_RESUME_NEXT
+			Case vbIgnore
 				Resume Next 
 		End Select
 ExitRot: 

@@ -138,9 +138,9 @@ Partial Friend Class f76Dirf2017RRA
                     ' Drops the decimal separator to get 13 digits. Example: 1234.5 formats as
                     ' "00000001234.50", which becomes "0000000123450". This assumes the integer
                     ' part fits in 11 digits.
-                    sCompl = Left(Format(dVlrReembAnoAtu, "00000000000.00"), 11) & Right(Format(dVlrReembAnoAtu, "00000000000.00"), 2)
+                    sCompl = Strings.Left(Format(dVlrReembAnoAtu, "00000000000.00"), 11) & Strings.Right(Format(dVlrReembAnoAtu, "00000000000.00"), 2)
                     RegDirf01Tx = RegDirf01Tx & fFmtVlr13x2(sCompl) & "|"
-                    sCompl = Left(Format(dVlrReembAnoAnt, "00000000000.00"), 11) & Right(Format(dVlrReembAnoAnt, "00000000000.00"), 2)
+                    sCompl = Strings.Left(Format(dVlrReembAnoAnt, "00000000000.00"), 11) & Strings.Right(Format(dVlrReembAnoAnt, "00000000000.00"), 2)
                     RegDirf01Tx = RegDirf01Tx & fFmtVlr13x2(sCompl) & "|"
 
                     iRetorno = fGravaDirf(RegDirf01Tx)
@@ -174,9 +174,9 @@ Proximo:
                 End If
                 RegDirf01Tx = RegDirf01Tx & sCPFAnt & "|"
                 RegDirf01Tx = RegDirf01Tx & fElimEsp(sNomePrest) & "|"
-                sCompl = Left(Format(dVlrReembAnoAtu, "00000000000.00"), 11) & Right(Format(dVlrReembAnoAtu, "00000000000.00"), 2)
+                sCompl = Strings.Left(Format(dVlrReembAnoAtu, "00000000000.00"), 11) & Strings.Right(Format(dVlrReembAnoAtu, "00000000000.00"), 2)
                 RegDirf01Tx = RegDirf01Tx & fFmtVlr13x2(sCompl) & "|"
-                sCompl = Left(Format(dVlrReembAnoAnt, "00000000000.00"), 11) & Right(Format(dVlrReembAnoAnt, "00000000000.00"), 2)
+                sCompl = Strings.Left(Format(dVlrReembAnoAnt, "00000000000.00"), 11) & Strings.Right(Format(dVlrReembAnoAnt, "00000000000.00"), 2)
                 RegDirf01Tx = RegDirf01Tx & fFmtVlr13x2(sCompl) & "|"
                 iRetorno = fGravaDirf(RegDirf01Tx)
                 If iRetorno = -1 Then

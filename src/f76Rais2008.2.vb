@@ -88,11 +88,11 @@ Partial Friend Class f76Rais2008
             ' Closes the group opened by the first match.
             Sql = Sql & ")"
 		End If
-		Sql = Sql & " AND fihDtInicVigencia BETWEEN " & oLib.CR_FormatData(dtInicio, BDClasse) & " AND " & oLib.CR_FormatData(pdtFimPesq, BDClasse)
+		Sql = Sql & " AND fihDtInicVigencia BETWEEN " & oLib.CR_FormatData(dtInicio, HSIS.BDClasse) & " AND " & oLib.CR_FormatData(pdtFimPesq, HSIS.BDClasse)
 		' Newest validity start first, with payment date as the tie-break, so the first row is the
 		' one used.
 		Sql = Sql & " ORDER BY fihDtInicVigencia DESC, fihDataPagto DESC"
-        dsetfih = BDConexao.Execute(Sql)
+        dsetfih = HSIS.BDConexao.Execute(Sql)
 		If dsetfih.EOF Then
 			fGetSalFichaFinanc = False
 		Else

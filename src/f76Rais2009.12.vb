@@ -238,25 +238,25 @@ Partial Friend Class f76Rais2009
 					' trimming.
 					Case 60
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 25) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
+						vtPrFil(iFl, 25) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
 					Case 61
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 26) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 62
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 27) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
+						vtPrFil(iFl, 27) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
 					Case 63
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 28) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 64
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 29) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
+						vtPrFil(iFl, 29) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
 					Case 65
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 30) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 66
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 31) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
+						vtPrFil(iFl, 31) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
 					Case 67
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 32) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))

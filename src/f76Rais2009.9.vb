@@ -55,7 +55,7 @@ Partial Friend Class f76Rais2009
         ' SQL literal.
         Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
         Sql = Sql + " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
-        Sql = Sql + " AND hmvDataMovimentacao <= " & CR_FormatData(DtFinal, HSIS.BDClasse)
+        Sql = Sql + " AND hmvDataMovimentacao <= " & oLib.CR_FormatData(DtFinal, HSIS.BDClasse)
         Sql = Sql + " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
         Sql = Sql + " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
         Sql = Sql + " ORDER BY hmvDataMovimentacao ASC"
@@ -97,7 +97,7 @@ Partial Friend Class f76Rais2009
                         If ds.Fields("hmvNroFilial").Value <> dsetrat.Fields("ratNroFilial").Value Then
                             Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
                             Sql = Sql + " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
-                            Sql = Sql + " AND hmvDataMovimentacao <= " & CR_FormatData(ds.Fields("hmvDataMovimentacao").Value, HSIS.BDClasse)
+                            Sql = Sql + " AND hmvDataMovimentacao <= " & oLib.CR_FormatData(ds.Fields("hmvDataMovimentacao").Value, HSIS.BDClasse)
                             Sql = Sql + " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
                             Sql = Sql + " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
                             Sql = Sql + " ORDER BY hmvDataMovimentacao DESC"
@@ -118,7 +118,7 @@ Partial Friend Class f76Rais2009
                         Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
                         Sql = Sql + " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
                         Sql = Sql & " AND hmvNroFilial =" & dsetrat.Fields("ratNroFilial").Value
-                        Sql = Sql + " AND hmvDataMovimentacao <= " & CR_FormatData(ds.Fields("hmvDataMovimentacao").Value, HSIS.BDClasse)
+                        Sql = Sql + " AND hmvDataMovimentacao <= " & oLib.CR_FormatData(ds.Fields("hmvDataMovimentacao").Value, HSIS.BDClasse)
                         Sql = Sql + " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
                         Sql = Sql + " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
                         Sql = Sql + " ORDER BY hmvDataMovimentacao DESC"
@@ -127,7 +127,7 @@ Partial Friend Class f76Rais2009
                             Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
                             Sql = Sql + " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
                             Sql = Sql & " AND hmvNroFilial =" & dsetrat.Fields("ratNroFilial").Value
-                            Sql = Sql + " AND hmvDataMovimentacao <= " & CR_FormatData(dscod1.Fields("hmvDataMovimentacao").Value, HSIS.BDClasse)
+                            Sql = Sql + " AND hmvDataMovimentacao <= " & oLib.CR_FormatData(dscod1.Fields("hmvDataMovimentacao").Value, HSIS.BDClasse)
                             Sql = Sql + " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
                             Sql = Sql + " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
                             Sql = Sql + " ORDER BY hmvDataMovimentacao ASC"
@@ -197,7 +197,7 @@ L0:     dscod = Nothing
         Exit Function
 ' Handler result 4 retries the failing statement and 5 skips it. Any other result returns -1 after
 ' the recordsets are released at L0.
-L1:     Select Case CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Entrada  Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+L1:     Select Case oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Entrada  Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
             Case 4
                 Resume
             Case 5

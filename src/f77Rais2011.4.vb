@@ -130,21 +130,21 @@ Partial Friend Class f77Rais2011
                 Case 60
                     ' CNPJ values are cut to their first 14 characters to match the Numeric (14,
                     ' 0) field. Values are only trimmed and not truncated.
-                    grpCNPJSindPatrContrAssoc = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Left(Trim(rtGuia.Fields("parGrpConteudoParametro").Value), 14))  'ok
+                    grpCNPJSindPatrContrAssoc = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rtGuia.Fields("parGrpConteudoParametro").Value), 14))  'ok
                 Case 61
                     gprValorSindPatrContrAssoc = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Trim(rtGuia.Fields("parGrpConteudoParametro").Value))  ' Ok
                 Case 62
-                    gprCNPJSindPatrContrSind = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Left(Trim(rtGuia.Fields("parGrpConteudoParametro").Value), 14)) 'OK
+                    gprCNPJSindPatrContrSind = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rtGuia.Fields("parGrpConteudoParametro").Value), 14)) 'OK
 
                 Case 63
                     gprValorSindPatrContrSind = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Trim(rtGuia.Fields("parGrpConteudoParametro").Value))  '' ok
                 Case 64
-                    gprCNPJSindPatrContrAssist = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Left(Trim(rtGuia.Fields("parGrpConteudoParametro").Value), 14)) ' Ok
+                    gprCNPJSindPatrContrAssist = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rtGuia.Fields("parGrpConteudoParametro").Value), 14)) ' Ok
 
                 Case 65
                     gprValorSindPatrContrAssist = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Trim(rtGuia.Fields("parGrpConteudoParametro").Value))
                 Case 66
-                    gprCNPJSindPatrContrConfed = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Left(Trim(rtGuia.Fields("parGrpConteudoParametro").Value), 14)) ''OK
+                    gprCNPJSindPatrContrConfed = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rtGuia.Fields("parGrpConteudoParametro").Value), 14)) ''OK
                 Case 67
                     gprValorSindPatrContrConfed = If(IsDBNull(rtGuia.Fields("parGrpConteudoParametro").Value), "", Trim(rtGuia.Fields("parGrpConteudoParametro").Value))
 

@@ -31,7 +31,7 @@ Partial Friend Class f77Rais2011
 		Else
 			' The mask gives ten characters including the point; taking the first seven and the
 			' last two drops it. For example, 1234.5 becomes "0001234.50" and then "000123450".
-			fFmtVlr7x2 = Left(VB6Methods.Format6(VrAux, "0000000.00", 0, 0), 7) & Right(VB6Methods.Format6(VrAux, "0000000.00", 0, 0), 2)
+			fFmtVlr7x2 = Strings.Left(VB6Methods.Format6(VrAux, "0000000.00", 0, 0), 7) & Strings.Right(VB6Methods.Format6(VrAux, "0000000.00", 0, 0), 2)
 		End If
 
 		Exit Function

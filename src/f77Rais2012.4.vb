@@ -127,11 +127,11 @@ TrataSaida:
 	
 TrataErro: 
 	Select Case CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração Rais: Parâm. Guia Previdência")
-		Case CRAcoes.RetryOp
+		Case vbRetry
 			' Resume runs the failing statement again. Resume Next skips it and keeps the return
 			' value 0.
 			Resume 
-		Case CRAcoes.ResumeNext
+		Case vbIgnore
 			Resume Next
 	End Select
 	fPesqParGrp = -1

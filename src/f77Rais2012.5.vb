@@ -82,36 +82,36 @@ Partial Friend Class f77Rais2012
         ' Code 1 is CNPJ, 3 is CEI and 4 is CPF. The number is left-padded to 14 digits.
         If opTpPess(0).Value Then
             Reg0.Rais00TpInscrResp.Value = "1"
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCGC), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCGC), 14)
         ElseIf opTpPess(1).Value Then
             Reg0.Rais00TpInscrResp.Value = "3"
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCEI), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCEI), 14)
         Else
             Reg0.Rais00TpInscrResp.Value = "4"
-            Reg0.Rais00InscrResp.Value = Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF), 14)
+            Reg0.Rais00InscrResp.Value = Strings.Right("00000000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF), 14)
         End If
 
         Reg0.Rais00NomeResp.Value = oLib.CR_fEliminaAcentos(txNomeResp.Text, True)
 
         Reg0.Rais00EndResp.Value = oLib.CR_fEliminaAcentos(txEndRua.Text, True)
-        Reg0.Rais00EndNroResp.Value = Right("000000" & txEndNumero.Text, 6)
+        Reg0.Rais00EndNroResp.Value = Strings.Right("000000" & txEndNumero.Text, 6)
         Reg0.Rais00EndComplResp.Value = oLib.CR_fEliminaAcentos(txEndComplem.Text, True)
         Reg0.Rais00BaiResp.Value = oLib.CR_fEliminaAcentos(txEndBairro.Text, True)
-        Reg0.Rais00CepResp.Value = Right("00000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeEndCep), 8)
+        Reg0.Rais00CepResp.Value = Strings.Right("00000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeEndCep), 8)
 
-        Reg0.Rais00CdMunResp.Value = Right("0000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCodMunIBGE), 7)
+        Reg0.Rais00CdMunResp.Value = Strings.Right("0000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCodMunIBGE), 7)
         Reg0.Rais00NmMun.Value = oLib.CR_fEliminaAcentos(txEndCidade.Text, True)
         Reg0.Rais00UFResp.Value = txEndEstado.Text
         ' A DDD longer than two characters keeps only its last two, so "011" becomes "11". A
         ' shorter one is written as it is, without padding.
         If Len6(DDDTelefone) > 2 Then
-            Reg0.Rais00DDDTelFax.Value = Right(DDDTelefone, 2)
+            Reg0.Rais00DDDTelFax.Value = Strings.Right(DDDTelefone, 2)
         Else
             Reg0.Rais00DDDTelFax.Value = DDDTelefone
         End If
         ' Left-padding with zeros and then taking Right gives a fixed width of 9. "12345678"
         ' becomes "012345678", and a longer value keeps its rightmost nine digits.
-        Reg0.Rais00NroTelFax.Value = Right("000000000" & NroTelefone, 9)
+        Reg0.Rais00NroTelFax.Value = Strings.Right("000000000" & NroTelefone, 9)
 
         ' Option 0 means this is not a correction: the flag is "2", and the date and CREA fields
         ' are filled with zeros.
@@ -125,7 +125,7 @@ Partial Friend Class f77Rais2012
             ' current culture, and text that is not a date raises an error that goes to
             ' Erro_Geracao.
             Reg0.Rais00DtRetif.Value = VB.Format6(Day(CType(txeDtRetif.Text, Date)), "00") & VB.Format6(Month(CType(txeDtRetif.Text, Date)), "00") & VB.Format6(Year(CType(txeDtRetif.Text, Date)), "0000")
-            Reg0.Rais00CreaRetif.Value = Right("000000000000" & txCreaRetif.Text, 12)
+            Reg0.Rais00CreaRetif.Value = Strings.Right("000000000000" & txCreaRetif.Text, 12)
         End If
 
         Reg0.Rais00DtGeracao.Value = VB.Format6(Day(CType(txeDtGeracao.Text, Date)), "00") & VB.Format6(Month(CType(txeDtGeracao.Text, Date)), "00") & VB.Format6(Year(CType(txeDtGeracao.Text, Date)), "0000")
@@ -134,7 +134,7 @@ Partial Friend Class f77Rais2012
         ' Blank fillers keep the line at its fixed width.
         Reg0.Rais00Fill01.Value = Space(24)
 
-        Reg0.Rais00CpfRespEntrega.Value = Right("00000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega), 11)
+        Reg0.Rais00CpfRespEntrega.Value = Strings.Right("00000000000" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega), 11)
         Reg0.Rais00DtNascResp.Value = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeDtNascResp))
         Reg0.Rais00Fill02.Value = Space(159)
 

@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Partial Friend Class f77Rais2017AvPrj
     Inherits VBLibrary.VB6Form
 

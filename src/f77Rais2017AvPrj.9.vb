@@ -130,7 +130,7 @@ PROC_ERR:
     ' Retorna se o Funcionario teve algum Afastamento que afete o RAIS
     ' na competencia a ser gerada
     Private Function fGetAfast(ByVal PCodPessoa As Integer, _
-                     ByVal pDtIniAfa, ByVal pDtFimAfa) As Boolean
+                     ByVal pDtIniAfa As Object, ByVal pDtFimAfa As Object) As Boolean
 
         Dim wSql As String = ""
         Dim i As Short

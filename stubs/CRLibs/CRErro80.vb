@@ -40,7 +40,7 @@ Namespace CRErro80
         End Function
 
         ' Asks what to do about a run-time error: 3 abort, 4 retry, 5 ignore.
-        Public Function CR_TrataErros(ByVal NroErro As Integer, ByVal Descricao As String, ByVal Estilo As Integer, ByVal Onde As String) As Short
+        Public Function CR_TrataErros(ByVal NroErro As Integer, ByVal Descricao As String, Optional ByVal Estilo As Integer = 0, Optional ByVal Onde As String = "") As Short
             Return MsgBox("Erro nº " & NroErro & vbNewLine & Descricao, MsgBoxStyle.AbortRetryIgnore Or CType(Estilo And &HF0, MsgBoxStyle), Onde)
         End Function
 

@@ -1,0 +1,283 @@
+Partial Friend Class f77Rais2014
+    Inherits VBLibrary.VB6Form
+
+    ''' <summary>
+    ''' Builds record type 2 (employee) for the current dsetrai row and writes it with
+    ''' fGravaRAIS(2), as the 2012 and 2015 forms do with the same TD_Rais2_2012. Returns 0 on
+    ''' success and -1 on any failure.
+    ''' </summary>
+    Private Function fGeraReg2() As Short
+        On Error GoTo Erro_Funcao
+        vrRegDisq += 1
+        vrNrSeq += 1
+        Reg2.Rais02NumSeq.Value = Format6(vrNrSeq, "000000", 0, 0)
+        If opTpProc(0).Value = True Then
+            If dsetrai.Fields("empTipoEmpresa").Value = "1" Then
+                Reg2.Rais02Cgc.Value = Format6(dsetrai.Fields("filCGCCompleto").Value, "00000000000000", 0, 0)
+            Else
+                Reg2.Rais02Cgc.Value = Format6(dsetrai.Fields("filCEINumero").Value, "00000000000000", 0, 0)
+            End If
+        Else
+            If Not IsDBNull(dsetrai.Fields("filCGCCompleto").Value) Then
+                If Trim(dsetrai.Fields("filCGCCompleto").Value) <> "" Then
+                    Reg2.Rais02Cgc.Value = Format6(dsetrai.Fields("filCGCCompleto").Value, "00000000000000", 0, 0)
+                Else
+                    Reg2.Rais02Cgc.Value = Format6(dsetrai.Fields("filCEINumero").Value, "00000000000000", 0, 0)
+                End If
+            Else
+                Reg2.Rais02Cgc.Value = Format6(dsetrai.Fields("filCEINumero").Value, "00000000000000", 0, 0)
+            End If
+        End If
+        Reg2.Rais02Prefixo.Value = Format6(iNroPrefixo, "00", 0, 0)
+        Reg2.Rais02Tipo.Value = "2"
+        If IsDBNull(dsetrai.Fields("raiPisPasep").Value) Then
+            Reg2.Rais02PisPasep.Value = String6(11, "0")
+        Else
+            Reg2.Rais02PisPasep.Value = dsetrai.Fields("raiPisPasep").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiNome").Value) Then
+            Reg2.Rais02Nome.Value = Space(52)
+        Else
+            Reg2.Rais02Nome.Value = Strings.Left(oLib.CR_fEliminaAcentos(dsetrai.Fields("raiNome").Value, True), 52)
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtNasc").Value) Then
+            Reg2.Rais02DtNasc.Value = String6(8, "0")
+        Else
+            Reg2.Rais02DtNasc.Value = dsetrai.Fields("raiDtNasc").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiNacion").Value) Then
+            Reg2.Rais02Nacion.Value = "00"
+        Else
+            Reg2.Rais02Nacion.Value = dsetrai.Fields("raiNacion").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiAnoCheg").Value) Then
+            Reg2.Rais02AnoCheg.Value = "0000"
+        Else
+            Reg2.Rais02AnoCheg.Value = dsetrai.Fields("raiAnoCheg").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiGrauInstr").Value) Then
+            Reg2.Rais02GrauInstr.Value = "00"
+        Else
+            Reg2.Rais02GrauInstr.Value = Format6(dsetrai.Fields("raiGrauInstr").Value, "00", 0, 0)
+        End If
+        If IsDBNull(dsetrai.Fields("raiCPF").Value) Then
+            Reg2.Rais02CPF.Value = String6(11, "0")
+        Else
+            Reg2.Rais02CPF.Value = dsetrai.Fields("raiCPF").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiNumCart").Value) Then
+            Reg2.Rais02NumCart.Value = String6(8, "0")
+        Else
+            Reg2.Rais02NumCart.Value = Strings.Right("00000000" & Trim(dsetrai.Fields("raiNumCart").Value), 8)
+        End If
+        If IsDBNull(dsetrai.Fields("raiSerieCart").Value) Then
+            Reg2.Rais02SerieCart.Value = String6(5, "0")
+        Else
+            Reg2.Rais02SerieCart.Value = Strings.Right("00000" & Trim(dsetrai.Fields("raiSerieCart").Value), 5)
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtAdm").Value) Then
+            Reg2.Rais02DtAdm.Value = String6(8, "0")
+        Else
+            Reg2.Rais02DtAdm.Value = dsetrai.Fields("raiDtAdm").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiTpAdm").Value) Then
+            Reg2.Rais02TpAdm.Value = "00"
+        Else
+            Reg2.Rais02TpAdm.Value = Strings.Right("00" & Trim(dsetrai.Fields("raiTpAdm").Value), 2)
+        End If
+        Reg2.Rais02SalContr.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiSalContr").Value), "0000000.00", 0, 0), 7) & Strings.Right(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiSalContr").Value), "0000000.00", 0, 0), 2)
+        If IsDBNull(dsetrai.Fields("raiTipoSal").Value) Then
+            Reg2.Rais02TipoSal.Value = "0"
+        Else
+            Reg2.Rais02TipoSal.Value = dsetrai.Fields("raiTipoSal").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiHoras").Value) Then
+            Reg2.Rais02Horas.Value = "00"
+        Else
+            Reg2.Rais02Horas.Value = dsetrai.Fields("raiHoras").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiCBO").Value) Then
+            Reg2.Rais02CBO.Value = "000000"
+        Else
+            Reg2.Rais02CBO.Value = dsetrai.Fields("raiCBO").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiVincEmpr").Value) Then
+            Reg2.Rais02VincEmpr.Value = "00"
+        Else
+            Reg2.Rais02VincEmpr.Value = dsetrai.Fields("raiVincEmpr").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiCausaDeslig").Value) Then
+            Reg2.Rais02CausaDeslig.Value = "00"
+        Else
+            Reg2.Rais02CausaDeslig.Value = dsetrai.Fields("raiCausaDeslig").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtDeslig").Value) Then
+            Reg2.Rais02DtDeslig.Value = "0000"
+        Else
+            Reg2.Rais02DtDeslig.Value = dsetrai.Fields("raiDtDeslig").Value
+        End If
+        Reg2.Rais02RemJan.Value = fFmtVlr7x2(dsetrai.Fields("raiRemJan").Value)
+        Reg2.Rais02RemFev.Value = fFmtVlr7x2(dsetrai.Fields("raiRemFev").Value)
+        Reg2.Rais02RemMar.Value = fFmtVlr7x2(dsetrai.Fields("raiRemMar").Value)
+        Reg2.Rais02RemAbr.Value = fFmtVlr7x2(dsetrai.Fields("raiRemAbr").Value)
+        Reg2.Rais02RemMai.Value = fFmtVlr7x2(dsetrai.Fields("raiRemMai").Value)
+        Reg2.Rais02RemJun.Value = fFmtVlr7x2(dsetrai.Fields("raiRemJun").Value)
+        Reg2.Rais02RemJul.Value = fFmtVlr7x2(dsetrai.Fields("raiRemJul").Value)
+        Reg2.Rais02RemAgo.Value = fFmtVlr7x2(dsetrai.Fields("raiRemAgo").Value)
+        Reg2.Rais02RemSet.Value = fFmtVlr7x2(dsetrai.Fields("raiRemSet").Value)
+        Reg2.Rais02RemOut.Value = fFmtVlr7x2(dsetrai.Fields("raiRemOut").Value)
+        Reg2.Rais02RemNov.Value = fFmtVlr7x2(dsetrai.Fields("raiRemNov").Value)
+        Reg2.Rais02RemDez.Value = fFmtVlr7x2(dsetrai.Fields("raiRemDez").Value)
+        Reg2.Rais02RemAd13.Value = fFmtVlr7x2(dsetrai.Fields("raiRemAd13").Value)
+        Reg2.Rais02Rem13Sal.Value = fFmtVlr7x2(dsetrai.Fields("raiRem13Sal").Value)
+        Reg2.Rais02MesAd13.Value = dsetrai.Fields("raiMesAd13").Value
+        Reg2.Rais02Mes13Sal.Value = dsetrai.Fields("raiMes13Sal").Value
+        Reg2.Rais02RacaCor.Value = dsetrai.Fields("raiRacacor").Value
+        If dsetrai.Fields("raiDeficFisico").Value = "0" Then
+            Reg2.Rais02IdDeficiencia.Value = "2"
+        Else
+            Reg2.Rais02IdDeficiencia.Value = "1"
+        End If
+        Reg2.Rais02DeficFisico.Value = dsetrai.Fields("raiDeficFisico").Value
+        Reg2.Rais02IndAlvara.Value = dsetrai.Fields("raiIndAlvara").Value
+        Reg2.Rais02Sexo.Value = dsetrai.Fields("raiSexo").Value
+        Reg2.Rais02AvPrevioInd.Value = fFmtVlr7x2(dsetrai.Fields("raiAvPrevioInd").Value)
+        If IsDBNull(dsetrai.Fields("raiMotAf1").Value) Then
+            Reg2.Rais02MotAf1.Value = "00"
+        Else
+            Reg2.Rais02MotAf1.Value = dsetrai.Fields("raiMotAf1").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtIniAf1").Value) Then
+            Reg2.Rais02DtIniAf1.Value = "0000"
+        Else
+            Reg2.Rais02DtIniAf1.Value = dsetrai.Fields("raiDtIniAf1").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtFimAf1").Value) Then
+            Reg2.Rais02DtFimAf1.Value = "0000"
+        Else
+            Reg2.Rais02DtFimAf1.Value = dsetrai.Fields("raiDtFimAf1").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiMotAf2").Value) Then
+            Reg2.Rais02MotAf2.Value = "00"
+        Else
+            Reg2.Rais02MotAf2.Value = dsetrai.Fields("raiMotAf2").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtIniAf2").Value) Then
+            Reg2.Rais02DtIniAf2.Value = "0000"
+        Else
+            Reg2.Rais02DtIniAf2.Value = dsetrai.Fields("raiDtIniAf2").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtFimAf2").Value) Then
+            Reg2.Rais02DtFimAf2.Value = "0000"
+        Else
+            Reg2.Rais02DtFimAf2.Value = dsetrai.Fields("raiDtFimAf2").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiMotAf3").Value) Then
+            Reg2.Rais02MotAf3.Value = "00"
+        Else
+            Reg2.Rais02MotAf3.Value = dsetrai.Fields("raiMotAf3").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtIniAf3").Value) Then
+            Reg2.Rais02DtIniAf3.Value = "0000"
+        Else
+            Reg2.Rais02DtIniAf3.Value = dsetrai.Fields("raiDtIniAf3").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiDtFimAf3").Value) Then
+            Reg2.Rais02DtFimAf3.Value = "0000"
+        Else
+            Reg2.Rais02DtFimAf3.Value = dsetrai.Fields("raiDtFimAf3").Value
+        End If
+        If IsDBNull(dsetrai.Fields("raiQtdeDiasAf").Value) Then
+            Reg2.Rais02QtdeDiasAf.Value = "000"
+        Else
+            Reg2.Rais02QtdeDiasAf.Value = Format6(dsetrai.Fields("raiQtdeDiasAf").Value, "000", 0, 0)
+        End If
+        Reg2.Rais02ResFerias.Value = fFmtVlr6x2(dsetrai.Fields("raiResFerias").Value)
+        Reg2.Rais02ResHorExtras.Value = fFmtVlr6x2(dsetrai.Fields("raiResHorExtras").Value)
+        Reg2.Rais02ResHorExtrasM.Value = Format6(dsetrai.Fields("raiResHorExtrasM").Value, "00", 0, 0)
+        Reg2.Rais02ResAcrSalar.Value = fFmtVlr6x2(dsetrai.Fields("raiResAcrSalar").Value)
+        Reg2.Rais02ResAcrSalarM.Value = Format6(dsetrai.Fields("raiResAcrSalarM").Value, "00", 0, 0)
+        Reg2.Rais02ResOutrAcrSalar.Value = fFmtVlr6x2(dsetrai.Fields("raiResOutrAcrSalar").Value)
+        Reg2.Rais02ResOutrAcrSalarM.Value = Format6(dsetrai.Fields("raiResOutrAcrSalarM").Value, "00", 0, 0)
+        Reg2.Rais02ResMultaFGTS.Value = fFmtVlr6x2(dsetrai.Fields("raiResMultaFGTS").Value)
+        Reg2.Rais02CNPJContrAssociativa1.Value = Format6(dsetrai.Fields("raiCNPJContrAssociativa1").Value, "00000000000000", 0, 0)
+        Reg2.Rais02ValorContrAssociativa1.Value = fFmtVlr6x2(dsetrai.Fields("raiValorContrAssociativa1").Value)
+        Reg2.Rais02CNPJContrAssociativa2.Value = Format6(dsetrai.Fields("raiCNPJContrAssociativa2").Value, "00000000000000", 0, 0)
+        Reg2.Rais02ValorContrAssociativa2.Value = fFmtVlr6x2(dsetrai.Fields("raiValorContrAssociativa2").Value)
+        Reg2.Rais02CNPJContrSindical.Value = Format6(dsetrai.Fields("raiCNPJContrSindical").Value, "00000000000000", 0, 0)
+        Reg2.Rais02ValorContrSindical.Value = fFmtVlr6x2(dsetrai.Fields("raiValorContrSindical").Value)
+        Reg2.Rais02CNPJContrAssistencial.Value = Format6(dsetrai.Fields("raiCNPJContrAssistencial").Value, "00000000000000", 0, 0)
+        Reg2.Rais02ValorContrAssistencial.Value = fFmtVlr6x2(dsetrai.Fields("raiValorContrAssistencial").Value)
+        Reg2.Rais02CNPJContrConfederativa.Value = Format6(dsetrai.Fields("raiCNPJContrConfederativa").Value, "00000000000000", 0, 0)
+        Reg2.Rais02ValorContrConfederativa.Value = fFmtVlr6x2(dsetrai.Fields("raiValorContrConfederativa").Value)
+        Reg2.Rais02CodMunicipioTrabalho.Value = Format6(dsetrai.Fields("raiCodMunicipioTrabalho").Value, "0000000", 0, 0)
+        Reg2.Rais02HorasTrabJan.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabJan").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabFev.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabFev").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabMar.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabMar").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabAbr.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabAbr").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabMai.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabMai").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabJun.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabJun").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabJul.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabJul").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabAgo.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabAgo").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabSet.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabSet").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabOut.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabOut").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabNov.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabNov").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02HorasTrabDez.Value = Strings.Left(Format6(oLib.CR_fFormataValor(dsetrai.Fields("raiHorasTrabDez").Value), "000.00", 0, 0), 3)
+        Reg2.Rais02IndSindicalizado.Value = dsetrai.Fields("raiIndSindicalizado").Value
+        Reg2.Rais02MatrTx.Value = "Mt"
+        Reg2.Rais02Matric.Value = dsetrai.Fields("raiMatric").Value
+        Reg2.Rais02UltPos.Value = "1"
+        Reg2Tx = Reg2.Rais02NumSeq.Value & Reg2.Rais02Cgc.Value & Reg2.Rais02Prefixo.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02Tipo.Value & Reg2.Rais02PisPasep.Value & Reg2.Rais02Nome.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02DtNasc.Value & Reg2.Rais02Nacion.Value & Reg2.Rais02AnoCheg.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02GrauInstr.Value & Reg2.Rais02CPF.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02NumCart.Value & Reg2.Rais02SerieCart.Value & Reg2.Rais02DtAdm.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02TpAdm.Value & Reg2.Rais02SalContr.Value & Reg2.Rais02TipoSal.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02Horas.Value & Reg2.Rais02CBO.Value & Reg2.Rais02VincEmpr.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02CausaDeslig.Value & Reg2.Rais02DtDeslig.Value & Reg2.Rais02RemJan.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02RemFev.Value & Reg2.Rais02RemMar.Value & Reg2.Rais02RemAbr.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02RemMai.Value & Reg2.Rais02RemJun.Value & Reg2.Rais02RemJul.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02RemAgo.Value & Reg2.Rais02RemSet.Value & Reg2.Rais02RemOut.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02RemNov.Value & Reg2.Rais02RemDez.Value & Reg2.Rais02RemAd13.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02MesAd13.Value & Reg2.Rais02Rem13Sal.Value & Reg2.Rais02Mes13Sal.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02RacaCor.Value & Reg2.Rais02IdDeficiencia.Value & Reg2.Rais02DeficFisico.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02IndAlvara.Value & Reg2.Rais02AvPrevioInd.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02Sexo.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02MotAf1.Value & Reg2.Rais02DtIniAf1.Value & Reg2.Rais02DtFimAf1.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02MotAf2.Value & Reg2.Rais02DtIniAf2.Value & Reg2.Rais02DtFimAf2.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02MotAf3.Value & Reg2.Rais02DtIniAf3.Value & Reg2.Rais02DtFimAf3.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02QtdeDiasAf.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02ResFerias.Value & Reg2.Rais02ResHorExtras.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02ResHorExtrasM.Value & Reg2.Rais02ResAcrSalar.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02ResAcrSalarM.Value & Reg2.Rais02ResOutrAcrSalar.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02ResOutrAcrSalarM.Value & Reg2.Rais02ResMultaFGTS.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02CNPJContrAssociativa1.Value & Reg2.Rais02ValorContrAssociativa1.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02CNPJContrAssociativa2.Value & Reg2.Rais02ValorContrAssociativa2.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02CNPJContrSindical.Value & Reg2.Rais02ValorContrSindical.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02CNPJContrAssistencial.Value & Reg2.Rais02ValorContrAssistencial.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02CNPJContrConfederativa.Value & Reg2.Rais02ValorContrConfederativa.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02CodMunicipioTrabalho.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02HorasTrabJan.Value & Reg2.Rais02HorasTrabFev.Value & Reg2.Rais02HorasTrabMar.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02HorasTrabAbr.Value & Reg2.Rais02HorasTrabMai.Value & Reg2.Rais02HorasTrabJun.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02HorasTrabJul.Value & Reg2.Rais02HorasTrabAgo.Value & Reg2.Rais02HorasTrabSet.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02HorasTrabOut.Value & Reg2.Rais02HorasTrabNov.Value & Reg2.Rais02HorasTrabDez.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02IndSindicalizado.Value
+        Reg2Tx = Reg2Tx & Reg2.Rais02MatrTx.Value & Reg2.Rais02Matric.Value & Reg2.Rais02UltPos.Value
+        RsFun = fGravaRAIS(2)
+        If RsFun = -1 Then
+            fGeraReg2 = -1
+            Exit Function
+        End If
+        UltTipo = 2
+        Exit Function
+
+Erro_Funcao:
+        Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-2 Filial: " & dsetrai.Fields("FilNroFilial").Value & " Matr.: " & dsetrai.Fields("raiMatric").Value)
+            Case vbRetry
+                Resume
+            Case vbIgnore
+                Resume Next
+        End Select
+        fGeraReg2 = -1
+    End Function
+End Class
