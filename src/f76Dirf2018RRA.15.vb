@@ -423,6 +423,7 @@ Partial Friend Class f76Dirf2018RRA
 11975:		For W_Cont1 = 1 To 10 ' abreviada
 11980:			TotRendIsentos = TotRendIsentos + vtDirfGlo(14, W_Cont1 + 30)
 11985:		Next 
+		TotRRA = 0
 11990:		For W_Cont1 = 50 To 59 ' 13cRra
 11995:			TotRRA = TotRRA + vtDirfGlo(14, W_Cont1)
 12000:		Next 
