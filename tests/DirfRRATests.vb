@@ -1,0 +1,135 @@
+Imports System.Windows.Forms
+Imports RotAnu.CR77LibView
+
+' DIRF com RRA (Rotinas Anuais › DIRF em Meio Magnético – Contempla RRA, f76Dirf2018RRA): a year's
+' payroll of company 901 with one ordinary employee (1) and one accumulated-income payment (2).
+Public Class DirfRRATests
+    Implements IDisposable
+
+    Private ReadOnly Arq As String = Path.Combine(Path.GetTempPath(), "DIRFRRA.TXT")
+
+    Public Sub New()
+        Sessao.Inicia()
+        Limpa()
+        Sessao.Executa(
+            "UPDATE EMPRESA SET empTipoEmpresa = '1' WHERE empCodEmpresa = '901'",
+            "UPDATE FILIAL SET filTelefone = '11-33334444', filHabilitado = 0 WHERE filCodEmpresa = '901'",
+            "INSERT INTO MASCARA_EDICAO VALUES (6, 'global', '@@@.@@@.@@@-@@', '###.###.###-##')",
+            "INSERT INTO PARAMETRO_EMPRESA VALUES ('901', 25, '1')",
+            "INSERT INTO PARAMETRO_FILIAL VALUES ('901', 1, 14, '1')",
+            "INSERT INTO RUBRICA_FIXA VALUES ('901', 51, '2010-01-01', '1', 189.59)",
+            "INSERT INTO GRUPAMENTO (gsgCodEmpresa, gsgCodGrupo, gsgCodSubGrupo, gsgDenomGrupamento) VALUES ('901', 7, 508, 'OUTROS ISENTOS')",
+            "INSERT INTO GRUPAMENTO (gsgCodEmpresa, gsgCodGrupo, gsgCodGrupamento, gsgReserva) VALUES ('000', 7, '801', '1889#1#00012345620175020001#1#12345678000195#ADVOGADOS ASSOCIADOS#RECLAMATORIA TRABALHISTA#1500,00')",
+            "INSERT INTO GRUPAMENTO_RUBRICA SELECT s, 1, 1, '901', 7, s FROM unnest(ARRAY[201, 203, 801, 811, 841, 861]) s",
+            "INSERT INTO TIPO_PESSOA (tppCodTipoPessoa, tppCodRetencao, tppTipoFisJur) VALUES ('01', '0561', 1)",
+            "INSERT INTO TIPOFOLHA (tflCodFolha, tflCodEmpresa, tflTipoFolha) VALUES ('0001', '901', 1)",
+            "INSERT INTO PESSOA_PESS (pesCodPessoa, pesNomeExtenso) VALUES (9101, 'JOSE ORDINARIO'), (9102, 'MARIA RECLAMANTE'), (9103, 'ANA ISENTA')",
+            "INSERT INTO PESSOA_FISICA (pfiCodPessoa, pfiCPFNumeroDigito) VALUES (9101, '52998224725'), (9102, '39053344705'), (9103, '86288366757')",
+            "INSERT INTO PESSOA_FUNC (pfuCodPessoa, pfuDtInicioContrato) VALUES (9101, '2010-01-01'), (9102, '2010-01-01'), (9103, '2010-01-01')",
+            "INSERT INTO MATRICULA_EXTERNA (mteCodPessoa, mteCodEmpresa, mteNroFilial, mteNroMatrExterno, mteNomeExtenso) VALUES (9101, '901', 1, 1, 'JOSE ORDINARIO'), (9102, '901', 1, 2, 'MARIA RECLAMANTE'), (9103, '901', 1, 3, 'ANA ISENTA')",
+            "INSERT INTO FICHAFINANC_HEADER (fihCodEmpresa, fihTipoPessoa, fihTipoFolhaSecund, fihCodPessoa, fihDataPagto, fihDataCompet, fihTipoFolha, fihDtInicVigencia, fihCaracFolha, fihNroFilial, fihDepIRRF) " &
+            "SELECT '901', '01', '0001', 9101, make_date(2018, m, 5), 201800 + m, '1', DATE '2018-01-01', 1, 1, 0 FROM generate_series(1, 12) m UNION ALL " &
+            "SELECT '901', '01', '0001', p, DATE '2018-06-20', 201806, '1', DATE '2018-01-01', 1, 1, 0 FROM unnest(ARRAY[9102, 9103]) p",
+            "INSERT INTO FICHAFINANC_DETALHE (finCodPessoa, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finCodigoRubrica, finValorMonetario) " &
+            "SELECT 9101, 201800 + m, '1', '0001', DATE '2018-01-01', 1, r, v FROM generate_series(1, 12) m, (VALUES (201, 5000.00), (203, 450.50)) x(r, v) UNION ALL " &
+            "SELECT p, 201806, '1', '0001', DATE '2018-01-01', 1, r, v FROM (VALUES (9102, 801, 24), (9102, 811, 30000.00), (9102, 841, 2100.00), (9102, 861, 3000.00), (9103, 201, 1000.00)) x(p, r, v)")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Limpa()
+    End Sub
+
+    Private Sub Limpa()
+        Sessao.Executa(
+            "UPDATE EMPRESA SET empTipoEmpresa = NULL WHERE empCodEmpresa = '901'",
+            "UPDATE FILIAL SET filTelefone = NULL, filHabilitado = 1 WHERE filCodEmpresa = '901'",
+            "DELETE FROM MASCARA_EDICAO WHERE masNroCampo = 6",
+            "DELETE FROM PARAMETRO_EMPRESA WHERE parEmpCodEmpresa = '901'",
+            "DELETE FROM PARAMETRO_FILIAL WHERE parFilCodEmpresa = '901'",
+            "DELETE FROM RUBRICA_FIXA WHERE rfxCodEmpresa = '901'",
+            "DELETE FROM GRUPAMENTO WHERE gsgCodGrupo = 7 AND gsgCodEmpresa IN ('000', '901')",
+            "DELETE FROM GRUPAMENTO_RUBRICA WHERE grrCodEmpresa = '901'",
+            "DELETE FROM TIPO_PESSOA WHERE tppCodTipoPessoa = '01'",
+            "DELETE FROM TIPOFOLHA WHERE tflCodEmpresa = '901'",
+            "DELETE FROM PESSOA_PESS WHERE pesCodPessoa IN (9101, 9102, 9103)",
+            "DELETE FROM PESSOA_FISICA WHERE pfiCodPessoa IN (9101, 9102, 9103)",
+            "DELETE FROM PESSOA_FUNC WHERE pfuCodPessoa IN (9101, 9102, 9103)",
+            "DELETE FROM MATRICULA_EXTERNA WHERE mteCodEmpresa = '901'",
+            "DELETE FROM FICHAFINANC_HEADER WHERE fihCodEmpresa = '901'",
+            "DELETE FROM FICHAFINANC_DETALHE WHERE finCodPessoa IN (9101, 9102, 9103)",
+            "DELETE FROM DIRF WHERE drfCodEmpresa = '901'",
+            "DELETE FROM DIRF_RRA WHERE drfCodEmpresa = '901'",
+            "DELETE FROM DIRF_DETALHE WHERE drfCodEmpresa = '901'",
+            "DELETE FROM DIRF_OCORR WHERE dfoCodEmpresa = '901'")
+        File.Delete(Arq)
+    End Sub
+
+    ' Opens the form from the main window's menu, fills the fields a user must fill and clicks Gerar.
+    Private Function Gera(d As Dialogos) As f76Dirf2018RRA
+        FMDI.mnuRAOpc(3).PerformClick()
+        Dim f = Application.OpenForms.OfType(Of f76Dirf2018RRA).Single()
+        f.txeAnoRef.Focus()
+        f.txeAnoRef.Text = "2018"
+        f.txNomeResp.Focus()
+        f.txNomeResp.Text = "RESPONSAVEL"
+        f.txeCPF.Text = "11144477735"
+        f.txTel.Text = "11-55556666"
+        f.txeCpfRespEst.Text = "11144477735"
+        f.txVal.Text = "1903.98"
+        f.txValAnualMinimo.Text = "28559.70"
+        d.Arquivo = Arq
+        f.cmdGera.PerformClick()
+        Return f
+    End Function
+
+    ' One row of a query, its columns joined by "|".
+    Private Shared Function Linha(sql As String) As String
+        Dim rs = HSIS.BDConexao.Execute(sql)
+        If rs.EOF Then Return ""
+        Return String.Join("|", Enumerable.Range(0, rs.Fields.Count).Select(Function(i) CStr(rs.Fields(i).Value)))
+    End Function
+
+    <Fact>
+    Public Sub GeraArquivoComRRAEOrdinario()
+        Using d As New Dialogos
+            Gera(d).Close()
+            Assert.Empty(d.Vistas)
+        End Using
+        ' ANA ISENTA (1,000.00, no tax, below the annual minimum) stays out, even after an RRA.
+        Assert.Equal({"Dirf|2019|2018|N||VR4QLM8|",
+                      "RESPO|11144477735|RESPONSAVEL|11|55556666||||",
+                      "DECPJ|11222333000181|EMPRESA DE TESTE|0|11144477735|N|N|N|N|N|N|N|N||",
+                      "IDREC|0561|",
+                      "BPFDEC|52998224725|JOSE ORDINARIO||S|N|",
+                      "RTRT|500000|500000|500000|500000|500000|500000|500000|500000|500000|500000|500000|500000||",
+                      "RTIRF|45050|45050|45050|45050|45050|45050|45050|45050|45050|45050|45050|45050||",
+                      "RRA|1|00012345620175020001|1|12345678000195|ADVOGADOS ASSOCIADOS|150000|",
+                      "IDREC|1889|",
+                      "BPFRRA|39053344705|MARIA RECLAMANTE|RECLAMATORIA TRABALHISTA||S|",
+                      "RTRT||||||3000000||||||||",
+                      "RTIRF||||||210000||||||||",
+                      "DAJUD||||||300000||||||||",
+                      "QTMESES||||||240|||||||",
+                      "FIMDirf|"}, File.ReadAllLines(Arq))
+        Assert.Equal("1889|1|9102|2|1|1|00012345620175020001|1|12345678000195|ADVOGADOS ASSOCIADOS|RECLAMATORIA TRABALHISTA|30000|2100|3000|24|1500",
+                     Linha("SELECT drfCodRetencao, drfNroFilial, drfCodPessoa, drfNroMatrExterno, drfNrRRA, drfDeclPagador, drfNroProcesso, drfIdTpAdv, drfInscrAdv, drfNomeAdv, drfNatureza, " &
+                           "drfRTRT06::float8, drfRTIRF06::float8, drfDAJUD06::float8, drfQTMESES06::float8, drfVrPgAdv::float8 FROM DIRF_RRA WHERE drfIdentificacao = '39053344705'"))
+        Assert.Equal("2", Linha("SELECT count(*) FROM DIRF WHERE drfCodRetencao = '0561' AND drfIdentificacao IN ('39053344705', '52998224725')"))
+        Assert.Equal("60000|5406", Linha("SELECT drfRend14::float8, drfIR14::float8 FROM DIRF WHERE drfIdentificacao = '52998224725'"))
+    End Sub
+
+    ' The months subgroup (801) carries the RRA's process data: without it the payment is not declared.
+    <Fact>
+    Public Sub RRASemNumeroDeMesesNaoEDeclarado()
+        Sessao.Executa("DELETE FROM FICHAFINANC_DETALHE WHERE finCodigoRubrica = 801")
+        Using d As New Dialogos
+            Gera(d).Close()
+            Assert.Empty(d.Vistas)
+        End Using
+        Dim linhas = File.ReadAllLines(Arq)
+        Assert.Contains("BPFDEC|52998224725|JOSE ORDINARIO||S|N|", linhas)
+        Assert.DoesNotContain(linhas, Function(l) l.StartsWith("RRA|") OrElse l.Contains("39053344705"))
+        Assert.Equal("0", Linha("SELECT count(*) FROM DIRF_RRA"))
+    End Sub
+
+End Class
