@@ -2,7 +2,8 @@ Imports System.Windows.Forms
 Imports RotAnu.CR77LibView
 
 ' DIRF com RRA (Rotinas Anuais › DIRF em Meio Magnético – Contempla RRA, f76Dirf2018RRA): a year's
-' payroll of company 901 with one ordinary employee (1) and one accumulated-income payment (2).
+' payroll of company 901 with an ordinary employee (9101), an accumulated-income (RRA) payment of 24
+' months with judicial expenses (9102) and a small exempt payment (9103).
 Public Class DirfRRATests
     Implements IDisposable
 
@@ -14,7 +15,9 @@ Public Class DirfRRATests
         Sessao.Executa(
             "UPDATE EMPRESA SET empTipoEmpresa = '1' WHERE empCodEmpresa = '901'",
             "UPDATE FILIAL SET filTelefone = '11-33334444', filHabilitado = 0 WHERE filCodEmpresa = '901'",
-            "INSERT INTO MASCARA_EDICAO VALUES (6, 'global', '@@@.@@@.@@@-@@', '###.###.###-##')",
+            "INSERT INTO MASCARA_EDICAO VALUES (6, 'global', '@@@.@@@.@@@-@@', '###.###.###-##'), (4, 'global', '@@.@@@.@@@/@@@@-@@', '##.###.###/####-##')",
+            "INSERT INTO GRUPO VALUES (7, 'DIRF RRA', '901')",
+            "INSERT INTO CDRETIR VALUES ('0561', 'TRABALHO ASSALARIADO'), ('1889', 'RRA')",
             "INSERT INTO PARAMETRO_EMPRESA VALUES ('901', 25, '1')",
             "INSERT INTO PARAMETRO_FILIAL VALUES ('901', 1, 14, '1')",
             "INSERT INTO RUBRICA_FIXA VALUES ('901', 51, '2010-01-01', '1', 189.59)",
@@ -43,7 +46,9 @@ Public Class DirfRRATests
         Sessao.Executa(
             "UPDATE EMPRESA SET empTipoEmpresa = NULL WHERE empCodEmpresa = '901'",
             "UPDATE FILIAL SET filTelefone = NULL, filHabilitado = 1 WHERE filCodEmpresa = '901'",
-            "DELETE FROM MASCARA_EDICAO WHERE masNroCampo = 6",
+            "DELETE FROM MASCARA_EDICAO WHERE masNroCampo IN (4, 6)",
+            "DELETE FROM CDRETIR WHERE cadCodDetAssunto IN ('0561', '1889')",
+            "DELETE FROM GRUPO WHERE grpCodEmpresa = '901'",
             "DELETE FROM PARAMETRO_EMPRESA WHERE parEmpCodEmpresa = '901'",
             "DELETE FROM PARAMETRO_FILIAL WHERE parFilCodEmpresa = '901'",
             "DELETE FROM RUBRICA_FIXA WHERE rfxCodEmpresa = '901'",
@@ -64,10 +69,15 @@ Public Class DirfRRATests
         File.Delete(Arq)
     End Sub
 
-    ' Opens the form from the main window's menu, fills the fields a user must fill and clicks Gerar.
-    Private Function Gera(d As Dialogos) As f76Dirf2018RRA
+    ' Opens the form from the main window's menu.
+    Private Shared Function Abre() As f76Dirf2018RRA
         FMDI.mnuRAOpc(3).PerformClick()
-        Dim f = Application.OpenForms.OfType(Of f76Dirf2018RRA).Single()
+        Return Application.OpenForms.OfType(Of f76Dirf2018RRA).Single()
+    End Function
+
+    ' Opens the form and fills the fields a user must fill.
+    Private Function Preenchido(d As Dialogos) As f76Dirf2018RRA
+        Dim f = Abre()
         f.txeAnoRef.Focus()
         f.txeAnoRef.Text = "2018"
         f.txNomeResp.Focus()
@@ -75,9 +85,14 @@ Public Class DirfRRATests
         f.txeCPF.Text = "11144477735"
         f.txTel.Text = "11-55556666"
         f.txeCpfRespEst.Text = "11144477735"
-        f.txVal.Text = "1903.98"
-        f.txValAnualMinimo.Text = "28559.70"
+        f.txVal.Text = "1903,98"
+        f.txValAnualMinimo.Text = "28559,70"
         d.Arquivo = Arq
+        Return f
+    End Function
+
+    Private Function Gera(d As Dialogos) As f76Dirf2018RRA
+        Dim f = Preenchido(d)
         f.cmdGera.PerformClick()
         Return f
     End Function
@@ -130,6 +145,66 @@ Public Class DirfRRATests
         Assert.Contains("BPFDEC|52998224725|JOSE ORDINARIO||S|N|", linhas)
         Assert.DoesNotContain(linhas, Function(l) l.StartsWith("RRA|") OrElse l.Contains("39053344705"))
         Assert.Equal("0", Linha("SELECT count(*) FROM DIRF_RRA"))
+    End Sub
+
+    ' Espelho DIRF RRA: code 1889 picked from its list, one beneficiary by CPF; then the PJ statement opens.
+    <Fact>
+    Public Sub EspelhoImprimeRresrrDeUmBeneficiario()
+        Dim rel = Path.Combine(Path.GetTempPath(), "rresrr_o.txt")
+        File.Delete(rel)
+        Dim f = Abre()
+        f.cmdRelEsp.PerformClick()
+        Dim m = Application.OpenForms.OfType(Of f76DirfEspRRAImp).Single()
+        Using d As New Dialogos
+            d.OutraJanela = Function(j)
+                                Dim l = j.Controls.OfType(Of ListView).Single()
+                                l.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "1889").Selected = True
+                                j.AcceptButton.PerformClick()
+                                Return True
+                            End Function
+            m.optOpc(2).PerformClick()
+            m.cbFilial.SelectedIndex = 0
+            m.txeIdentificacao.Focus()
+            m.txeIdentificacao.Text = "39053344705"
+            m.cmdPLst.PerformClick()
+            CType(m.CRTBAR1.Controls(0), ToolStrip).Items("IMPRIME").PerformClick()
+            m.Close()
+            f.cmdComprovPJ.PerformClick()
+            Application.OpenForms.OfType(Of f77ComprovPJImp).Single().Close()
+            f.Close()
+            Assert.Empty(d.Vistas)
+        End Using
+        Dim texto = File.ReadAllText(rel)
+        Assert.Contains("{DIRF_RRA.drfCodEmpresa} = '901' AND {DIRF_RRA.drfNroFilial} = 1 AND {DIRF_RRA.drfIdentificacao} = '39053344705'", texto)
+    End Sub
+
+    ' Grupo selecionado needs a group from its list; a declaration other than the normal one needs
+    ' the event date, which goes into the declarant's record.
+    <Fact>
+    Public Sub GrupoDaListaEDataDoEvento()
+        Using d As New Dialogos
+            d.OutraJanela = Function(j)
+                                j.Controls.OfType(Of ListView).Single().Items(0).Selected = True
+                                j.AcceptButton.PerformClick()
+                                Return True
+                            End Function
+            Dim f = Preenchido(d)
+            f.opSitDecl(2).PerformClick()
+            Assert.True(f.txeDataEvento.Enabled)
+            f.opGrupo(1).PerformClick()
+            f.cmdGera.PerformClick()
+            f.cmdPLst(4).PerformClick()
+            Assert.Equal("DIRF RRA", f.txDenomGrupo.Text)
+            f.cmdGera.PerformClick()
+            Assert.False(File.Exists(Arq))
+            f.txeDataEvento.Text = "15032018"
+            f.cmdGera.PerformClick()
+            f.Close()
+            Assert.Equal({"Crítica: Conteúdo inválido ou não informado.", "Crítica: Data inválida."}, d.Vistas)
+        End Using
+        Dim linhas = File.ReadAllLines(Arq)
+        Assert.Equal("DECPJ|11222333000181|EMPRESA DE TESTE|0|11144477735|N|N|N|N|N|N|N|S|20180315|", linhas(2))
+        Assert.Contains("RRA|1|00012345620175020001|1|12345678000195|ADVOGADOS ASSOCIADOS|150000|", linhas)
     End Sub
 
 End Class
