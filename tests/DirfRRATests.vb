@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports RotAnu.CR77LibView
 
 ' DIRF com RRA (Rotinas Anuais › DIRF em Meio Magnético – Contempla RRA, f76Dirf2018RRA): a year's
-' payroll of company 901 with an ordinary employee (9101), an accumulated-income (RRA) payment of 24
-' months with judicial expenses (9102) and a small exempt payment (9103).
+' payroll of company 901 with an ordinary employee with other exempt income (9101), an accumulated-income
+' (RRA) payment of 24 months with judicial expenses and alimony to a son (9102) and a small payment (9103).
 Public Class DirfRRATests
     Implements IDisposable
 
@@ -23,7 +23,9 @@ Public Class DirfRRATests
             "INSERT INTO RUBRICA_FIXA VALUES ('901', 51, '2010-01-01', '1', 189.59)",
             "INSERT INTO GRUPAMENTO (gsgCodEmpresa, gsgCodGrupo, gsgCodSubGrupo, gsgDenomGrupamento) VALUES ('901', 7, 508, 'OUTROS ISENTOS')",
             "INSERT INTO GRUPAMENTO (gsgCodEmpresa, gsgCodGrupo, gsgCodGrupamento, gsgReserva) VALUES ('000', 7, '801', '1889#1#00012345620175020001#1#12345678000195#ADVOGADOS ASSOCIADOS#RECLAMATORIA TRABALHISTA#1500,00')",
-            "INSERT INTO GRUPAMENTO_RUBRICA SELECT s, 1, 1, '901', 7, s FROM unnest(ARRAY[201, 203, 801, 811, 841, 861]) s",
+            "INSERT INTO GRUPAMENTO_RUBRICA SELECT s, 1, 1, '901', 7, s FROM unnest(ARRAY[201, 203, 508, 801, 811, 831, 841, 861]) s",
+            "INSERT INTO DEPENDENTE VALUES (9102, 1, 1, 'F', 0, '71428793860', 'FILHO DA MARIA', '2010-05-03')",
+            "INSERT INTO TIPO_DEPEND VALUES ('3', 'F')",
             "INSERT INTO TIPO_PESSOA (tppCodTipoPessoa, tppCodRetencao, tppTipoFisJur) VALUES ('01', '0561', 1)",
             "INSERT INTO TIPOFOLHA (tflCodFolha, tflCodEmpresa, tflTipoFolha) VALUES ('0001', '901', 1)",
             "INSERT INTO PESSOA_PESS (pesCodPessoa, pesNomeExtenso) VALUES (9101, 'JOSE ORDINARIO'), (9102, 'MARIA RECLAMANTE'), (9103, 'ANA ISENTA')",
@@ -34,8 +36,8 @@ Public Class DirfRRATests
             "SELECT '901', '01', '0001', 9101, make_date(2018, m, 5), 201800 + m, '1', DATE '2018-01-01', 1, 1, 0 FROM generate_series(1, 12) m UNION ALL " &
             "SELECT '901', '01', '0001', p, DATE '2018-06-20', 201806, '1', DATE '2018-01-01', 1, 1, 0 FROM unnest(ARRAY[9102, 9103]) p",
             "INSERT INTO FICHAFINANC_DETALHE (finCodPessoa, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finCodigoRubrica, finValorMonetario) " &
-            "SELECT 9101, 201800 + m, '1', '0001', DATE '2018-01-01', 1, r, v FROM generate_series(1, 12) m, (VALUES (201, 5000.00), (203, 450.50)) x(r, v) UNION ALL " &
-            "SELECT p, 201806, '1', '0001', DATE '2018-01-01', 1, r, v FROM (VALUES (9102, 801, 24), (9102, 811, 30000.00), (9102, 841, 2100.00), (9102, 861, 3000.00), (9103, 201, 1000.00)) x(p, r, v)")
+            "SELECT 9101, 201800 + m, '1', '0001', DATE '2018-01-01', 1, r, v FROM generate_series(1, 12) m, (VALUES (201, 5000.00), (203, 450.50)) x(r, v) UNION ALL SELECT 9101, 201812, '1', '0001', DATE '2018-01-01', 1, 508, 30000.00 UNION ALL " &
+            "SELECT p, 201806, '1', '0001', DATE '2018-01-01', 1, r, v FROM (VALUES (9102, 801, 24), (9102, 811, 30000.00), (9102, 831, 1000.00), (9102, 841, 2100.00), (9102, 861, 3000.00), (9103, 201, 1000.00)) x(p, r, v)")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -56,6 +58,8 @@ Public Class DirfRRATests
             "DELETE FROM GRUPAMENTO_RUBRICA WHERE grrCodEmpresa = '901'",
             "DELETE FROM TIPO_PESSOA WHERE tppCodTipoPessoa = '01'",
             "DELETE FROM TIPOFOLHA WHERE tflCodEmpresa = '901'",
+            "DELETE FROM DEPENDENTE WHERE depCodPessoa = 9102",
+            "DELETE FROM TIPO_DEPEND WHERE tdpTipoDepend = 'F'",
             "DELETE FROM PESSOA_PESS WHERE pesCodPessoa IN (9101, 9102, 9103)",
             "DELETE FROM PESSOA_FISICA WHERE pfiCodPessoa IN (9101, 9102, 9103)",
             "DELETE FROM PESSOA_FUNC WHERE pfuCodPessoa IN (9101, 9102, 9103)",
@@ -118,17 +122,21 @@ Public Class DirfRRATests
                       "BPFDEC|52998224725|JOSE ORDINARIO||S|N|",
                       "RTRT|500000|500000|500000|500000|500000|500000|500000|500000|500000|500000|500000|500000||",
                       "RTIRF|45050|45050|45050|45050|45050|45050|45050|45050|45050|45050|45050|45050||",
+                      "RIO|3000000|OUTROS ISENTOS|",
                       "RRA|1|00012345620175020001|1|12345678000195|ADVOGADOS ASSOCIADOS|150000|",
                       "IDREC|1889|",
                       "BPFRRA|39053344705|MARIA RECLAMANTE|RECLAMATORIA TRABALHISTA||S|",
                       "RTRT||||||3000000||||||||",
                       "RTIRF||||||210000||||||||",
+                      "INFPA|71428793860|20100503|FILHO DA MARIA|3|",
+                      "RTPA||||||100000||||||||",
                       "DAJUD||||||300000||||||||",
                       "QTMESES||||||240|||||||",
                       "FIMDirf|"}, File.ReadAllLines(Arq))
         Assert.Equal("1889|1|9102|2|1|1|00012345620175020001|1|12345678000195|ADVOGADOS ASSOCIADOS|RECLAMATORIA TRABALHISTA|30000|2100|3000|24|1500",
                      Linha("SELECT drfCodRetencao, drfNroFilial, drfCodPessoa, drfNroMatrExterno, drfNrRRA, drfDeclPagador, drfNroProcesso, drfIdTpAdv, drfInscrAdv, drfNomeAdv, drfNatureza, " &
                            "drfRTRT06::float8, drfRTIRF06::float8, drfDAJUD06::float8, drfQTMESES06::float8, drfVrPgAdv::float8 FROM DIRF_RRA WHERE drfIdentificacao = '39053344705'"))
+        Assert.Equal("1889|3|1|71428793860|1000", Linha("SELECT drfCodRetencao, drfTpDet, drfNrRRA, drfDepCPF, drfRTPA06::float8 FROM DIRF_DETALHE"))
         Assert.Equal("2", Linha("SELECT count(*) FROM DIRF WHERE drfCodRetencao = '0561' AND drfIdentificacao IN ('39053344705', '52998224725')"))
         Assert.Equal("60000|5406", Linha("SELECT drfRend14::float8, drfIR14::float8 FROM DIRF WHERE drfIdentificacao = '52998224725'"))
     End Sub
