@@ -125,7 +125,7 @@ Namespace VBLibrary
             End Get
         End Property
 
-        ' VB6 Show: 1 is modal; 0 is modeless, inside the shown MDI form when MDIChild is set.
+        ' VB6 Show: 1 is modal; 0 is modeless, inside the open MDI form when MDIChild is set.
         Public Overloads Sub Show(ByVal modal As Integer, Optional ByVal owner As Object = Nothing)
             If IsDisposed Then Return
             If modal = 1 Then
@@ -133,7 +133,7 @@ Namespace VBLibrary
                 If mUnloaded Then Dispose()
                 Return
             End If
-            If MDIChild AndAlso MdiParent Is Nothing AndAlso VB6MdiForm.Current IsNot Nothing AndAlso VB6MdiForm.Current.Visible Then MdiParent = VB6MdiForm.Current
+            If MDIChild AndAlso MdiParent Is Nothing AndAlso VB6MdiForm.Current IsNot Nothing AndAlso Not VB6MdiForm.Current.IsDisposed Then MdiParent = VB6MdiForm.Current
             MyBase.Show()
             If IsDisposed Then Return
             MyBase.Activate()
