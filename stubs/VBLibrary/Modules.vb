@@ -339,10 +339,8 @@ Namespace VBLibrary
         End Function
 
         ' The program was written for pt-BR regional settings: dates, numbers and VB conversions
-        ' follow them, on every thread.
+        ' follow them.
         Public Sub InitializeLibrary()
-            CultureInfo.DefaultThreadCurrentCulture = PtBR
-            CultureInfo.DefaultThreadCurrentUICulture = PtBR
             Threading.Thread.CurrentThread.CurrentCulture = PtBR
             Threading.Thread.CurrentThread.CurrentUICulture = PtBR
         End Sub
