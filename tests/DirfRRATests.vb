@@ -14,7 +14,7 @@ Public Class DirfRRATests
         Limpa()
         Sessao.Executa(
             "UPDATE EMPRESA SET empTipoEmpresa = '1' WHERE empCodEmpresa = '901'",
-            "UPDATE FILIAL SET filTelefone = '11-33334444', filHabilitado = 0 WHERE filCodEmpresa = '901'",
+            "UPDATE FILIAL SET filTelefone = '11-33334444' WHERE filCodEmpresa = '901'",
             "INSERT INTO MASCARA_EDICAO VALUES (6, 'global', '@@@.@@@.@@@-@@', '###.###.###-##'), (4, 'global', '@@.@@@.@@@/@@@@-@@', '##.###.###/####-##')",
             "INSERT INTO GRUPO VALUES (7, 'DIRF RRA', '901')",
             "INSERT INTO CDRETIR VALUES ('0561', 'TRABALHO ASSALARIADO'), ('1889', 'RRA')",
@@ -41,13 +41,16 @@ Public Class DirfRRATests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each j In Application.OpenForms.OfType(Of Form).Where(Function(x) TypeOf x Is f76Dirf2018RRA OrElse TypeOf x Is f76DirfEspRRAImp OrElse TypeOf x Is f77ComprovPJImp).ToList()
+            j.Close()
+        Next
         Limpa()
     End Sub
 
     Private Sub Limpa()
         Sessao.Executa(
             "UPDATE EMPRESA SET empTipoEmpresa = NULL WHERE empCodEmpresa = '901'",
-            "UPDATE FILIAL SET filTelefone = NULL, filHabilitado = 1 WHERE filCodEmpresa = '901'",
+            "UPDATE FILIAL SET filTelefone = NULL WHERE filCodEmpresa = '901'",
             "DELETE FROM MASCARA_EDICAO WHERE masNroCampo IN (4, 6)",
             "DELETE FROM CDRETIR WHERE cadCodDetAssunto IN ('0561', '1889')",
             "DELETE FROM GRUPO WHERE grpCodEmpresa = '901'",
