@@ -785,6 +785,8 @@ Namespace VBLibrary
                 End If
                 d.Title = DialogTitle
                 d.Filter = If(Filter.Contains("|"), Filter, If(Filter = "", "*.*|*.*", Filter & "|" & Filter))
+                ' VB6 adds no extension of its own (its DefaultExt is never set here).
+                d.AddExtension = False
                 d.FileName = FileName
                 d.InitialDirectory = InitDir
                 If d.ShowDialog(ParentForm) = DialogResult.OK Then
