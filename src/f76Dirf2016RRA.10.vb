@@ -208,7 +208,7 @@ Partial Class f76Dirf2016RRA
                 oDrfDet.FltrNrRRA = 1
 
                 oDrfDet.TotalSet = True
-                ' If Retorno is not ACA_SUCESSO right after MontaSet, no INFPA or RTPA/ESPA line
+                ' If Retorno is not 0 right after MontaSet, no INFPA or RTPA/ESPA line
                 ' is written even though RTPA14 is nonzero.
                 oDrfDet.MontaSet()
                 'Monta Detalhes do Reg 02
