@@ -29,7 +29,7 @@ Public Module Sessao
                 "DELETE FROM EMPRESA WHERE empCodEmpresa = '" & Empresa & "'",
                 "INSERT INTO EMPRESA (empCodEmpresa, empRazaoSocial) VALUES ('" & Empresa & "', 'EMPRESA DE TESTE')",
                 "DELETE FROM FILIAL WHERE filCodEmpresa = '" & Empresa & "'",
-                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 1, '11222333000181')")
+                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 0, '11222333000181')")
         Assert.True(CR_f77Login(False, False, ""), "login")
         Assert.True(CR_f77BootUp(), "boot-up")
         CR77LibView.CR_s76SetMDI(New MDIRotAnual)

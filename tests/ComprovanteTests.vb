@@ -1,0 +1,147 @@
+Imports System.Windows.Forms
+Imports RotAnu.CR77LibLogin
+
+' Jobs 6 and 7: the income and withholding statements (Rotinas Anuais › Comprovante … Padrão / … Contempla RRA),
+' opened from the main window's menu, run by IMPRIME. Test data: year 2023 of company 901, retention code 0561,
+' rubric group 6; two employees (ANA with a dependant and a health plan, CARLOS) and one external beneficiary.
+Public Class ComprovanteTests
+    Implements IDisposable
+
+    Private Const Emp As String = Sessao.Empresa
+
+    Public Sub New()
+        Sessao.Inicia()
+        Dispose()
+        Sessao.Executa(
+            "INSERT INTO MASCARA_EDICAO VALUES (4, 'global', '@@\-@@@', '##-###'), (6, 'global', '@@@.@@@.@@@\-@@', '###.###.###-##')",
+            "INSERT INTO TIPO_PESSOA (tppCodTipoPessoa, tppCodRetencao, tppTipoFisJur) VALUES ('CR', '0561', 1)",
+            "INSERT INTO TIPOFOLHA (tflCodFolha, tflCodEmpresa, tflTipoFolha) VALUES ('CR01', '" & Emp & "', 1)",
+            "INSERT INTO RUBRICA_FIXA VALUES ('" & Emp & "', 51, '2020-01-01', '1', 189.59)",
+            "INSERT INTO GRUPAMENTO VALUES ('" & Emp & "', 6, 401, '001', 'Total dos rendimentos', ''), ('" & Emp & "', 6, 402, '000', 'Previdência oficial', ''), " &
+                "('" & Emp & "', 6, 405, '000', 'Dependentes', ''), ('" & Emp & "', 6, 406, '001', 'Imposto retido', ''), " &
+                "('" & Emp & "', 6, 601, '000', '13º salário', ''), ('" & Emp & "', 6, 602, '000', 'IRRF sobre 13º', '')",
+            "INSERT INTO GRUPAMENTO_RUBRICA VALUES (401, 1, 1, '" & Emp & "', 6, 1), (402, 1, 1, '" & Emp & "', 6, 2), (406, 1, 1, '" & Emp & "', 6, 3), " &
+                "(601, 1, 1, '" & Emp & "', 6, 4), (602, 1, 1, '" & Emp & "', 6, 5)",
+            "INSERT INTO PRESTADOR_BENEFICIO VALUES ('33444555000166', 'P1', '" & Emp & "', 'SAUDE LTDA', '')",
+            "INSERT INTO EMPRESA_DESCRITOR VALUES ('" & Emp & "', '" & Emp & "', '" & Emp & "')",
+            "INSERT INTO DEPENDENTE (depCodPessoa, depBenefPenJudic, depNroDepend, depCPFNumeroDigito, depNomeDepend) VALUES (90101, 0, 1, '33333333333', 'BIA')",
+            "INSERT INTO BENEF_EXT_HEADER VALUES ('" & Emp & "', 2023, 1, '0561', 7, 'EDU EXTERNO', 1, '44444444444', '')",
+            "INSERT INTO BENEF_EXT_DETALHE VALUES ('" & Emp & "', 2023, 1, '0561', 7, 3, 1, 1500), ('" & Emp & "', 2023, 1, '0561', 7, 3, 3, 22.5), ('" & Emp & "', 2023, 1, '0561', 7, 4, 1, 1500)")
+        Pessoa(90101, "ANA", "11111111111")
+        Pessoa(90102, "CARLOS", "22222222222")
+        ' ANA: January and February salaries, the 13th in December, one dependant for IRRF; CARLOS: March
+        Folha(90101, 202301, "2023-01-31", 1, 1, 3000, 2, 300, 3, 100)
+        Folha(90101, 202302, "2023-02-28", 1, 1, 3000, 2, 300, 3, 100)
+        Folha(90101, 202313, "2023-12-20", 1, 4, 3000, 5, 50)
+        Folha(90102, 202303, "2023-03-31", 0, 1, 2000, 2, 150)
+        Sessao.Executa("INSERT INTO FICHAFINANC_DETALHE_BENEF (finCodFornecedor, finBenefCPFTitular, finBenefCPF, finBenefDataNascimento, finCodPessoa, finNroDependente, finValorMonetario, finVlrCoparticipacao, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finDataPagto) VALUES " &
+            "('P1', '11111111111', '11111111111', '1980-01-01', 90101, 0, 200, 20, 202301, '01', 'CR01', '2023-01-01', 1, '2023-01-31'), " &
+            "('P1', '11111111111', '33333333333', '2015-05-10', 90101, 1, 100, 0, 202301, '01', 'CR01', '2023-01-01', 1, '2023-01-31')")
+    End Sub
+
+    Private Sub Pessoa(cod As Integer, nome As String, cpf As String)
+        Sessao.Executa(
+            "INSERT INTO MATRICULA_EXTERNA VALUES (" & cod & ", '1', '" & Emp & "', 1, " & cod Mod 1000 & ", '" & nome & "')",
+            "INSERT INTO PESSOA_FISICA (pfiCodPessoa, pfiCPFNumeroDigito) VALUES (" & cod & ", '" & cpf & "')",
+            "INSERT INTO PESSOA_PESS VALUES (" & cod & ", 'CR', " & cod Mod 1000 & ", '" & nome & "')",
+            "INSERT INTO PESSOA_FUNC (pfuCodPessoa, pfuDtInicioContrato) VALUES (" & cod & ", '2020-01-01')")
+    End Sub
+
+    ' One payroll (header and rubric values: rubric, value, rubric, value ...).
+    Private Sub Folha(cod As Integer, compet As Integer, pagto As String, dep As Integer, ParamArray rubricas As Double())
+        Sessao.Executa("INSERT INTO FICHAFINANC_HEADER (fihCodEmpresa, fihTipoPessoa, fihTipoFolhaSecund, fihCodPessoa, fihDataPagto, fihDataCompet, fihTipoFolha, fihDtInicVigencia, fihCaracFolha, fihNroFilial, fihNroMatrExterno, fihDepIRRF, fihCodAgrupMatr) " &
+            "VALUES ('" & Emp & "', 'CR', 'CR01', " & cod & ", '" & pagto & "', " & compet & ", '01', '2023-01-01', 1, 1, " & cod Mod 1000 & ", " & dep & ", '1')")
+        For i = 0 To rubricas.Length - 1 Step 2
+            Sessao.Executa("INSERT INTO FICHAFINANC_DETALHE VALUES (" & Str(rubricas(i + 1)) & ", " & cod & ", " & compet & ", '01', 'CR01', '2023-01-01', 1, " & rubricas(i) & ", 0)")
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Sessao.Executa(
+            "DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global' AND masNroCampo IN (4, 6)",
+            "DELETE FROM TIPO_PESSOA WHERE tppCodTipoPessoa = 'CR'",
+            "DELETE FROM TIPOFOLHA WHERE tflCodEmpresa = '" & Emp & "'",
+            "DELETE FROM RUBRICA_FIXA WHERE rfxCodEmpresa = '" & Emp & "'",
+            "DELETE FROM GRUPAMENTO WHERE gsgCodEmpresa = '" & Emp & "'",
+            "DELETE FROM GRUPAMENTO_RUBRICA WHERE grrCodEmpresa = '" & Emp & "'",
+            "DELETE FROM PRESTADOR_BENEFICIO WHERE prsCodEmpresa = '" & Emp & "'",
+            "DELETE FROM EMPRESA_DESCRITOR WHERE dcrCodEmpresa = '" & Emp & "'",
+            "DELETE FROM DEPENDENTE WHERE depCodPessoa BETWEEN 90100 AND 90199",
+            "DELETE FROM BENEF_EXT_HEADER WHERE behCodEmpresa = '" & Emp & "'",
+            "DELETE FROM BENEF_EXT_DETALHE WHERE bedCodEmpresa = '" & Emp & "'",
+            "DELETE FROM MATRICULA_EXTERNA WHERE mteCodEmpresa = '" & Emp & "'",
+            "DELETE FROM PESSOA_FISICA WHERE pfiCodPessoa BETWEEN 90100 AND 90199",
+            "DELETE FROM PESSOA_PESS WHERE pesCodPessoa BETWEEN 90100 AND 90199",
+            "DELETE FROM PESSOA_FUNC WHERE pfuCodPessoa BETWEEN 90100 AND 90199",
+            "DELETE FROM FICHAFINANC_HEADER WHERE fihCodEmpresa = '" & Emp & "'",
+            "DELETE FROM FICHAFINANC_DETALHE WHERE finCodPessoa BETWEEN 90100 AND 90199",
+            "DELETE FROM FICHAFINANC_DETALHE_BENEF WHERE finCodPessoa BETWEEN 90100 AND 90199",
+            "DELETE FROM COMPR_REND_PAGOS WHERE cprCodEmpresa = '" & Emp & "'",
+            "DELETE FROM COMPR_REND_PAGOS_RRA WHERE cprCodEmpresa = '" & Emp & "'",
+            "DELETE FROM COMPR_REND_OCORR WHERE cpoCodEmpresa = '" & Emp & "'")
+    End Sub
+
+    ' Opens the job from the main window's menu (Rotinas Anuais, item indice), fills the form, clicks IMPRIME
+    ' and closes it with SAI; returns the messages shown.
+    Private Function Imprime(indice As Short, preenche As Action(Of Object)) As List(Of String)
+        Using d As New Dialogos
+            CR77LibView.FMDI.mnuRAOpc(indice).PerformClick()
+            Dim f As Object = Application.OpenForms.Cast(Of Form).Last()
+            f.txeAnoRef.Text = "2023"
+            f.txeDtEmissao.Text = "28/02/2024"
+            f.txCdRetIR.Text = "0561"
+            f.txNomFuncResp.Text = "ZECA"
+            preenche(f)
+            Dim barra As ToolStrip = f.CRTBAR1.Controls(0)
+            barra.Items("IMPRIME").PerformClick()
+            barra.Items("SAI").PerformClick()
+            Return d.Vistas
+        End Using
+    End Function
+
+    ' The report stand-in's text file for a report (the program names the report <name>_o).
+    Private Function Relatorio(nome As String) As String
+        Return Path.Combine(Path.GetTempPath(), nome & "_o.txt")
+    End Function
+
+    ' The statement rows: "CPF group/subgroup value [deduction] name".
+    Private Function Linhas() As List(Of String)
+        Dim l As New List(Of String)
+        Dim rs = HSIS.BDConexao.Execute("SELECT * FROM COMPR_REND_PAGOS WHERE cprCodEmpresa = '" & Emp & "' ORDER BY cprCPF, cprCodGrupo, cprCodSubGrupo")
+        Do While Not rs.EOF
+            l.Add(rs("cprCPF").Value & " " & rs("cprCodGrupo").Value & "/" & rs("cprCodSubGrupo").Value & " " & Format(rs("cprValor").Value, "0.00") &
+                  If(rs("cprDedDep").Value <> 0, " [" & Format(rs("cprDedDep").Value, "0.00") & "]", "") & " " & rs("cprNomeSubGrupo").Value)
+            rs.MoveNext()
+        Loop
+        Return l
+    End Function
+
+    <Fact>
+    Public Sub PadraoGravaOsComprovantesDosColaboradoresEDoBeneficiarioExternoEImprimeRrcprd()
+        File.Delete(Relatorio("rrcprd"))
+        Dim vistas = Imprime(5, Sub(f) f.chkIdPlanoPrivAssistSaude.Value = 1)
+        Assert.Empty(vistas)
+        Assert.Equal({
+            "11111111111 6/401 6000,00 Total dos rendimentos",
+            "11111111111 6/402 600,00 Previdência oficial",
+            "11111111111 6/405 379,18 Dependentes",
+            "11111111111 6/406 200,00 Imposto retido",
+            "11111111111 6/601 2810,41 [189,59] 13º salário",
+            "11111111111 6/602 50,00 IRRF sobre 13º",
+            "11111111111 998/1 220,00 [1,00] SAUDE LTDA  CNPJ: 33.444.555/0001-66   ANA  CPF: 111.111.111-11",
+            "11111111111 998/2 100,00 [1,00] SAUDE LTDA  CNPJ: 33.444.555/0001-66   BIA  CPF: 333.333.333-33",
+            "22222222222 6/401 2000,00 Total dos rendimentos",
+            "22222222222 6/402 150,00 Previdência oficial",
+            "22222222222 6/406 0,00 Imposto retido"}, Linhas())
+        Dim rel = File.ReadAllText(Relatorio("rrcprd"))
+        Assert.Contains("Seleção:  {COMPR_REND_PAGOS.cprCodRetencao} = '0561'  And {COMPR_REND_PAGOS.cprCodEmpresa} = '901'", rel)
+        Assert.Contains("AnoBase= '2023'", rel)
+
+        vistas = Imprime(5, Sub(f) f.opBenImp(1).Value = True)
+        Assert.Empty(vistas)
+        Assert.Equal({
+            "44444444444 6/401 3000,00 Total dos rendimentos",
+            "44444444444 6/406 22,50 Imposto retido"}, Linhas())
+    End Sub
+
+End Class
