@@ -39,7 +39,7 @@ CREATE TABLE FICHAFINANC_HEADER (
     fihNroFilial INTEGER, fihNroMatrExterno INTEGER, fihCodGRPS INTEGER, fihCodCargo VARCHAR, fihSalario NUMERIC,
     fihCodLotacao VARCHAR, fihDepIRRF INTEGER, fihCodAgrupMatr VARCHAR, fihCodSindicato VARCHAR,
     fihCodHorario VARCHAR, fihHorasDia NUMERIC, fihTipoSalario VARCHAR, fihDepSalFamilia INTEGER,
-    fihDtFimVigencia DATE, fihCodMaoObra VARCHAR, fihCodRecebimento VARCHAR);
+    fihDtFimVigencia DATE, fihCodMaoObra VARCHAR, fihCodRecebimento VARCHAR, fihNomeExtenso VARCHAR);
 CREATE TABLE FICHAFINANC_DETALHE (
     finValorMonetario NUMERIC, finCodPessoa INTEGER, finDataCompet INTEGER, finTipoFolha VARCHAR,
     finTipoFolhaSecund VARCHAR, finDtInicVigencia DATE, finCaracFolha INTEGER, finCodigoRubrica INTEGER,

@@ -82,9 +82,17 @@ Public Class ComprovanteTests
     End Sub
 
     ' Opens the job from the main window's menu (Rotinas Anuais, item indice), fills the form, clicks IMPRIME
-    ' and closes it with SAI; returns the messages shown.
-    Private Function Imprime(indice As Short, preenche As Action(Of Object)) As List(Of String)
+    ' and closes it with SAI; returns the messages shown. A pick list opened meanwhile gets the row whose first
+    ' column is the next of escolhas.
+    Private Function Imprime(indice As Short, preenche As Action(Of Object), ParamArray escolhas As String()) As List(Of String)
+        Dim fila As New Queue(Of String)(escolhas)
         Using d As New Dialogos
+            d.OutraJanela = Function(j)
+                                Dim l = j.Controls.OfType(Of ListView).Single()
+                                l.Items.Cast(Of ListViewItem).First(Function(i) i.Text = fila.Dequeue()).Selected = True
+                                j.DialogResult = DialogResult.OK
+                                Return True
+                            End Function
             CR77LibView.FMDI.mnuRAOpc(indice).PerformClick()
             Dim f As Object = Application.OpenForms.Cast(Of Form).Last()
             f.txeAnoRef.Text = "2023"
@@ -142,6 +150,50 @@ Public Class ComprovanteTests
         Assert.Equal({
             "44444444444 6/401 3000,00 Total dos rendimentos",
             "44444444444 6/406 22,50 Imposto retido"}, Linhas())
+    End Sub
+
+    ' The pick lists (retention code by its button, the registration by Enter in its box) choose the code and
+    ' the one collaborator; processing by branch forces the original CNPJ.
+    <Fact>
+    Public Sub ListasEscolhemCodigoEMatriculaEFilialEmpresaUsaOCNPJOriginal()
+        Sessao.Executa("INSERT INTO CDRETIR VALUES ('0561', 'Trabalho assalariado'), ('0588', 'Trabalho sem vínculo')",
+            "INSERT INTO COMPR_REND_PAGOS (cprCodEmpresa, cprNroFilial, cprCodRetencao, cprCPF, cprCodPessoa, cprCodGrupo, cprCodSubGrupo, cprValor, cprDedDep, cprNomeSubGrupo) VALUES " &
+            "('" & Emp & "', 1, '0561', '22222222222', 90102, 6, 401, 999, 0, 'antigo'), ('" & Emp & "', 1, '0561', '11111111111', 90101, 6, 401, 1, 0, 'antigo')")
+        Dim unifica As Boolean = True, outra As Boolean = True
+        Try
+            File.Delete(Relatorio("rrcprd"))
+            Dim vistas = Imprime(5, Sub(f)
+                                        f.txCdRetIR.Text = ""
+                                        f.cmdPLst(1).PerformClick()
+                                        f.txNroMatric.Text = "102"
+                                        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.txNroMatric, {New KeyPressEventArgs(ChrW(13))})
+                                        f.opTpProc(1).PerformClick()
+                                        unifica = f.chkUnifCompr.Enabled Or f.chkUnifCompr.Value <> 0
+                                        outra = f.opIdFilial(1).Enabled Or Not f.opIdFilial(0).Value
+                                    End Sub, "0561", "90102")
+            Assert.Empty(vistas)
+        Finally
+            Sessao.Executa("DELETE FROM CDRETIR WHERE cadCodDetAssunto IN ('0561', '0588')")
+        End Try
+        Assert.False(unifica)
+        Assert.False(outra)
+        Assert.Equal({"11111111111 6/401 1,00 antigo", "22222222222 6/401 2000,00 Total dos rendimentos", "22222222222 6/402 150,00 Previdência oficial",
+                      "22222222222 6/406 0,00 Imposto retido"}, Linhas())
+        Dim rs = HSIS.BDConexao.Execute("SELECT DISTINCT cprNroFilialCentral FROM COMPR_REND_PAGOS WHERE cprCPF = '22222222222'")
+        Assert.Equal(1, CInt(rs("cprNroFilialCentral").Value))
+        Dim rel = File.ReadAllText(Relatorio("rrcprd"))
+        Assert.Contains("AND ({COMPR_REND_PAGOS.cprCodPessoa} = 90102 OR {COMPR_REND_PAGOS.cprCPF} = '22222222222')", rel)
+        Assert.Contains("NatRend= '0561 - Trabalho assalariado'", rel)
+        Assert.Contains("IdFilial= 2", rel)
+    End Sub
+
+    ' A year with no payroll, or none given, stops with the program's message, and nothing is printed.
+    <Fact>
+    Public Sub AnoSemFolhaOuSemAnoParaComAMensagem()
+        File.Delete(Relatorio("rrcprd"))
+        Assert.Equal({"Crítica (Empresa 901): Não há registros para processar."}, Imprime(5, Sub(f) f.txeAnoRef.Text = "2022"))
+        Assert.Equal({"Crítica: Conteúdo inválido ou não informado."}, Imprime(5, Sub(f) f.txeAnoRef.Text = ""))
+        Assert.False(File.Exists(Relatorio("rrcprd")))
     End Sub
 
 End Class

@@ -11,9 +11,10 @@ Public Module Sessao
     Private mIniciada As Boolean
 
     Public Sub Inicia()
+        ' the program's regional settings, on whichever thread the test runs
+        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         If mIniciada Then Return
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "rotanu-testes-registro"))
-        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         HSIS.NroModulo = 13
         HSIS.NroChaveModKey = 0
         HSIS.VERSAO = VisualBasic6_Support.App6.Major & "." & VisualBasic6_Support.App6.Minor
