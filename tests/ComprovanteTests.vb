@@ -62,7 +62,7 @@ Public Class ComprovanteTests
             "DELETE FROM TIPO_PESSOA WHERE tppCodTipoPessoa = 'CR'",
             "DELETE FROM TIPOFOLHA WHERE tflCodEmpresa = '" & Emp & "'",
             "DELETE FROM RUBRICA_FIXA WHERE rfxCodEmpresa = '" & Emp & "'",
-            "DELETE FROM GRUPAMENTO WHERE gsgCodEmpresa = '" & Emp & "'",
+            "DELETE FROM GRUPAMENTO WHERE gsgCodEmpresa = '" & Emp & "' OR (gsgCodEmpresa = '000' AND gsgCodGrupo = 6 AND gsgCodSubGrupo = 800)",
             "DELETE FROM GRUPAMENTO_RUBRICA WHERE grrCodEmpresa = '" & Emp & "'",
             "DELETE FROM PRESTADOR_BENEFICIO WHERE prsCodEmpresa = '" & Emp & "'",
             "DELETE FROM EMPRESA_DESCRITOR WHERE dcrCodEmpresa = '" & Emp & "'",
@@ -194,6 +194,28 @@ Public Class ComprovanteTests
         Assert.Equal({"Crítica (Empresa 901): Não há registros para processar."}, Imprime(5, Sub(f) f.txeAnoRef.Text = "2022"))
         Assert.Equal({"Crítica: Conteúdo inválido ou não informado."}, Imprime(5, Sub(f) f.txeAnoRef.Text = ""))
         Assert.False(File.Exists(Relatorio("rrcprd")))
+    End Sub
+
+    ' One RRA payment (CARLOS, May: 10 months, 12000 taxable, 900 withheld; the process in the '000' grouping's
+    ' expression): its RRA row and its observation line; ANA, with no RRA, gets the blank first RRA row.
+    <Fact>
+    Public Sub RRAGravaOProcessoEOsValoresDoPagamentoEImprimeRrcprr()
+        Sessao.Executa("INSERT INTO GRUPAMENTO VALUES ('000', 6, 800, '000', 'RRA', '1889#1#0001234-56.2020#1#12345678901#DR ADVOGADO#Trabalhista')",
+            "INSERT INTO GRUPAMENTO_RUBRICA VALUES (800, 1, 1, '" & Emp & "', 6, 12), (810, 1, 1, '" & Emp & "', 6, 10), (840, 1, 1, '" & Emp & "', 6, 11)")
+        Folha(90102, 202305, "2023-05-31", 0, 10, 12000, 11, 900, 12, 10)
+        File.Delete(Relatorio("rrcprr"))
+        Assert.Empty(Imprime(6, Sub(f) Return))
+        Dim l As New List(Of String)
+        Dim rs = HSIS.BDConexao.Execute("SELECT * FROM COMPR_REND_PAGOS_RRA WHERE cprCodEmpresa = '" & Emp & "' ORDER BY cprCPF, cprNrRRA")
+        Do While Not rs.EOF
+            l.Add(String.Join("|", {"cprCPF", "cprCodRetencao", "cprNrRRA", "cprDeclPagador", "cprNroProcesso", "cprIdTpAdv", "cprInscrAdv", "cprNomeAdv", "cprNatureza",
+                                    "cprObservacao", "cprQTMESES", "cprRTRT", "cprRTIRF", "cprDAJUD"}.Select(Function(c) CStr(rs(c).Value))))
+            rs.MoveNext()
+        Loop
+        Assert.Equal({"11111111111||0|0||0|||||0|0|0|0",
+                      "22222222222|1889|0|1|0001234-56.2020|1|12345678901|DR ADVOGADO|Trabalhista|RRA Processo: 0001234-56.2020  Mês/Meses de Pagamento: 5|10|12000|900|0"}, l)
+        Assert.Contains("22222222222 997/0 0,00 RRA Processo: 0001234-56.2020  Mês/Meses de Pagamento: 5", Linhas())
+        Assert.Contains("Seleção:  {COMPR_REND_PAGOS.cprCodRetencao} = '0561'  And {COMPR_REND_PAGOS.cprCodEmpresa} = '901'", File.ReadAllText(Relatorio("rrcprr")))
     End Sub
 
 End Class
