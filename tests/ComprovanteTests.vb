@@ -42,7 +42,7 @@ Public Class ComprovanteTests
     Private Sub Pessoa(cod As Integer, nome As String, cpf As String)
         Sessao.Executa(
             "INSERT INTO MATRICULA_EXTERNA VALUES (" & cod & ", '1', '" & Emp & "', 1, " & cod Mod 1000 & ", '" & nome & "')",
-            "INSERT INTO PESSOA_FISICA (pfiCodPessoa, pfiCPFNumeroDigito) VALUES (" & cod & ", '" & cpf & "')",
+            "INSERT INTO PESSOA_FISICA (pfiCodPessoa, pfiCPFNumeroDigito) VALUES (" & cod & ", " & If(cpf Is Nothing, "NULL", "'" & cpf & "'") & ")",
             "INSERT INTO PESSOA_PESS VALUES (" & cod & ", 'CR', " & cod Mod 1000 & ", '" & nome & "')",
             "INSERT INTO PESSOA_FUNC (pfuCodPessoa, pfuDtInicioContrato) VALUES (" & cod & ", '2020-01-01')")
     End Sub
@@ -89,7 +89,8 @@ Public Class ComprovanteTests
         Using d As New Dialogos
             d.OutraJanela = Function(j)
                                 Dim l = j.Controls.OfType(Of ListView).Single()
-                                l.Items.Cast(Of ListViewItem).First(Function(i) i.Text = fila.Dequeue()).Selected = True
+                                Dim escolha = fila.Dequeue()
+                                l.Items.Cast(Of ListViewItem).First(Function(i) i.Text = escolha).Selected = True
                                 j.DialogResult = DialogResult.OK
                                 Return True
                             End Function
@@ -152,29 +153,33 @@ Public Class ComprovanteTests
             "44444444444 6/406 22,50 Imposto retido"}, Linhas())
     End Sub
 
-    ' The pick lists (retention code by its button, the registration by Enter in its box) choose the code and
-    ' the one collaborator; processing by branch forces the original CNPJ.
+    ' The pick lists (retention code and rubric group by their buttons, the registration by Enter in its box)
+    ' choose the code, the group and the one collaborator; processing by branch forces the original CNPJ.
     <Fact>
     Public Sub ListasEscolhemCodigoEMatriculaEFilialEmpresaUsaOCNPJOriginal()
         Sessao.Executa("INSERT INTO CDRETIR VALUES ('0561', 'Trabalho assalariado'), ('0588', 'Trabalho sem vínculo')",
+            "INSERT INTO GRUPO VALUES (5, 'Outro', '" & Emp & "'), (6, 'Comprovante', '" & Emp & "')",
             "INSERT INTO COMPR_REND_PAGOS (cprCodEmpresa, cprNroFilial, cprCodRetencao, cprCPF, cprCodPessoa, cprCodGrupo, cprCodSubGrupo, cprValor, cprDedDep, cprNomeSubGrupo) VALUES " &
             "('" & Emp & "', 1, '0561', '22222222222', 90102, 6, 401, 999, 0, 'antigo'), ('" & Emp & "', 1, '0561', '11111111111', 90101, 6, 401, 1, 0, 'antigo')")
-        Dim unifica As Boolean = True, outra As Boolean = True
+        Dim unifica As Boolean = True, outra As Boolean = True, grupo As Boolean
         Try
             File.Delete(Relatorio("rrcprd"))
             Dim vistas = Imprime(5, Sub(f)
                                         f.txCdRetIR.Text = ""
                                         f.cmdPLst(1).PerformClick()
+                                        f.cmdPLst(4).PerformClick()
+                                        grupo = f.opGrupo(1).Value And f.txDenomGrupo.Text = "Comprovante"
                                         f.txNroMatric.Text = "102"
                                         GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.txNroMatric, {New KeyPressEventArgs(ChrW(13))})
                                         f.opTpProc(1).PerformClick()
                                         unifica = f.chkUnifCompr.Enabled Or f.chkUnifCompr.Value <> 0
                                         outra = f.opIdFilial(1).Enabled Or Not f.opIdFilial(0).Value
-                                    End Sub, "0561", "90102")
+                                    End Sub, "0561", "6", "90102")
             Assert.Empty(vistas)
         Finally
-            Sessao.Executa("DELETE FROM CDRETIR WHERE cadCodDetAssunto IN ('0561', '0588')")
+            Sessao.Executa("DELETE FROM CDRETIR WHERE cadCodDetAssunto IN ('0561', '0588')", "DELETE FROM GRUPO WHERE grpCodEmpresa = '" & Emp & "'")
         End Try
+        Assert.True(grupo)
         Assert.False(unifica)
         Assert.False(outra)
         Assert.Equal({"11111111111 6/401 1,00 antigo", "22222222222 6/401 2000,00 Total dos rendimentos", "22222222222 6/402 150,00 Previdência oficial",
@@ -194,6 +199,20 @@ Public Class ComprovanteTests
         Assert.Equal({"Crítica (Empresa 901): Não há registros para processar."}, Imprime(5, Sub(f) f.txeAnoRef.Text = "2022"))
         Assert.Equal({"Crítica: Conteúdo inválido ou não informado."}, Imprime(5, Sub(f) f.txeAnoRef.Text = ""))
         Assert.False(File.Exists(Relatorio("rrcprd")))
+    End Sub
+
+    ' A collaborator without CPF goes to the occurrences and rroccp is printed; "only with withholding" leaves
+    ' out CARLOS, who had none.
+    <Fact>
+    Public Sub SemCPFVaiParaAsOcorrenciasESoComRetencaoDeixaDeForaQuemNaoTeveIRRF()
+        Pessoa(90103, "DINO", Nothing)
+        Folha(90103, 202304, "2023-04-28", 0, 1, 1000)
+        File.Delete(Relatorio("rroccp"))
+        Assert.Empty(Imprime(5, Sub(f) f.opIndRet(1).PerformClick()))
+        Assert.Equal({"11111111111"}, Linhas().Select(Function(l) l.Substring(0, 11)).Distinct().ToArray())
+        Dim rs = HSIS.BDConexao.Execute("SELECT * FROM COMPR_REND_OCORR WHERE cpoCodEmpresa = '" & Emp & "'")
+        Assert.Equal("90103 DINO CPF Inválido - Colaborador", rs("cpoCodPessoa").Value & " " & rs("cpoNomeBenef").Value & " " & rs("cpoOcorrencia").Value)
+        Assert.Contains("Seleção: {COMPR_REND_OCORR.cpoCodEmpresa} = '901'", File.ReadAllText(Relatorio("rroccp")))
     End Sub
 
     ' One RRA payment (CARLOS, May: 10 months, 12000 taxable, 900 withheld; the process in the '000' grouping's
