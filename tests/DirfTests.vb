@@ -252,6 +252,21 @@ Public Class DirfTests
                       "RTPSE|99888777000155|CLINICA X|5000|1000|", "DTPSE||20150510|BIA|03|10000|", "FIMDirf|"}, l.Skip(l.Length - 6))
     End Sub
 
+    ' Profit sharing (subgroups 4xx) is declared under 3562, its alimony per dependant too; alimony with no
+    ' dependant marked for it is an occurrence.
+    <Fact>
+    Public Sub ParticipacaoNosLucrosEPensaoSemDependente()
+        Sessao.Executa("INSERT INTO GRUPAMENTO_RUBRICA VALUES (401, 1, 1, '" & Emp & "', 7, 10), (403, 1, 1, '" & Emp & "', 7, 11), (406, 1, 1, '" & Emp & "', 7, 12)",
+            "INSERT INTO FICHAFINANC_DETALHE VALUES (250, 90202, 202303, '01', 'DF01', '2023-01-01', 1, 6, 0)")
+        Folha(90201, 202307, "2023-07-31", 1, 10, 3000, 11, 100, 12, 150)
+        Dim l = Gera(Abre())
+        Assert.Equal({"IDREC|3562|", "BPFDEC|52998224725|ANA||S|N|", "RTRT|||||||300000|||||||", "RTIRF|||||||10000|||||||",
+                      "INFPA|33333333333|20150510|BIA|03|", "RTPA|||||||15000|||||||", "FIMDirf|"}, l.Skip(l.Length - 7))
+        Assert.Equal({"3562;2;BIA;150;150"}, Linhas("SELECT drfCodRetencao, drfTpDet, drfNomeBenef, drfRTPA07, drfRTPA14 FROM DIRF_DETALHE WHERE drfCodRetencao = '3562'"))
+        Assert.Equal({"CARLOS;Colaborador com Pensão Alimentícia mas sem dependente identificado."},
+                     Linhas("SELECT dfoNomeBenef, dfoOcorrencia FROM DIRF_OCORR WHERE dfoCodPessoa = 90202"))
+    End Sub
+
     ' Unified processing takes the payroll of the companies that name this one in their parameter 30; one
     ' file per branch puts each branch in a volume of its own.
     <Fact>
