@@ -99,19 +99,12 @@ Public Class DirfTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In Application.OpenForms.OfType(Of VBLibrary.VB6Form).ToList()
+        For Each f In CR77LibView.FMDI.MdiChildren
             f.Close()
         Next
         d.Dispose()
         Limpa()
     End Sub
-
-    ' A form the program shows inside the main window opens on its own here: the main window is never
-    ' shown in the tests (its Load runs the key checks).
-    Private Shared Function Solta(Of T As VBLibrary.VB6Form)(f As T) As T
-        f.MDIChild = False
-        Return f
-    End Function
 
     ' The user brings the control's tab to the front and clicks the control.
     Private Shared Function Na(Of T As Control)(c As T) As T
@@ -130,7 +123,7 @@ Public Class DirfTests
 
     ' Opens the form from the menu and fills the fields the generation needs.
     Private Function Abre() As f76Dirf2018ES
-        Dim f = Solta(RotAnu.My.MyProject.Forms.f76Dirf2018ES)
+        Dim f = RotAnu.My.MyProject.Forms.f76Dirf2018ES
         CR77LibView.FMDI.mnuRAOpc(2).PerformClick()
         Digita(f.txeAnoRef, "2023")
         Digita(f.txValAnualMinimo, "28559,70")
@@ -326,7 +319,7 @@ Public Class DirfTests
     <Fact>
     Public Sub EspelhoImprimeRresdfDoBeneficiario()
         Dim f = Abre()
-        Dim e = Solta(RotAnu.My.MyProject.Forms.f76DirfEspImp)
+        Dim e = RotAnu.My.MyProject.Forms.f76DirfEspImp
         f.cmdRelEsp.PerformClick()
         Assert.True(e.Frame4.Visible)
         e.optOpc(2).Value = True
@@ -342,7 +335,7 @@ Public Class DirfTests
         Sessao.Executa("INSERT INTO CDRETIR VALUES ('1708', 'SERVIÇOS PJ')",
             "INSERT INTO DIRF (drfCodEmpresa, drfNroFilial, drfCodRetencao, drfTipoPessoa, drfIdentificacao, drfNomeBenef) VALUES ('" & Emp & "', 1, '1708', 2, '33000167000101', 'ASSESSORIA PJ')")
         Dim f = Abre()
-        Dim c = Solta(RotAnu.My.MyProject.Forms.f77ComprovPJImp)
+        Dim c = RotAnu.My.MyProject.Forms.f77ComprovPJImp
         f.cmdComprovPJ.PerformClick()
         Escolhe(0)
         c.cmdPLst(1).PerformClick()
