@@ -192,6 +192,7 @@ CapturaE:
         fMontaProcUnif = False
 
 Saida:
+        CR77Lib.oModObj.CR_CodEmpresa = CR77LibLogin.HSIS.CodEmpresa
 
         ' rw is still Nothing if the error happened before the first query returned.
         If Not rw Is Nothing Then

@@ -260,15 +260,16 @@ Public Class DirfTests
                      Linhas("SELECT dfoNomeBenef, dfoOcorrencia FROM DIRF_OCORR WHERE dfoCodPessoa = 90202"))
     End Sub
 
-    ' Unified processing takes the payroll of the companies that name this one in their parameter 30; one
-    ' file per branch puts each branch in a volume of its own.
+    ' Unified processing takes the payroll of the companies that name this one in their parameter 30 (their
+    ' branches mapped by parameter 39); one file per branch puts each branch in a volume of its own. The
+    ' mirror opened afterwards still lists this company's branches.
     <Fact>
     Public Sub ProcessamentoUnificadoEPorFilial()
         Sessao.Executa("INSERT INTO EMPRESA (empCodEmpresa, empRazaoSocial) VALUES ('972', 'SEGUNDA')",
-            "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filCGCCompleto, filTelefone) VALUES ('972', 1, 'UNICA', '55666777000188', '11-2222'), ('" & Emp & "', 2, 'FILIAL 2', '11222333000262', '11-3333')",
-            "INSERT INTO PARAMETRO_FILIAL VALUES ('" & Emp & "', 2, 14, '2'), ('972', 1, 14, '1')",
+            "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filCGCCompleto, filTelefone) VALUES ('972', 5, 'UNICA', '55666777000188', '11-2222'), ('" & Emp & "', 2, 'FILIAL 2', '11222333000262', '11-3333')",
+            "INSERT INTO PARAMETRO_FILIAL VALUES ('" & Emp & "', 2, 14, '2'), ('972', 5, 14, '1')",
             "UPDATE FICHAFINANC_HEADER SET fihNroFilial = 2 WHERE fihCodPessoa = 90202",
-            "UPDATE FICHAFINANC_HEADER SET fihCodEmpresa = '972' WHERE fihCodPessoa = 90203",
+            "UPDATE FICHAFINANC_HEADER SET fihCodEmpresa = '972', fihNroFilial = 5 WHERE fihCodPessoa = 90203",
             "UPDATE PESSOA_FISICA SET pfiCPFNumeroDigito = '86288366757' WHERE pfiCodPessoa = 90203",
             "INSERT INTO FICHAFINANC_DETALHE VALUES (10, 90203, 202303, '01', 'DF01', '2023-01-01', 1, 2, 0)")
         Dim f = Abre()
@@ -278,13 +279,15 @@ Public Class DirfTests
         Assert.Equal(0, New FileInfo(Arq & ".001").Length)
         Assert.Equal("Crítica: Parâmentro de Empresa 30 inexistente!", d.Vistas.Single())
         Sessao.Executa("INSERT INTO PARAMETRO_EMPRESA VALUES ('" & Emp & "', 30, '" & Emp & "'), ('972', 30, '" & Emp & "')",
-            "INSERT INTO PARAMETRO_FILIAL VALUES ('" & Emp & "', 1, 39, '1'), ('972', 1, 39, '1')")
+            "INSERT INTO PARAMETRO_FILIAL VALUES ('" & Emp & "', 1, 39, '1'), ('972', 5, 39, '1')")
         Gera(f)
         Dim l = File.ReadAllLines(Arq & ".001")
         Assert.Equal("DECPJ|11222333000181|MATRIZ|0||N|N|N|N|N|N|N|N||", l(2))
         Assert.Equal({"BPFDEC|52998224725|ANA||S|N|", "BPFDEC|86288366757|SEM CPF||S|N|", "BPFDEC|11144477735|EDU EXTERNO||S|N|"}, l.Where(Function(x) x.StartsWith("BPFDEC")))
         Assert.Equal({"DECPJ|11222333000262|FILIAL 2|0||N|N|N|N|N|N|N|N||", "IDREC|0561|", "BPFDEC|71428793860|CARLOS||S|N|",
                       "RTRT|||300000|||||||||||", "RTPO|||33000|||||||||||", "RTIRF|||10000|||||||||||", "FIMDirf|"}, File.ReadAllLines(Arq & ".002").Skip(2))
+        f.cmdRelEsp.PerformClick()
+        Assert.Equal({"0001", "0002"}, RotAnu.My.MyProject.Forms.f76DirfEspImp.cbFilial.Items.Cast(Of Object).Select(Function(x) x.ToString()))
     End Sub
 
     ' The declarant's options enable their fields and reach the header records; a group picked in the list
