@@ -415,8 +415,10 @@ Cria_Erro:
             Select Case Indice
                 Case 0
                     txProv.Text = PL1.Retorno1
+                    sProv = PL1.Retorno2
                 Case 1
                     txDesc.Text = PL1.Retorno1
+                    sDesc = PL1.Retorno2
             End Select
         End If
         Me.MousePointer = VBRUN.MousePointerConstants.vbDefault

@@ -13,6 +13,7 @@ Public Class Dialogos
     Public Resposta As DialogResult = DialogResult.Yes
     Public Respostas As New Queue(Of DialogResult)
     Public Arquivo As String
+    Public Arquivos As New Queue(Of String)
     Public OutraJanela As Func(Of Form, Boolean)
     Private WithEvents oTimer As New Timer With {.Interval = 100}
 
@@ -29,6 +30,7 @@ Public Class Dialogos
                 Vistas.Add(f.Text & ": " & CStr(t?.GetValue(f)))
                 f.DialogResult = If(Respostas.Count > 0, Respostas.Dequeue(), Resposta)
             ElseIf nome.EndsWith("CommonDialog+DialogForm") Then
+                If Arquivos.Count > 0 Then Arquivo = Arquivos.Dequeue()
                 If Arquivo Is Nothing Then
                     f.DialogResult = DialogResult.Cancel
                 Else

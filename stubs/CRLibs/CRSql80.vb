@@ -1,6 +1,7 @@
 ' Stand-in for the company library CRSql80 (CRSql): translates the program's marker language into
 ' SQL for PostgreSQL. Outside quoted literals: $[text] is a text literal, %n an integer, #n a
-' decimal (decimal comma or point), @dd/mm/yyyy a date literal and a bare @ NULL.
+' decimal (decimal comma or point), @dd/mm/yyyy a date literal and a bare @ NULL; an @ right after a
+' column name (the outer side of a LEFT JOIN, "ON a = b.col@)") is dropped.
 Imports System.Text.RegularExpressions
 
 Namespace CRSql80
@@ -39,7 +40,7 @@ Namespace CRSql80
                     Casa(resto, "^[\d/]*", m)
                     Dim d As Date
                     If m.Length = 0 Then
-                        sb.Append("NULL")
+                        If i = 0 OrElse Not (Char.IsLetterOrDigit(SQL(i - 1)) OrElse SQL(i - 1) = "_"c) Then sb.Append("NULL")
                     ElseIf Date.TryParseExact(m.Value, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, d) Then
                         sb.Append("'" & d.ToString("yyyy-MM-dd") & "'")
                     Else

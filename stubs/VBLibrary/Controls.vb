@@ -774,11 +774,12 @@ Namespace VBLibrary
             End Get
             Set(ByVal value As Short)
                 Dim d As FileDialog
+                ' As VB6's dialog with no Flags and no DefaultExt: no extension added, no overwrite prompt.
                 If value = 1 Then
                     If OpenFileDialog Is Nothing Then OpenFileDialog = New OpenFileDialog()
                     d = OpenFileDialog
                 ElseIf value = 2 Then
-                    If SaveFileDialog Is Nothing Then SaveFileDialog = New SaveFileDialog()
+                    If SaveFileDialog Is Nothing Then SaveFileDialog = New SaveFileDialog() With {.AddExtension = False, .OverwritePrompt = False}
                     d = SaveFileDialog
                 Else
                     Return
