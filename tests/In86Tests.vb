@@ -152,6 +152,22 @@ Public Class In86Tests
         Assert.True(f.opEnqFol(0).Enabled And f.opEnqFol(0).Value)
     End Sub
 
+    ' The table keeps the first 30 records (A) and the last 30 (B) for the documents.
+    <Fact>
+    Public Sub FolhaIN86GuardaOsTrintaPrimeirosEOsTrintaUltimos()
+        Sessao.Executa("INSERT INTO RUBRICA (rubCodEmpresa, rubCodigoRubrica, rubTipo) SELECT '901', g, 'P' FROM generate_series(1001, 1035) g",
+            "INSERT INTO FICHAFINANC_DETALHE (finCodPessoa, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finCodigoRubrica, finValorMonetario) " &
+                "SELECT 86002, 202301, '01', '0101', '2023-01-01', 0, g, 1 FROM generate_series(1001, 1035) g")
+        CR77LibView.FMDI.mnuINGAMOpc(0).PerformClick()
+        Dim f = RotAnu.My.MyProject.Forms.fInNrArqMgFol
+        Periodo(f, "01/01/2023", "31/01/2023")
+        f.cmdSelTodos.PerformClick()
+        Dim l = Gera(f.cmdGeraAMFol, "FOLPAGTO")(0)
+        Assert.Equal(39, l.Length)
+        Assert.Equal(l.Take(30).Select(Function(x, i) "A|" & i + 1 & "|" & x).Concat(l.Skip(9).Select(Function(x, i) "B|" & i + 10 & "|" & x)).Append("C|39|1"),
+                     Tabela("INSTRNRFOL", "inf"))
+    End Sub
+
     ' Rubric 650 (the IRRF base) net of rubric 425 goes out twice, under the Desconto and the Provento codes picked from
     ' the rubric lists; the code table names them with the descriptions picked.
     <Fact>
