@@ -133,7 +133,7 @@ Namespace VBLibrary
                 If mUnloaded Then Dispose()
                 Return
             End If
-            If MDIChild AndAlso MdiParent Is Nothing AndAlso VB6MdiForm.Current IsNot Nothing AndAlso Not VB6MdiForm.Current.IsDisposed Then MdiParent = VB6MdiForm.Current
+            If MDIChild AndAlso MdiParent Is Nothing AndAlso VB6MdiForm.Current IsNot Nothing AndAlso VB6MdiForm.Current.Visible Then MdiParent = VB6MdiForm.Current
             MyBase.Show()
             If IsDisposed Then Return
             MyBase.Activate()
