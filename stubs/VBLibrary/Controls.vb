@@ -197,6 +197,18 @@ Namespace VBLibrary
             End Get
         End Property
 
+        ' A new mask keeps the TextMaskFormat the designer set (Mono's MaskedTextBox drops it).
+        Public Shadows Property Mask As String
+            Get
+                Return MyBase.Mask
+            End Get
+            Set(ByVal value As String)
+                Dim f As MaskFormat = TextMaskFormat
+                MyBase.Mask = value
+                TextMaskFormat = f
+            End Set
+        End Property
+
         Public Sub SetFocus()
             Focus()
         End Sub
