@@ -677,6 +677,7 @@ Gera_Arq:
                     'Prepara variáveis para montar o Reg.K300
                     '****************************************
                     Call sInicializaK300()
+Gera_Prov:
 
                     'Identificação do registro
                     RegK300.REG.Value = "K300"
@@ -722,7 +723,7 @@ Gera_Arq:
                         RegK300.VL_PROV_DESC = Strings.Left(VB6Methods.Format6(vrValor2, "000000000000000.00", 0, 0), 15) & "," & Strings.Right(VB6Methods.Format6(vrValor2, "000000000000000.00", 0, 0), 2)
                         ' With chkInclAux = 0, one 650 row can yield two K300 records, one under
                         ' the txDesc code and one under the txProv code. Which branch runs depends
-                        ' on COD_RUBRICA as it stands after sInicializaK300.
+                        ' on COD_RUBRICA: empty on the first pass, the txDesc code on the second.
                         If chkInclAux.Value = 0 Then ' Rubr. principal
                             'Identificador de provisão ou desconto
                             If Trim(RegK300.COD_RUBRICA) = Trim(txDesc.Text) Then
@@ -856,11 +857,11 @@ Gera_Arq:
                     TtRegBlK = TtRegBlK + 1
 
                     If chkInclAux.Value = 0 Then
-                        ' This jumps back to Gera_Arq for the same 650 row without calling
-                        ' MoveNext. The row is then written again under the other of the two
-                        ' user-chosen codes.
+                        ' This jumps back to Gera_Prov, past sInicializaK300, for the same 650 row
+                        ' without calling MoveNext. The row is then written again under the other of
+                        ' the two user-chosen codes.
                         If dset.Fields("finCodigoRubrica").Value = 650 And Trim(RegK300.COD_RUBRICA) = Trim(txDesc.Text) Then
-                            GoTo Gera_Arq
+                            GoTo Gera_Prov
                         End If
                     End If
 Proximo_Reg:
