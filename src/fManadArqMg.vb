@@ -93,8 +93,8 @@ Dim CPFMask As String = ""
 
 Dim codPessoaAnt As Integer
 Dim atualiz As Short
-Dim dataResc As Object
-Dim dataRescAnt As Object
+Dim dataResc As String
+Dim dataRescAnt As String
 'decide se Fol.Gerencial ou Caixa
 Dim categ As String = ""
 Dim categAnt As String = ""
