@@ -11,9 +11,10 @@ Public Module Sessao
     Private mIniciada As Boolean
 
     Public Sub Inicia()
+        ' The program's culture, on each test's thread
+        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         If mIniciada Then Return
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "rotanu-testes-registro"))
-        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         HSIS.NroModulo = 13
         HSIS.NroChaveModKey = 0
         HSIS.VERSAO = VisualBasic6_Support.App6.Major & "." & VisualBasic6_Support.App6.Minor
@@ -29,7 +30,7 @@ Public Module Sessao
                 "DELETE FROM EMPRESA WHERE empCodEmpresa = '" & Empresa & "'",
                 "INSERT INTO EMPRESA (empCodEmpresa, empRazaoSocial) VALUES ('" & Empresa & "', 'EMPRESA DE TESTE')",
                 "DELETE FROM FILIAL WHERE filCodEmpresa = '" & Empresa & "'",
-                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 1, '11222333000181')")
+                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 0, '11222333000181')")
         Assert.True(CR_f77Login(False, False, ""), "login")
         Assert.True(CR_f77BootUp(), "boot-up")
         CR77LibView.CR_s76SetMDI(New MDIRotAnual)
