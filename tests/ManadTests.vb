@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports RotAnu.CR77LibLogin
 
 ' MANAD › Geração MANAD, versions 1.0.0.1 (fManadArqMg) and 1.0.0.2/1.0.0.3 (fManadArqMg1002), opened from the
-' main window's menu: January 2023's payroll of two employees (ANA with a job, BRUNO dismissed on the 20th),
-' rubric group 1 (IRRF base 900, INSS base 901) and accounting group 2 (plan P1, account 3101).
+' main window's menu: January 2023's payroll of two employees (ANA with a job and user fields for K050, BRUNO
+' dismissed on the 20th), rubric group 1 (IRRF base 900, INSS base 901) and accounting group 2 (plan P1, account 3101).
 Public Class ManadTests
     Implements IDisposable
 
@@ -28,6 +28,8 @@ Public Class ManadTests
                 "UPDATE EMPRESA SET empTipoEmpresa = '1' WHERE empCodEmpresa = '901'",
                 "INSERT INTO EMPRESA_DESCRITOR VALUES ('901', '901', '901')",
                 "INSERT INTO CES_CARGO (CodCargo, CodEmpresa, Denominacao, CodCBO) VALUES ('C1', '901', 'ANALISTA', '2521')",
+                "INSERT INTO PARAMETRO_GLOBAL VALUES (40, '7'), (42, '8'), (43, '9')",
+                "INSERT INTO CAMPO_USUARIO (cusCodPessoa, cusUsuNroSeql, cusValorInt, cusString, cusData) VALUES (90101, 7, 2, NULL, NULL), (90101, 8, 0, 'PORTARIA 12', NULL), (90101, 9, 0, NULL, '2010-02-15')",
                 "INSERT INTO LOTACAO VALUES ('L1', '901', 'ADMINISTRACAO')",
                 "INSERT INTO PESSOA_PESS VALUES (90101, '91', 0, 'ANA'), (90102, '91', 0, 'BRUNO')",
                 "INSERT INTO PESSOA_FISICA (pfiCodPessoa, pfiCPFNumeroDigito, pfiPISNumeroDigito, pfiDataNascim) VALUES (90101, '52998224725', '12345678901', '1980-05-10'), (90102, '11144477735', '10987654321', '1990-07-20')",
@@ -48,7 +50,8 @@ Public Class ManadTests
                 "DELETE FROM GRUPAMENTO_CONTABILIZACAO WHERE gcoCodEmpresa = '901'", "DELETE FROM CONTA_ESTRUTURA WHERE cstCodEmpresa = '901'",
                 "DELETE FROM CONTA_CONTABIL WHERE ccoCodEmpresa = '901'", "DELETE FROM GPRS WHERE grpCodEmpresa = '901'",
                 "UPDATE EMPRESA SET empTipoEmpresa = NULL WHERE empCodEmpresa = '901'", "DELETE FROM EMPRESA_DESCRITOR WHERE dcrCodEmpresa = '901'",
-                "DELETE FROM CES_CARGO WHERE CodEmpresa = '901'", "DELETE FROM LOTACAO WHERE lotCodEmpresa = '901'",
+                "DELETE FROM CES_CARGO WHERE CodEmpresa = '901'", "DELETE FROM PARAMETRO_GLOBAL WHERE parGloNroSequencial BETWEEN 40 AND 43",
+                "DELETE FROM CAMPO_USUARIO WHERE cusCodPessoa = 90101", "DELETE FROM LOTACAO WHERE lotCodEmpresa = '901'",
                 "DELETE FROM PESSOA_PESS WHERE pesCodPessoa IN (90101, 90102)", "DELETE FROM PESSOA_FISICA WHERE pfiCodPessoa IN (90101, 90102)",
                 "DELETE FROM PESSOA_FUNC WHERE pfuCodPessoa IN (90101, 90102)", "DELETE FROM PESSOA_FIS_FUNC WHERE pffCodPessoa IN (90101, 90102)",
                 "DELETE FROM FICHAFINANC_HEADER WHERE fihCodEmpresa = '901'", "DELETE FROM FICHAFINANC_DETALHE WHERE finCodPessoa IN (90101, 90102)",
@@ -116,12 +119,14 @@ Public Class ManadTests
         Using d As New Dialogos
             Dim f = Gera(d, 0)
             Assert.Empty(d.Vistas)
-            f.Close()
+            CType(f.CRTBAR1.Controls(0), ToolStrip).Items("SAI").PerformClick()
+            Assert.True(f.IsDisposed)
         End Using
         Dim l = Linhas()
         Assert.Equal("0000|EMPRESA DE TESTE|11222333000181||||||||||01012023|31012023|002|61|1", l(0))
         Assert.Equal("0100|CARLOS|CONTADOR|01012023|31122023|||||", l(2))
-        Assert.Contains("K050|11222333000181|01012023|90102|11144477735|10987654321|01|BRUNO|20071990|01062015|20012023||||", l)
+        Assert.Equal({"K050|11222333000181|01012023|90101|52998224725|12345678901|01|ANA|10051980|01032010||2||PORTARIA 12|15022010",
+                      "K050|11222333000181|01012023|90102|11144477735|10987654321|01|BRUNO|20071990|01062015|20012023||||"}, l.Where(Function(x) x.StartsWith("K050")))
         Assert.Contains("K200|01012023|1||3101", l)
         Assert.Equal({"K250|11222333000181|1|L1|90101|012023|31012023|0002521|ANALISTA|1|0|2670,00|3000,00",
                       "K250|11222333000181|1|L1|90102|012023|31012023|||0|0|2000,50|2000,50"}, l.Where(Function(x) x.StartsWith("K250")))
@@ -153,6 +158,7 @@ Public Class ManadTests
         Assert.Equal("0000|EMPRESA DE TESTE|11222333000181||||||||||01012023|31012023|003|61|2", l(0))
         Assert.Equal({"0100|CARLOS|CONTADOR|01012023|31122023|11222333000181|52998224725|||", "0100|DORA|DIRETORA|01022023|31122023|||||"},
                      l.Where(Function(x) x.StartsWith("0100")))
+        Assert.Contains("K050|11222333000181|01012023|90101|52998224725|12345678901|01|ANA|10051980|01032010||2||PORTARIA 12|15022010", l)
         Assert.Equal({"K200|01012023|11222333000181|1|L1||31010001"}, l.Where(Function(x) x.StartsWith("K200")))
         Assert.Contains("K250|11222333000181|1|L1|90101|012023|31012023|002521|00|ANALISTA|1|0|2670,00|3000,00", l)
         Assert.Contains("K300|11222333000181|1|L1|90102|012023|1|2000,50|P|1|1", l)
