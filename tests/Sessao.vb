@@ -1,10 +1,13 @@
+Imports System.Reflection
 Imports RotAnu.CR77Lib
 Imports RotAnu.CR77LibLogin
+Imports RotAnu.CR77LibView
 
 ' What the program does once its licence and key checks have passed (here they refuse, and that stays):
-' RAMain.Main's steps up to the licence check, then CR_f77BootUp, the main window object (CR_s76SetMDI,
-' without its Load, which runs the key checks), and the state CR_f77IniciaEmpresa and cbEmpresa_Click leave
-' for the company chosen. The session's rows: user TESTE (level 0), company 901 with branch 1.
+' RAMain.Main's steps up to the licence check (and the licence object that check leaves), then CR_f77BootUp,
+' the main window object (CR_s76SetMDI, and the steps of its Load after the key checks; the Load itself, which
+' runs them, counts as run), and the state CR_f77IniciaEmpresa and cbEmpresa_Click leave for the company chosen.
+' The session's rows: user TESTE (level 0), company 901 with branch 1.
 Public Module Sessao
     Public Const Empresa As String = "901"
     Public Const Usuario As String = "TESTE"
@@ -29,11 +32,25 @@ Public Module Sessao
                 "DELETE FROM EMPRESA WHERE empCodEmpresa = '" & Empresa & "'",
                 "INSERT INTO EMPRESA (empCodEmpresa, empRazaoSocial) VALUES ('" & Empresa & "', 'EMPRESA DE TESTE')",
                 "DELETE FROM FILIAL WHERE filCodEmpresa = '" & Empresa & "'",
-                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 1, '11222333000181')")
+                "INSERT INTO FILIAL (filCodEmpresa, filNroFilial, filNomeFilial, filHabilitado, filCGCCompleto) VALUES ('" & Empresa & "', 1, 'MATRIZ', 0, '11222333000181')")
         Assert.True(CR_f77Login(False, False, ""), "login")
+        CR_oLicencaUso = oLicMgr.CR_BuscaLicenca()
         Assert.True(CR_f77BootUp(), "boot-up")
-        CR77LibView.CR_s76SetMDI(New MDIRotAnual)
-        ' the company, as CR_f77IniciaEmpresa sets it after its activation-key check, and cbEmpresa_Click after that
+        CR_s76SetMDI(New MDIRotAnual)
+        GetType(VBLibrary.VB6Form).GetField("mLoaded", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(FMDI, True)
+        Assert.True(CR_f77Inicializa(0, "", HSIS.NroModulo), "inicialização")
+        CR_f77CarregaCustomizacoes()
+        VisualBasic6_Support.App6.HelpFile = CR_f76SetCaminhoAjuda("CRRot77.chm")
+        FMDI.stBar.Panels(3).Text = "ATIVO"
+        FMDI.mnuArqOpc(3).Tag = "D"
+        FMDI.Show()
+        SelecionaEmpresa()
+        mIniciada = True
+    End Sub
+
+    ' The company, as CR_f77IniciaEmpresa sets it after its activation-key check, and cbEmpresa_Click after that
+    ' (up to fVerificaChaveCripto).
+    Public Sub SelecionaEmpresa()
         HSIS.CodEmpresa = Empresa
         HSIS.NomeEmpresa = "EMPRESA DE TESTE"
         Assert.True(CR_f76LeParamInicializacao(), "parâmetros de inicialização")
@@ -41,7 +58,15 @@ Public Module Sessao
         oLogin.CR_CodEmpresa = HSIS.CodEmpresa
         oModObj.CR_NroWSAtual = HSIS.NroEstacao
         oModObj.CR_TipoRestricao = oSegMgr.CR_TipoRestricao(HSIS.CodEmpresa)
-        mIniciada = True
+        FMDI.stBar.Panels(2).Text = HSIS.CodEmpresa & "-" & HSIS.NomeEmpresa
+        Status(True)
+        If Not RALib.RA_fVerificaAcesso() Then Status(False)
+        FMDI.picSelEmp.Visible = False
+    End Sub
+
+    ' The main window's sSetStatus: its menus and toolbar on or off.
+    Private Sub Status(ByVal pModo As Boolean)
+        GetType(MDIRotAnual).GetMethod("sSetStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(FMDI, {pModo})
     End Sub
 
     Public Sub Executa(ParamArray sqls As String())
