@@ -14,4 +14,14 @@ Public Class InicioTests
         Assert.Equal(AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c), HSIS.DiretorioRoot.TrimEnd("/"c, "\"c))
     End Sub
 
+    <Fact>
+    Public Sub MainParaNaVerificacaoDaLicenca()
+        Dim obj = CR77Lib.oModObj
+        Using d As New Dialogos
+            RAMain.Main()
+            Assert.Equal({"Licença de Uso: Módulo não liberado pela licença de uso."}, d.Vistas)
+        End Using
+        Assert.Same(obj, CR77Lib.oModObj)
+    End Sub
+
 End Class

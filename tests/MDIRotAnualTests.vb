@@ -54,4 +54,79 @@ Public Class MDIRotAnualTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub UsuarioSemPrivilegioDeDirfEncontraOMenuDesabilitado()
+        Executa("INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('OPER', 0, 1)",
+                "INSERT INTO SIS_USUARIO_RECURSO VALUES ('OPER', 13, 'ROTANUAL', '1111'), ('OPER', 13, 'DIRF', '0000')")
+        Try
+            HConexLoginAtivo.UserID = "OPER"
+            Assert.True(CR_f77Login(False, False, ""))
+            Sessao.SelecionaEmpresa()
+            Assert.True(FMDI.mnuRotAnuais.Enabled)
+            Assert.True(FMDI.mnuRAOpc(0).Enabled)
+            Assert.False(FMDI.mnuRAOpc(2).Enabled)
+            Assert.False(FMDI.mnuRAOpc(3).Enabled)
+            Assert.False(FMDI.Toolbar.Buttons("DIRF").Enabled)
+        Finally
+            Executa("DELETE FROM SIS_USUARIO WHERE Codigo = 'OPER'", "DELETE FROM SIS_USUARIO_RECURSO WHERE CodUsuario = 'OPER'")
+            HConexLoginAtivo.UserID = Sessao.Usuario
+            CR_f77Login(False, False, "")
+            Sessao.SelecionaEmpresa()
+            ' the items as a new window has them (no handler turns an item back on)
+            For Each i In {1, 2, 3}
+                FMDI.mnuRAOpc(i).Enabled = True
+            Next
+            FMDI.Toolbar.Buttons("DIRF").Enabled = True
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BloqueioManualDesabilitaEORelogin_Restaura()
+        Using d As New Dialogos
+            FMDI.mnuArqOpc_003.PerformClick()
+            Assert.False(FMDI.mnuRotAnuais.Enabled)
+            Assert.False(FMDI.mnuArqOpc(0).Enabled)
+            Assert.Equal("BLOQUEADO", FMDI.stBar.Panels(3).Text)
+            FMDI.mnuArqOpc_006.PerformClick()
+            Assert.True(FMDI.Visible)
+            FMDI.mnuArqOpc_003.PerformClick()
+            Assert.True(FMDI.mnuRotAnuais.Enabled)
+            Assert.True(FMDI.mnuArqOpc(0).Enabled)
+            Assert.Equal("ATIVO", FMDI.stBar.Panels(3).Text)
+            Assert.Equal({"Aviso: Desbloqueie o Módulo para encerrar!"}, d.Vistas)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SairPerguntaENaoMantemAJanela()
+        Using k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Mitadex\8.0\Aplicativo")
+            k.SetValue("ConfirmaFechamModulo", "1")
+        End Using
+        Using d As New Dialogos With {.Resposta = DialogResult.No}
+            FMDI.Toolbar_Button1.PerformClick()
+            Assert.Single(d.Vistas, Function(v) v.StartsWith("Confirmação de Saída: Deseja encerrar o Módulo de"))
+        End Using
+        Assert.True(FMDI.Visible)
+        Assert.True(HSIS.BDConexao.State = 1)
+    End Sub
+
+    <Fact>
+    Public Sub SobreSalvaOTextoDeSuporte()
+        Dim arq = HSIS.DiretorioTemp & "Suporte.txt"
+        File.Delete(arq)
+        Using d As New Dialogos With {.OutraJanela = Function(f)
+                                                          Dim i = TryCast(f, f77InfoSessao)
+                                                          If i Is Nothing Then Return False
+                                                          i.txDados.Text = "Ramal 123"
+                                                          CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SALVA").PerformClick()
+                                                          CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SAI").PerformClick()
+                                                          Return True
+                                                      End Function}
+            FMDI.mnuAjuOpc_002.PerformClick()
+            Assert.Empty(d.Vistas)
+        End Using
+        Assert.Equal("Ramal 123", File.ReadAllText(arq).Trim())
+        File.Delete(arq)
+    End Sub
+
 End Class
