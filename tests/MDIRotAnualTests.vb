@@ -97,6 +97,47 @@ Public Class MDIRotAnualTests
         End Using
     End Sub
 
+    ' Timer1 as CR_f77Inicializa starts it for a restricted-hours installation: a user in a restricted hour is
+    ' locked out, and the re-login (the stand-in's, at once) lets the user in again.
+    <Fact>
+    Public Sub HorarioRestritoBloqueiaEReloginLibera()
+        Executa("INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('OPER', 0, 1)",
+                "INSERT INTO SIS_USUARIO_RECURSO VALUES ('OPER', 13, 'ROTANUAL', '1111')",
+                "INSERT INTO SIS_PERFIL VALUES ('NOITE', 1)", "INSERT INTO SIS_USUARIO_PERFIL VALUES ('OPER', 'NOITE')",
+                "INSERT INTO SIS_PERFIL_RESTRICAO VALUES ('NOITE', " & Weekday(Today) & ", '0000', '2359')")
+        Const Auditoria = "SELECT COUNT(*) FROM SIS_AUDITORIA WHERE CodUsuario = 'OPER' AND Texto = "
+        Try
+            HConexLoginAtivo.UserID = "OPER"
+            Assert.True(CR_f77Login(False, False, ""))
+            Sessao.SelecionaEmpresa()
+            I_RestricaoHorario = 1
+            FMDI.Timer1.Enabled = True
+            Dim limite = Now.AddSeconds(5)
+            Do While Le(Auditoria & "'Módulo desbloqueado'") = "0" AndAlso Now < limite
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+            FMDI.Timer1.Enabled = False
+            Assert.Equal("1", Le(Auditoria & "'Módulo bloqueado por entrada em horário restrito'"))
+            Assert.Equal("1", Le(Auditoria & "'Módulo desbloqueado'"))
+            Assert.True(FMDI.mnuRotAnuais.Enabled)
+            Assert.Equal("ATIVO", FMDI.stBar.Panels(3).Text)
+        Finally
+            FMDI.Timer1.Enabled = False
+            I_RestricaoHorario = 0
+            Executa("DELETE FROM SIS_USUARIO WHERE Codigo = 'OPER'", "DELETE FROM SIS_USUARIO_RECURSO WHERE CodUsuario = 'OPER'",
+                    "DELETE FROM SIS_PERFIL WHERE Codigo = 'NOITE'", "DELETE FROM SIS_USUARIO_PERFIL WHERE CodUsuario = 'OPER'",
+                    "DELETE FROM SIS_PERFIL_RESTRICAO WHERE CodPerfil = 'NOITE'", "DELETE FROM SIS_AUDITORIA WHERE CodUsuario = 'OPER'")
+            HConexLoginAtivo.UserID = Sessao.Usuario
+            CR_f77Login(False, False, "")
+            Sessao.SelecionaEmpresa()
+        End Try
+    End Sub
+
+    Private Shared Function Le(ByVal sql As String) As String
+        Return CStr(HSIS.BDConexao.Execute(sql).Fields(0).Value)
+    End Function
+
     <Fact>
     Public Sub SairPerguntaENaoMantemAJanela()
         Using k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Mitadex\8.0\Aplicativo")

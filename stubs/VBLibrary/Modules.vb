@@ -85,8 +85,10 @@ Namespace VBLibrary
             Return CDate(expr)
         End Function
 
+        ' A structure (a VB6 user-defined type) gives its size in bytes, as VB6's Len does.
         Public Function Len6(ByVal expr As Object) As Integer
             If expr Is Nothing OrElse IsDBNull(expr) Then Return 0
+            If expr.GetType().IsValueType AndAlso Type.GetTypeCode(expr.GetType()) = TypeCode.Object Then Return Runtime.InteropServices.Marshal.SizeOf(expr)
             Return CStr(expr).Length
         End Function
 
