@@ -54,6 +54,21 @@ Public Class MDIRotAnualTests
         End Using
     End Sub
 
+    ' Seleção de Empresa, then the company list as MDIForm_Load loads it, which picks a company: cbEmpresa_Click
+    ' runs CR_f77IniciaEmpresa, whose activation-key check refuses, so the menus stay off.
+    <Fact>
+    Public Sub EscolhaDaEmpresaRecusaSemChaveDeAtivacao()
+        Using d As New Dialogos
+            FMDI.mnuArqOpc_000.PerformClick()
+            Assert.True(FMDI.picSelEmp.Visible)
+            Assert.True(CR_f76CarregaEmpresasUsuario())
+            Assert.Contains("Seleção de Empresa (Ln): Chave de ativação da empresa inválida.", d.Vistas)
+        End Using
+        Assert.False(FMDI.mnuRotAnuais.Enabled)
+        Assert.True(FMDI.picSelEmp.Visible)
+        Sessao.SelecionaEmpresa()
+    End Sub
+
     <Fact>
     Public Sub UsuarioSemPrivilegioDeDirfEncontraOMenuDesabilitado()
         Executa("INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('OPER', 0, 1)",
@@ -149,6 +164,21 @@ Public Class MDIRotAnualTests
         End Using
         Assert.True(FMDI.Visible)
         Assert.True(HSIS.BDConexao.State = 1)
+    End Sub
+
+    ' The Customização menu as MDIForm_Load fills it: an item per customised program of the module, enabled
+    ' when released and the user's privilege on it allows consulting.
+    <Fact>
+    Public Sub CustomizacoesEntramNoMenuConformeLiberadasEPermitidas()
+        Executa("INSERT INTO SIS_CUSTOMIZACAO VALUES (13, 'CST_A', 'A', 'A.EXE', '', 1), (13, 'CST_B', 'B', 'B.EXE', '', 0), (13, 'CST_C', 'C', 'C.EXE', '', 1)",
+                "INSERT INTO SIS_USUARIO_RECURSO VALUES ('" & Sessao.Usuario & "', 13, 'CST_C', '0000')")
+        Try
+            Assert.True(CR_f77CarregaCustomizacoes())
+            Assert.Equal({"CST_A", "CST_B", "CST_C"}, FMDI.mnuCustomOpc.Select(Function(m) m.Text))
+            Assert.Equal({True, False, False}, FMDI.mnuCustomOpc.Select(Function(m) m.Enabled))
+        Finally
+            Executa("DELETE FROM SIS_CUSTOMIZACAO WHERE Identificacao LIKE 'CST\_%'", "DELETE FROM SIS_USUARIO_RECURSO WHERE CodRecurso = 'CST_C'")
+        End Try
     End Sub
 
     <Fact>
