@@ -74,9 +74,7 @@ Public Class MDIRotAnualTests
         Executa("INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('OPER', 0, 1)",
                 "INSERT INTO SIS_USUARIO_RECURSO VALUES ('OPER', 13, 'ROTANUAL', '1111'), ('OPER', 13, 'DIRF', '0000')")
         Try
-            HConexLoginAtivo.UserID = "OPER"
-            Assert.True(CR_f77Login(False, False, ""))
-            Sessao.SelecionaEmpresa()
+            Entra("OPER")
             Assert.True(FMDI.mnuRotAnuais.Enabled)
             Assert.True(FMDI.mnuRAOpc(0).Enabled)
             Assert.False(FMDI.mnuRAOpc(2).Enabled)
@@ -84,9 +82,7 @@ Public Class MDIRotAnualTests
             Assert.False(FMDI.Toolbar.Buttons("DIRF").Enabled)
         Finally
             Executa("DELETE FROM SIS_USUARIO WHERE Codigo = 'OPER'", "DELETE FROM SIS_USUARIO_RECURSO WHERE CodUsuario = 'OPER'")
-            HConexLoginAtivo.UserID = Sessao.Usuario
-            CR_f77Login(False, False, "")
-            Sessao.SelecionaEmpresa()
+            Entra(Sessao.Usuario)
             ' the items as a new window has them (no handler turns an item back on)
             For Each i In {1, 2, 3}
                 FMDI.mnuRAOpc(i).Enabled = True
@@ -122,9 +118,7 @@ Public Class MDIRotAnualTests
                 "INSERT INTO SIS_PERFIL_RESTRICAO VALUES ('NOITE', " & Weekday(Today) & ", '0000', '2359')")
         Const Auditoria = "SELECT COUNT(*) FROM SIS_AUDITORIA WHERE CodUsuario = 'OPER' AND Texto = "
         Try
-            HConexLoginAtivo.UserID = "OPER"
-            Assert.True(CR_f77Login(False, False, ""))
-            Sessao.SelecionaEmpresa()
+            Entra("OPER")
             I_RestricaoHorario = 1
             FMDI.Timer1.Enabled = True
             Dim limite = Now.AddSeconds(5)
@@ -143,10 +137,15 @@ Public Class MDIRotAnualTests
             Executa("DELETE FROM SIS_USUARIO WHERE Codigo = 'OPER'", "DELETE FROM SIS_USUARIO_RECURSO WHERE CodUsuario = 'OPER'",
                     "DELETE FROM SIS_PERFIL WHERE Codigo = 'NOITE'", "DELETE FROM SIS_USUARIO_PERFIL WHERE CodUsuario = 'OPER'",
                     "DELETE FROM SIS_PERFIL_RESTRICAO WHERE CodPerfil = 'NOITE'", "DELETE FROM SIS_AUDITORIA WHERE CodUsuario = 'OPER'")
-            HConexLoginAtivo.UserID = Sessao.Usuario
-            CR_f77Login(False, False, "")
-            Sessao.SelecionaEmpresa()
+            Entra(Sessao.Usuario)
         End Try
+    End Sub
+
+    ' Signs in as the user of the command line and chooses the session's company.
+    Private Shared Sub Entra(ByVal usuario As String)
+        HConexLoginAtivo.UserID = usuario
+        Assert.True(CR_f77Login(False, False, ""))
+        Sessao.SelecionaEmpresa()
     End Sub
 
     Private Shared Function Le(ByVal sql As String) As String
@@ -155,11 +154,11 @@ Public Class MDIRotAnualTests
 
     <Fact>
     Public Sub SairPerguntaENaoMantemAJanela()
-        Using k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Mitadex\8.0\Aplicativo")
+        Using k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Mitadex\8.0\Aplicativo"),
+              d As New Dialogos With {.Resposta = DialogResult.No}
             k.SetValue("ConfirmaFechamModulo", "1")
-        End Using
-        Using d As New Dialogos With {.Resposta = DialogResult.No}
             FMDI.Toolbar_Button1.PerformClick()
+            k.DeleteValue("ConfirmaFechamModulo")
             Assert.Single(d.Vistas, Function(v) v.StartsWith("Confirmação de Saída: Deseja encerrar o Módulo de"))
         End Using
         Assert.True(FMDI.Visible)
