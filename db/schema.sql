@@ -115,7 +115,7 @@ CREATE TABLE HIST_MOVIMENTACAO (
 CREATE TABLE HIST_COD_GFIP (hcgCodPessoa INTEGER, hcgDataCodigo DATE, hcgOcorrencia VARCHAR, hcgCategTrab VARCHAR);
 CREATE TABLE SELECAO_RESCISAO (
     rscCodPessoa INTEGER, rscDataRescisao DATE, rscAvisoIndenizado INTEGER, rscNroDiasAviso INTEGER);
-CREATE TABLE RGL_HISTORICO_SALARIAL (CodPessoa INTEGER, DataAlteracao DATE, ValorSalario NUMERIC);
+CREATE TABLE RGL_HISTORICO_SALARIAL (CodPessoa INTEGER, DataAlteracao DATE, ValorSalario NUMERIC, CodCargo VARCHAR, CodEmpresa VARCHAR);
 CREATE TABLE RGL_HORARIO (CodHorario VARCHAR, CodEmpresa VARCHAR, CodGrupo VARCHAR, TipoJornada INTEGER);
 CREATE TABLE RGL_GRUPO (ESTpRegimeJor VARCHAR, CodEmpresa VARCHAR, CodGrupo VARCHAR);
 CREATE TABLE RGL_GRUPO_HORARIO (CodEmpresa VARCHAR, CodGrupo VARCHAR, CHSemanal NUMERIC);
@@ -167,8 +167,8 @@ CREATE TABLE TPSLRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
 CREATE TABLE VINCRAIS (cadCodDetAssunto VARCHAR, cadCodRAIS VARCHAR);
 
 -- Tables the jobs write
--- BENEF_EXT_*: the classes fBenefExt saves them through (oBenefExtHd, oBenefExtDt) are not in the tree; the
--- columns are the properties fBenefExt sets on them, named as the DIRF and income-statement SQL names them.
+-- BENEF_EXT_*: fBenefExt saves them through oBenefExtHd and oBenefExtDt; the columns are the properties it
+-- sets on them, named as the DIRF and income-statement SQL names them.
 CREATE TABLE BENEF_EXT_HEADER (
     behCodEmpresa VARCHAR, behAnoRef INTEGER, behNroFilial INTEGER, behCodRetencao VARCHAR, behCodBenefExt INTEGER,
     behNomeBenef VARCHAR, behTipoPessoa INTEGER, behCPF VARCHAR, behCGC VARCHAR);

@@ -5,8 +5,8 @@ Imports RotAnu.CR77LibView
 
 ' What the program does once its licence and key checks have passed (here they refuse, and that stays):
 ' RAMain.Main's steps up to the licence check (and the licence object that check leaves), then CR_f77BootUp,
-' the main window object (CR_s76SetMDI, and the steps of its Load after the key checks; the Load itself, which
-' runs them, counts as run), and the state CR_f77IniciaEmpresa and cbEmpresa_Click leave for the company chosen.
+' the main window object (CR_s76SetMDI and the steps of its Load after the key checks, then shown without its
+' Load, which runs them), and the state CR_f77IniciaEmpresa and cbEmpresa_Click leave for the company chosen.
 ' The session's rows: user TESTE (level 0), company 901 with branch 1.
 Public Module Sessao
     Public Const Empresa As String = "901"
@@ -14,9 +14,10 @@ Public Module Sessao
     Private mIniciada As Boolean
 
     Public Sub Inicia()
+        ' the program's pt-BR settings, on the thread each test runs on
+        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         If mIniciada Then Return
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Path.GetTempPath(), "rotanu-testes-registro"))
-        VBLibrary.VB6SpecialMethods.InitializeLibrary()
         HSIS.NroModulo = 13
         HSIS.NroChaveModKey = 0
         HSIS.VERSAO = VisualBasic6_Support.App6.Major & "." & VisualBasic6_Support.App6.Minor
@@ -37,12 +38,17 @@ Public Module Sessao
         CR_oLicencaUso = oLicMgr.CR_BuscaLicenca()
         Assert.True(CR_f77BootUp(), "boot-up")
         CR_s76SetMDI(New MDIRotAnual)
-        GetType(VBLibrary.VB6Form).GetField("mLoaded", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(FMDI, True)
         Assert.True(CR_f77Inicializa(0, "", HSIS.NroModulo), "inicialização")
         CR_f77CarregaCustomizacoes()
         VisualBasic6_Support.App6.HelpFile = CR_f76SetCaminhoAjuda("CRRot77.chm")
         FMDI.stBar.Panels(3).Text = "ATIVO"
         FMDI.mnuArqOpc(3).Tag = "D"
+        ' The main window shown as after its Load (which runs the key checks, so its handler is left out):
+        ' the forms its menus open show inside it.
+        Const Oculto = BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static
+        Dim oEventos = CType(GetType(ComponentModel.Component).GetProperty("Events", Oculto).GetValue(FMDI), ComponentModel.EventHandlerList)
+        Dim oLoad = GetType(Windows.Forms.Form).GetField("LoadEvent", Oculto).GetValue(Nothing)
+        oEventos.RemoveHandler(oLoad, oEventos(oLoad))
         FMDI.Show()
         SelecionaEmpresa()
         mIniciada = True
