@@ -154,11 +154,13 @@ Public Class MDIRotAnualTests
 
     <Fact>
     Public Sub SairPerguntaENaoMantemAJanela()
-        Using k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\Mitadex\8.0\Aplicativo"),
-              d As New Dialogos With {.Resposta = DialogResult.No}
-            k.SetValue("ConfirmaFechamModulo", "1")
+        ' the installation's setting, under the key as the program spells it (Mono keeps each spelling apart)
+        Dim k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\\Mitadex\\8.0\\Aplicativo")
+        k.SetValue("ConfirmaFechamModulo", "1")
+        Using d As New Dialogos With {.Resposta = DialogResult.No}
             FMDI.Toolbar_Button1.PerformClick()
             k.DeleteValue("ConfirmaFechamModulo")
+            k.Close()
             Assert.Single(d.Vistas, Function(v) v.StartsWith("Confirmação de Saída: Deseja encerrar o Módulo de"))
         End Using
         Assert.True(FMDI.Visible)
