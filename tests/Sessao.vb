@@ -38,7 +38,9 @@ Public Module Sessao
         CR_oLicencaUso = oLicMgr.CR_BuscaLicenca()
         Assert.True(CR_f77BootUp(), "boot-up")
         CR_s76SetMDI(New MDIRotAnual)
-        Assert.True(CR_f77Inicializa(0, "", HSIS.NroModulo), "inicialização")
+        Using New Dialogos ' (a rebuilt program asks to update its registered size and date)
+            Assert.True(CR_f77Inicializa(0, "", HSIS.NroModulo), "inicialização")
+        End Using
         CR_f77CarregaCustomizacoes()
         VisualBasic6_Support.App6.HelpFile = CR_f76SetCaminhoAjuda("CRRot77.chm")
         FMDI.stBar.Panels(3).Text = "ATIVO"
