@@ -160,15 +160,17 @@ Namespace VBLibrary
 
         Private mMascara As Boolean
 
-        ' Mono's MaskedTextBox empties the text when Mask is set; VB6 keeps it, as .NET does.
+        ' Mono's MaskedTextBox empties the text and drops the TextMaskFormat when Mask is set; VB6 keeps
+        ' the text, and .NET both.
         Public Shadows Property Mask As String
             Get
                 Return MyBase.Mask
             End Get
             Set(ByVal value As String)
-                Dim s As String = If(MyBase.Mask = "", Text, ClipText)
+                Dim s As String = If(MyBase.Mask = "", Text, ClipText), f As MaskFormat = TextMaskFormat
                 mMascara = True
                 MyBase.Mask = value
+                TextMaskFormat = f
                 Text = s
                 mMascara = False
             End Set
@@ -211,18 +213,6 @@ Namespace VBLibrary
             Get
                 Return MaskText(False, False)
             End Get
-        End Property
-
-        ' A new mask keeps the TextMaskFormat the designer set (Mono's MaskedTextBox drops it).
-        Public Shadows Property Mask As String
-            Get
-                Return MyBase.Mask
-            End Get
-            Set(ByVal value As String)
-                Dim f As MaskFormat = TextMaskFormat
-                MyBase.Mask = value
-                TextMaskFormat = f
-            End Set
         End Property
 
         Public Sub SetFocus()
