@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Answers the modal windows a job opens, as a user would: message boxes (their text is kept in Vistas),
-''' the Save As / Open dialogs (the file name given in Arquivo, or the next one queued in Arquivos) and any other modal form (handed to
-''' OutraJanela, or closed). Runs on a WinForms timer, so it works inside the job's own modal loops.
+''' the Save As / Open dialogs (the file name given in Arquivo, or the next one queued in Arquivos) and any
+''' other modal form (handed to OutraJanela, or closed). Runs on a WinForms timer, so it works inside the job's own modal loops.
 ''' </summary>
 Public Class Dialogos
     Implements IDisposable
