@@ -160,15 +160,17 @@ Namespace VBLibrary
 
         Private mMascara As Boolean
 
-        ' Mono's MaskedTextBox empties the text when Mask is set; VB6 keeps it, as .NET does.
+        ' Mono's MaskedTextBox empties the text and drops the TextMaskFormat when Mask is set; VB6 keeps
+        ' the text, and .NET both.
         Public Shadows Property Mask As String
             Get
                 Return MyBase.Mask
             End Get
             Set(ByVal value As String)
-                Dim s As String = If(MyBase.Mask = "", Text, ClipText)
+                Dim s As String = If(MyBase.Mask = "", Text, ClipText), f As MaskFormat = TextMaskFormat
                 mMascara = True
                 MyBase.Mask = value
+                TextMaskFormat = f
                 Text = s
                 mMascara = False
             End Set
@@ -774,11 +776,12 @@ Namespace VBLibrary
             End Get
             Set(ByVal value As Short)
                 Dim d As FileDialog
+                ' As VB6's dialog with no Flags and no DefaultExt: no extension added, no overwrite prompt.
                 If value = 1 Then
                     If OpenFileDialog Is Nothing Then OpenFileDialog = New OpenFileDialog()
                     d = OpenFileDialog
                 ElseIf value = 2 Then
-                    If SaveFileDialog Is Nothing Then SaveFileDialog = New SaveFileDialog()
+                    If SaveFileDialog Is Nothing Then SaveFileDialog = New SaveFileDialog() With {.AddExtension = False, .OverwritePrompt = False}
                     d = SaveFileDialog
                 Else
                     Return
