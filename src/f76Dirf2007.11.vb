@@ -1,5 +1,3 @@
-Imports VBLibrary
-
 Partial Friend Class f76Dirf2007
     Inherits VBLibrary.VB6Form
 

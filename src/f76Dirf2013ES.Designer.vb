@@ -1,4 +1,3 @@
-Imports System.Windows.Forms
 Partial Friend Class f76Dirf2013ES
 	Inherits VBLibrary.VB6Form
 #Region "Windows Form Designer generated code "
@@ -10,7 +9,7 @@ Partial Friend Class f76Dirf2013ES
         Me.Label96 = New VBLibrary.VB6Label()
         Me.chkExigSusp = New VBLibrary.VB6CheckBox()
         Me.SSTab1 = New VBLibrary.VB6SSTab()
-        Me.SSTab1_TabPage0 = New TabPage()
+        Me.SSTab1_TabPage0 = New Windows.Forms.TabPage()
         Me.Frame10 = New VBLibrary.VB6Frame()
         Me.txValAnualMinimo = New VBLibrary.VB6TextBox()
         Me.Label17 = New VBLibrary.VB6Label()
@@ -32,7 +31,7 @@ Partial Friend Class f76Dirf2013ES
         Me.opRegRec_001 = New VBLibrary.VB6OptionButton()
         Me.opRegRec_000 = New VBLibrary.VB6OptionButton()
         Me.Label3 = New VBLibrary.VB6Label()
-        Me.SSTab1_TabPage1 = New TabPage()
+        Me.SSTab1_TabPage1 = New Windows.Forms.TabPage()
         Me.Frame5 = New VBLibrary.VB6Frame()
         Me.opNatDecl_008 = New VBLibrary.VB6OptionButton()
         Me.opNatDecl_000 = New VBLibrary.VB6OptionButton()
@@ -46,7 +45,7 @@ Partial Friend Class f76Dirf2013ES
         Me.chkTratamAbono = New VBLibrary.VB6CheckBox()
         Me.chkDeclPlanoSaudeGeral = New VBLibrary.VB6CheckBox()
         Me.chkIdPagtosRefCopa = New VBLibrary.VB6CheckBox()
-        Me.SSTab1_TabPage2 = New TabPage()
+        Me.SSTab1_TabPage2 = New Windows.Forms.TabPage()
         Me.Frame12 = New VBLibrary.VB6Frame()
         Me.opGrupo_000 = New VBLibrary.VB6OptionButton()
         Me.opGrupo_001 = New VBLibrary.VB6OptionButton()
@@ -60,7 +59,7 @@ Partial Friend Class f76Dirf2013ES
         Me.opMgDest_002 = New VBLibrary.VB6OptionButton()
         Me.opMgDest_001 = New VBLibrary.VB6OptionButton()
         Me.opMgDest_000 = New VBLibrary.VB6OptionButton()
-        Me.SSTab1_TabPage3 = New TabPage()
+        Me.SSTab1_TabPage3 = New Windows.Forms.TabPage()
         Me.txNomeResp = New VBLibrary.VB6TextBox()
         Me.txTel = New VBLibrary.VB6TextBox()
         Me.txRamalResp = New VBLibrary.VB6TextBox()
@@ -73,7 +72,7 @@ Partial Friend Class f76Dirf2013ES
         Me.Label6 = New VBLibrary.VB6Label()
         Me.Label8 = New VBLibrary.VB6Label()
         Me.Label9 = New VBLibrary.VB6Label()
-        Me.SSTab1_TabPage4 = New TabPage()
+        Me.SSTab1_TabPage4 = New Windows.Forms.TabPage()
         Me.Frame6 = New VBLibrary.VB6Frame()
         Me.txeCpfRespEst = New VBLibrary.VB6MaskEdBox()
         Me.Label10 = New VBLibrary.VB6Label()
@@ -126,7 +125,7 @@ Partial Friend Class f76Dirf2013ES
         Me.Picture1.BorderStyle = VBLibrary.VB6BorderStyleConstants.vbFixedSingle
         Me.Picture1.Controls.Add(Me.lblTitulo)
         Me.Picture1.Controls.Add(Me.Label96)
-        Me.Picture1.Dock = DockStyle.Top
+        Me.Picture1.Dock = Windows.Forms.DockStyle.Top
         Me.Picture1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Picture1.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Picture1.Location = New System.Drawing.Point(0, 0)
@@ -1266,7 +1265,7 @@ Partial Friend Class f76Dirf2013ES
         '
         Me.CRTBAR1.Align = VBLibrary.VBRUN.AlignConstants.vbAlignTop
         Me.CRTBAR1.BackColor = System.Drawing.SystemColors.Control
-        Me.CRTBAR1.Dock = DockStyle.Top
+        Me.CRTBAR1.Dock = Windows.Forms.DockStyle.Top
         Me.CRTBAR1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.CRTBAR1.Location = New System.Drawing.Point(0, 49)
         Me.CRTBAR1.Name = "CRTBAR1"
@@ -1332,7 +1331,7 @@ Partial Friend Class f76Dirf2013ES
         Me.MinButton = False
         Me.MinimizeBox = False
         Me.Name = "f76Dirf2013ES"
-        Me.StartPosition = FormStartPosition.Manual
+        Me.StartPosition = Windows.Forms.FormStartPosition.Manual
         Me.Text = "Declaração do Imposto de Renda Retido na Fonte - DIRF"
         CType(Me.Picture1, System.ComponentModel.ISupportInitialize).EndInit()
         Me.Picture1.ResumeLayout(False)

@@ -1,9 +1,8 @@
-Imports System.Windows.Forms
 Partial Friend Class f77Rais2017AvPrj
     Inherits VBLibrary.VB6Form
 
     Public WithEvents SSTab1 As VBLibrary.VB6SSTab
-    Public WithEvents SSTab1_TabPage0 As TabPage
+    Public WithEvents SSTab1_TabPage0 As Windows.Forms.TabPage
     Public WithEvents Frame14 As VBLibrary.VB6Frame
     Public WithEvents opIndTeletrabalho_001 As VBLibrary.VB6OptionButton
     Public WithEvents opIndTeletrabalho_000 As VBLibrary.VB6OptionButton
@@ -41,7 +40,7 @@ Partial Friend Class f77Rais2017AvPrj
     Public WithEvents txeAnoRef As VBLibrary.VB6MaskEdBox
     Public WithEvents Label3 As VBLibrary.VB6Label
     Public WithEvents Shape1 As VBLibrary.VB6Shape
-    Public WithEvents SSTab1_TabPage1 As TabPage
+    Public WithEvents SSTab1_TabPage1 As Windows.Forms.TabPage
     Public WithEvents Frame10 As VBLibrary.VB6Frame
     Public WithEvents opSindical_001 As VBLibrary.VB6OptionButton
     Public WithEvents opSindical_000 As VBLibrary.VB6OptionButton
@@ -63,7 +62,7 @@ Partial Friend Class f77Rais2017AvPrj
     Public WithEvents Label12 As VBLibrary.VB6Label
     Public WithEvents lblRacaCor As VBLibrary.VB6Label
     Public WithEvents Label6 As VBLibrary.VB6Label
-    Public WithEvents SSTab1_TabPage2 As TabPage
+    Public WithEvents SSTab1_TabPage2 As Windows.Forms.TabPage
     Public WithEvents txTelefone As VBLibrary.VB6TextBox
     Public WithEvents txEndEstado As VBLibrary.VB6TextBox
     Public WithEvents txEndCidade As VBLibrary.VB6TextBox
