@@ -208,11 +208,11 @@ Partial Class f76Dirf2016RRA
                 oDrfDet.FltrNrRRA = 1
 
                 oDrfDet.TotalSet = True
-                ' If Retorno is not ACA_SUCESSO right after MontaSet, no INFPA or RTPA/ESPA line
+                ' If Retorno is not 0 right after MontaSet, no INFPA or RTPA/ESPA line
                 ' is written even though RTPA14 is nonzero.
                 oDrfDet.MontaSet()
                 'Monta Detalhes do Reg 02
-                Do While (oDrfDet.Retorno = ACA_SUCESSO)
+                Do While (oDrfDet.Retorno = 0)
                     With oDrf
                         ' Amounts come from the current detail row and not from oDrfRRA, so each
                         ' dependant gets its own monthly values.
