@@ -113,7 +113,6 @@ Public Class BibliotecasTests
         Finally
             Executa("DELETE FROM SIS_AUDITORIA WHERE CodUsuario = '@@'")
             oAudit.CR_aUserID = UCase(HSIS.UsrNome)
-            oAudit.CR_aCodEmpresa = HSIS.CodEmpresa
         End Try
     End Sub
 

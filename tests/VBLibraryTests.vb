@@ -1,5 +1,6 @@
 Imports System.Reflection
 Imports System.Windows.Forms
+Imports RotAnu.CR77LibLogin
 Imports RotAnu.CR77LibView
 
 ' Issue 3: the VB6 run-time stand-in as the program's own forms use it: life cycle, control arrays, key events,
@@ -44,6 +45,21 @@ Public Class VBLibraryTests
                 Assert.Equal(abertas, CR77Lib.I_ProcGeracaoAtivo)
             Next
             Assert.Empty(d.Vistas)
+        End Using
+    End Sub
+
+    ' Closing the main window asks its QueryUnload before the forms inside it, as VB6 does: while the module is locked
+    ' it cancels, and both the main window and the job form opened in it (as its menu opens it) stay open.
+    <Fact>
+    Public Sub CancelDoQueryUnloadDaJanelaPrincipalMantemAbertasEssaEATelaDentro()
+        Using d As New Dialogos
+            FMDI.mnuArqOpc(3).PerformClick()
+            Dim f As New fInNrLayImp
+            f.Show(0)
+            FMDI.Close()
+            Assert.Equal({True, False, True}, {FMDI.Visible, f.IsDisposed, HSIS.BDConexao.State = 1})
+            FMDI.mnuArqOpc(3).PerformClick()
+            Assert.Equal({"Aviso: Desbloqueie o Módulo para encerrar!"}, d.Vistas)
         End Using
     End Sub
 
