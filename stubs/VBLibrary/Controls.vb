@@ -747,7 +747,13 @@ Namespace VBLibrary
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 
+        ' The VB6 panel settings kept in each panel's Tag: AutoSize 1 (spring) takes the free width, MinWidth
+        ' (twips) is the least width.
         Public Sub EndInit() Implements ISupportInitialize.EndInit
+            For Each p As ToolStripStatusLabel In StatusStrip.Items.OfType(Of ToolStripStatusLabel)()
+                p.Spring = (VB6Button.TagValue(p, "AutoSize") = "1")
+                p.Width = Math.Max(p.Width, CInt(Val(VB6Button.TagValue(p, "MinWidth")) / 15))
+            Next
         End Sub
     End Class
 
