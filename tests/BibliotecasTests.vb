@@ -116,13 +116,24 @@ Public Class BibliotecasTests
         End Try
     End Sub
 
-    ' CRLicMgr80: the licence check of the start refuses with its message, never by raising error 1052.
+    ' CRLicMgr80: the licence check refuses with its message (never by raising error 1052) whatever the database
+    ' holds: here people registered, which it counts, and a sign-in through the login-active option 9/12.
     <Fact>
-    Public Sub VerificacaoDeLicencaRecusa()
-        Using d As New Dialogos
-            Assert.False(CR_f77VerificaLicenca(0, 0))
-            Assert.Equal({"Licença de Uso: Módulo não liberado pela licença de uso."}, d.Vistas)
-        End Using
+    Public Sub VerificacaoDeLicencaRecusaComPessoasCadastradasELoginAtivo()
+        Executa("INSERT INTO SIS_OPCAO_MODULO (cfgNroModulo, cfgNroOpcao, cfgValorString) VALUES (9, 12, '1')",
+                "INSERT INTO MATRICULA_EXTERNA (mteCodPessoa, mteCodEmpresa, mteUltSituacao, mteCandidato) VALUES (90901, '901', '1', 0), (90902, '901', '1', 0), (90903, '901', '3', 0)")
+        Try
+            Using d As New Dialogos
+                Assert.True(CR_f77Login(False, False, Sessao.Usuario))
+                Assert.False(CR_f77VerificaLicenca(0, 0))
+                Assert.Equal(2, HSIS.NroPessoasCadastradas)
+                Assert.Equal({"Licença de Uso: Módulo não liberado pela licença de uso."}, d.Vistas)
+            End Using
+        Finally
+            Executa("DELETE FROM SIS_OPCAO_MODULO WHERE cfgNroModulo = 9 AND cfgNroOpcao = 12", "DELETE FROM MATRICULA_EXTERNA WHERE mteCodPessoa IN (90901, 90902, 90903)",
+                    "DELETE FROM SIS_ESTACAO_TRABALHO WHERE NomeEstacao = '" & HSIS.NomeEstacao & "'")
+            Assert.True(CR_f77Login(False, False, ""))
+        End Try
     End Sub
 
 End Class

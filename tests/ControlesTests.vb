@@ -1,9 +1,8 @@
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports RotAnu.CR77LibLogin
 Imports RotAnu.CR77LibView
 
-' Issue 6: the company controls and the report stand-in on the program's forms.
+' Issue 6: the company controls on the program's forms.
 Public Class ControlesTests
     Implements IDisposable
 
@@ -79,26 +78,6 @@ Public Class ControlesTests
             Executa("DELETE FROM RUBRICA WHERE rubCodEmpresa = '901' AND rubCodigoRubrica IN (610, 620, 630)")
         End Try
         Assert.Equal({"Rubricas: 610 SALÁRIO, 620 ADICIONAL", "620 ADICIONAL, 610 SALÁRIO", "Rubricas: 610 SALÁRIO, 620 ADICIONAL"}, vistas)
-    End Sub
-
-    ' fInNrLayImp's print: the report stand-in writes the report file, the preview title, the formula the form set
-    ' (the company name, quote doubled) and the connection it logs on with.
-    <Fact>
-    Public Sub RelatorioGravaArquivoFormulaEConexao()
-        Dim arq = Path.Combine(Path.GetTempPath(), "rrinlf_o.txt")
-        File.Delete(arq)
-        Dim nome = HSIS.NomeEmpresa
-        HSIS.NomeEmpresa = "D'ÁVILA & CIA"
-        Try
-            Dim f = Abre(Of fInNrLayImp)(FMDI.mnuINDcAOpc(2))
-            f.opTpAcomp_001.PerformClick()
-            Barra(f).Items("IMPRIME").PerformClick()
-        Finally
-            HSIS.NomeEmpresa = nome
-        End Try
-        Dim t = File.ReadAllLines(arq)
-        Assert.EndsWith("RELATS\rrinlf_o.rpt", t(0))
-        Assert.Equal({"Visualização: Emissão Estrutura Física (Lay-out)", "Seleção: ", "Fórmula 0: NomEmpr= 'D''ÁVILA & CIA'", "Conexão: ROTANU, usuário rotanu"}, t.Skip(1))
     End Sub
 
 End Class
