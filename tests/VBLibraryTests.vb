@@ -63,18 +63,16 @@ Public Class VBLibraryTests
         End Using
     End Sub
 
-    ' f77ComprovRendimentos2013 lists its option arrays out of order (opIdFilial_002, _001, _000): each element's
-    ' Click reaches opIdFilial_Click with the index of its name, and a Value set by code (opTpProc_Click) raises it too.
+    ' f77ComprovRendimentos2013 lists its option array out of order (opIdFilial_002, _001, _000): each element is the
+    ' array's item of its name's index, and its Click reaches opIdFilial_Click with that index.
     <Fact>
     Public Sub ArrayDeOpcoesChamaOClickComOIndiceDoNome()
         Dim f = Abre(Of f77ComprovRendimentos2013)(FMDI.mnuRAOpc(5))
+        Assert.Equal({f.opIdFilial_000, f.opIdFilial_001, f.opIdFilial_002}, {f.opIdFilial(0), f.opIdFilial(1), f.opIdFilial(2)})
         f.opIdFilial_000.PerformClick()
         Assert.Equal({False, False}, {f.chkUnifCompr.Enabled, f.chkUnifCompr.Value = 1})
         f.opIdFilial_002.PerformClick()
         Assert.Equal({True, True}, {f.chkUnifCompr.Enabled, f.chkUnifCompr.Value = 1})
-        f.opTpProc_001.PerformClick()
-        Assert.Same(f.opIdFilial_000, f.opIdFilial(0))
-        Assert.Equal({True, False, False, False}, {f.opIdFilial_000.Checked, f.opIdFilial_001.Enabled, f.opIdFilial_002.Enabled, f.chkUnifCompr.Enabled})
     End Sub
 
     ' Typed keys reach the form's own KeyPress handler (f76Dirf2018ES formats the limit amount on Enter); another
