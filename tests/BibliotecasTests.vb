@@ -112,7 +112,7 @@ Public Class BibliotecasTests
                 " COUNT(*) OVER () FROM SIS_AUDITORIA WHERE CodUsuario = '@@' AND DataHora > CURRENT_TIMESTAMP - INTERVAL '1 minute'"))
         Finally
             Executa("DELETE FROM SIS_AUDITORIA WHERE CodUsuario = '@@'")
-            oAudit.CR_aUserID = UCase(HSIS.UsrNome)
+            oAudit.CR_aUserID = Nothing ' (the signed-in user's again, as in the session before)
         End Try
     End Sub
 
