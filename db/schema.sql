@@ -91,7 +91,7 @@ CREATE TABLE PESSOA_FIS_FUNC (
     pffESTpRegimeJor VARCHAR);
 CREATE TABLE MATRICULA_EXTERNA (
     mteCodPessoa INTEGER, mteUltSituacao VARCHAR, mteCodEmpresa VARCHAR, mteNroFilial INTEGER,
-    mteNroMatrExterno INTEGER, mteNomeExtenso VARCHAR);
+    mteNroMatrExterno INTEGER, mteNomeExtenso VARCHAR, mteCandidato INTEGER);
 CREATE TABLE DEPENDENTE (
     depCodPessoa INTEGER, depBenefPenJudic INTEGER, depNroDepend INTEGER, depTipoDepend VARCHAR, depIdDep1 INTEGER,
     depCPFNumeroDigito VARCHAR, depNomeDepend VARCHAR, depDataNascDep DATE);
@@ -339,5 +339,3 @@ CREATE TABLE SIS_USUARIO_RECURSO (CodUsuario VARCHAR, NroModulo INTEGER, CodRecu
 CREATE TABLE SIS_AUDITORIA (DataHora TIMESTAMP, CodUsuario VARCHAR, CodEmpresa VARCHAR, NroModulo INTEGER, NroEstacao INTEGER, Texto VARCHAR);
 CREATE TABLE SIS_CUSTOMIZACAO (NroModulo INTEGER, Identificacao VARCHAR, Titulo VARCHAR, Executavel VARCHAR, LinhaComando VARCHAR, Liberada INTEGER);
 CREATE TABLE SIS_TABELA_FAIXA (CodTabela VARCHAR, DataVigencia DATE, ValorInicial NUMERIC, ValorFinal NUMERIC, Valor NUMERIC);
--- The people count of the licence stand-in (as CR_f77PessoasCadastradas) leaves candidates out.
-ALTER TABLE MATRICULA_EXTERNA ADD COLUMN IF NOT EXISTS mteCandidato INTEGER;
