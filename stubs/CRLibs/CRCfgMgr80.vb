@@ -8,17 +8,23 @@ Namespace CRCfgMgr80
 
         Private mValores As Dictionary(Of String, String)
 
+        ' The "key=value" lines of a file shipped next to the program (";" starts a comment line);
+        ' Nothing when the file is missing.
+        Friend Function LeArquivo(ByVal Nome As String) As Dictionary(Of String, String)
+            Dim arq As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Nome)
+            If Not File.Exists(arq) Then Return Nothing
+            Dim d As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            For Each l As String In File.ReadAllLines(arq)
+                Dim p As Integer = l.IndexOf("="c)
+                If p > 0 AndAlso Not l.StartsWith(";") Then d(l.Substring(0, p).Trim) = l.Substring(p + 1).Trim
+            Next
+            Return d
+        End Function
+
         ' The value of a key of CRCfg80.ini ("" when absent); Nothing when the file is missing.
         Friend Function Valor(ByVal Chave As String) As String
-            If mValores Is Nothing Then
-                Dim arq As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CRCfg80.ini")
-                If Not File.Exists(arq) Then Return Nothing
-                mValores = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-                For Each l As String In File.ReadAllLines(arq)
-                    Dim p As Integer = l.IndexOf("="c)
-                    If p > 0 AndAlso Not l.StartsWith(";") Then mValores(l.Substring(0, p).Trim) = l.Substring(p + 1).Trim
-                Next
-            End If
+            If mValores Is Nothing Then mValores = LeArquivo("CRCfg80.ini")
+            If mValores Is Nothing Then Return Nothing
             Return If(mValores.ContainsKey(Chave), mValores(Chave), "")
         End Function
 

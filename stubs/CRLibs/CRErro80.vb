@@ -1,7 +1,7 @@
 ' Stand-in for the company library CRErro80 (CRGerenciadorDeErros): shows the program's messages
 ' and errors in message boxes and returns the button chosen. The texts of the message codes come
 ' from CRErro80.txt, shipped next to the program (one "code=text" per line).
-Imports System.IO
+Imports CRCfgMgr80
 
 Namespace CRErro80
 
@@ -9,22 +9,13 @@ Namespace CRErro80
 
         Public Const CRShowMsg As Integer = MsgBoxStyle.Critical
 
-        Private Shared mTextos As Dictionary(Of Integer, String)
+        Private Shared mTextos As Dictionary(Of String, String)
         Private mAviso As Form
 
         ' The text of a message code, or "Mensagem nº n" for a code the file does not hold.
         Friend Shared Function Texto(ByVal Codigo As Integer) As String
-            If mTextos Is Nothing Then
-                mTextos = New Dictionary(Of Integer, String)
-                Dim arq As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CRErro80.txt")
-                If File.Exists(arq) Then
-                    For Each l As String In File.ReadAllLines(arq)
-                        Dim p As Integer = l.IndexOf("="c)
-                        If p > 0 AndAlso IsNumeric(l.Substring(0, p)) Then mTextos(CInt(l.Substring(0, p))) = l.Substring(p + 1).Trim
-                    Next
-                End If
-            End If
-            Return If(mTextos.ContainsKey(Codigo), mTextos(Codigo), "Mensagem nº " & Codigo)
+            If mTextos Is Nothing Then mTextos = If(LeArquivo("CRErro80.txt"), New Dictionary(Of String, String))
+            Return If(mTextos.ContainsKey(CStr(Codigo)), mTextos(CStr(Codigo)), "Mensagem nº " & Codigo)
         End Function
 
         Public Function CR_Msg(ByVal CodMsg As Integer, Optional ByVal Estilo As MsgBoxStyle = MsgBoxStyle.OkOnly, Optional ByVal Titulo As String = "") As Short
