@@ -22,11 +22,7 @@ Namespace CRCnxMgr80
         Friend Function Abre(ByVal cn As ADODB.Connection, ByVal SQL As String, ByVal ParamArray Valores() As Object) As ADODB.Recordset
             Dim cmd As New ADODB.Command With {.ActiveConnection = If(cn, Conexao), .CommandText = SQL, .CommandType = ADODB.CommandTypeEnum.adCmdText}
             For Each v As Object In Valores
-                If TypeOf v Is String Then
-                    cmd.Parameters.Append(cmd.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, Math.Max(1, Len(v)), v))
-                Else
-                    cmd.Parameters.Append(cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, v))
-                End If
+                cmd.Parameters.Append(cmd.CreateParameter("", If(TypeOf v Is String, ADODB.DataTypeEnum.adVarChar, ADODB.DataTypeEnum.adInteger), ADODB.ParameterDirectionEnum.adParamInput, Math.Max(1, Len(v)), v))
             Next
             Return cmd.Execute()
         End Function
