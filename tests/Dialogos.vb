@@ -11,7 +11,6 @@ Public Class Dialogos
 
     Public ReadOnly Vistas As New List(Of String)
     Public Resposta As DialogResult = DialogResult.Yes
-    Public Respostas As New Queue(Of DialogResult)
     Public Arquivo As String
     Public Arquivos As New Queue(Of String)
     Public OutraJanela As Func(Of Form, Boolean)
@@ -28,7 +27,7 @@ Public Class Dialogos
             If nome.EndsWith("MessageBoxForm") Then
                 Dim t = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Vistas.Add(f.Text & ": " & CStr(t?.GetValue(f)))
-                f.DialogResult = If(Respostas.Count > 0, Respostas.Dequeue(), Resposta)
+                f.DialogResult = Resposta
             ElseIf nome.EndsWith("CommonDialog+DialogForm") Then
                 If Arquivos.Count > 0 Then Arquivo = Arquivos.Dequeue()
                 If Arquivo Is Nothing Then
