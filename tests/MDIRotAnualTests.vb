@@ -18,10 +18,8 @@ Public Class MDIRotAnualTests
         Executa("DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global'", "DELETE FROM DB_VERSAO WHERE dbvVersao = '7700SP01'")
     End Sub
 
-    Private Shared Function Aberta(ByVal nome As String) As Form
-        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = nome AndAlso f.Visible)
-    End Function
-
+    ' Each menu item opens its form inside the main window; the form's toolbar SAI unloads it: Unload runs (the count
+    ' of open generations that Load raised comes back down) and the form is disposed.
     <Theory>
     <InlineData("mnuRAOpc", 0, "fBenefExt")>
     <InlineData("mnuRAOpc", 2, "f76Dirf2018ES")>
@@ -46,10 +44,13 @@ Public Class MDIRotAnualTests
     <InlineData("mnuPrDcAOpc", 2, "fInNrEtq")>
     Public Sub CadaItemDeMenuAbreSuaTela(ByVal menu As String, ByVal indice As Integer, ByVal tela As String)
         Using d As New Dialogos
+            Dim abertas = I_ProcGeracaoAtivo
             CallByName(FMDI, menu, CallType.Get)(indice).PerformClick()
-            Dim f = Aberta(tela)
-            Assert.NotNull(f)
-            VBLibrary.VB6Methods.Unload6(f)
+            Dim f As Object = Application.OpenForms.Cast(Of Form).Single(Function(x) x.GetType().Name = tela)
+            Assert.Same(FMDI, f.MdiParent)
+            CType(f.CRTBAR1.Controls(0), ToolStrip).Items("SAI").PerformClick()
+            Assert.True(f.IsDisposed)
+            Assert.Equal(abertas, I_ProcGeracaoAtivo)
             Assert.Empty(d.Vistas)
         End Using
     End Sub

@@ -26,28 +26,6 @@ Public Class VBLibraryTests
         Return Application.OpenForms.OfType(Of T).Single()
     End Function
 
-    ' Each form the menus open shows inside the main window; its toolbar's SAI unloads it: Unload runs (the count of
-    ' open generations that Load raised comes back down) and the form is disposed.
-    <Fact>
-    Public Sub CadaTelaDosMenusAbreNaJanelaPrincipalEFechaPeloSeuSAI()
-        Dim itens = {FMDI.mnuRAOpc(0), FMDI.mnuRAOpc(2), FMDI.mnuRAOpc(3), FMDI.mnuRAOpc(5), FMDI.mnuRAOpc(6), FMDI.mnuRAOpc(9),
-                     FMDI.mnuINGAMOpc(0), FMDI.mnuINGAMOpc(1), FMDI.mnuINGAMOpc(2), FMDI.mnuINDcAOpc(0), FMDI.mnuINDcAOpc(1),
-                     FMDI.mnuINDcAOpc(2), FMDI.mnuINDcAOpc(3), FMDI.mnuOpcManad(0), FMDI.mnuOpcManad(1),
-                     FMDI.mnuPrGAMOpc(0), FMDI.mnuPrGAMOpc(1), FMDI.mnuPrGAMOpc(2)}
-        Using d As New Dialogos
-            For Each item In itens
-                Dim abertas = CR77Lib.I_ProcGeracaoAtivo
-                item.PerformClick()
-                Dim f = Application.OpenForms.OfType(Of VBLibrary.VB6Form).Single(Function(x) x IsNot FMDI)
-                Assert.Same(FMDI, f.MdiParent)
-                CType(CallByName(f, "CRTBAR1", CallType.Get).Controls(0), ToolStrip).Items("SAI").PerformClick()
-                Assert.True(f.IsDisposed, f.Name)
-                Assert.Equal(abertas, CR77Lib.I_ProcGeracaoAtivo)
-            Next
-            Assert.Empty(d.Vistas)
-        End Using
-    End Sub
-
     ' Closing the main window asks its QueryUnload before the forms inside it, as VB6 does: while the module is locked
     ' it cancels, and both the main window and the job form opened in it (as its menu opens it) stay open.
     <Fact>
