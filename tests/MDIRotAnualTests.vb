@@ -92,6 +92,8 @@ Public Class MDIRotAnualTests
         End Try
     End Sub
 
+    ' While the module is locked, leaving asks the main window's QueryUnload before the forms inside it, as VB6 does:
+    ' it cancels, and both the main window and the job form in it stay open.
     <Fact>
     Public Sub BloqueioManualDesabilitaEORelogin_Restaura()
         Using d As New Dialogos
@@ -99,8 +101,11 @@ Public Class MDIRotAnualTests
             Assert.False(FMDI.mnuRotAnuais.Enabled)
             Assert.False(FMDI.mnuArqOpc(0).Enabled)
             Assert.Equal("BLOQUEADO", FMDI.stBar.Panels(3).Text)
+            Dim f As New fInNrLayImp
+            f.Show(0)
             FMDI.mnuArqOpc_006.PerformClick()
-            Assert.True(FMDI.Visible)
+            Assert.Equal({True, False, True}, {FMDI.Visible, f.IsDisposed, HSIS.BDConexao.State = 1})
+            f.Close()
             FMDI.mnuArqOpc_003.PerformClick()
             Assert.True(FMDI.mnuRotAnuais.Enabled)
             Assert.True(FMDI.mnuArqOpc(0).Enabled)

@@ -1,10 +1,9 @@
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports RotAnu.CR77LibLogin
 Imports RotAnu.CR77LibView
 
-' Issue 3: the VB6 run-time stand-in as the program's own forms use it: life cycle, control arrays, key events,
-' fixed-length strings and Format6.
+' Issue 3: the VB6 run-time stand-in as the program's own forms use it: control arrays, key events, fixed-length
+' strings and Format6 (the forms' life cycle is in MDIRotAnualTests, through the main window's menus).
 Public Class VBLibraryTests
     Implements IDisposable
 
@@ -25,21 +24,6 @@ Public Class VBLibraryTests
         item.PerformClick()
         Return Application.OpenForms.OfType(Of T).Single()
     End Function
-
-    ' Closing the main window asks its QueryUnload before the forms inside it, as VB6 does: while the module is locked
-    ' it cancels, and both the main window and the job form opened in it (as its menu opens it) stay open.
-    <Fact>
-    Public Sub CancelDoQueryUnloadDaJanelaPrincipalMantemAbertasEssaEATelaDentro()
-        Using d As New Dialogos
-            FMDI.mnuArqOpc(3).PerformClick()
-            Dim f As New fInNrLayImp
-            f.Show(0)
-            FMDI.Close()
-            Assert.Equal({True, False, True}, {FMDI.Visible, f.IsDisposed, HSIS.BDConexao.State = 1})
-            FMDI.mnuArqOpc(3).PerformClick()
-            Assert.Equal({"Aviso: Desbloqueie o Módulo para encerrar!"}, d.Vistas)
-        End Using
-    End Sub
 
     ' f77ComprovRendimentos2013 lists its option array out of order (opIdFilial_002, _001, _000): each element is the
     ' array's item of its name's index, and its Click reaches opIdFilial_Click with that index.
