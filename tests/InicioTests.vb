@@ -3,17 +3,7 @@ Imports RotAnu.CR77LibLogin
 ' The start chain of RAMain.Main, up to where a test may go (the licence check refuses).
 Public Class InicioTests
 
-    <Fact>
-    Public Sub BuscaConfiguracaoAchaOArquivoDeSegurancaNaPastaDoPrograma()
-        Using d As New Dialogos
-            HSIS.VERSAO = "8.0"
-            Dim ok = CR77LibConfig.CR_f77BuscaConfiguracao()
-            Assert.Empty(d.Vistas)
-            Assert.True(ok)
-        End Using
-        Assert.Equal(AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c), HSIS.DiretorioRoot.TrimEnd("/"c, "\"c))
-    End Sub
-
+    ' The settings leave the program's folder as the system folder, where the security file is found.
     <Fact>
     Public Sub MainParaNaVerificacaoDaLicenca()
         Dim obj = CR77Lib.oModObj
@@ -22,6 +12,7 @@ Public Class InicioTests
             Assert.Equal({"Licença de Uso: Módulo não liberado pela licença de uso."}, d.Vistas)
         End Using
         Assert.Same(obj, CR77Lib.oModObj)
+        Assert.Equal(AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c), HSIS.DiretorioRoot.TrimEnd("/"c, "\"c))
     End Sub
 
 End Class
