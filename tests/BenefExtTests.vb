@@ -9,7 +9,6 @@ Public Class BenefExtTests
     Implements IDisposable
 
     Private ReadOnly Relatorio As String = Path.Combine(Path.GetTempPath(), "rrbnex_o.txt")
-    Private Escolha As String
 
     Public Sub New()
         Sessao.Inicia()
@@ -34,20 +33,13 @@ Public Class BenefExtTests
     End Sub
 
     ' As the main window's menu opens it; the year typed and the retention code picked from its list.
-    Private Function Abre() As fBenefExt
+    Private Function Abre(d As Dialogos) As fBenefExt
         CR77LibView.FMDI.mnuRAOpc(0).PerformClick()
         Dim f = Application.OpenForms.OfType(Of fBenefExt).Single()
         f.txeAnoRef.Text = "2023"
-        Escolha = "0588"
+        d.Escolhe("0588")
         f.cmdPLst(0).PerformClick()
         Return f
-    End Function
-
-    ' Answers a pick list with the row of Escolha.
-    Private Function Escolhe(j As Form) As Boolean
-        j.Controls.OfType(Of ListView).Single().Items.Cast(Of ListViewItem).Single(Function(i) i.Text = Escolha).Selected = True
-        j.DialogResult = DialogResult.OK
-        Return True
     End Function
 
     Private Shared Sub Clica(barra As Control, tecla As String)
@@ -68,8 +60,8 @@ Public Class BenefExtTests
 
     <Fact>
     Public Sub BeneficiarioComDuasLinhasIncluidoMostradoImpressoEExcluido()
-        Using d As New Dialogos With {.OutraJanela = AddressOf Escolhe}
-            Dim f = Abre()
+        Using d As New Dialogos
+            Dim f = Abre(d)
             Assert.Equal("0588", f.txCdRetIR.Text)
             Clica(f.CRTBAR1, "INCLUI")
             f.txNroMatric.Text = "7" : f.txNomeBenef.Text = "FULANO DE TAL" : f.txeCPF.Text = "52998224725"
@@ -110,8 +102,8 @@ Public Class BenefExtTests
     <Fact>
     Public Sub SalvaRecusaNomeVazioECpfInvalidoNaoConfirmado()
         RALib.PE_Priv.BenefExt = "1110"
-        Using d As New Dialogos With {.OutraJanela = AddressOf Escolhe}
-            Dim f = Abre()
+        Using d As New Dialogos
+            Dim f = Abre(d)
             Clica(f.CRTBAR1, "INCLUI")
             f.txNroMatric.Text = "8" : f.txeCPF.Text = "52998224725"
             Clica(f.CRTBAR1, "SALVA")
@@ -134,23 +126,23 @@ Public Class BenefExtTests
     ' isn't found.
     <Fact>
     Public Sub LinhaGravadaDeNovoSubstituiAAnteriorEMesOuRubricaInvalidosSaoRecusados()
-        Using d As New Dialogos With {.OutraJanela = AddressOf Escolhe}
-            Dim f = Abre()
+        Using d As New Dialogos
+            Dim f = Abre(d)
             Clica(f.CRTBAR1, "INCLUI")
             f.opTpPess(1).Value = True
             Assert.False(f.txeCPF.Enabled)
             f.txNroMatric.Text = "9" : f.txNomeBenef.Text = "EMPRESA PRESTADORA" : f.txeCGC.Text = "11222333000181"
             Clica(f.CRTBAR1, "SALVA")
             f.Close()
-            f = Abre()
-            Escolha = "9"
+            f = Abre(d)
+            d.Escolhe("9")
             f.cmdPLst(1).PerformClick()
             Assert.Equal("11222333000181", f.txeCGC.Text)
             Assert.True(f.opTpPess(1).Value)
 
             f.txMesRef.Text = "13" : f.txRub.Text = "10" : f.cmdGrava.PerformClick()
             f.txMesRef.Text = "5" : f.txRub.Text = "30" : f.cmdGrava.PerformClick()
-            Escolha = "10"
+            d.Escolhe("10")
             f.cmdPLst(2).PerformClick()
             f.txMesRef.Text = "5" : f.txVal.Text = "50" : f.cmdGrava.PerformClick()
             ClicaLinha(f.grCot, 1)

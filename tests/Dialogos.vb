@@ -45,6 +45,15 @@ Public Class Dialogos
         Next
     End Sub
 
+    ' The next pick lists are answered with the row of this code.
+    Public Sub Escolhe(codigo As String)
+        OutraJanela = Function(j)
+                          j.Controls.OfType(Of ListView).First().Items.Cast(Of ListViewItem).First(Function(i) i.Text = codigo).Selected = True
+                          j.DialogResult = DialogResult.OK
+                          Return True
+                      End Function
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         oTimer.Stop()
         oTimer.Dispose()

@@ -167,12 +167,7 @@ Public Class DirfRRATests
         f.cmdRelEsp.PerformClick()
         Dim m = Application.OpenForms.OfType(Of f76DirfEspRRAImp).Single()
         Using d As New Dialogos
-            d.OutraJanela = Function(j)
-                                Dim l = j.Controls.OfType(Of ListView).Single()
-                                l.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "1889").Selected = True
-                                j.AcceptButton.PerformClick()
-                                Return True
-                            End Function
+            d.Escolhe("1889")
             m.optOpc(2).PerformClick()
             m.cbFilial.SelectedIndex = 0
             m.txeIdentificacao.Focus()
@@ -194,11 +189,7 @@ Public Class DirfRRATests
     <Fact>
     Public Sub GrupoDaListaEDataDoEvento()
         Using d As New Dialogos
-            d.OutraJanela = Function(j)
-                                j.Controls.OfType(Of ListView).Single().Items(0).Selected = True
-                                j.AcceptButton.PerformClick()
-                                Return True
-                            End Function
+            d.Escolhe("7")
             Dim f = Preenchido(d)
             f.opSitDecl(2).PerformClick()
             Assert.True(f.txeDataEvento.Enabled)

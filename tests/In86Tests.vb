@@ -98,15 +98,6 @@ Public Class In86Tests
         Return l
     End Function
 
-    ' Answers a pick list by choosing the row of the code given.
-    Private Shared Function Escolhe(codigo As String) As Func(Of Form, Boolean)
-        Return Function(j)
-                   j.Controls.OfType(Of ListView).First().Items.Cast(Of ListViewItem).First(Function(i) i.Text = codigo).Selected = True
-                   j.DialogResult = DialogResult.OK
-                   Return True
-               End Function
-    End Function
-
     Private Shared Sub Clica(f As Form, tecla As String)
         CType(f.Controls.Find("CRTBAR1", True)(0).Controls(0), ToolStrip).Items(tecla).PerformClick()
     End Sub
@@ -184,16 +175,16 @@ Public Class In86Tests
         Assert.True(f.frRub650.Enabled)
         Gera(f.cmdGeraAMFol, "FOLPAGTO")
         Assert.Equal({"Crítica: Informe as rubricas de provento e de desconto."}, d.Vistas)
-        d.OutraJanela = Escolhe("651") : f.cmdPlst(0).PerformClick()
-        d.OutraJanela = Escolhe("652") : f.cmdPlst(1).PerformClick()
+        d.Escolhe("651") : f.cmdPlst(0).PerformClick()
+        d.Escolhe("652") : f.cmdPlst(1).PerformClick()
         Assert.Equal({"186002       010120230502202342500000000000030000DN", "186002       010120230502202365200000000000070000DN",
                       "186002       010120230502202365100000000000070000PN"}, Gera(f.cmdGeraAMFol, "FOLPAGTO")(0).Skip(3))
 
         CR77LibView.FMDI.mnuINGAMOpc(2).PerformClick()
         Dim t = RotAnu.My.MyProject.Forms.fInNrArqMgTab
         Digita(t.txeDtGeracao, "15/03/2023")
-        d.OutraJanela = Escolhe("651") : t.cmdPlst(0).PerformClick()
-        d.OutraJanela = Escolhe("652") : t.cmdPlst(1).PerformClick()
+        d.Escolhe("651") : t.cmdPlst(0).PerformClick()
+        d.Escolhe("652") : t.cmdPlst(1).PerformClick()
         ' (the rubrics in the table's order; 650 as the Desconto, then the Provento)
         Dim l = Gera(t.cmdGeraAMTab, "TABCODIG")(0).Select(Function(x) x.TrimEnd()).ToList()
         Assert.Equal({"15032023001SALARIO", "15032023425DEDUCAO", "15032023500INSS", "15032023651IRRF PROVENTO", "15032023652IRRF DESCONTO"}, l.OrderBy(Function(x) x))

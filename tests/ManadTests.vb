@@ -63,15 +63,6 @@ Public Class ManadTests
         Limpa()
     End Sub
 
-    ' Answers a pick list by choosing the row of the code given.
-    Private Shared Function Escolhe(codigo As String) As Func(Of Form, Boolean)
-        Return Function(j)
-                   j.Controls.OfType(Of ListView).First().Items.Cast(Of ListViewItem).First(Function(i) i.Text = codigo).Selected = True
-                   j.DialogResult = DialogResult.OK
-                   Return True
-               End Function
-    End Function
-
     ' Opens version indice from the main window's menu and fills it as a user does: the period, every payroll
     ' type and person type, the rubric group, the accounting group and plan, a responsible; then preenche
     ' changes what a test needs, and Gerar is clicked (the file named Arq). The form stays open.
@@ -83,9 +74,9 @@ Public Class ManadTests
         f.cmdSelTodos.PerformClick()
         If indice = 1 Then f.lstTpPes.Selected(0) = True
         f.SSTab1.Tab = 1
-        d.OutraJanela = Escolhe("1") : f.cmdPLst(2).PerformClick()
-        d.OutraJanela = Escolhe("2") : f.cmdPLst(3).PerformClick()
-        d.OutraJanela = Escolhe("P1") : f.cmdPLst(4).PerformClick()
+        d.Escolhe("1") : f.cmdPLst(2).PerformClick()
+        d.Escolhe("2") : f.cmdPLst(3).PerformClick()
+        d.Escolhe("P1") : f.cmdPLst(4).PerformClick()
         f.SSTab1.Tab = 2
         f.txNomeResp.Text = "CARLOS"
         f.txCargo.Text = "CONTADOR"
@@ -188,8 +179,8 @@ Public Class ManadTests
                                        x.SSTab1.Tab = 1
                                        x.chkInclAux.Value = 0
                                        x.chkProcRub650.Value = 1
-                                       d.OutraJanela = Escolhe("651") : x.cmdPLst(0).PerformClick()
-                                       d.OutraJanela = Escolhe("652") : x.cmdPLst(1).PerformClick()
+                                       d.Escolhe("651") : x.cmdPLst(0).PerformClick()
+                                       d.Escolhe("652") : x.cmdPLst(1).PerformClick()
                                    End Sub)
                 f.Close()
             End Using
@@ -207,7 +198,7 @@ Public Class ManadTests
                                                       x.SSTab1.Tab = 0
                                                       x.opCrIdent(1).Value = True
                                                       Assert.False(x.frEnqFol.Enabled Or x.opEnqFol(0).Value Or x.chkPagtoAnterior.Enabled)
-                                                      d.OutraJanela = Escolhe("1") : x.cmdPLst(5).PerformClick()
+                                                      d.Escolhe("1") : x.cmdPLst(5).PerformClick()
                                                       Assert.True(x.txCodGRPS.Text = "1" And x.opAbrang(2).Value)
                                                       x.opCodFolManad(1).Value = True
                                                       x.cmdSelTodos.PerformClick()

@@ -92,15 +92,6 @@ Public Class RaisTests
         Limpa()
     End Sub
 
-    ' A pick list's answer: the row with this code, as a double-click on it.
-    Private Shared Function Escolhe(ByVal codigo As String) As Func(Of Form, Boolean)
-        Return Function(j)
-                   j.Controls.OfType(Of ListView).Single().Items.Cast(Of ListViewItem).Single(Function(i) i.Text = codigo).Selected = True
-                   j.DialogResult = DialogResult.OK
-                   Return True
-               End Function
-    End Function
-
     ' Opens the form from the menu and fills it as a user would: the year typed and left, the
     ' rubric group, race/colour and state taken from their pick lists.
     Private Function Abre(ByVal d As Dialogos, ByVal ano As String, ByVal cpfResp As String) As f77Rais2018AvPrj
@@ -111,15 +102,15 @@ Public Class RaisTests
         f.txVal.Focus()
         f.txVal.Text = "500,00"
         f.opPartPAT(0).Value = True
-        d.OutraJanela = Escolhe("9")
+        d.Escolhe("9")
         f.cmdPLst(4).PerformClick()
         f.SSTab1.Tab = 1
-        d.OutraJanela = Escolhe("R98")
+        d.Escolhe("R98")
         f.cmdPLst(0).PerformClick()
         f.lstTpPes.Selected(f.lstTpPes.Items.IndexOf("R9-EMPREGADO")) = True
         f.txeDtGeracao.Text = "15/01/2019"
         f.SSTab1.Tab = 2
-        d.OutraJanela = Escolhe("SP")
+        d.Escolhe("SP")
         f.cmdPLst(1).PerformClick()
         f.txeCGC.Text = "11222333000181"
         f.txNomeResp.Text = "JOSÉ DA SILVA"
