@@ -10,10 +10,6 @@ Public Class BancoTests
         Sessao.Inicia()
     End Sub
 
-    Private Shared Function Valor(sql As String) As Object
-        Return HSIS.BDConexao.Execute(sql).Fields(0).Value
-    End Function
-
     ' CR_f77GetIDEstacao numbers a new station MAX + 1 (1 when the table is empty: MAX is NULL, read as DBNull),
     ' inserts it, and finds a known one again, reading its fields by names in another case than PostgreSQL's.
     <Fact>

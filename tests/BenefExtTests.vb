@@ -54,10 +54,6 @@ Public Class BenefExtTests
         Return g.DataGridView.Rows.Cast(Of DataGridViewRow).Skip(1).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))).Where(Function(s) s.Trim() <> "").ToArray()
     End Function
 
-    Private Shared Function Valor(sql As String) As Object
-        Return HSIS.BDConexao.Execute(sql).Fields(0).Value
-    End Function
-
     <Fact>
     Public Sub BeneficiarioComDuasLinhasIncluidoMostradoImpressoEExcluido()
         Using d As New Dialogos

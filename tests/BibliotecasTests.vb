@@ -13,10 +13,6 @@ Public Class BibliotecasTests
         Executa("DELETE FROM DIRF_DETALHE WHERE drfCodEmpresa = '901'", "DELETE FROM COMPR_REND_PAGOS WHERE cprCodEmpresa = '901'")
     End Sub
 
-    Private Shared Function Valor(sql As String) As Object
-        Return HSIS.BDConexao.Execute(sql).Fields(0).Value
-    End Function
-
     ' CRSql80: o77DirfDetalhe.Salva writes its row in the marker language ($[text], %integer, #decimal, @date);
     ' CR_Traduz's SQL runs on PostgreSQL with each value as given. A date that is no date stops the translation
     ' with message 1019 and nothing is written.

@@ -128,13 +128,13 @@ Public Class MDIRotAnualTests
             I_RestricaoHorario = 1
             FMDI.Timer1.Enabled = True
             Dim limite = Now.AddSeconds(5)
-            Do While Le(Auditoria & "'Módulo desbloqueado'") = "0" AndAlso Now < limite
+            Do While Valor(Auditoria & "'Módulo desbloqueado'") = 0 AndAlso Now < limite
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             Loop
             FMDI.Timer1.Enabled = False
-            Assert.Equal("1", Le(Auditoria & "'Módulo bloqueado por entrada em horário restrito'"))
-            Assert.Equal("1", Le(Auditoria & "'Módulo desbloqueado'"))
+            Assert.Equal(1L, Valor(Auditoria & "'Módulo bloqueado por entrada em horário restrito'"))
+            Assert.Equal(1L, Valor(Auditoria & "'Módulo desbloqueado'"))
             Assert.True(FMDI.mnuRotAnuais.Enabled)
             Assert.Equal("ATIVO", FMDI.stBar.Panels(3).Text)
         Finally
@@ -153,10 +153,6 @@ Public Class MDIRotAnualTests
         Assert.True(CR_f77Login(False, False, ""))
         Sessao.SelecionaEmpresa()
     End Sub
-
-    Private Shared Function Le(ByVal sql As String) As String
-        Return CStr(HSIS.BDConexao.Execute(sql).Fields(0).Value)
-    End Function
 
     <Fact>
     Public Sub SairPerguntaENaoMantemAJanela()

@@ -82,4 +82,9 @@ Public Module Sessao
             HSIS.BDConexao.Execute(s)
         Next
     End Sub
+
+    ' The first field of the query's first row.
+    Public Function Valor(sql As String) As Object
+        Return HSIS.BDConexao.Execute(sql).Fields(0).Value
+    End Function
 End Module
