@@ -9,15 +9,14 @@ Public Class VBLibraryTests
 
     Public Sub New()
         Sessao.Inicia()
-        Executa("INSERT INTO MASCARA_EDICAO VALUES (4, 'global', '@@.@@@.@@@/@@@@-@@', '##.###.###/####-##'), (6, 'global', '@@@.@@@.@@@-@@', '###.###.###-##'), " &
-                "(5, 'global', '@@.@@@.@@@@@/@@', '##.###.#####/##'), (20, 'global', '@@@.@@@.@@@/@@@-@@', '###.###.###/###-##'), (12, 'global', '@@@@@@@', '#######')")
+        Executa("INSERT INTO MASCARA_EDICAO VALUES (4, 'global', '@@.@@@.@@@/@@@@-@@', '##.###.###/####-##'), (6, 'global', '@@@.@@@.@@@-@@', '###.###.###-##')")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In Application.OpenForms.OfType(Of VBLibrary.VB6Form).Where(Function(x) x IsNot FMDI).ToList()
             f.Close()
         Next
-        Executa("DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global' AND masNroCampo IN (4, 5, 6, 12, 20)")
+        Executa("DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global' AND masNroCampo IN (4, 6)")
     End Sub
 
     Private Shared Function Abre(Of T As Form)(item As ToolStripItem) As T
