@@ -23,17 +23,13 @@ Public Class ControlesTests
         Return Application.OpenForms.OfType(Of T).Single()
     End Function
 
-    Private Shared Function Barra(f As Object) As ToolStrip
-        Return CType(f.CRTBAR1.Controls(0), ToolStrip)
-    End Function
-
     ' fBenefExt's toolbar shows the buttons its Load and handlers ask for ("-" disabled); a disabled button raises no
     ' Clicado; INCLUI, SAI (refused while the insert is pending) and CANCELA reach CRTBAR1_Clicado by their keys.
     <Fact>
     Public Sub BarraMostraOsBotoesDaTelaESoOsHabilitadosChegamAoClicado()
         Using d As New Dialogos
             Dim f = Abre(Of fBenefExt)(FMDI.mnuRAOpc(0))
-            Dim b = Barra(f)
+            Dim b = CType(f.CRTBAR1.Controls(0), ToolStrip)
             Dim estado = Function() String.Join(" ", b.Items.Cast(Of ToolStripItem).Where(Function(i) i.Available).Select(Function(i) i.Name & If(i.Enabled, "", "-")))
             Assert.Equal("INCLUI ALTERA- EXCLUI- SALVA- CANCELA- IMPRIME- SAI", estado())
             b.Items("SALVA").PerformClick()
