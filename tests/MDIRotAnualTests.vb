@@ -18,10 +18,8 @@ Public Class MDIRotAnualTests
         Executa("DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global'", "DELETE FROM DB_VERSAO WHERE dbvVersao = '7700SP01'")
     End Sub
 
-    Private Shared Function Aberta(ByVal nome As String) As Form
-        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = nome AndAlso f.Visible)
-    End Function
-
+    ' Each menu item opens its form inside the main window; the form's toolbar SAI unloads it: Unload runs (the count
+    ' of open generations that Load raised comes back down) and the form is disposed.
     <Theory>
     <InlineData("mnuRAOpc", 0, "fBenefExt")>
     <InlineData("mnuRAOpc", 2, "f76Dirf2018ES")>
@@ -46,10 +44,13 @@ Public Class MDIRotAnualTests
     <InlineData("mnuPrDcAOpc", 2, "fInNrEtq")>
     Public Sub CadaItemDeMenuAbreSuaTela(ByVal menu As String, ByVal indice As Integer, ByVal tela As String)
         Using d As New Dialogos
+            Dim abertas = I_ProcGeracaoAtivo
             CallByName(FMDI, menu, CallType.Get)(indice).PerformClick()
-            Dim f = Aberta(tela)
-            Assert.NotNull(f)
-            VBLibrary.VB6Methods.Unload6(f)
+            Dim f As Object = Application.OpenForms.Cast(Of Form).Single(Function(x) x.GetType().Name = tela)
+            Assert.Same(FMDI, f.MdiParent)
+            CType(f.CRTBAR1.Controls(0), ToolStrip).Items("SAI").PerformClick()
+            Assert.True(f.IsDisposed)
+            Assert.Equal(abertas, I_ProcGeracaoAtivo)
             Assert.Empty(d.Vistas)
         End Using
     End Sub
@@ -91,6 +92,8 @@ Public Class MDIRotAnualTests
         End Try
     End Sub
 
+    ' While the module is locked, leaving asks the main window's QueryUnload before the forms inside it, as VB6 does:
+    ' it cancels, and both the main window and the job form in it stay open.
     <Fact>
     Public Sub BloqueioManualDesabilitaEORelogin_Restaura()
         Using d As New Dialogos
@@ -98,8 +101,11 @@ Public Class MDIRotAnualTests
             Assert.False(FMDI.mnuRotAnuais.Enabled)
             Assert.False(FMDI.mnuArqOpc(0).Enabled)
             Assert.Equal("BLOQUEADO", FMDI.stBar.Panels(3).Text)
+            Dim f As New fInNrLayImp
+            f.Show(0)
             FMDI.mnuArqOpc_006.PerformClick()
-            Assert.True(FMDI.Visible)
+            Assert.Equal({True, False, True}, {FMDI.Visible, f.IsDisposed, HSIS.BDConexao.State = 1})
+            f.Close()
             FMDI.mnuArqOpc_003.PerformClick()
             Assert.True(FMDI.mnuRotAnuais.Enabled)
             Assert.True(FMDI.mnuArqOpc(0).Enabled)
@@ -122,13 +128,13 @@ Public Class MDIRotAnualTests
             I_RestricaoHorario = 1
             FMDI.Timer1.Enabled = True
             Dim limite = Now.AddSeconds(5)
-            Do While Le(Auditoria & "'Módulo desbloqueado'") = "0" AndAlso Now < limite
+            Do While Valor(Auditoria & "'Módulo desbloqueado'") = 0 AndAlso Now < limite
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             Loop
             FMDI.Timer1.Enabled = False
-            Assert.Equal("1", Le(Auditoria & "'Módulo bloqueado por entrada em horário restrito'"))
-            Assert.Equal("1", Le(Auditoria & "'Módulo desbloqueado'"))
+            Assert.Equal(1L, Valor(Auditoria & "'Módulo bloqueado por entrada em horário restrito'"))
+            Assert.Equal(1L, Valor(Auditoria & "'Módulo desbloqueado'"))
             Assert.True(FMDI.mnuRotAnuais.Enabled)
             Assert.Equal("ATIVO", FMDI.stBar.Panels(3).Text)
         Finally
@@ -147,10 +153,6 @@ Public Class MDIRotAnualTests
         Assert.True(CR_f77Login(False, False, ""))
         Sessao.SelecionaEmpresa()
     End Sub
-
-    Private Shared Function Le(ByVal sql As String) As String
-        Return CStr(HSIS.BDConexao.Execute(sql).Fields(0).Value)
-    End Function
 
     <Fact>
     Public Sub SairPerguntaENaoMantemAJanela()

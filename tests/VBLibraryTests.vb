@@ -1,67 +1,28 @@
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports RotAnu.CR77LibLogin
 Imports RotAnu.CR77LibView
 
-' Issue 3: the VB6 run-time stand-in as the program's own forms use it: life cycle, control arrays, key events,
-' fixed-length strings and Format6.
+' Issue 3: the VB6 run-time stand-in as the program's own forms use it: control arrays, key events, fixed-length
+' strings and Format6 (the forms' life cycle is in MDIRotAnualTests, through the main window's menus).
 Public Class VBLibraryTests
     Implements IDisposable
 
     Public Sub New()
         Sessao.Inicia()
-        Executa("INSERT INTO MASCARA_EDICAO VALUES (4, 'global', '@@.@@@.@@@/@@@@-@@', '##.###.###/####-##'), (6, 'global', '@@@.@@@.@@@-@@', '###.###.###-##'), " &
-                "(5, 'global', '@@.@@@.@@@@@/@@', '##.###.#####/##'), (20, 'global', '@@@.@@@.@@@/@@@-@@', '###.###.###/###-##'), (12, 'global', '@@@@@@@', '#######')")
+        Executa("INSERT INTO MASCARA_EDICAO VALUES (4, 'global', '@@.@@@.@@@/@@@@-@@', '##.###.###/####-##'), (6, 'global', '@@@.@@@.@@@-@@', '###.###.###-##')")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In Application.OpenForms.OfType(Of VBLibrary.VB6Form).Where(Function(x) x IsNot FMDI).ToList()
             f.Close()
         Next
-        Executa("DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global' AND masNroCampo IN (4, 5, 6, 12, 20)")
+        Executa("DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global' AND masNroCampo IN (4, 6)")
     End Sub
 
     Private Shared Function Abre(Of T As Form)(item As ToolStripItem) As T
         item.PerformClick()
         Return Application.OpenForms.OfType(Of T).Single()
     End Function
-
-    ' Each form the menus open shows inside the main window; its toolbar's SAI unloads it: Unload runs (the count of
-    ' open generations that Load raised comes back down) and the form is disposed.
-    <Fact>
-    Public Sub CadaTelaDosMenusAbreNaJanelaPrincipalEFechaPeloSeuSAI()
-        Dim itens = {FMDI.mnuRAOpc(0), FMDI.mnuRAOpc(2), FMDI.mnuRAOpc(3), FMDI.mnuRAOpc(5), FMDI.mnuRAOpc(6), FMDI.mnuRAOpc(9),
-                     FMDI.mnuINGAMOpc(0), FMDI.mnuINGAMOpc(1), FMDI.mnuINGAMOpc(2), FMDI.mnuINDcAOpc(0), FMDI.mnuINDcAOpc(1),
-                     FMDI.mnuINDcAOpc(2), FMDI.mnuINDcAOpc(3), FMDI.mnuOpcManad(0), FMDI.mnuOpcManad(1),
-                     FMDI.mnuPrGAMOpc(0), FMDI.mnuPrGAMOpc(1), FMDI.mnuPrGAMOpc(2)}
-        Using d As New Dialogos
-            For Each item In itens
-                Dim abertas = CR77Lib.I_ProcGeracaoAtivo
-                item.PerformClick()
-                Dim f = Application.OpenForms.OfType(Of VBLibrary.VB6Form).Single(Function(x) x IsNot FMDI)
-                Assert.Same(FMDI, f.MdiParent)
-                CType(CallByName(f, "CRTBAR1", CallType.Get).Controls(0), ToolStrip).Items("SAI").PerformClick()
-                Assert.True(f.IsDisposed, f.Name)
-                Assert.Equal(abertas, CR77Lib.I_ProcGeracaoAtivo)
-            Next
-            Assert.Empty(d.Vistas)
-        End Using
-    End Sub
-
-    ' Closing the main window asks its QueryUnload before the forms inside it, as VB6 does: while the module is locked
-    ' it cancels, and both the main window and the job form opened in it (as its menu opens it) stay open.
-    <Fact>
-    Public Sub CancelDoQueryUnloadDaJanelaPrincipalMantemAbertasEssaEATelaDentro()
-        Using d As New Dialogos
-            FMDI.mnuArqOpc(3).PerformClick()
-            Dim f As New fInNrLayImp
-            f.Show(0)
-            FMDI.Close()
-            Assert.Equal({True, False, True}, {FMDI.Visible, f.IsDisposed, HSIS.BDConexao.State = 1})
-            FMDI.mnuArqOpc(3).PerformClick()
-            Assert.Equal({"Aviso: Desbloqueie o Módulo para encerrar!"}, d.Vistas)
-        End Using
-    End Sub
 
     ' f77ComprovRendimentos2013 lists its option array out of order (opIdFilial_002, _001, _000): each element is the
     ' array's item of its name's index, and its Click reaches opIdFilial_Click with that index.
