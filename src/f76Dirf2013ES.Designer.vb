@@ -2,7 +2,7 @@ Partial Friend Class f76Dirf2013ES
 	Inherits VBLibrary.VB6Form
 #Region "Windows Form Designer generated code "
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Me.components = New System.ComponentModel.Container()
+        Me.components = New ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(f76Dirf2013ES))
         Me.Picture1 = New VBLibrary.VB6PictureBox()
         Me.lblTitulo = New VBLibrary.VB6Label()
