@@ -16,10 +16,10 @@ Partial Friend Class f76Dirf2007
         Dim sIn As String = ""
         Dim sIdent As String = ""
         Dim vEmp, vPar As List(Of Object)
-        Dim JaAcessou, msgRet, i, j, iTp, iSub, iMes, y1, nUnidade As Short
+        Dim JaAcessou, msgRet, i, j, iTp, iMes, y1, nUnidade As Short
         Dim vnQtdLin, vnSequencial As Integer
         Dim var As Single
-        Dim valor, ganN As Double
+        Dim ganN As Double
 
         On Error GoTo TratErro
         If Val(txeAnoRef.Text) < 1900 Or Val(txeAnoRef.Text) > 9999 Then
@@ -241,31 +241,7 @@ PROXEMP:
                 ganN = 0
                 iMes = Month(dsethea.Fields("fihDataPagto").Value)
                 While Not dsetdet.EOF
-                    ' A null sum is 0. Subgroup 2nn is a base for month and column nn, 3nn a tax
-                    ' in row 13; 101 to 106 are dependants, INSS and the incomes of individuals.
-                    valor = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
-                    iSub = dsetdet.Fields("grrCodSubGrupo").Value
-                    j = iSub Mod 100
-                    If iTp = 2 Then
-                        ' Legal entities keep income (201) and tax (203) only.
-                        If iSub = 201 Or iSub = 203 Then vtDirf(iMes, j) = valor
-                    ElseIf iSub = 101 Then
-                        ganN = valor
-                    ElseIf iSub = 102 Then
-                        DedTotINSS = valor
-                    ElseIf iSub = 103 Then
-                        DedParcINSS = valor
-                    ElseIf iSub = 104 Then
-                        RendSal = If(valor > 0, valor, 0)
-                    ElseIf iSub = 105 Then
-                        RendFer = If(valor > 0, valor, 0)
-                    ElseIf iSub = 106 Then
-                        RendPL = If(valor > 0, valor, 0)
-                    ElseIf iSub \ 100 = 2 Then
-                        vtDirf(iMes, j) = valor
-                    ElseIf iSub \ 100 = 3 Then
-                        vtDirf(13, j) = valor
-                    End If
+                    sSomaSubGrupo(iTp, iMes, ganN)
                     dsetdet.MoveNext()
                 End While
                 If iTp = 1 Then
@@ -350,24 +326,7 @@ PROXFASE:
                         iMesBE = iMes
                         ganN = 0
                     End If
-                    valor = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
-                    iSub = dsetdet.Fields("grrCodSubGrupo").Value
-                    j = iSub Mod 100
-                    If iTp = 2 Then
-                        If iSub = 201 Or iSub = 203 Then vtDirf(iMes, j) = valor
-                    ElseIf iSub = 101 Then
-                        ganN = valor
-                    ElseIf iSub = 104 Then
-                        RendSal = If(valor > 0, valor, 0)
-                    ElseIf iSub = 105 Then
-                        RendFer = If(valor > 0, valor, 0)
-                    ElseIf iSub = 106 Then
-                        RendPL = If(valor > 0, valor, 0)
-                    ElseIf iSub \ 100 = 2 Then
-                        vtDirf(iMes, j) = valor
-                    ElseIf iSub \ 100 = 3 Then
-                        vtDirf(13, j) = valor
-                    End If
+                    sSomaSubGrupo(iTp, iMes, ganN)
                     If iTp = 1 And iMes <> 0 Then
                         If vtDirf(iMes, 1) > 0 Then vtDirf(iMes, 4) = ganN
                         If vtDirf(13, 1) > 0 Then vtDirf(13, 4) = ganN
@@ -526,6 +485,34 @@ FIMMUDA:
 VOLTA:
         If ultChave.Pop() = 1 Then GoTo VOLTA1
         GoTo VOLTA2
+    End Sub
+
+    ' Puts the subgroup total of the current dsetdet row (a null sum is 0) where fGrvDirfCol and
+    ' fGrvDirfExt read it: 2nn in month pMes, column nn; 3nn in row 13; 101 to 106 the dependants,
+    ' INSS and the incomes of individuals. Legal entities (pTp 2) keep income (201) and tax (203) only.
+    Private Sub sSomaSubGrupo(ByVal pTp As Short, ByVal pMes As Short, ByRef pGanN As Double)
+        Dim valor As Double = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
+        Dim iSub As Short = dsetdet.Fields("grrCodSubGrupo").Value
+        Dim j As Short = iSub Mod 100
+        If pTp = 2 Then
+            If iSub = 201 Or iSub = 203 Then vtDirf(pMes, j) = valor
+        ElseIf iSub = 101 Then
+            pGanN = valor
+        ElseIf iSub = 102 Then
+            DedTotINSS = valor
+        ElseIf iSub = 103 Then
+            DedParcINSS = valor
+        ElseIf iSub = 104 Then
+            RendSal = If(valor > 0, valor, 0)
+        ElseIf iSub = 105 Then
+            RendFer = If(valor > 0, valor, 0)
+        ElseIf iSub = 106 Then
+            RendPL = If(valor > 0, valor, 0)
+        ElseIf iSub \ 100 = 2 Then
+            vtDirf(pMes, j) = valor
+        ElseIf iSub \ 100 = 3 Then
+            vtDirf(13, j) = valor
+        End If
     End Sub
 
     ' Clears vtDirf (rows 1 to 13) and, with pGlo, the year's totals and the month trackers that
