@@ -787,14 +787,13 @@ Namespace VBLibrary
                     If OpenFileDialog Is Nothing Then OpenFileDialog = New OpenFileDialog()
                     d = OpenFileDialog
                 ElseIf value = 2 Then
-                    If SaveFileDialog Is Nothing Then SaveFileDialog = New SaveFileDialog() With {.AddExtension = False, .OverwritePrompt = False}
+                    If SaveFileDialog Is Nothing Then SaveFileDialog = New SaveFileDialog() With {.OverwritePrompt = False}
                     d = SaveFileDialog
                 Else
                     Return
                 End If
                 d.Title = DialogTitle
                 d.Filter = If(Filter.Contains("|"), Filter, If(Filter = "", "*.*|*.*", Filter & "|" & Filter))
-                ' VB6 adds no extension of its own (its DefaultExt is never set here).
                 d.AddExtension = False
                 d.FileName = FileName
                 d.InitialDirectory = InitDir
