@@ -621,24 +621,24 @@ Namespace VBLibrary
 
     ' A toolbar button: its Key comes from the item's Tag ("Key" vbCr <key> vbLf ...).
     Public Class VB6Button
-        Public ReadOnly Property Item As ToolStripItem
+        Private ReadOnly mItem As ToolStripItem
 
         Public Sub New(ByVal item As ToolStripItem)
-            _Item = item
+            mItem = item
         End Sub
 
         Public ReadOnly Property Key As String
             Get
-                Return TagValue(_Item, "Key")
+                Return TagValue(mItem, "Key")
             End Get
         End Property
 
         Public Property Enabled As Boolean
             Get
-                Return _Item.Enabled
+                Return mItem.Enabled
             End Get
             Set(ByVal value As Boolean)
-                _Item.Enabled = value
+                mItem.Enabled = value
             End Set
         End Property
 
