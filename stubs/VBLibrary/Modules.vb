@@ -336,10 +336,6 @@ Namespace VBLibrary
             Return value
         End Function
 
-        Public Function ByVal6(ByVal value As Object) As Object
-            Return value
-        End Function
-
         ' The program was written for pt-BR regional settings: dates, numbers and VB conversions
         ' follow them.
         Public Sub InitializeLibrary()
