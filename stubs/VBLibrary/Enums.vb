@@ -51,7 +51,6 @@ Namespace VBLibrary
 
     Namespace MSMask
         Public Enum ClipModeConstants
-            mskIncludeLiterals = 0
             mskExcludeLiterals = 1 : mskExcludePromptAndLiterals = 1 : ExcludeLiteral = 1 : ExcludeLiterals = 1 : VB6_ExcludePromptLiterals = 1 : VB6MaskClipLiteral = 1
         End Enum
     End Namespace
