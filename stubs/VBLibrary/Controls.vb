@@ -589,9 +589,6 @@ Namespace VBLibrary
         Public Property Name6 As String
         Public Property ParentForm As Form
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ByVal container As IContainer)
             MyBase.New(container)
         End Sub
