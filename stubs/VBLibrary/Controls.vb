@@ -1002,8 +1002,6 @@ Namespace VBLibrary
 
     ' VB6 fixed-length string: padded with spaces or cut to its length.
     Public Class VB6FixedString
-        Implements ICloneable
-
         Private ReadOnly mLength As Integer
         Private mValue As String
 
@@ -1024,10 +1022,6 @@ Namespace VBLibrary
 
         Public Function Clone() As VB6FixedString
             Return New VB6FixedString(mLength) With {.mValue = mValue}
-        End Function
-
-        Private Function CloneObject() As Object Implements ICloneable.Clone
-            Return Clone()
         End Function
 
         Public Overrides Function ToString() As String
