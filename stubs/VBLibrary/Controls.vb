@@ -152,7 +152,6 @@ Namespace VBLibrary
 
         Public Event Change()
         Public Shadows Event KeyDown(ByRef KeyCode As Short, ByRef Shift As Short)
-        Public Shadows Event KeyPress(ByRef KeyAscii As Short)
 
         Public Property ClipMode As MSMask.ClipModeConstants
         ' VB6 display format of FormattedText ("" for none).
@@ -186,13 +185,6 @@ Namespace VBLibrary
             RaiseEvent KeyDown(k, s)
             If k = 0 Then e.SuppressKeyPress = True : e.Handled = True
             MyBase.OnKeyDown(e)
-        End Sub
-
-        Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
-            Dim k As Short = CShort(AscW(e.KeyChar))
-            RaiseEvent KeyPress(k)
-            If k = 0 Then e.Handled = True Else e.KeyChar = ChrW(k)
-            MyBase.OnKeyPress(e)
         End Sub
 
         Private Function MaskText(ByVal prompts As Boolean, ByVal literals As Boolean) As String
