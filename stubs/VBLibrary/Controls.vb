@@ -60,10 +60,6 @@ Namespace VBLibrary
             MyBase.OnCheckedChanged(e)
             If Checked AndAlso Not Quiet(Me) Then RaiseEvent Click()
         End Sub
-
-        Public Sub SetFocus()
-            Focus()
-        End Sub
     End Class
 
     Public Class VB6CheckBox
@@ -84,10 +80,6 @@ Namespace VBLibrary
         Protected Overrides Sub OnCheckStateChanged(ByVal e As EventArgs)
             MyBase.OnCheckStateChanged(e)
             If Not Quiet(Me) Then RaiseEvent Click()
-        End Sub
-
-        Public Sub SetFocus()
-            Focus()
         End Sub
     End Class
 
