@@ -315,23 +315,15 @@ Namespace VBLibrary
             End Get
         End Property
 
-        ' VB6 Load: a new element after the last one, like it (menus stay visible, controls start hidden).
+        ' VB6 Load (the program loads menu items only): a new item after the last one, like it.
         Public Sub Load(ByVal index As Integer)
             If mItems.ContainsKey(index) Then Err.Raise(360)
-            Dim last As Object = mItems.Values.Last()
-            Dim c As Object = Activator.CreateInstance(last.GetType())
-            Dim name As String = last.Name
-            c.Name = name.Substring(0, name.LastIndexOf("_"c) + 1) & index.ToString("000")
+            Dim last As ToolStripItem = CObj(mItems.Values.Last())
+            Dim c As ToolStripItem = Activator.CreateInstance(last.GetType())
+            c.Name = last.Name.Substring(0, last.Name.LastIndexOf("_"c) + 1) & index.ToString("000")
             c.Font = last.Font
-            If TypeOf last Is ToolStripItem Then
-                Dim items As ToolStripItemCollection = CType(last, ToolStripItem).Owner.Items
-                items.Insert(items.IndexOf(CType(last, ToolStripItem)) + 1, CType(c, ToolStripItem))
-            Else
-                c.Bounds = last.Bounds
-                c.Visible = False
-                CType(last, Control).Parent.Controls.Add(CType(c, Control))
-            End If
-            mItems(index) = CType(c, T)
+            last.Owner.Items.Insert(last.Owner.Items.IndexOf(last) + 1, c)
+            mItems(index) = CObj(c)
             For Each j As KeyValuePair(Of String, Action(Of Short)) In mJoins
                 JoinOne(index, j.Key, j.Value)
             Next
