@@ -379,10 +379,9 @@ Namespace VBLibrary
             Next
         End Sub
 
-        Default Public ReadOnly Property Item(ByVal key As Object) As Object
+        Default Public ReadOnly Property Item(ByVal key As String) As Object
             Get
-                If TypeOf key Is String Then Return mItems.First(Function(c) String.Equals(CStr(c.Name), CStr(key), StringComparison.OrdinalIgnoreCase))
-                Return mItems(CInt(key))
+                Return mItems.First(Function(c) String.Equals(CStr(c.Name), key, StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
 
