@@ -395,10 +395,8 @@ Namespace VBLibrary
         Public ReadOnly Property NewIndex As Integer
 
         Public Sub AddItem(ByVal item As Object, Optional ByVal index As Integer = -1)
-            If index < 0 Then index = Items.Count
-            Items.Insert(index, CStr(item))
-            mData.Insert(index, 0)
-            _NewIndex = index
+            _NewIndex = Items.Add(CStr(item))
+            mData.Insert(_NewIndex, 0)
         End Sub
 
         Public Sub Clear()
@@ -476,7 +474,7 @@ Namespace VBLibrary
         Public Shadows Event Click()
 
         Public Sub AddItem(ByVal item As Object, Optional ByVal index As Integer = -1)
-            Items.Insert(If(index < 0, Items.Count, index), CStr(item))
+            Items.Add(CStr(item))
         End Sub
 
         Public Sub Clear()
@@ -531,9 +529,7 @@ Namespace VBLibrary
         Public ReadOnly Property NewIndex As Integer
 
         Public Sub AddItem(ByVal item As Object, Optional ByVal index As Integer = -1)
-            If index < 0 Then index = Items.Count
-            Items.Insert(index, CStr(item))
-            _NewIndex = index
+            _NewIndex = Items.Add(CStr(item))
         End Sub
 
         Public Sub Clear()
