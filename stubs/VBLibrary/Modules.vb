@@ -93,7 +93,7 @@ Namespace VBLibrary
         End Function
 
         Public Function String6(ByVal count As Integer, ByVal ch As Object) As String
-            Return StrDup(count, If(TypeOf ch Is String, CStr(ch)(0), ChrW(CInt(ch))))
+            Return StrDup(count, CStr(ch))
         End Function
 
         Public Function DoEvents6() As Integer
@@ -120,8 +120,8 @@ Namespace VBLibrary
             Return Conversion.Str(expr)
         End Function
 
-        Public Function Mid6(ByVal str As String, ByVal start As Integer, Optional ByVal length As Object = Nothing) As String
-            Return If(length Is Nothing, Mid(str, start), Mid(str, start, CInt(length)))
+        Public Function Mid6(ByVal str As String, ByVal start As Integer, ByVal length As Integer) As String
+            Return Mid(str, start, length)
         End Function
 
         Public Function Weekday6(ByVal expr As Object, Optional ByVal firstDay As FirstDayOfWeek = FirstDayOfWeek.Sunday) As Integer
@@ -253,7 +253,7 @@ Namespace VBLibrary
         Private ReadOnly Ansi As Encoding = Encoding.GetEncoding(1252)
 
         Public Function FreeFile6(Optional ByVal range As Integer = 0) As Integer
-            Dim n As Integer = If(range = 1, 256, 1)
+            Dim n As Integer = 1
             While Files.ContainsKey(n) : n += 1 : End While
             Return n
         End Function
@@ -264,7 +264,7 @@ Namespace VBLibrary
             If mode = OpenMode.Input Then
                 Files(num) = New StreamReader(path, Ansi)
             Else
-                Files(num) = New StreamWriter(path, mode = OpenMode.Append, Ansi) With {.NewLine = vbCrLf}
+                Files(num) = New StreamWriter(path, False, Ansi) With {.NewLine = vbCrLf}
             End If
         End Sub
 
