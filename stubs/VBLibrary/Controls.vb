@@ -60,10 +60,6 @@ Namespace VBLibrary
             MyBase.OnCheckedChanged(e)
             If Checked AndAlso Not Quiet(Me) Then RaiseEvent Click()
         End Sub
-
-        Public Sub SetFocus()
-            Focus()
-        End Sub
     End Class
 
     Public Class VB6CheckBox
@@ -84,10 +80,6 @@ Namespace VBLibrary
         Protected Overrides Sub OnCheckStateChanged(ByVal e As EventArgs)
             MyBase.OnCheckStateChanged(e)
             If Not Quiet(Me) Then RaiseEvent Click()
-        End Sub
-
-        Public Sub SetFocus()
-            Focus()
         End Sub
     End Class
 
@@ -152,7 +144,6 @@ Namespace VBLibrary
 
         Public Event Change()
         Public Shadows Event KeyDown(ByRef KeyCode As Short, ByRef Shift As Short)
-        Public Shadows Event KeyPress(ByRef KeyAscii As Short)
 
         Public Property ClipMode As MSMask.ClipModeConstants
         ' VB6 display format of FormattedText ("" for none).
@@ -186,13 +177,6 @@ Namespace VBLibrary
             RaiseEvent KeyDown(k, s)
             If k = 0 Then e.SuppressKeyPress = True : e.Handled = True
             MyBase.OnKeyDown(e)
-        End Sub
-
-        Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
-            Dim k As Short = CShort(AscW(e.KeyChar))
-            RaiseEvent KeyPress(k)
-            If k = 0 Then e.Handled = True Else e.KeyChar = ChrW(k)
-            MyBase.OnKeyPress(e)
         End Sub
 
         Private Function MaskText(ByVal prompts As Boolean, ByVal literals As Boolean) As String
@@ -411,10 +395,8 @@ Namespace VBLibrary
         Public ReadOnly Property NewIndex As Integer
 
         Public Sub AddItem(ByVal item As Object, Optional ByVal index As Integer = -1)
-            If index < 0 Then index = Items.Count
-            Items.Insert(index, CStr(item))
-            mData.Insert(index, 0)
-            _NewIndex = index
+            _NewIndex = Items.Add(CStr(item))
+            mData.Insert(_NewIndex, 0)
         End Sub
 
         Public Sub Clear()
@@ -492,7 +474,7 @@ Namespace VBLibrary
         Public Shadows Event Click()
 
         Public Sub AddItem(ByVal item As Object, Optional ByVal index As Integer = -1)
-            Items.Insert(If(index < 0, Items.Count, index), CStr(item))
+            Items.Add(CStr(item))
         End Sub
 
         Public Sub Clear()
@@ -547,9 +529,7 @@ Namespace VBLibrary
         Public ReadOnly Property NewIndex As Integer
 
         Public Sub AddItem(ByVal item As Object, Optional ByVal index As Integer = -1)
-            If index < 0 Then index = Items.Count
-            Items.Insert(index, CStr(item))
-            _NewIndex = index
+            _NewIndex = Items.Add(CStr(item))
         End Sub
 
         Public Sub Clear()
@@ -589,9 +569,6 @@ Namespace VBLibrary
         Public Property Name6 As String
         Public Property ParentForm As Form
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ByVal container As IContainer)
             MyBase.New(container)
         End Sub
@@ -621,24 +598,24 @@ Namespace VBLibrary
 
     ' A toolbar button: its Key comes from the item's Tag ("Key" vbCr <key> vbLf ...).
     Public Class VB6Button
-        Public ReadOnly Property Item As ToolStripItem
+        Private ReadOnly mItem As ToolStripItem
 
         Public Sub New(ByVal item As ToolStripItem)
-            _Item = item
+            mItem = item
         End Sub
 
         Public ReadOnly Property Key As String
             Get
-                Return TagValue(_Item, "Key")
+                Return TagValue(mItem, "Key")
             End Get
         End Property
 
         Public Property Enabled As Boolean
             Get
-                Return _Item.Enabled
+                Return mItem.Enabled
             End Get
             Set(ByVal value As Boolean)
-                _Item.Enabled = value
+                mItem.Enabled = value
             End Set
         End Property
 
@@ -787,14 +764,13 @@ Namespace VBLibrary
                     If OpenFileDialog Is Nothing Then OpenFileDialog = New OpenFileDialog()
                     d = OpenFileDialog
                 ElseIf value = 2 Then
-                    If SaveFileDialog Is Nothing Then SaveFileDialog = New SaveFileDialog() With {.AddExtension = False, .OverwritePrompt = False}
+                    If SaveFileDialog Is Nothing Then SaveFileDialog = New SaveFileDialog() With {.OverwritePrompt = False}
                     d = SaveFileDialog
                 Else
                     Return
                 End If
                 d.Title = DialogTitle
                 d.Filter = If(Filter.Contains("|"), Filter, If(Filter = "", "*.*|*.*", Filter & "|" & Filter))
-                ' VB6 adds no extension of its own (its DefaultExt is never set here).
                 d.AddExtension = False
                 d.FileName = FileName
                 d.InitialDirectory = InitDir
@@ -1006,8 +982,6 @@ Namespace VBLibrary
 
     ' VB6 fixed-length string: padded with spaces or cut to its length.
     Public Class VB6FixedString
-        Implements ICloneable
-
         Private ReadOnly mLength As Integer
         Private mValue As String
 
@@ -1028,10 +1002,6 @@ Namespace VBLibrary
 
         Public Function Clone() As VB6FixedString
             Return New VB6FixedString(mLength) With {.mValue = mValue}
-        End Function
-
-        Private Function CloneObject() As Object Implements ICloneable.Clone
-            Return Clone()
         End Function
 
         Public Overrides Function ToString() As String
