@@ -12,16 +12,9 @@ Public Class ControlesTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In Application.OpenForms.OfType(Of VBLibrary.VB6Form).Where(Function(x) x IsNot FMDI).ToList()
-            f.Close()
-        Next
+        FechaTelas()
         Executa("DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global' AND masNroCampo IN (4, 6)")
     End Sub
-
-    Private Shared Function Abre(Of T As Form)(item As ToolStripItem) As T
-        item.PerformClick()
-        Return Application.OpenForms.OfType(Of T).Single()
-    End Function
 
     ' fBenefExt's toolbar shows the buttons its Load and handlers ask for ("-" disabled); a disabled button raises no
     ' Clicado; INCLUI, SAI (refused while the insert is pending) and CANCELA reach CRTBAR1_Clicado by their keys.

@@ -76,15 +76,9 @@ Public Class DirfRRATests
         File.Delete(Arq)
     End Sub
 
-    ' Opens the form from the main window's menu.
-    Private Shared Function Abre() As f76Dirf2018RRA
-        FMDI.mnuRAOpc(3).PerformClick()
-        Return Application.OpenForms.OfType(Of f76Dirf2018RRA).Single()
-    End Function
-
     ' Opens the form and fills the fields a user must fill.
     Private Function Preenchido(d As Dialogos) As f76Dirf2018RRA
-        Dim f = Abre()
+        Dim f = Abre(Of f76Dirf2018RRA)(FMDI.mnuRAOpc(3))
         f.txeAnoRef.Focus()
         f.txeAnoRef.Text = "2018"
         f.txNomeResp.Focus()
@@ -163,7 +157,7 @@ Public Class DirfRRATests
     Public Sub EspelhoImprimeRresrrDeUmBeneficiario()
         Dim rel = Path.Combine(Path.GetTempPath(), "rresrr_o.txt")
         File.Delete(rel)
-        Dim f = Abre()
+        Dim f = Abre(Of f76Dirf2018RRA)(FMDI.mnuRAOpc(3))
         f.cmdRelEsp.PerformClick()
         Dim m = Application.OpenForms.OfType(Of f76DirfEspRRAImp).Single()
         Using d As New Dialogos

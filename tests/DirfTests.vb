@@ -99,9 +99,7 @@ Public Class DirfTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In CR77LibView.FMDI.MdiChildren
-            f.Close()
-        Next
+        FechaTelas()
         d.Dispose()
         Limpa()
     End Sub

@@ -60,9 +60,7 @@ Public Class In86Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In CR77LibView.FMDI.MdiChildren
-            f.Close()
-        Next
+        FechaTelas()
         d.Dispose()
         Limpa()
     End Sub

@@ -85,9 +85,7 @@ Public Class RaisTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In Application.OpenForms.OfType(Of VBLibrary.VB6Form).Where(Function(x) Not TypeOf x Is MDIRotAnual).ToList()
-            f.Close()
-        Next
+        FechaTelas()
         HSIS.CustomID = ""
         Limpa()
     End Sub

@@ -77,6 +77,19 @@ Public Module Sessao
         GetType(MDIRotAnual).GetMethod("sSetStatus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(FMDI, {pModo})
     End Sub
 
+    ' The menu item clicked, and the form it opened.
+    Public Function Abre(Of T As Windows.Forms.Form)(item As Windows.Forms.ToolStripItem) As T
+        item.PerformClick()
+        Return Windows.Forms.Application.OpenForms.OfType(Of T).Single()
+    End Function
+
+    ' Closes every form left open but the main window.
+    Public Sub FechaTelas()
+        For Each f In Windows.Forms.Application.OpenForms.OfType(Of VBLibrary.VB6Form).Where(Function(x) x IsNot FMDI).ToList()
+            f.Close()
+        Next
+    End Sub
+
     Public Sub Executa(ParamArray sqls As String())
         For Each s In sqls
             HSIS.BDConexao.Execute(s)

@@ -13,16 +13,9 @@ Public Class VBLibraryTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each f In Application.OpenForms.OfType(Of VBLibrary.VB6Form).Where(Function(x) x IsNot FMDI).ToList()
-            f.Close()
-        Next
+        FechaTelas()
         Executa("DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global' AND masNroCampo IN (4, 6)")
     End Sub
-
-    Private Shared Function Abre(Of T As Form)(item As ToolStripItem) As T
-        item.PerformClick()
-        Return Application.OpenForms.OfType(Of T).Single()
-    End Function
 
     ' f77ComprovRendimentos2013 lists its option array out of order (opIdFilial_002, _001, _000): each element is the
     ' array's item of its name's index, and its Click reaches opIdFilial_Click with that index.
