@@ -484,7 +484,6 @@ Friend Class fPrNrArqMgFol
                 End If
                 '
 Escreve_Det:
-                vrNrSeqD = vrNrSeqD + 1
                 If dset.Fields("fihTipoFolhaSecund").Value <> Y Then
                     vrArqGrav = oModObj.CR_fGetTipoFolha(P_EmpTpFolha, dset.Fields("fihTipoFolhaSecund").Value)
                     Y = dset.Fields("fihTipoFolhaSecund").Value
@@ -576,6 +575,7 @@ EscrevAqD:
                 PrNorFlDetx.Value = RegPRFlDetx
                 VB6FileMethods.FilePrintLine6(ArqMagtoD, PrNorFlDetx.Value)
                 vrRegDisqD = vrRegDisqD + 1
+                vrNrSeqD = vrNrSeqD + 1
                 '
                 If chkInclAux.Value = 0 Then
                     If dset.Fields("finCodigoRubrica").Value = 650 And _

@@ -216,8 +216,11 @@ Public Class In86Tests
         Assert.Equal({"A|1|" & l(0), "A|2|" & l(1), "B|1|" & l(0), "B|2|" & l(1), "C|2|1"}, Tabela("INSTRNRTAB", "int"))
     End Sub
 
+    ' With the auxiliary rubrics included, rubric 800 (in no base) is left out, and out of the count.
     <Fact>
     Public Sub FolhaPortaria42GeraMestreEItens()
+        Sessao.Executa("INSERT INTO RUBRICA (rubCodEmpresa, rubCodigoRubrica, rubDenominacao, rubTipo) VALUES ('901', 800, 'AUXILIAR', 'A')")
+        Detalhe(86002, "0101", "2023-01-01", 800, 50)
         CR77LibView.FMDI.mnuPrGAMOpc(0).PerformClick()
         Dim f = RotAnu.My.MyProject.Forms.fPrNrArqMgFol
         Periodo(f, "01/01/2023", "31/01/2023")
@@ -231,6 +234,9 @@ Public Class In86Tests
         ' type, person, competence, rubric, value, P/D, in the IRRF base, in the INSS base
         Assert.Equal({"386001       1601202300100000000000150000PSS", "186001       0101202300100000000000300000PSS",
                       "186001       0101202350000000000000033000DSN", "186002       0101202300100000000000200050PSS"}, a(1))
+        Assert.Equal({"D|4|1", "E|1|1", "G|1|1", "H|3|1"}, Tabela("INSTRNRFOL", "inf"))
+        f.chkInclAux.Value = 1
+        Assert.Equal(a(1), Gera(f.cmdGeraAMFol, "FOLPGHED", "FOLPGDET")(1))
         Assert.Equal({"D|4|1", "E|1|1", "G|1|1", "H|3|1"}, Tabela("INSTRNRFOL", "inf"))
     End Sub
 
