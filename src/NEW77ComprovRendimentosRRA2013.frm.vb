@@ -200,7 +200,7 @@ Err_Renamed:
 
         Me.MousePointer = VBRUN.MousePointerConstants.vbDefault
 
-        My.Forms.f77ComprovRendimentos2013 = Nothing
+        My.Forms.f77ComprovRendimentosRRA2013 = Nothing
         I_ProcGeracaoAtivo -= 1
     End Sub
 

@@ -293,7 +293,7 @@ L0:
         VBLibrary.VB6Methods.DoEvents6()
         Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbDefault
 
-        My.Forms.f76Rais2008 = Nothing
+        My.Forms.f76Rais2009 = Nothing
 
         CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo - 1
     End Sub

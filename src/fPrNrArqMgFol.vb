@@ -818,7 +818,7 @@ Trata_Erro:
         '
         VB6Methods.DoEvents6()
         Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbDefault
-        My.Forms.fInNrArqMgFol = Nothing
+        My.Forms.fPrNrArqMgFol = Nothing
         I_ProcGeracaoAtivo -= 1
     End Sub
 

@@ -216,12 +216,14 @@ Public Class ComprovanteTests
     End Sub
 
     ' One RRA payment (CARLOS, May: 10 months, 12000 taxable, 900 withheld; the process in the '000' grouping's
-    ' expression): its RRA row and its observation line; ANA, with no RRA, gets the blank first RRA row.
+    ' expression): its RRA row and its observation line; ANA, with no RRA, gets the blank first RRA row. The
+    ' standard statement, opened before it, stays open when the RRA one is closed, and prints.
     <Fact>
     Public Sub RRAGravaOProcessoEOsValoresDoPagamentoEImprimeRrcprr()
         Sessao.Executa("INSERT INTO GRUPAMENTO VALUES ('000', 6, 800, '000', 'RRA', '1889#1#0001234-56.2020#1#12345678901#DR ADVOGADO#Trabalhista')",
             "INSERT INTO GRUPAMENTO_RUBRICA VALUES (800, 1, 1, '" & Emp & "', 6, 12), (810, 1, 1, '" & Emp & "', 6, 10), (840, 1, 1, '" & Emp & "', 6, 11)")
         Folha(90102, 202305, "2023-05-31", 0, 10, 12000, 11, 900, 12, 10)
+        Dim padrao = Sessao.Abre(Of f77ComprovRendimentos2013)(CR77LibView.FMDI.mnuRAOpc(5))
         File.Delete(Relatorio("rrcprr"))
         Assert.Empty(Imprime(6, Sub(f) Return))
         Dim l As New List(Of String)
@@ -235,6 +237,8 @@ Public Class ComprovanteTests
                       "22222222222|1889|0|1|0001234-56.2020|1|12345678901|DR ADVOGADO|Trabalhista|RRA Processo: 0001234-56.2020  Mês/Meses de Pagamento: 5|10|12000|900|0"}, l)
         Assert.Contains("22222222222 997/0 0,00 RRA Processo: 0001234-56.2020  Mês/Meses de Pagamento: 5", Linhas())
         Assert.Contains("Seleção:  {COMPR_REND_PAGOS.cprCodRetencao} = '0561'  And {COMPR_REND_PAGOS.cprCodEmpresa} = '901'", File.ReadAllText(Relatorio("rrcprr")))
+        Assert.False(padrao.IsDisposed)
+        Assert.Empty(Imprime(5, Sub(f) Assert.Same(padrao, f)))
     End Sub
 
 End Class
