@@ -970,6 +970,7 @@ On Error GoTo Control_Err
             frBenefDet.Enabled = True
 
             cmdPLst(0).Enabled = True
+            cmdPLst(1).Enabled = True
             Call smostragrid()
 
             sOper = ""

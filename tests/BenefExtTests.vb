@@ -69,8 +69,8 @@ Public Class BenefExtTests
             f.txMesRef.Text = "4" : f.txRub.Text = "20" : f.txVal.Text = "100" : f.cmdGrava.PerformClick()
             f.txNroMatric.Text = ""
             Assert.Empty(Linhas(f.grCot))
-            f.txNroMatric.Text = "7"
-            f.cmdMostra.PerformClick()
+            d.Escolhe("7")
+            f.cmdPLst(1).PerformClick()
             Assert.Equal("FULANO DE TAL", f.txNomeBenef.Text)
             Assert.Equal({"03 010 HONORÁRIOS 1.234,56", "04 020 IRRF 100,00"}, Linhas(f.grCot))
 
