@@ -260,7 +260,7 @@ Private Sub cmdGrava_Click() Handles cmdGrava.Click
      If txVal.Text = "" Then
         txVal.Text = VB6Methods.Format6(0.0, "#,##0.00", 0, 0)
      Else
-        If VB6Methods.IsNumeric6(txRub.Text) = False Then
+        If VB6Methods.IsNumeric6(txVal.Text) = False Then
            Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO24, vbCritical, "Crítica")
            txVal.SetFocus()
            Exit Sub
@@ -1733,7 +1733,7 @@ Private Sub txVal_KeyPress(ByRef KeyAscii As Short) Handles txVal.KeyPress
             ' An empty value shows six decimals here, and LostFocus reformats it to two.
             txVal.Text = VB6Methods.Format6(0.0, "#,##0.000000", 0, 0)
         Else
-            If VB6Methods.IsNumeric6(txRub.Text) = False Then
+            If VB6Methods.IsNumeric6(txVal.Text) = False Then
                 Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO24, vbCritical, "Crítica")
                 txVal.SetFocus()
             End If

@@ -118,10 +118,10 @@ Public Class BenefExtTests
     End Sub
 
     ' A legal person's CNPJ, shown again in a new window through the beneficiary pick list; the rubric
-    ' list, a line saved again over itself, and cmdGrava's checks of month and rubric; an unknown number
-    ' isn't found.
+    ' list, a line saved again over itself, and the checks of month, rubric and value (cmdGrava, and Enter on
+    ' the value); an unknown number isn't found.
     <Fact>
-    Public Sub LinhaGravadaDeNovoSubstituiAAnteriorEMesOuRubricaInvalidosSaoRecusados()
+    Public Sub LinhaGravadaDeNovoSubstituiAAnteriorEMesRubricaOuValorInvalidosSaoRecusados()
         Using d As New Dialogos
             Dim f = Abre(d)
             Clica(f.CRTBAR1, "INCLUI")
@@ -140,6 +140,8 @@ Public Class BenefExtTests
             f.txMesRef.Text = "5" : f.txRub.Text = "30" : f.cmdGrava.PerformClick()
             d.Escolhe("10")
             f.cmdPLst(2).PerformClick()
+            f.txMesRef.Text = "5" : f.txVal.Text = "abc" : f.cmdGrava.PerformClick()
+            GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.txVal, {New KeyPressEventArgs(ChrW(13))})
             f.txMesRef.Text = "5" : f.txVal.Text = "50" : f.cmdGrava.PerformClick()
             ClicaLinha(f.grCot, 1)
             f.txVal.Text = "75,5" : f.cmdGrava.PerformClick()
@@ -149,7 +151,8 @@ Public Class BenefExtTests
             f.txNroMatric.Text = "99"
             f.cmdMostra.PerformClick()
             Assert.False(f.frBenefDet.Enabled)
-            Assert.Equal({"Crítica: Conteúdo inválido ou não informado.", "Crítica: Rubrica não cadastrada.", "Crítica: Registro não encontrado."}, d.Vistas)
+            Assert.Equal({"Crítica: Conteúdo inválido ou não informado.", "Crítica: Rubrica não cadastrada.", "Crítica: Conteúdo inválido ou não informado.",
+                          "Crítica: Conteúdo inválido ou não informado.", "Crítica: Registro não encontrado."}, d.Vistas)
         End Using
     End Sub
 End Class
