@@ -214,4 +214,32 @@ Public Class ManadTests
         End Using
         Assert.All(Linhas().Where(Function(x) x.StartsWith("K250") Or x.StartsWith("K300")), Sub(x) Assert.Equal("6", x.Split("|"c)(2)))
     End Sub
+
+    ' Version 1.0.0.2/1.0.0.3, MANAD payroll codes "Manual": each payroll clicked in the list in turn takes the code
+    ' typed for it (Enter), and its records carry that code (BRUNO's payroll moved to a second type, 03.03).
+    <Fact>
+    Public Sub Versao1002CodigoManualDeCadaFolhaClicada()
+        Executa("INSERT INTO TIPOFOLHA (tflCodEmpresa, tflCodFolha, tflTipoFolha, tflDenominRotina) VALUES ('901', '0303', 0, 'FÉRIAS')",
+                "UPDATE FICHAFINANC_HEADER SET fihTipoFolhaSecund = '0303' WHERE fihCodPessoa = 90102",
+                "UPDATE FICHAFINANC_DETALHE SET finTipoFolhaSecund = '0303' WHERE finCodPessoa = 90102")
+        Const Oculto = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Using d As New Dialogos
+            Dim f = Gera(d, 1, Sub(x)
+                                   x.SSTab1.Tab = 0
+                                   x.opCodFolManad(1).Value = True
+                                   For i = 0 To 1
+                                       Dim r = x.lstTpFol.GetItemRectangle(i)
+                                       For Each m In {"OnMouseDown", "OnMouseUp"}
+                                           GetType(Control).GetMethod(m, Oculto).Invoke(x.lstTpFol, {New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)})
+                                       Next
+                                       x.txCodManad.Text = {"1", "3"}(i)
+                                       GetType(Control).GetMethod("OnKeyPress", Oculto).Invoke(x.txCodManad, {New KeyPressEventArgs(ChrW(13))})
+                                   Next
+                                   Assert.Equal({"01.01 - MENSAL (Tp: 1)", "03.03 - FÉRIAS (Tp: 3)"}, {x.lstTpFol.List(0), x.lstTpFol.List(1)})
+                               End Sub)
+            Assert.Empty(d.Vistas)
+            f.Close()
+        End Using
+        Assert.Equal({"1|90101", "3|90102"}, Linhas().Where(Function(x) x.StartsWith("K250") Or x.StartsWith("K300")).Select(Function(x) x.Split("|"c)(2) & "|" & x.Split("|"c)(4)).Distinct())
+    End Sub
 End Class

@@ -477,8 +477,17 @@ Namespace VBLibrary
             Items.Add(CStr(item))
         End Sub
 
+        ' VB6: in a multi-select list, ListIndex (and Text) is the item last clicked, selected or not.
+        Private mClicked As Integer = -1
+
+        Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+            If IndexFromPoint(e.Location) >= 0 Then mClicked = IndexFromPoint(e.Location)
+            MyBase.OnMouseDown(e)
+        End Sub
+
         Public Sub Clear()
             Items.Clear()
+            mClicked = -1
         End Sub
 
         Public ReadOnly Property ListCount As Integer
@@ -489,7 +498,7 @@ Namespace VBLibrary
 
         Public Property ListIndex As Integer
             Get
-                Return SelectedIndex
+                Return If(SelectionMode = SelectionMode.One, SelectedIndex, mClicked)
             End Get
             Set(ByVal value As Integer)
                 SelectedIndex = value
@@ -515,6 +524,15 @@ Namespace VBLibrary
         Public Sub set_List(ByVal index As Integer, ByVal value As String)
             Items(index) = value
         End Sub
+
+        Public Overrides Property Text As String
+            Get
+                Return List(ListIndex)
+            End Get
+            Set(ByVal value As String)
+                MyBase.Text = value
+            End Set
+        End Property
 
         Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
             MyBase.OnSelectedIndexChanged(e)
