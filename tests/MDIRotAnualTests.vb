@@ -147,6 +147,18 @@ Public Class MDIRotAnualTests
         End Try
     End Sub
 
+    ' CALC starts the calculator: calc.exe, the stand-in next to the program (the working directory). Mono gives no
+    ' process a main window title, so its window is found by the process it keeps running.
+    <Fact>
+    Public Sub CalculadoraAbreSuaJanela()
+        Dim antes = Process.GetProcesses().Select(Function(p) p.Id).ToList()
+        FMDI.Toolbar_Button5.PerformClick()
+        Threading.Thread.Sleep(1000)
+        Dim calc = Process.GetProcesses().Where(Function(p) Not antes.Contains(p.Id) AndAlso File.Exists("/proc/" & p.Id & "/cmdline")) _
+                   .Single(Function(p) File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("calc.exe"))
+        calc.Kill()
+    End Sub
+
     ' Signs in as the user of the command line and chooses the session's company.
     Private Shared Sub Entra(ByVal usuario As String)
         HConexLoginAtivo.UserID = usuario
