@@ -1,7 +1,5 @@
 ' Stands in for the Windows calculator (calc.exe), which the main window's CALC button starts with
 ' Shell("calc.exe") when no window titled Calculadora is open: it opens one empty window with that title.
-Imports System.Windows.Forms
-
 Module Calc
     Sub Main()
         Application.Run(New Form With {.Text = "Calculadora"})
