@@ -481,7 +481,8 @@ Namespace VBLibrary
         Private mClicked As Integer = -1
 
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
-            If IndexFromPoint(e.Location) >= 0 Then mClicked = IndexFromPoint(e.Location)
+            Dim i = IndexFromPoint(e.Location)
+            If i >= 0 Then mClicked = i
             MyBase.OnMouseDown(e)
         End Sub
 
@@ -496,13 +497,10 @@ Namespace VBLibrary
             End Get
         End Property
 
-        Public Property ListIndex As Integer
+        Public ReadOnly Property ListIndex As Integer
             Get
                 Return If(SelectionMode = SelectionMode.One, SelectedIndex, mClicked)
             End Get
-            Set(ByVal value As Integer)
-                SelectedIndex = value
-            End Set
         End Property
 
         Public ReadOnly Property Selected As VB6IndexedProperty(Of Boolean)
