@@ -141,7 +141,7 @@ Public Class BenefExtTests
             d.Escolhe("10")
             f.cmdPLst(2).PerformClick()
             f.txMesRef.Text = "5" : f.txVal.Text = "abc" : f.cmdGrava.PerformClick()
-            GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.txVal, {New KeyPressEventArgs(ChrW(13))})
+            TeclaEnter(f.txVal)
             f.txMesRef.Text = "5" : f.txVal.Text = "50" : f.cmdGrava.PerformClick()
             ClicaLinha(f.grCot, 1)
             f.txVal.Text = "75,5" : f.cmdGrava.PerformClick()

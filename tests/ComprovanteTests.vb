@@ -170,7 +170,7 @@ Public Class ComprovanteTests
                                         f.cmdPLst(4).PerformClick()
                                         grupo = f.opGrupo(1).Value And f.txDenomGrupo.Text = "Comprovante"
                                         f.txNroMatric.Text = "102"
-                                        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.txNroMatric, {New KeyPressEventArgs(ChrW(13))})
+                                        TeclaEnter(f.txNroMatric)
                                         f.opTpProc(1).PerformClick()
                                         unifica = f.chkUnifCompr.Enabled Or f.chkUnifCompr.Value <> 0
                                         outra = f.opIdFilial(1).Enabled Or Not f.opIdFilial(0).Value

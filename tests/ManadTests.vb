@@ -233,7 +233,7 @@ Public Class ManadTests
                                            GetType(Control).GetMethod(m, Oculto).Invoke(x.lstTpFol, {New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)})
                                        Next
                                        x.txCodManad.Text = {"1", "3"}(i)
-                                       GetType(Control).GetMethod("OnKeyPress", Oculto).Invoke(x.txCodManad, {New KeyPressEventArgs(ChrW(13))})
+                                       TeclaEnter(x.txCodManad)
                                    Next
                                    Assert.Equal({"01.01 - MENSAL (Tp: 1)", "03.03 - FÉRIAS (Tp: 3)"}, {x.lstTpFol.List(0), x.lstTpFol.List(1)})
                                End Sub)

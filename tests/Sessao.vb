@@ -90,6 +90,11 @@ Public Module Sessao
         Next
     End Sub
 
+    ' Enter pressed in the field, as the keyboard reaches its KeyPress.
+    Public Sub TeclaEnter(c As Windows.Forms.Control)
+        GetType(Windows.Forms.Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New Windows.Forms.KeyPressEventArgs(ChrW(13))})
+    End Sub
+
     Public Sub Executa(ParamArray sqls As String())
         For Each s In sqls
             HSIS.BDConexao.Execute(s)
