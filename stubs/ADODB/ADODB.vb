@@ -33,6 +33,7 @@ Namespace ADODB
     End Enum
 
     Public Enum ObjectStateEnum
+        adStateClosed = 0
         adStateOpen = 1
     End Enum
 
