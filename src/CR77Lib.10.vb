@@ -223,9 +223,9 @@ Partial Module CR77Lib
                 ' unchanged.
                 sDrive = trataPathServer(sPath)
                 If sDrive.Trim <> "" Then
-                    ' The range [A-z] is tested against the whole converted text. When it
-                    ' matches, sDrive is used as the server name without a DNS lookup.
-                    Dim isIp As Boolean = Regex.IsMatch(sDrive, "[A-z]")
+                    ' Letters are looked for in the server part of the converted text. When
+                    ' found, sDrive is used as the server name without a DNS lookup.
+                    Dim isIp As Boolean = Regex.IsMatch(sDrive.TrimStart("\"c).Split("\"c)(0), "[A-Za-z]")
                     sCaminho = pCaminho.Replace(sPath, sDrive)
                     ' Every "\\" pair is removed so the server name can be cut out up to the
                     ' first backslash. The leading "\\" is put back only when no drive colon
@@ -362,6 +362,7 @@ Partial Module CR77Lib
         Else
             fVerifica602Habilitada = 0
         End If
+        xRs.Close()
 
     End Function
 #End Region
@@ -392,7 +393,7 @@ Module CR77LibConfig
                     HSIS.TipoPessoaPadrao = .CR_TipoPessoaDefault
                     HSIS.ConfEncModulo = .CR_ConfEncerraModulo
                     If .CR_MostraTituloToolbar = "1" Then
-                        HSIS.MostraTituloTBar = False
+                        HSIS.MostraTituloTBar = True
                     End If
                 End With
             Else
