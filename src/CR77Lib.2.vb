@@ -409,6 +409,8 @@ IniciaExecucao:
 
 		On Error GoTo LError
 
+		CR_fTratPassAtu = -1
+
 		With objLinhaPrcAtu
 			.CodEmpresa = HSIS.CodEmpresa
 			.Exclui()
@@ -689,6 +691,7 @@ LFim0:
 
 LFim:
 
+		If Not rTabela Is Nothing Then rTabela.Close()
 		rTabela = Nothing
 
 		CR_f77VerifInfS2299 = bOK
@@ -714,6 +717,7 @@ LFim0:
 		Dim oChave As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Mitadex\\8.0\\Aplicativo", False)
 		If Not IsNothing(oChave) Then
 			sConfirma = CStr(oChave.GetValue("ConfirmaFechamModulo"))
+			oChave.Close()
 		End If
 
 		If sConfirma = "1" Then
