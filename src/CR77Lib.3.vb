@@ -12,6 +12,7 @@ Imports VBLibrary.VB6VariantMethods
 Imports VisualBasic6_Support
 
 Partial Module CR77Lib
+    Private iIDUltimaCustom As Integer
 	
     ''' <summary>
     ''' Type 2 uses codes 3 (Normal) and 4 (Colet.), and the other listed types use 0 and 1. An
@@ -69,6 +70,7 @@ Partial Module CR77Lib
         If Not IsNothing(rkRoot) Then
             sData = rkRoot.GetValue("DataSelecao")
             If sData = "" Then
+                rkRoot.Close()
                 Return False
             End If
             sData = rkRoot.GetValue("Competencia")
@@ -102,6 +104,7 @@ Partial Module CR77Lib
             ' "1" means the payroll is closed, matching what CR_sSetIniParamCalc writes for
             ' Status.
             PC_fFolhaFechada = (CBool(Val(sData) = 1))
+            rkRoot.Close()
 
         End If
     End Function
@@ -175,6 +178,7 @@ Partial Module CR77Lib
 
                     rkRoot.SetValue("TipoInterno", CStr(PC_iTipoFlCalc))
                     rkRoot.SetValue("Status", If(PC_fFolhaFechada, "1", "0"))
+                    rkRoot.Close()
 
                 End If
             End If
@@ -593,7 +597,9 @@ L2:
 
         End With
 
+        iIDUltimaCustom = 0
         sAbreCustom(sTit, sExec, sParam)
+        Ret = iIDUltimaCustom
 
         DoEvents6()
 
@@ -658,6 +664,9 @@ L2:
 
             Dim p As Process = Process.Start(psi)
             Dim sOutput As IntPtr = p.Handle
+            iIDUltimaCustom = p.Id
+            p.BeginOutputReadLine()
+            p.BeginErrorReadLine()
 
             Windows.Forms.Application.DoEvents()
 
