@@ -224,26 +224,34 @@ CR_f77AbreConexao_Erro:
         PS_oSubRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE", True)
         PS_oAppRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\" & "Mitadex", True)
         If IsNothing(PS_oAppRootProc) Then
-            PS_oSubRootProc.CreateSubKey("Mitadex")
+            Call CR_s77FechaChave(PS_oSubRootProc.CreateSubKey("Mitadex"))
         End If
+        Call CR_s77FechaChave(PS_oAppRootProc)
+        Call CR_s77FechaChave(PS_oSubRootProc)
 
         PS_oSubRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\" & "Mitadex", True)
         PS_oAppRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\" & "Mitadex\\" & HSIS.VERSAO, True)
         If IsNothing(PS_oAppRootProc) Then
-            PS_oSubRootProc.CreateSubKey(HSIS.VERSAO)
+            Call CR_s77FechaChave(PS_oSubRootProc.CreateSubKey(HSIS.VERSAO))
         End If
+        Call CR_s77FechaChave(PS_oAppRootProc)
+        Call CR_s77FechaChave(PS_oSubRootProc)
 
         PS_oSubRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\" & "Mitadex\\" & HSIS.VERSAO, True)
         PS_oAppRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\" & "Mitadex\\" & HSIS.VERSAO & "\\" & HSIS.BDModelo, True)
         If IsNothing(PS_oAppRootProc) Then
-            PS_oSubRootProc.CreateSubKey(HSIS.BDModelo)
+            Call CR_s77FechaChave(PS_oSubRootProc.CreateSubKey(HSIS.BDModelo))
         End If
+        Call CR_s77FechaChave(PS_oAppRootProc)
+        Call CR_s77FechaChave(PS_oSubRootProc)
 
         PS_oSubRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\" & "Mitadex\\" & HSIS.VERSAO & "\\" & HSIS.BDModelo, True)
         PS_oAppRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\" & "Mitadex\\" & HSIS.VERSAO & "\\" & HSIS.BDModelo & "\\" & HSIS.CodEmpresa, True)
         If IsNothing(PS_oAppRootProc) Then
-            PS_oSubRootProc.CreateSubKey(HSIS.CodEmpresa)
+            Call CR_s77FechaChave(PS_oSubRootProc.CreateSubKey(HSIS.CodEmpresa))
         End If
+        Call CR_s77FechaChave(PS_oAppRootProc)
+        Call CR_s77FechaChave(PS_oSubRootProc)
 
         PS_oSubRootProc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\\" & "Mitadex\\" & HSIS.VERSAO & "\\" & HSIS.BDModelo & "\\" & HSIS.CodEmpresa, True)
         If Not IsNothing(PS_oSubRootProc) Then
@@ -260,6 +268,8 @@ CR_f77AbreConexao_Erro:
         HSIS.NomeEmpresa = oLib.CR_fQuoteEmpNome(HSIS.NomeEmpresa)
         CR_f77IniciaEmpresa = True
 CR_f77IniciaEmpresa_Fim:
+        Call CR_s77FechaChave(PS_oAppRootProc)
+        Call CR_s77FechaChave(PS_oSubRootProc)
         Exit Function
 
 CR_f77IniciaEmpresa_Erro:
@@ -272,6 +282,12 @@ CR_f77IniciaEmpresa_Erro:
         retorno = oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Seleção de Empresa", 0)
         Resume CR_f77IniciaEmpresa_Fim
     End Function
+
+    Private Sub CR_s77FechaChave(ByVal pChave As Microsoft.Win32.RegistryKey)
+        If Not IsNothing(pChave) Then
+            pChave.Close()
+        End If
+    End Sub
 
     Public Function f77ExisteColunaTabela(pTabela As String, pColuna As String) As Boolean
 
@@ -511,6 +527,7 @@ CR_fGetUsuarioSistema_Erro:
             PL_nIDEstacao = PL_RS.Fields("NroEstacao").Value
         Else
             PL_RS.Close()
+            PL_RS = Nothing
 
             ' A station name that is not yet registered gets the highest existing number plus one,
             ' or 1 when the table is empty. It is then inserted, so later logins from that station
@@ -673,15 +690,16 @@ CR_f77CalculaHashUsuario_Erro:
 
 
         vTamTele = VB6Methods.Len6(ptexto)
-        If vTamTele > pTamanhoCampo Then
+        vQtdACortar = 0
+        Do While vTamTele > pTamanhoCampo
             ' Escaping can push the text past the field size. The original is then cut by the
             ' overflow and escaped again, so entities are never split. For example, with a limit
             ' of 10, "AB&CDEFGHI" escapes to 14 characters. Cutting the original to 6 gives
             ' "AB&CDE", which escapes to "AB&amp;CDE", exactly 10 characters.
-            vQtdACortar = vTamTele - pTamanhoCampo
+            vQtdACortar = vQtdACortar + vTamTele - pTamanhoCampo
 
 
-            ptexto = Microsoft.VisualBasic.Left(vResultado, pTamanhoCampo - vQtdACortar)
+            ptexto = Microsoft.VisualBasic.Left(vResultado, Math.Max(pTamanhoCampo - vQtdACortar, 0))
 
             ptexto = Replace(ptexto, "&", "&amp;")
             ptexto = Replace(ptexto, ">", "&gt;")
@@ -689,7 +707,8 @@ CR_f77CalculaHashUsuario_Erro:
             ptexto = Replace(ptexto, "'", "&#39;")
             ptexto = Replace(ptexto, """", "&quot;")
 
-        End If
+            vTamTele = VB6Methods.Len6(ptexto)
+        Loop
 
 
         Return Trim(ptexto)
