@@ -27,6 +27,7 @@ Partial Module CR77Lib
             Else
                 sSQL = sSQL & ")"
             End If
+            rs.Close()
             rs = HSIS.BDConexao.Execute(sSQL)
             If Not rs.EOF Then
                 bRetorno = False
@@ -126,6 +127,8 @@ Falha_Excel:
         Else
             CR_f77VerificaCadeSocial = False
         End If
+        rs.Close()
+        rs = Nothing
 
     End Function
     Public Function fCriptografar(ByVal plString As String) As String
