@@ -296,6 +296,8 @@ Partial Module CR77Lib
             ' other fields are kept and the result is still True.
             WSQL = "SELECT cadCodDetAssunto FROM TPLOGRAD"
             WSQL = WSQL & " WHERE cadDenominacao='" & Replace(pLogrCep.TpLogr, "'", "''") & "'"
+            vRst.Close()
+            vRst = Nothing
             vRst = HSIS.BDConexao.Execute(WSQL)
 
             If Not vRst.EOF Then
@@ -337,10 +339,11 @@ ErrorBas:
 
         iRetError = 0
 
-        HKey = Registry.LocalMachine.OpenSubKey(vsCaminho, True)
+        HKey = Registry.LocalMachine.OpenSubKey(vsCaminho, False)
 
         If Not IsNothing(HKey) Then
             DirComp = HKey.GetValue("DirComp")
+            HKey.Close()
 
             ' In the IDE on station 21 the check is skipped and 0 is returned.
             If InIDE() AndAlso HSIS.NroEstacao = 21 Then
@@ -478,10 +481,11 @@ ErrorBas:
         Dim i As Integer
 
 
-        key = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Mitadex\\8.0\\Aplicativo", True)
+        key = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Mitadex\\8.0\\Aplicativo", False)
 
         If Not IsNothing(key) Then
             DirComp = key.GetValue("DirComp")
+            key.Close()
         End If
 
         If (Right(DirComp, 1) <> "\" And Trim(DirComp) <> "") Then
@@ -492,7 +496,7 @@ ErrorBas:
 
         ' The Help folder under the component directory is preferred. Otherwise the root HELP
         ' folder is used. HSIS.DiretorioComponentes is set either way, even to "".
-        If VB6Methods.Dir6(HSIS.DiretorioComponentes & "\Help\" & pNomeArq, FileAttribute.Normal) <> "" Then
+        If VB6Methods.Dir6(HSIS.DiretorioComponentes & "Help\" & pNomeArq, FileAttribute.Normal) <> "" Then
             HSIS.HelpFile = HSIS.DiretorioComponentes & "Help\" & pNomeArq
         Else
             HSIS.HelpFile = HSIS.DiretorioRoot & "HELP\" & pNomeArq
