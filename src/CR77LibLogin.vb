@@ -79,8 +79,8 @@ Module CR77LibLogin
 
         If Trim(pComando) = "" Then
           ' Identifica o Sistema Operacional / User_Nome para login por estação
-          If Environ("USERNAME") <> "" Then
-            UserID = UCase(Environ("USERNAME"))
+          If Environment.UserName <> "" Then
+            UserID = UCase(Environment.UserName)
 
             ' Busca se este usuario eh um usuario do MITADEX
             ' Se nao for, serah identificado como guest (id = "")
@@ -159,7 +159,7 @@ Module CR77LibLogin
       HSIS.UsrPrivilegioNivel = RetPerfil.CR_UserPrivilegioNivel
       HSIS.SysAdmin = RetPerfil.CR_SysAdmin
 
-      If LoginAtivo = 1 And UserID <> "" Then
+      If LoginAtivo = 1 And UserID <> "" And Not pGerenciador Then
         HSIS.NroEstacao = NroEstacao
         HSIS.PrimeiroLogin = True
       Else
@@ -206,7 +206,7 @@ SaiFora:
 
 TrataErro:
     oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "LogOut", 1)
-    Resume SaiFora
+    Resume Next
 End Sub
 
   Public Sub SetaConexaoNova(ByRef pBDConexaoDestino As ADODB.Connection)
