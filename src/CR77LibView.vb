@@ -17,6 +17,7 @@ Module CR77LibView
     Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\Mitadex\\" & HSIS.VERSAO & "\\UltimaSelecao", True)
 
     If Not IsNothing(key) Then EmpresaSelecionada = key.GetValue("Empresa")
+    If Not IsNothing(key) Then key.Close()
     CR_sCarregaEmpresas(FMDI.cbEmpresa, HSIS.UsrNome, HSIS.UsrNivel, EmpresaSelecionada)
     If FMDI.cbEmpresa.ListCount = 0 Then
       oErr.CR_Msg(519, 16, "Inicialização")
@@ -246,7 +247,9 @@ TrataErro:
     tProcess.WindowStyle = ProcessWindowStyle.Hidden
     tProcess.UseShellExecute = False
     tProcess.Arguments = ""
-    Dim pHand As Integer = System.Diagnostics.Process.Start(tProcess).Handle()
+    Using oProc As System.Diagnostics.Process = System.Diagnostics.Process.Start(tProcess)
+      Dim pHand As Integer = oProc.Handle()
+    End Using
 
   End Sub
 
