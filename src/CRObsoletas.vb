@@ -354,7 +354,7 @@ CR_Erro:
 
   End Sub
 
-  Sub CR_sCarregaParEmp(ByVal pEmp As String, ByVal pSalDia As Short)
+  Sub CR_sCarregaParEmp(ByVal pEmp As String, ByRef pSalDia As Short)
     Dim sSql As String = ""
     Dim rs As ADODB.Recordset
 
@@ -364,6 +364,7 @@ CR_Erro:
 
     sSql = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpCodEmpresa='" & Replace(pEmp, "'", "''") & "'"
     rs = HSIS.BDConexao.Execute(sSql, , 0)
+    If rs Is Nothing Then Exit Sub
 
     Do While Not rs.EOF
       ' Only parameter sequence 1 is read; if several rows carry it, the last one read wins.
@@ -545,6 +546,7 @@ CR_Erro:
         RK.SetValue(pModulo, CStr(pModo))
         CR_f76SetModoImpressao = -1
       End If
+      RK.Close()
     End If
   End Function
 
@@ -630,6 +632,7 @@ CR_Erro:
       Else
         RP_iHeight = CShort(sVal)
       End If
+      RK.Close()
     End If
   End Sub
 
