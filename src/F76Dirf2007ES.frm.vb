@@ -59,6 +59,8 @@ Partial Class f76Dirf2007ES
                 Else
                     iLoop = iLoop + 1
                     If iLoop <= UBound(tbEmpUnif) Then
+                        rsFil.Close()
+                        rsFil = Nothing
                         sCodEmpFil = tbEmpUnif(iLoop)
                         GoTo Loop1
                     Else
@@ -95,12 +97,15 @@ Partial Class f76Dirf2007ES
             If nPosTraco = 0 Then
                 iCrErrMsgRet = oErr.CR_Msg(374, 16, "DIRF")
                 fPesqFil = True
+                GoTo Final
             ElseIf Not IsNumeric(Mid(sDDD, 1, CInt(nPosTraco) - 1)) Then
                 iCrErrMsgRet = oErr.CR_Msg(374, 16, "DIRf")
                 fPesqFil = True
+                GoTo Final
             ElseIf Not IsNumeric(Mid(sDDD, CInt(nPosTraco) + 1, Len(sDDD))) Then
                 iCrErrMsgRet = oErr.CR_Msg(374, 16, "DIRF")
                 fPesqFil = True
+                GoTo Final
             Else
                 dddtelef = Mid(sDDD, 1, nPosTraco - 1)
                 Telefone = Mid(sDDD, nPosTraco + 1, Len(sDDD))
@@ -314,6 +319,10 @@ TrataErro:
             ' Both are read in a single query per branch.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 
+            If Not rsParamFil Is Nothing Then
+                rsParamFil.Close()
+                rsParamFil = Nothing
+            End If
             rsParamFil = HSIS.BDConexao.Execute(Sql)
 
             ' A branch with neither parameter is rejected only when the option needing that
@@ -392,7 +401,17 @@ TrataErro:
         End If
 
 Final:
+        If Not rsMaxNroFil Is Nothing Then
+            rsMaxNroFil.Close()
+        End If
+        rsMaxNroFil = Nothing
+        If Not rsFil Is Nothing Then
+            rsFil.Close()
+        End If
         rsFil = Nothing
+        If Not rsParamFil Is Nothing Then
+            rsParamFil.Close()
+        End If
         rsParamFil = Nothing
         Exit Function
 
