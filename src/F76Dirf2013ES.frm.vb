@@ -1276,6 +1276,10 @@ Err_ProxEmp:
                         ' started. This check follows fGeraReg2, so the row that passes 1900
                         ' stays in the old file.
                         Retorno = fGeraRegFimDirf()
+                        If Retorno = -1 Then
+                            Call CR_sResetProgresso()
+                            GoTo Rotina_Erro
+                        End If
                         TrocaDisq(Sucesso, nErr, auxNumDisq, iCont, dirfTxt)
                         If auxNumDisq = -1 Then 'não prossegue processamento
                             GoTo Sai_Lim_Cor
