@@ -236,6 +236,7 @@ fGeraRegInfOperAsistmedica_Err:
 		' Every company whose parameter 30 names the same unifying company is included, so the
 		' logged-in company is among them.
 		sSQL = sSQL & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+		rdoFilhote.Close()
 
 		rdoFilhote = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
 		Cont = 0
@@ -267,6 +268,7 @@ fGeraRegInfOperAsistmedica_Err:
 			sSQL = sSQL & ")"
 			sSQL = sSQL & " AND parFilNroSequencial = 39"
 			sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+			rdoFilhote.Close()
 			rdoFilhote = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
 			If Not rdoFilhote.EOF Then
 				' Cont is reused here as the branch counter.
@@ -281,7 +283,7 @@ fGeraRegInfOperAsistmedica_Err:
 							If Trim(sNomFil) = "" Then
 								' Any branch with an unknown name or a blank parameter 39 aborts
 								' the whole load with -1.
-								VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rdoFilhote.Fields("parFilCodEmpresa").Value & "'-" & rdoFilhote.Fields("parFilCodEmpresa").Value & ")")
+								VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rdoFilhote.Fields("parFilCodEmpresa").Value & "'-" & rdoFilhote.Fields("parFilNroFilial").Value & ")")
 								fMontaProcUnif = -1
 								GoTo fMontaProcUnificado_Fim
 							Else
@@ -297,12 +299,12 @@ fGeraRegInfOperAsistmedica_Err:
 								tbFilUni(Cont) = rdoFilhote.Fields("parFilConteudoParam").Value
 							End If
 						Else
-							VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rdoFilhote.Fields("parFilCodEmpresa").Value & "'-" & rdoFilhote.Fields("parFilCodEmpresa").Value & ")")
+							VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rdoFilhote.Fields("parFilCodEmpresa").Value & "'-" & rdoFilhote.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = -1
 							GoTo fMontaProcUnificado_Fim
 						End If
 					Else
-						VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rdoFilhote.Fields("parFilCodEmpresa").Value & "'-" & rdoFilhote.Fields("parFilCodEmpresa").Value & ")")
+						VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rdoFilhote.Fields("parFilCodEmpresa").Value & "'-" & rdoFilhote.Fields("parFilNroFilial").Value & ")")
 						fMontaProcUnif = -1
 						GoTo fMontaProcUnificado_Fim
 					End If
@@ -318,7 +320,7 @@ fGeraRegInfOperAsistmedica_Err:
 		End If
 
 fMontaProcUnificado_Fim:
-		If Not rdoFilhote Is Nothing Then
+		If Not rdoFilhote Is Nothing AndAlso rdoFilhote.State <> ADODB.ObjectStateEnum.adStateClosed Then
 			rdoFilhote.Close()
 		End If
 		rdoFilhote = Nothing
