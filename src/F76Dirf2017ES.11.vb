@@ -343,6 +343,10 @@ Partial Friend Class f76Dirf2017ES
             iw = Mid$(frtsx, ix, iretsx - ix)
             ix = iretsx + 1
             iwz = Mid$(frtsx, ix)
+            ' A first part other than 1 to 4 has no tag pair, so neither line can be written. It
+            ' raises the error a malformed string raises, so the handler names the beneficiary.
+            If Val(iiz) <> 1 And Val(iiz) <> 2 And Val(iiz) <> 3 And Val(iiz) <> 4 Then Err.Raise(5)
+
             ' iwz is an Object, so it is joined with & rather than +.
             RegDirf02Tx = "INFPC|" & iw & "|" & iwz & "|"
 
