@@ -510,7 +510,7 @@ Partial Friend Class f76Dirf2018ES
 ' in column 23 is not written. With chkExigSusp set, 0561 instead needs column 1 plus column 11 at
 ' or above the minimum, or any positive column 11. For 0588 and 3208 the same tests run against
 ' txVal and need strictly more. Other codes need a positive column 1 or 3, or a nonzero exempt
-' total. With chkExigSusp set, columns 1 to 7 and 21 to 40 are cleared in rows 1 to 13 only,
+' total. With chkExigSusp set, columns 1 to 7 and 21 to 260 are cleared in rows 1 to 13 only,
 ' leaving row 14 and columns 11, 14 and 16 as they are. A group with an empty identifier is never
 ' written. vtDirfAux is cleared before fGravaRegDirf, and if fGravaRegDirf fails the function
 ' returns -1 without starting the next group.
@@ -545,7 +545,7 @@ GravaGlo:
 12420:			vtDirfGlo(pnIndLin, 39) = 0 
 12425:			vtDirfGlo(pnIndLin, 40) = 0 
 12430:			For pnIndCol = 41 To 260 
-12435:				vtDirf(pnIndLin, pnIndCol) = 0 
+12435:				vtDirfGlo(pnIndLin, pnIndCol) = 0 
 12440:			Next pnIndCol
 12445:		Next pnIndLin
 12450:	End If
