@@ -81,6 +81,8 @@ CapturaE:
 
         ' Finds every company whose setting 30 holds the main company's code, so the current
         ' company is among them.
+        rw.Close()
+        rw = Nothing
         rw = fAbreConsulta(sSelect, sCodEmpUnif)
 
         i = 0
@@ -120,6 +122,8 @@ CapturaE:
 
         ' The Object array fills the ParamArray directly, so each company becomes one positional
         ' parameter, in the same order as the "?" marks.
+        rw.Close()
+        rw = Nothing
         rw = fAbreConsulta(sSelect, vEmp.ToArray())
 
         If Not rw.EOF Then
@@ -141,7 +145,7 @@ CapturaE:
                         sFil = CR77Lib.oModObj.CR_fGetNomeFilial(rw.Fields("parFilNroFilial").Value)
 
                         If Trim(sFil) = "" Then
-                            MsgBox("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rw.Fields("parFilCodEmpresa").Value & "'-" & rw.Fields("parFilCodEmpresa").Value & ")")
+                            MsgBox("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rw.Fields("parFilCodEmpresa").Value & "'-" & rw.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = True
                             GoTo Saida
                         End If
@@ -162,7 +166,7 @@ CapturaE:
 
                     Else ' Senão, informa que a filial não foi preenchida e retorna TRUE
 
-                        MsgBox("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rw.Fields("parFilCodEmpresa").Value & "'-" & rw.Fields("parFilCodEmpresa").Value & ")")
+                        MsgBox("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rw.Fields("parFilCodEmpresa").Value & "'-" & rw.Fields("parFilNroFilial").Value & ")")
                         fMontaProcUnif = True
                         GoTo Saida
 
@@ -170,7 +174,7 @@ CapturaE:
 
                 Else ' Senão, informa que o parâmetro da filial não existe
 
-                    MsgBox("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rw.Fields("parFilCodEmpresa").Value & "'-" & rw.Fields("parFilCodEmpresa").Value & ")")
+                    MsgBox("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rw.Fields("parFilCodEmpresa").Value & "'-" & rw.Fields("parFilNroFilial").Value & ")")
                     fMontaProcUnif = True
                     GoTo Saida
 
