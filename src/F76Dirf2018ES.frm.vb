@@ -1488,6 +1488,10 @@ L9:
                         ' the report.
                         If vrRegDisq > 1900 Then
                             aux_baas = fGeraRegFimDirf()
+                            If aux_baas = -1 Then
+                                CR77Lib.CR_sResetProgresso()
+                                GoTo L14
+                            End If
                             TrocaDisq(ArqDisq, P_Result, ver_revendo, arquivo_nome, aux_str)
                             If ver_revendo = -1 Then
                                 GoTo L12
@@ -1920,9 +1924,11 @@ L16:
             Else
                 If Err.Number = 71 Then
                     VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração DIRF")
+                    If ArqDisq = -1 Then VB6FileMethods.FileClose6(ArqMagto)
                     Resume L3
                 ElseIf Err.Number = 76 Then
                     VB6Methods.MsgBox6("Caminho inexistente!", MsgBoxStyle.Critical, "Geração DIRF")
+                    If ArqDisq = -1 Then VB6FileMethods.FileClose6(ArqMagto)
                     Resume L3
                 End If
             End If
