@@ -169,6 +169,12 @@ Partial Friend Class f76Rais2008
         fGetDtEntr = 0
 
 Sair:
+        If dsetdemiss IsNot Nothing Then
+            If dsetdemiss.State = ADODB.ObjectStateEnum.adStateOpen Then dsetdemiss.Close()
+        End If
+        If dsetDadosRais IsNot Nothing Then
+            If dsetDadosRais.State = ADODB.ObjectStateEnum.adStateOpen Then dsetDadosRais.Close()
+        End If
         dsetdemiss = Nothing
         dsetDadosRais = Nothing
         Exit Function
