@@ -349,9 +349,9 @@ Partial Friend Class f77Rais2012
             End If
 
             If Trim(grpMesDtBase) <> "" Then
-                Reg1.Rais01DtBase.Value = VB6Methods.Format6(Trim(grpMesDtBase), "0000", 0, 0)
+                Reg1.Rais01DtBase.Value = VB6Methods.Format6(Trim(grpMesDtBase), "00", 0, 0)
             Else
-                Reg1.Rais01DtBase.Value = VB6Methods.Format6(Trim(vtPrFil(i, 4)), "0000", 0, 0)
+                Reg1.Rais01DtBase.Value = VB6Methods.Format6(Trim(vtPrFil(i, 4)), "00", 0, 0)
             End If
         End If
 
