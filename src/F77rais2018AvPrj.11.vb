@@ -234,6 +234,9 @@ Partial Friend Class f77Rais2018AvPrj
 10625:      Sql = Sql & " GROUP BY grrCodSubGrupo"
 10630:      Sql = Sql & " ORDER BY grrCodSubGrupo ASC"
 
+            If r77fihRat IsNot Nothing AndAlso r77fihRat.State = ADODB.ObjectStateEnum.adStateOpen Then
+                r77fihRat.Close()
+            End If
 10635:      r77fihRat = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
 
@@ -524,6 +527,13 @@ Partial Friend Class f77Rais2018AvPrj
 11510:  fGetRemun = 0
 
 lbFim:
+        If r77rais IsNot Nothing AndAlso r77rais.State = ADODB.ObjectStateEnum.adStateOpen Then
+            r77rais.Close()
+        End If
+        r77rais = Nothing
+        If r77fihRat IsNot Nothing AndAlso r77fihRat.State = ADODB.ObjectStateEnum.adStateOpen Then
+            r77fihRat.Close()
+        End If
 11520:  r77fihFin = Nothing
 11525:  r77fihRat = Nothing
 11530:  Sql = ""
