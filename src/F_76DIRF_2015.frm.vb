@@ -156,7 +156,7 @@ Partial Friend Class f76Dirf2015RRA
             nrofaxResp = ""
         Else
             iPos = InStr(txFax.Text, "-")
-            If IsNumeric6(Mid(txFax.Text, 1, iPos - 1)) = False Then
+            If iPos = 0 OrElse IsNumeric6(Mid(txFax.Text, 1, iPos - 1)) = False Then
                 RetCodigo = oErr.CR_Msg(375, 16, "RAIS")
                 SSTab1.Tab = 3
                 txFax.SetFocus()
@@ -1064,11 +1064,12 @@ L7:
                     End If
                     iMesBE = dsetdet.Fields("bedMesRef").Value
                 End If
-                ' The dependent deduction resets at each new month, so a month without subgroup
-                ' 101 does not keep the value of the month before. External beneficiaries get no
+                ' The dependent deductions reset at each new month, so a month without subgroup
+                ' 101 or 108 does not keep the value of the month before. External beneficiaries get no
                 ' fallback from a dependent count.
                 If dsetdet.Fields("bedMesRef").Value <> iMesAnt Then
                     vbVal1 = 0
+                    vbVal2 = 0
                 End If
                 iMesRef = dsetdet.Fields("bedMesRef").Value
                 iMesAnt = iMesRef
@@ -1324,12 +1325,9 @@ L12:
         vr_Tp2_Tot = 0
         tam = 0
 
-        If chkGlobal.Value = vbChecked Then
-            ' "000" makes oDrf read the declaration rows of every company together.
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        ' Each pass, in all-companies mode too, reads only the declaration rows of the company
+        ' being processed.
+        oDrf.CodEmpresa = sCodEmp
 
         oDrf.TotalSet = True
         tam = oDrf.CalcNroRegs()
@@ -1460,11 +1458,7 @@ L14:
         End If
 
         tam = 0
-        If chkGlobal.Value = vbChecked Then
-            oDrfRRA.CodEmpresa = "000"
-        Else
-            oDrfRRA.CodEmpresa = sCodEmp
-        End If
+        oDrfRRA.CodEmpresa = sCodEmp
 
         oDrfRRA.TotalSet = True
         tam = oDrfRRA.CalcNroRegs()
