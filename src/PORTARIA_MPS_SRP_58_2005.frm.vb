@@ -860,7 +860,7 @@ Gera_Prov:
                         ' This jumps back to Gera_Prov, past sInicializaK300, for the same 650 row
                         ' without calling MoveNext. The row is then written again under the other of
                         ' the two user-chosen codes.
-                        If dset.Fields("finCodigoRubrica").Value = 650 And Trim(RegK300.COD_RUBRICA) = Trim(txDesc.Text) Then
+                        If dset.Fields("finCodigoRubrica").Value = 650 And Trim(RegK300.COD_RUBRICA) = Trim(txDesc.Text) And RegK300.IND_PROV_DESC.Value = "D" Then
                             GoTo Gera_Prov
                         End If
                     End If
