@@ -27,7 +27,7 @@ Module Pathing
                         ' Remove the drive path from the original path
                         ' This allows the method to work even when originalPath
                         ' includes a drive letter, e.g. "C:\Folder"
-                        Dim remainingPath As String = Path.GetFullPath(originalPath).Substring(Path.GetPathRoot(originalPath).Length)
+                        Dim remainingPath As String = Path.GetFullPath(originalPath).Substring(drive.Length)
                         ' Get UNC name
                         returnValue = sb.ToString().Trim() & remainingPath
                         ' Example: "Z:\Docs\a.txt" with Z mapped to "\\srv\share" gives
