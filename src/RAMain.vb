@@ -42,6 +42,7 @@ Module RAMain
 
         If Not IsNothing(asCommand) Then
             If UBound(asCommand) > 0 Then
+                If UBound(asCommand) < 4 Then ReDim Preserve asCommand(4)
 
 
                 HConexLoginAtivo.FonteDados = IIf(Not asCommand(1) Is Nothing, asCommand(1), System.String.Empty)
