@@ -667,8 +667,9 @@ hErro:
         liinfo.cbSize = Len6(liinfo)
         Call GetLastInputInfo(liinfo)
         ' Idle time is in whole seconds: GetTickCount minus the tick of the last input, in
-        ' milliseconds, divided by 1000 and rounded. For example, 125300 ms gives 125.
-        UserIdleTime = CShort(FormatNumber((GetTickCount - liinfo.dwTime) / 1000, 0))
+        ' milliseconds, divided by 1000 and rounded, capped at Short.MaxValue. For example,
+        ' 125300 ms gives 125.
+        UserIdleTime = CShort(FormatNumber(Math.Min((GetTickCount - liinfo.dwTime) / 1000, Short.MaxValue), 0))
 
         ' The lock checks run only while the module is unlocked. Once I_ModBloqInatRestAcesso is
         ' set, every tick skips straight to the re-login part below.
@@ -754,17 +755,23 @@ hErro:
                     oAudit.CR_aUserID = UCase(HSIS.UsrNome)
 
 
-                    'Retorna o enabled do mdi e dos forms ativos
-                    sSetStatus(True)
-                    'Verifica acesso ao modulo
-                    If Not RA_fVerificaAcesso() Then sSetStatus(False)
-                    FMDI.mnuArqOpc(0).Enabled = True
-                    FMDI.mnuArqOpc(3).Enabled = True
-                    FMDI.mnuArqOpc(2).Enabled = True
-                    FMDI.mnuArqOpc(4).Enabled = True
-                    FMDI.mnuArqOpc(6).Enabled = True
+                    If fModuloBloqueado Then
+                        ' The manual lock stays: only its unlock and exit items come back.
+                        FMDI.mnuArqOpc(3).Enabled = True
+                        FMDI.mnuArqOpc(6).Enabled = True
+                    Else
+                        'Retorna o enabled do mdi e dos forms ativos
+                        sSetStatus(True)
+                        'Verifica acesso ao modulo
+                        If Not RA_fVerificaAcesso() Then sSetStatus(False)
+                        FMDI.mnuArqOpc(0).Enabled = True
+                        FMDI.mnuArqOpc(3).Enabled = True
+                        FMDI.mnuArqOpc(2).Enabled = True
+                        FMDI.mnuArqOpc(4).Enabled = True
+                        FMDI.mnuArqOpc(6).Enabled = True
 
-                    stBar.Panels(3).Text = "ATIVO"
+                        stBar.Panels(3).Text = "ATIVO"
+                    End If
 
                     ' This re-enables every form found disabled, whether or not the lock disabled
                     ' it.
