@@ -86,6 +86,8 @@ TRATA_FILUNIF:
 				CtrlFil = CtrlFil + 1
 				If CtrlFil <= UBound6(tbEmpUnif, 1) Then
 					CodEmpCons = tbEmpUnif(CtrlFil)
+					rsConsulta.Close()
+					rsConsulta = Nothing
 					GoTo TRATA_FILUNIF
 				Else
 					MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & CodEmpCons & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
@@ -312,6 +314,8 @@ ROTERRO:
 		End If
 		Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 		
+		rsConsulta.Close()
+		rsConsulta = Nothing
 		rsConsulta = HSIS.BDConexao.Execute(Sql, , 0)
 		
 		Do While Not rsConsulta.EOF
@@ -321,6 +325,8 @@ ROTERRO:
 			' Parameter 14 holds the regional value and 15 the establishment status.
 			Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 			
+			If Not rsConsulta2 Is Nothing Then rsConsulta2.Close()
+			rsConsulta2 = Nothing
 			rsConsulta2 = HSIS.BDConexao.Execute(Sql, , 0)
 			
 			' A branch without either parameter fails only if the matching option is selected.
@@ -395,6 +401,12 @@ TRATA_SITUEST:
 			fPesqPrDirfFil = -1
 		End If
 SAIDA: 
+		If Not rsConsulta Is Nothing Then
+			rsConsulta.Close()
+		End If
+		If Not rsConsulta2 Is Nothing Then
+			rsConsulta2.Close()
+		End If
 		rsConsulta = Nothing
 		rsConsulta2 = Nothing
 		Exit Function
