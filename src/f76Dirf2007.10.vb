@@ -145,6 +145,7 @@ Rotina_Erro:
 
 		Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
+		RCr.Close()
 		RCr = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
 		Do While Not RCr.EOF
@@ -184,12 +185,13 @@ Rotina_Erro:
 				RCr2.MoveNext()
 				VBLibrary.VB6Methods.DoEvents6()
 			Loop
+			RCr2.Close()
 
 			'Se Regime de Recebimento =  Digitada então checar se conteudo parametro é zero
 			'Se digitada e não numerica, se em branco ou = 0, erro 295
 			If opRegRec(1).Value Then
 				'#ERRO 295### REGIME DE RECEB. INVÁLIDO OU ZERO em PARAMETRO_FILIAL
-				If reg = "" Or Not VBLibrary.VB6Methods.IsNumeric6(reg) Then
+				If reg = "" Or Not VBLibrary.VB6Methods.IsNumeric6(reg) OrElse Val(reg) = 0 Then
 					' Stops at the first invalid branch. The message is shown once, after the
 					' loop.
 					nCodReg = -1
@@ -244,6 +246,12 @@ Rotina_Erro:
 		End If
 
 Saida:
+		If Not RCr Is Nothing AndAlso RCr.State <> ADODB.ObjectStateEnum.adStateClosed Then
+			RCr.Close()
+		End If
+		If Not RCr2 Is Nothing AndAlso RCr2.State <> ADODB.ObjectStateEnum.adStateClosed Then
+			RCr2.Close()
+		End If
 		RCr = Nothing
 		RCr2 = Nothing
 		Exit Function
