@@ -85,6 +85,8 @@ Partial Friend Class f76Dirf2007
         sSql = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
 
+        rs.Close()
+        rs = Nothing
         rs = HSIS.BDConexao.Execute(sSql, , 0)
         iI = 0
         Do While Not rs.EOF
@@ -124,6 +126,8 @@ Partial Friend Class f76Dirf2007
         sSql = sSql & " AND parFilNroSequencial = 39"
         sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
 
+        rs.Close()
+        rs = Nothing
         rs = HSIS.BDConexao.Execute(sSql, , 0)
         If Not rs.EOF Then
             iI = 0
