@@ -435,6 +435,7 @@ EfetuarEmp:
                 ' and once the list is exhausted the loop body is skipped and the error is shown.
                 For k = k + 1 To UBound6(tbEmpUnif, 1)
                     CodEmpAtual = tbEmpUnif(k)
+                    fLocal.Close() : fLocal = Nothing
                     GoTo EfetuarEmp
                 Next k
                 MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & CodEmpAtual & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
@@ -539,6 +540,7 @@ EfetuaEndereco:
                 ' iPos is reused for the dash position once a branch is found.
                 For iPos = iPos + 1 To UBound6(tbEmpUnif, 1)
                     CodEmpAtual = tbEmpUnif(iPos)
+                    f.Close() : f = Nothing
                     GoTo EfetuaEndereco
                 Next iPos
                 MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & CodEmpAtual & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
