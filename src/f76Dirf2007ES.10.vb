@@ -505,6 +505,8 @@ IniRet:
                 X = X + 1
                 If X <= VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1) Then
                     sEmpresa = tbEmpUnif(X)
+                    RecFil.Close()
+                    RecFil = Nothing
                     GoTo IniRet
                 Else
                     VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sEmpresa & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
