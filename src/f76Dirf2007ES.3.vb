@@ -90,6 +90,8 @@ Partial Friend Class f76Dirf2007ES
         ' spaces is not matched and can leave the list empty.
         sSql = sSql & " AND parEmpConteudoParam='" & VB.Replace(sCodEmpUnif, "'", "''") & "'"
 
+        rcUnif.Close()
+        rcUnif = Nothing
         rcUnif = HSIS.BDConexao.Execute(sSql)
 
         iNumEmp = 0
@@ -131,6 +133,8 @@ Partial Friend Class f76Dirf2007ES
         sSql = sSql & " AND parFilNroSequencial = 39"
         sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
 
+        rcUnif.Close()
+        rcUnif = Nothing
         rcUnif = HSIS.BDConexao.Execute(sSql)
         ' Testa EOF
         If Not rcUnif.EOF Then
@@ -147,7 +151,7 @@ Partial Friend Class f76Dirf2007ES
                         ' Testa se existe Filial Unificadora
                         sNomeFil = oModObj.CR_fGetNomeFilial(rcUnif.Fields("parFilNroFilial").Value)
                         If VB.Trim(sNomeFil) = "" Then
-                            Call MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", VB.MsgBoxStyle.Critical, "Crítica ('" & rcUnif.Fields("parFilCodEmpresa").Value & "'-" & rcUnif.Fields("parFilCodEmpresa").Value & ")")
+                            Call MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", VB.MsgBoxStyle.Critical, "Crítica ('" & rcUnif.Fields("parFilCodEmpresa").Value & "'-" & rcUnif.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = True
                             GoTo Fim_Monta
                         End If
@@ -162,12 +166,12 @@ Partial Friend Class f76Dirf2007ES
                         tbFil(iNumEmp) = rcUnif.Fields("parFilNroFilial").Value
                         tbFilUni(iNumEmp) = rcUnif.Fields("parFilConteudoParam").Value
                     Else
-                        Call MsgBox6("Parâmentro de Filial 39 inexistente!", VB.MsgBoxStyle.Critical, "Crítica ('" & rcUnif.Fields("parFilCodEmpresa").Value & "'-" & rcUnif.Fields("parFilCodEmpresa").Value & ")")
+                        Call MsgBox6("Parâmentro de Filial 39 inexistente!", VB.MsgBoxStyle.Critical, "Crítica ('" & rcUnif.Fields("parFilCodEmpresa").Value & "'-" & rcUnif.Fields("parFilNroFilial").Value & ")")
                         fMontaProcUnif = True
                         GoTo Fim_Monta
                     End If
                 Else
-                    Call MsgBox6("Parâmentro de Filial 39 inexistente!", VB.MsgBoxStyle.Critical, "Crítica ('" & rcUnif.Fields("parFilCodEmpresa").Value & "'-" & rcUnif.Fields("parFilCodEmpresa").Value & ")")
+                    Call MsgBox6("Parâmentro de Filial 39 inexistente!", VB.MsgBoxStyle.Critical, "Crítica ('" & rcUnif.Fields("parFilCodEmpresa").Value & "'-" & rcUnif.Fields("parFilNroFilial").Value & ")")
                     fMontaProcUnif = True
                     GoTo Fim_Monta
                 End If
