@@ -139,7 +139,7 @@ Partial Class f76Dirf2007ES
             nrofaxResp = "0"
         Else
             posAno = InStr(txFax.Text, "-")
-            If Not VBLibrary.VB6Methods.IsNumeric6(Mid(txFax.Text, 1, posAno - 1)) Then
+            If posAno = 0 OrElse Not VBLibrary.VB6Methods.IsNumeric6(Mid(txFax.Text, 1, posAno - 1)) Then
                 msgRetE = oErr.CR_Msg(375, 16, "RAIS")
                 txFax.SetFocus()
                 Exit Sub
@@ -1267,7 +1267,7 @@ GERAFIM:
             End If
             'passagem de parametros para formulas do crystal
             Report1.SetFormula("NomEmpr= '" & _
-                CR77LibLogin.HSIS.NomeEmpresa & "'", 1)
+                Replace(CR77LibLogin.HSIS.NomeEmpresa, "'", "''") & "'", 1)
             Report1.ReportFileName = CR77Lib.CR_f76MontaNomeExterno("rrocdf", False, 0)
             If Report1.Action(1) <> True Then
                 'Chamada de impressao
@@ -1305,9 +1305,15 @@ TratErro:
         Else
             If Err.Number = 71 Then
                 VBLibrary.VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração DIRF")
+                If JaAcessou = -1 Then
+                    VBLibrary.VB6FileMethods.FileClose6(ArqMagto)
+                End If
                 Resume INICIO
             ElseIf Err.Number = 76 Then
                 VBLibrary.VB6Methods.MsgBox6("Caminho inexistente!", MsgBoxStyle.Critical, "Geração DIRF")
+                If JaAcessou = -1 Then
+                    VBLibrary.VB6FileMethods.FileClose6(ArqMagto)
+                End If
                 Resume INICIO
             End If
         End If
