@@ -163,7 +163,7 @@ Trata_Erro:
 	End Function
 	
 	''' <summary>
-	''' Only types 1 and 2 are written to ArqMagto. The function returns 0 unless an error reaches
+	''' Types 1, 2, 3 and 9 are written to ArqMagto. The function returns 0 unless an error reaches
 	''' the handler.
 	''' </summary>
 	Private Function fGravaDirf(ByRef pTpReg As Short) As Short
@@ -180,6 +180,12 @@ Trata_Erro:
                 ' This counts the type-2 records that fGeraReg3 places in its totals field and
                 ' then resets.
                 vr_Tp2_Tot = vr_Tp2_Tot + 1
+			Case 3
+                Linha.Value = RegDirf03Tx
+                VB6FileMethods.FilePrintLine6(ArqMagto, Linha.Value)
+			Case 9
+                Linha.Value = RegDirf99Tx
+                VB6FileMethods.FilePrintLine6(ArqMagto, Linha.Value)
 		End Select
 		fGravaDirf = 0
 Trata_Fim: 
