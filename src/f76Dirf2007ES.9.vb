@@ -622,7 +622,7 @@ Exit_fGrvDirfCol:
 		
 TrataERR: 
 		' The message names the group being written, and -1 tells the caller processing failed.
-		Call oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
+		Call oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
 		fGrvDirfCol = -1
 		Resume Exit_fGrvDirfCol
 		
