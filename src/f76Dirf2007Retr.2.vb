@@ -79,6 +79,8 @@ Partial Friend Class f76Dirf2007Retr
 		
 		sSql = "SELECT * FROM PARAMETRO_EMPRESA " & "WHERE parEmpNroSequencial = 30"
 		sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+		R.Close()
+		R = Nothing
 		
 		R = CR77LibLogin.HSIS.BDConexao.Execute(sSql, , 0)
 		
@@ -111,6 +113,8 @@ Partial Friend Class f76Dirf2007Retr
 		
 		sSql = sSql & " AND parFilNroSequencial = 39"
 		sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+		R.Close()
+		R = Nothing
 		
 		R = CR77LibLogin.HSIS.BDConexao.Execute(sSql, , 0)
 		
