@@ -439,6 +439,8 @@ LabelPesquisa:
                 For i = iDisp + 1 To VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
                     iDisp = i
                     sCodEmpUnif = tbEmpUnif(i)
+                    rrAux.Close()
+                    rrAux = Nothing
                     GoTo LabelPesquisa
                 Next
                 Call VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sCodEmpUnif & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
