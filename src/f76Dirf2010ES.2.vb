@@ -242,6 +242,8 @@ TrataErro:
 		
 		PAREmpTx = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
 		PAREmpTx = PAREmpTx & " AND parEmpConteudoParam = ?"
+		rsParEmp.Close()
+		rsParEmp = Nothing
 		rsParEmp = fAbreConsulta(PAREmpTx, sCodEmpUnif)
 		
 		ie1 = 0
@@ -277,6 +279,8 @@ TrataErro:
 		PAREmpTx = PAREmpTx & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
 		' The array is passed to the ParamArray as it stands, so each company becomes one
 		' parameter.
+		rsParEmp.Close()
+		rsParEmp = Nothing
 		rsParEmp = fAbreConsulta(PAREmpTx, vEmpUnif.ToArray())
 		
 		If Not (rsParEmp.EOF) Then
@@ -294,7 +298,7 @@ TrataErro:
 						sFilNome = CR77Lib.oModObj.CR_fGetNomeFilial(rsParEmp.Fields("parFilNroFilial").Value)
 						
 						If Trim(sFilNome) = "" Then
-							VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilCodEmpresa").Value & ")")
+							VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = -1
 							GoTo Exit_fMontaProcUnif
 						End If
@@ -315,13 +319,13 @@ TrataErro:
 					Else
 						' A single blank row aborts the whole procedure, leaving the arrays partly
 						' filled.
-						VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilCodEmpresa").Value & ")")
+						VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilNroFilial").Value & ")")
 						fMontaProcUnif = -1
 						GoTo Exit_fMontaProcUnif
 					End If
 					
 				Else
-					VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilCodEmpresa").Value & ")")
+					VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilNroFilial").Value & ")")
 					fMontaProcUnif = -1
 					GoTo Exit_fMontaProcUnif
 				End If
@@ -330,7 +334,7 @@ TrataErro:
 			Loop
 			
 		Else
-			VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilCodEmpresa").Value & ")")
+			VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica")
 			fMontaProcUnif = -1
 			GoTo Exit_fMontaProcUnif
 		End If
