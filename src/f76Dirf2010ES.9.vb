@@ -286,6 +286,7 @@ Trata_Erro:
 			Sql = Sql & " )"
 		End If
 		Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+		oRstFil1.Close()
 		oRstFil1 = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
 		Do While Not oRstFil1.EOF
@@ -293,6 +294,9 @@ Trata_Erro:
 			Sql = Sql & " parFilCodEmpresa = '" & Replace("" & oRstFil1.Fields("filCodEmpresa").Value, "'", "''") & "'"
 			Sql = Sql & " AND parFilNroFilial = " & oRstFil1.Fields("FilNroFilial").Value
 			Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
+			If Not oRstFil2 Is Nothing AndAlso oRstFil2.State = ADODB.ObjectStateEnum.adStateOpen Then
+				oRstFil2.Close()
+			End If
 			oRstFil2 = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 			'--------------------- 06/05/2011 ---------------------------------------------------
 			If oRstFil2.EOF Then
@@ -370,8 +374,14 @@ Trata_Erro:
 			GoTo TerminaFunc
 		End If
 TerminaFunc:
+		If Not oRstFil1 Is Nothing AndAlso oRstFil1.State = ADODB.ObjectStateEnum.adStateOpen Then
+			oRstFil1.Close()
+		End If
 		oRstFil1 = Nothing
 
+		If Not oRstFil2 Is Nothing AndAlso oRstFil2.State = ADODB.ObjectStateEnum.adStateOpen Then
+			oRstFil2.Close()
+		End If
 		oRstFil2 = Nothing
 		Exit Function
 TrataErro:
