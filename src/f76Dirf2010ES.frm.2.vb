@@ -595,6 +595,8 @@ PesquisaFilial:
                 Vez = Vez + 1
                 For Vez = Vez To VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
                     Emps = tbEmpUnif(Vez)
+                    dset.Close()
+                    dset = Nothing
                     GoTo PesquisaFilial
                 Next Vez
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & Emps & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
@@ -626,8 +628,7 @@ FimPesquisaFilial:
         Sql = ""
         Exit Function
 TrataErro:
-        Vez = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
-        Select Case Vez
+        Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
             Case 4 : Resume
             Case 5 : Resume Next
         End Select
