@@ -139,6 +139,12 @@ Partial Class f76Dirf2010ES
             nrofaxResp = ""
         Else
             i = InStr(txFax.Text, "-")
+            If i = 0 Then
+                iRetorno = oErr.CR_Msg(375, 16, "RAIS")
+                SSTab1.Tab = 3
+                txFax.SetFocus()
+                Exit Sub
+            End If
             If Not IsNumeric6(Mid(txFax.Text, 1, i - 1)) Then
                 iRetorno = oErr.CR_Msg(375, 16, "RAIS")
                 SSTab1.Tab = 3
@@ -1340,6 +1346,10 @@ L85:
             ' output moves on. Destination option 0 never splits.
             If vrRegDisq > 1900 Then 'Quebra o arquivo
                 sMsg1 = fGeraRegFimDirf()
+                If sMsg1 = -1 Then
+                    CR_sResetProgresso()
+                    GoTo sai
+                End If
                 s.Push(2)
             Else
                 GoTo L89
@@ -1708,9 +1718,15 @@ TrataErro:
         Else
             If Err.Number = 71 Then
                 MsgBox6("Unidade não preparada!", vbCritical, "Geração DIRF")
+                If cont_disq = -1 Then
+                    FileClose6(arqmagto)
+                End If
                 Resume L20
             ElseIf Err.Number = 76 Then
                 MsgBox6("Caminho inexistente!", vbCritical, "Geração DIRF")
+                If cont_disq = -1 Then
+                    FileClose6(arqmagto)
+                End If
                 Resume L20
             End If
         End If
