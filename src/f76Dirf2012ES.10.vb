@@ -54,6 +54,8 @@ Partial Friend Class f76Dirf2012ES
                     ' body never runs and the message below is shown.
                     For Posic = Posic + 1 To UBound6(tbEmpUnif, 1)
                         vCodEmp = tbEmpUnif(Posic)
+                        RdoFil.Close()
+                        RdoFil = Nothing
                         ' Jumps to the end of the Do, which repeats the query with the next
                         ' unified company code. Posic keeps the last entry tried.
                         GoTo TrataBuscaFilial
@@ -299,6 +301,8 @@ TrataErro:
         End If
 
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+        vRecs.Close()
+        vRecs = Nothing
         vRecs = HSIS.BDConexao.Execute(Sql)
         Do While Not vRecs.EOF
             Sql = "SELECT * FROM PARAMETRO_FILIAL WHERE"
@@ -309,6 +313,8 @@ TrataErro:
             ' labels below say.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 
+            If Not vRecs1 Is Nothing Then vRecs1.Close()
+            vRecs1 = Nothing
             vRecs1 = HSIS.BDConexao.Execute(Sql)
             If vRecs1.EOF Then
 
@@ -388,6 +394,8 @@ TrataErro:
         End If
 
 Fim:
+        If Not vRecs Is Nothing AndAlso vRecs.State = ObjectStateEnum.adStateOpen Then vRecs.Close()
+        If Not vRecs1 Is Nothing AndAlso vRecs1.State = ObjectStateEnum.adStateOpen Then vRecs1.Close()
         vRecs = Nothing
         vRecs1 = Nothing
         Exit Function
