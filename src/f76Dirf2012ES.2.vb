@@ -245,6 +245,8 @@ TrataErro:
 
         'Contém As Empresas Planos
         sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+        RsParFilial.Close()
+        RsParFilial = Nothing
         RsParFilial = HSIS.BDConexao.Execute(sSql, , 0)
 
         k = 0
@@ -278,6 +280,8 @@ TrataErro:
 		sSql = sSql & ")"
 		sSql = sSql & " AND parFilNroSequencial = 39"
 		sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+		RsParFilial.Close()
+		RsParFilial = Nothing
 		RsParFilial = HSIS.BDConexao.Execute(sSql, , 0)
 
 		If Not RsParFilial.EOF Then
