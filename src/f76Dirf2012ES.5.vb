@@ -1287,6 +1287,7 @@ S9:
 					filial_ant = oDrf.NroFilial
 					cdret_ant = oDrf.CodRetencao
 					cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+					If Trim(cgcDecl) = "-1" Then GoTo L13
 					filialCGCCompleto = cgcDecl
 					i_ej = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
 					If i_ej = -1 Then
@@ -1328,6 +1329,7 @@ S9:
 					filial_ant = oDrf.NroFilial
 					cdret_ant = oDrf.CodRetencao
 					cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+					If Trim(cgcDecl) = "-1" Then GoTo L13
 					filialCGCCompleto = cgcDecl
 					i_ej = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
 					If i_ej = -1 Then
