@@ -462,6 +462,7 @@ Trata_Erro:
 
 		Dim Sql As String
 		Dim icodEmp As Short
+		Dim l_Registro As Short
 
 		Dim rsFil As ADODB.Recordset
 		Dim codEmp As String
@@ -482,6 +483,8 @@ Trata_Erro:
 					fPesqCgcCompl = "-1"
 				Else
 					For icodEmp = icodEmp + 1 To VB6ArrayMethods.UBound6(tbEmpUnif, 1)
+						rsFil.Close()
+						rsFil = Nothing
 						codEmp = tbEmpUnif(icodEmp)
 						GoTo Referencia
 					Next
@@ -524,8 +527,8 @@ Ultima_Instrucao:
 
 Trata_Erro: 
 
-		icodEmp = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
-		Select Case icodEmp
+		l_Registro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
+		Select Case l_Registro
 			Case 4 : Resume
 			Case 5 : Resume Next
 		End Select
