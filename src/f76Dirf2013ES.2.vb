@@ -55,10 +55,12 @@ Partial Friend Class f76Dirf2013ES
 				If j = 1 And Trim(vtRegBenef(i).CPF) = "" Then
 					If GeraDependente(i, sValor, iErro) = -1 Then
 						fGeraRegBenefAssMed = -1
+						Exit Function
 					End If
 				ElseIf j = 2 And Trim(vtRegBenef(i).CPF) <> "" Then 
 					If GeraDependente(i, sValor, iErro) = -1 Then
 						fGeraRegBenefAssMed = -1
+						Exit Function
 					End If
 				End If
 			Next i
@@ -193,6 +195,8 @@ TrataErro:
 		'Busca Empresas Unificadas
 		vSQLLog = "SELECT * FROM PARAMETRO_EMPRESA " & "WHERE parEmpNroSequencial = 30"
 		vSQLLog = vSQLLog & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+		qy2.Close()
+		qy2 = Nothing
 		qy2 = HSIS.BDConexao.Execute(vSQLLog, , 0)
 		j = 0
 		Do While Not qy2.EOF
@@ -224,6 +228,8 @@ TrataErro:
 		vSQLLog = vSQLLog & ")"
 		vSQLLog = vSQLLog & " AND parFilNroSequencial = 39"
 		vSQLLog = vSQLLog & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+		qy2.Close()
+		qy2 = Nothing
 		qy2 = HSIS.BDConexao.Execute(vSQLLog, , 0)
 		' A single branch row with a null or blank parameter 39 stops the whole setup; it is not
 		' skipped.
@@ -237,7 +243,7 @@ TrataErro:
 						oModObj.CR_CodEmpresa = qy2.Fields("parFilCodEmpresa").Value
 						vNomeEmp = oModObj.CR_fGetNomeFilial(qy2.Fields("parFilNroFilial").Value)
 						If Trim(vNomeEmp) = "" Then
-							VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilCodEmpresa").Value & ")")
+							VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = -1
 							GoTo Final
 						End If
@@ -251,12 +257,12 @@ TrataErro:
 						' error to TrataErro.
 						tbFilUni(j) = qy2.Fields("parFilConteudoParam").Value
 					Else
-						VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilCodEmpresa").Value & ")")
+						VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilNroFilial").Value & ")")
 						fMontaProcUnif = -1
 						GoTo Final
 					End If
 				Else
-					VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilCodEmpresa").Value & ")")
+					VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilNroFilial").Value & ")")
 					fMontaProcUnif = -1
 					GoTo Final
 				End If
