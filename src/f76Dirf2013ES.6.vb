@@ -25,10 +25,11 @@ Partial Friend Class f76Dirf2013ES
         Return 0
 
 L2:
-        lRet = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg3 - " & cgcDecl)
+        Dim xx As Short
+        xx = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg3 - " & cgcDecl)
         ' A return of 4 from CR_TrataErros retries the failing statement and 5 skips it. Any other
         ' value makes the function return -1.
-        Select Case lRet
+        Select Case xx
             Case 4
                 Resume
             Case 5
