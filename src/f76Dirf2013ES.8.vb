@@ -423,6 +423,7 @@ SemVlr:
 
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
+        dsetFil.Close()
         dsetFil = HSIS.BDConexao.Execute(Sql, , 0)
         With dsetFil
             While Not .EOF
@@ -430,6 +431,7 @@ SemVlr:
                 Sql = Sql & " parFilCodEmpresa = '" & Replace("" & .Fields("filCodEmpresa").Value, "'", "''") & "'"
                 Sql = Sql & " AND parFilNroFilial = " & .Fields("FilNroFilial").Value
                 Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
+                If Not dsetParFil Is Nothing AndAlso dsetParFil.State = ADODB.ObjectStateEnum.adStateOpen Then dsetParFil.Close()
                 dsetParFil = HSIS.BDConexao.Execute(Sql, , 0)
                 With dsetParFil
                     ' A branch with no parameter 14/15 rows fails only when recovery or altered
@@ -513,6 +515,8 @@ SemVlr:
         End With
 
 Libera:
+        If Not dsetFil Is Nothing AndAlso dsetFil.State = ADODB.ObjectStateEnum.adStateOpen Then dsetFil.Close()
+        If Not dsetParFil Is Nothing AndAlso dsetParFil.State = ADODB.ObjectStateEnum.adStateOpen Then dsetParFil.Close()
         dsetFil = Nothing
         dsetParFil = Nothing
 
