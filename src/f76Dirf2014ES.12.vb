@@ -524,6 +524,9 @@ neg:
         End If
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
+        If Not rstem Is Nothing AndAlso rstem.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rstem.Close()
+        End If
         rstem = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
         Do While Not rstem.EOF
@@ -535,6 +538,9 @@ neg:
             ' PosEmpresa.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 
+            If Not rstemf Is Nothing AndAlso rstemf.State = ADODB.ObjectStateEnum.adStateOpen Then
+                rstemf.Close()
+            End If
             rstemf = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
             ' A branch with neither parameter is an error only when opRegRec(1) or opSitEst(3) is
@@ -617,8 +623,14 @@ proximo:
 
 SaiFunc:
         'UPGRADE_NOTE: O objeto rstem não pode ser destruído até que seja coletado pelo coletor de lixo. Clique aqui para obter mais informações: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+        If Not rstem Is Nothing AndAlso rstem.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rstem.Close()
+        End If
         rstem = Nothing
         'UPGRADE_NOTE: O objeto rstemf não pode ser destruído até que seja coletado pelo coletor de lixo. Clique aqui para obter mais informações: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+        If Not rstemf Is Nothing AndAlso rstemf.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rstemf.Close()
+        End If
         rstemf = Nothing
         Exit Function
 
