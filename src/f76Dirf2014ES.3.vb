@@ -77,6 +77,8 @@ Partial Friend Class f76Dirf2014ES
         ' literal.
         sSQL = sSQL & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
 
+        rsTmp.Close()
+        rsTmp = Nothing
         rsTmp = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 
         lNumReg = 0
@@ -123,6 +125,8 @@ Partial Friend Class f76Dirf2014ES
         '   da proxima empresa. para evitar esse erro, eh melhor dar um listagem parcial das empresas
         sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
 
+        rsTmp.Close()
+        rsTmp = Nothing
         rsTmp = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 
         If Not rsTmp.EOF Then
@@ -135,10 +139,10 @@ Partial Friend Class f76Dirf2014ES
 
                     If Trim(rsTmp.Fields("parFilConteudoParam").Value) <> "" Then
                         'Verifica se a empresa indicada pelo parametro 39 existe
-                        CR77Lib.oModObj.CR_CodEmpresa = rsTmp.Fields("parFilCodEmpresa").Value
-                        vNomeFilUnif = CR77Lib.oModObj.CR_fGetNomeFilial(rsTmp.Fields("parFilNroFilial").Value)
+                        CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+                        vNomeFilUnif = CR77Lib.oModObj.CR_fGetNomeFilial(rsTmp.Fields("parFilConteudoParam").Value)
                         If Trim(vNomeFilUnif) = "" Then
-                            MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "Crítica ('" & rsTmp.Fields("parFilCodEmpresa").Value & "'-" & rsTmp.Fields("parFilCodEmpresa").Value & ")")
+                            MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "Crítica ('" & rsTmp.Fields("parFilCodEmpresa").Value & "'-" & rsTmp.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = -1
                             GoTo CleanUp
                         End If
@@ -155,12 +159,12 @@ Partial Friend Class f76Dirf2014ES
                         ' raises an error, which goes to Trata_Erro.
                         tbFilUni(lNumReg) = rsTmp.Fields("parFilConteudoParam").Value
                     Else
-                        MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "Crítica ('" & rsTmp.Fields("parFilCodEmpresa").Value & "'-" & rsTmp.Fields("parFilCodEmpresa").Value & ")")
+                        MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "Crítica ('" & rsTmp.Fields("parFilCodEmpresa").Value & "'-" & rsTmp.Fields("parFilNroFilial").Value & ")")
                         fMontaProcUnif = -1
                         GoTo CleanUp
                     End If
                 Else
-                    MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "Crítica ('" & rsTmp.Fields("parFilCodEmpresa").Value & "'-" & rsTmp.Fields("parFilCodEmpresa").Value & ")")
+                    MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "Crítica ('" & rsTmp.Fields("parFilCodEmpresa").Value & "'-" & rsTmp.Fields("parFilNroFilial").Value & ")")
                     fMontaProcUnif = -1
                     GoTo CleanUp
                 End If
@@ -176,7 +180,7 @@ Partial Friend Class f76Dirf2014ES
         fMontaProcUnif = 0
 
 CleanUp:
-        ' The recordset is Nothing here if the error came before the first query ran.
+        ' The recordset is Nothing here if the error came before a query returned.
         If (Not rsTmp Is Nothing) Then
             rsTmp.Close()
         End If
