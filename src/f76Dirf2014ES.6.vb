@@ -235,8 +235,12 @@ Partial Friend Class f76Dirf2014ES
         ''''''''''''''''''''''''''''''''''Arquivos''''''''''''''''''''''''''''''''
 SalvaArq:
 
-        ' Cleared before each try so a retry from TratErro does not close a file that was
-        ' never opened.
+        ' A file left open by a failed try is closed first; the flag is then cleared so a
+        ' retry from TratErro does not close a file that was never opened.
+        If iArqAberto = -1 Then
+            iArqAberto = 0
+            FileClose6(ArqMagto)
+        End If
         iArqAberto = 0
         oCmDialog.DialogTitle = "Salva arquivo DIRF como"
         oCmDialog.Filter = "DIRF.TXT"
@@ -999,10 +1003,11 @@ fim_prc2:
                     iMesBE = dsetdet.Fields("bedMesRef").Value
                 End If
 
-                ' DepIR is reset at each new month, so a 101 value does not carry into another
-                ' month's column 4.
+                ' DepIR and DepINSS are reset at each new month, so a 101 or 108 value does not
+                ' carry into another month's column 4 or 34.
                 If dsetdet.Fields("bedMesRef").Value <> iNrMes Then
                     DepIR = 0
+                    DepINSS = 0
                 End If
 
                 ' bedMesRef is used directly as the vtDirf row, so it must be between 1 and
@@ -1330,6 +1335,10 @@ Fim_prc_Benef_ext:
                 filial_ant = oDrf.NroFilial
                 cdret_ant = oDrf.CodRetencao
                 cgcDecl = fPesqCgcCompl(ByVal6(oDrf.NroFilial))
+                If Trim(cgcDecl) = "-1" Then
+                    CR_sResetProgresso()
+                    GoTo FimProc
+                End If
                 filialCGCCompleto = cgcDecl
                 iRet = fPesqFil(ByVal6(oDrf.NroFilial))
                 If iRet = -1 Then
@@ -1376,6 +1385,10 @@ RetTroca1:
                     filial_ant = oDrf.NroFilial
                     cdret_ant = oDrf.CodRetencao
                     cgcDecl = fPesqCgcCompl(ByVal6(oDrf.NroFilial))
+                    If Trim(cgcDecl) = "-1" Then
+                        CR_sResetProgresso()
+                        GoTo FimProc
+                    End If
                     filialCGCCompleto = cgcDecl
                     iRet = fPesqFil(ByVal6(oDrf.NroFilial))
                     If iRet = -1 Then
@@ -1433,6 +1446,10 @@ RetTroca1:
                     ' Ends the current file so FimAux can move to the next disk or file once
                     ' more than 1900 records have been written; vrRegDisq is reset there.
                     iRet = fGeraRegFimDirf()
+                    If iRet = -1 Then
+                        CR_sResetProgresso()
+                        GoTo FimProc
+                    End If
                     PilhaCDet.Push(2)
                     GoTo FimAux
 RetTroca2:
@@ -1632,7 +1649,7 @@ RetTroca2:
                                 End If
                             Next
                             If Not bNovoBenef Then
-                                iBenef = iBenef + 1
+                                iBenef = UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(iBenef)
                             End If
                         End If
@@ -1667,7 +1684,7 @@ RetTroca2:
                                 End If
                             Next
                             If Not bNovoBenef Then
-                                iBenef = iBenef + 1
+                                iBenef = UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(iBenef)
                             End If
                         End If
@@ -1710,7 +1727,7 @@ RetTroca2:
                             End If
                         Next
                         If Not bNovoBenef Then
-                            iBenef = iBenef + 1
+                            iBenef = UBound6(vtRegBenef, 1) + 1
                             ReDim Preserve vtRegBenef(iBenef)
                         End If
                     End If
