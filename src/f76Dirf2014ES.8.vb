@@ -25,10 +25,10 @@ Partial Friend Class f76Dirf2014ES
             Exit Function
         End If
 
-        ' Only these six totals are tested here. The exempt totals (ParcIsentaAposent14 onward)
-        ' and the single values near the end play no part in this test, even though their lines
-        ' are written further down.
-        If oDrf.Rend14 <> 0.0# Or oDrf.DedPrevOfic14 <> 0# Or oDrf.DedPrevPriv14 <> 0# Or oDrf.DedDp14 <> 0.0# Or oDrf.DedPensaoAl14 <> 0.0# Or oDrf.IR14 <> 0.0# Then
+        ' Every total that gates a line below is tested here, including the exempt totals
+        ' (ParcIsentaAposent14 onward) and the single values near the end, so the header is
+        ' rebuilt for any beneficiary that has at least one line.
+        If oDrf.Rend14 <> 0.0# Or oDrf.DedPrevOfic14 <> 0# Or oDrf.DedPrevPriv14 <> 0# Or oDrf.DedDp14 <> 0.0# Or oDrf.DedPensaoAl14 <> 0.0# Or oDrf.IR14 <> 0.0# Or oDrf.ParcIsentaAposent14 <> 0.0# Or oDrf.DiariasAjudaCusto14 <> 0.0# Or oDrf.IndenRescContrTrab14 <> 0.0# Or oDrf.AbonoPecuniario14 <> 0.0# Or oDrf.PensaoAposRefor14 <> 0.0# Or oDrf.VoluntarioFifa14 <> 0.0# Or oDrf.MedicoResidente14 <> 0.0# Or oDrf.LucrosDividPagos1996 <> 0.0# Or oDrf.VlrPagTitualSocioEPP <> 0.0# Or oDrf.OutrRendIsentos14 <> 0.0# Then
             If oDrf.TipoPessoa = 1 Then
                 ' TipoPessoa 1 gives the BPFDEC header, with the name cut to 60 characters and an
                 ' extra empty field ("||"). Every other value, including 0, gives BPJDEC with up
@@ -38,12 +38,12 @@ Partial Friend Class f76Dirf2014ES
             Else
                 RegDirf02Tx = "BPJDEC|" & oDrf.Identificacao & "|" & Strings.Left(fElimEsp(VB6SpecialMethods.ByVal6(oDrf.NomeBenef)), 150) & "|"
             End If
+            ' The header is written before any amount line, so every amount line for this beneficiary
+            ' follows it in the file. If this write returns -1, the function stops and no amount line
+            ' is attempted.
+            i = fGravaDirf(RegDirf02Tx)
+            If i = -1 Then fGeraReg2 = -1 : Exit Function
         End If
-        ' The header is written before any amount line, so every amount line for this beneficiary
-        ' follows it in the file. If this write returns -1, the function stops and no amount line
-        ' is attempted.
-        i = fGravaDirf(RegDirf02Tx)
-        If i = -1 Then fGeraReg2 = -1 : Exit Function
 
         ' 01 - Rendimentos Tribut?veis do Trabalho
         With oDrf
