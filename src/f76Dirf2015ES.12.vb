@@ -63,6 +63,8 @@ Begin:
                 ' company in tbEmpUnif missed, and the message names the last company tried.
                 For vInd = vInd + 1 To UBound6(Me.tbEmpUnif, 1)
                     Empresa = Me.tbEmpUnif(vInd)
+                    dsetfilial.Close()
+                    dsetfilial = Nothing
                     GoTo Begin
                 Next vInd
 
@@ -160,6 +162,8 @@ Begin:
             Else
                 For vInd = vInd + 1 To UBound6(Me.tbEmpUnif, 1)
                     Empresa = Me.tbEmpUnif(vInd)
+                    dsetfilial.Close()
+                    dsetfilial = Nothing
                     GoTo Begin
                 Next vInd
 
@@ -407,6 +411,8 @@ TrataErro:
                 Sql = Sql & " )"
             End If
             Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+            dsetfilt.Close()
+            dsetfilt = Nothing
             With HSIS.BDConexao
                 dsetfilt = .Execute(Sql, , 0)
             End With
@@ -415,6 +421,8 @@ TrataErro:
                 Sql = Sql & " parFilCodEmpresa = '" & Replace("" & dsetfilt.Fields("FilCodEmpresa").Value, "'", "''") & "'"
                 Sql = Sql & " AND parFilNroFilial = " & dsetfilt.Fields("FilNroFilial").Value
                 Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
+                If Not dsetcertif Is Nothing Then dsetcertif.Close()
+                dsetcertif = Nothing
                 With HSIS.BDConexao
                     dsetcertif = .Execute(Sql, , 0)
                 End With
@@ -495,7 +503,9 @@ Proximo:
             fPesqPrDirfFil = -1
         End If
 SaidaOk:
+        If Not dsetfilt Is Nothing Then dsetfilt.Close()
         dsetfilt = Nothing
+        If Not dsetcertif Is Nothing Then dsetcertif.Close()
         dsetcertif = Nothing
         Exit Function
 
