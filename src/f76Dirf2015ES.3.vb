@@ -58,6 +58,8 @@ Partial Friend Class f76Dirf2015ES
         ' one included. Example: if A and B both hold "U", tbEmpUnif becomes (unused, A, B).
         sSql = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+        If tb IsNot Nothing Then tb.Close()
+        tb = Nothing
 
         tb = CR77LibLogin.HSIS.BDConexao.Execute(sSql, Missing.Value, 0)
 
@@ -94,6 +96,8 @@ Partial Friend Class f76Dirf2015ES
 
         sSql = sSql & " AND parFilNroSequencial = 39"
         sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+        If tb IsNot Nothing Then tb.Close()
+        tb = Nothing
 
         tb = CR77LibLogin.HSIS.BDConexao.Execute(sSql, Missing.Value, 0)
 
