@@ -1789,7 +1789,7 @@ L16:
                                 Next I
 
                                 If Not achou Then
-                                    vrDepTitPldAssisMed = vrDepTitPldAssisMed + 1
+                                    vrDepTitPldAssisMed = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                     ReDim Preserve vtRegBenef(vrDepTitPldAssisMed)
                                 End If
 
@@ -1842,7 +1842,7 @@ L16:
                                 Next I
 
                                 If Not achou Then
-                                    vrDepTitPldAssisMed = vrDepTitPldAssisMed + 1
+                                    vrDepTitPldAssisMed = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                     ReDim Preserve vtRegBenef(vrDepTitPldAssisMed)
                                 End If
 
@@ -1902,7 +1902,7 @@ L16:
                                 End If
                             Next I
                             If Not achou Then
-                                vrDepTitPldAssisMed = vrDepTitPldAssisMed + 1
+                                vrDepTitPldAssisMed = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(vrDepTitPldAssisMed)
                             End If
                         End If
