@@ -31,9 +31,12 @@ Partial Friend Class f76Dirf2015ES
             Exit Function
         End If
         Dim i As Short
-        If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Then
-            ' Only the six totals tested above decide whether the header goes out. The
-            ' exempt-income totals tested further down play no part in this test. TipoPessoa 1
+        If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 _
+            Or oDrf.ParcIsentaAposent14 <> 0 Or oDrf.DiariasAjudaCusto14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Or oDrf.AbonoPecuniario14 <> 0 _
+            Or oDrf.PensaoAposRefor14 <> 0 Or oDrf.VoluntarioFifa14 <> 0 Or oDrf.MedicoResidente14 <> 0 Or oDrf.LucrosDividPagos1996 <> 0 _
+            Or oDrf.VlrPagTitualSocioEPP <> 0 Or oDrf.OutrRendIsentos14 <> 0 Then
+            ' The totals tested above decide whether the header goes out. The
+            ' exempt-income totals tested further down are part of this test too. TipoPessoa 1
             ' gets the BPFDEC layout, and every other value gets BPJDEC.
             If oDrf.TipoPessoa = 1 Then
                 ' The name is cut to 60 characters after fElimEsp. The line ends with "||", which
@@ -296,8 +299,8 @@ Partial Friend Class f76Dirf2015ES
         End If
         'IMPOSTO RETIDO NA FONTE
         If oDrf.IR14 <> 0 Then
-            ' Same gate and build, with IR01 to IR13, gated by IR14. This is the last block whose
-            ' total also takes part in the header test.
+            ' Same gate and build, with IR01 to IR13, gated by IR14. Its total also takes part in
+            ' the header test.
             With oDrf
                 RegDirf02.Dir02Rend01 = VB.Left(VB6Methods.Format6(.IR01, "00000000000.00", 0, 0), 11) & VB.Right(VB6Methods.Format6(.IR01, "00000000000.00", 0, 0), 2)
                 RegDirf02.Dir02Rend02 = VB.Left(VB6Methods.Format6(.IR02, "00000000000.00", 0, 0), 11) & VB.Right(VB6Methods.Format6(.IR02, "00000000000.00", 0, 0), 2)
@@ -342,7 +345,7 @@ Partial Friend Class f76Dirf2015ES
             End If
         End If
         ' From here on every block writes a fixed prefix, and chkExigSusp has no effect.
-        ' ParcIsentaAposent14 gates the RIP65 line and is not part of the header test above.
+        ' ParcIsentaAposent14 gates the RIP65 line and is also part of the header test above.
         If oDrf.ParcIsentaAposent14 <> 0 Then
             With oDrf
                 ' Same 11-plus-2 build as the taxable block, with ParcIsentaAposent01 to
