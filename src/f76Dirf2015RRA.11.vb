@@ -128,6 +128,8 @@ fPesqCgcCompl_1:
 				For nParte = nParte + 1 To VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
 					
 					sCodEmpUnif = tbEmpUnif(nParte)
+					dsefil.Close()
+					dsefil = Nothing
 					GoTo fPesqCgcCompl_1
 					
 				Next 
@@ -247,6 +249,8 @@ PesquisaFilial_1:
 				For nParte = nParte + 1 To VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
 					
 					sCodEmpUnif = tbEmpUnif(nParte)
+					dsefil.Close()
+					dsefil = Nothing
 					GoTo PesquisaFilial_1
 					
 				Next 
