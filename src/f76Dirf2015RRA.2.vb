@@ -42,23 +42,23 @@ Partial Friend Class f76Dirf2015RRA
                     If Trim(sNomeEmpUni) = "" Then
                         MsgBox6("Empresa indicada pelo Parâmentro de Empresa 30 inexistente!", MsgBoxStyle.Critical, "Crítica")
                         fMontaProcUnif = True
-                        Exit Function
+                        GoTo MontaProcUnificado_Sair
                     End If
                 Else
                     MsgBox6("Parâmentro de Empresa 30 inexistente!", MsgBoxStyle.Critical, "Crítica")
                     fMontaProcUnif = True
-                    Exit Function
+                    GoTo MontaProcUnificado_Sair
                 End If
             Else
                 MsgBox6("Parâmentro de Empresa 30 inexistente!", MsgBoxStyle.Critical, "Crítica")
                 fMontaProcUnif = True
-                Exit Function
+                GoTo MontaProcUnificado_Sair
 
             End If
         Else
             MsgBox6("Parâmentro de Empresa 30 inexistente!", MsgBoxStyle.Critical, "Crítica")
             fMontaProcUnif = True
-            Exit Function
+            GoTo MontaProcUnificado_Sair
         End If
 
 
@@ -66,6 +66,7 @@ Partial Friend Class f76Dirf2015RRA
         sSQL = "SELECT * "
         sSQL = sSQL & "FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSQL = sSQL & " AND parEmpConteudoParam='" & sCodEmpUnif & "'"
+        tRs.Close()
         tRs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
         i = 0
 
@@ -82,7 +83,7 @@ Partial Friend Class f76Dirf2015RRA
         If i = 0 Then
             MsgBox6("Parâmentro de Empresa 30 inexistente!", MsgBoxStyle.Critical, "Crítica")
             fMontaProcUnif = True
-            Exit Function
+            GoTo MontaProcUnificado_Sair
 
         End If
 		
@@ -102,6 +103,7 @@ Partial Friend Class f76Dirf2015RRA
 
 		sSQL = sSQL & " AND parFilNroSequencial = 39"
 		sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+        tRs.Close()
         tRs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 
         ' Every branch of the set must have parameter 39 filled; one blank or missing row aborts
@@ -120,7 +122,7 @@ Partial Friend Class f76Dirf2015RRA
                         If Trim(sNomeFilUni) = "" Then
                             MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & Chr(39) & tRs("parFilCodEmpresa").Value & Chr(39) & "-" & tRs("parFilNroFilial").Value & ")")
                             fMontaProcUnif = True
-                            Exit Function
+                            GoTo MontaProcUnificado_Sair
                         Else
                             i = i + 1
                             ReDim Preserve tbEmp(i)
@@ -136,12 +138,12 @@ Partial Friend Class f76Dirf2015RRA
                     Else
                         MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & Chr(39) & tRs("parFilCodEmpresa").Value & Chr(39) & "-" & tRs("parFilNroFilial").Value & ")")
                         fMontaProcUnif = True
-                        Exit Function
+                        GoTo MontaProcUnificado_Sair
                     End If
                 Else
                     MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & Chr(39) & tRs("parFilCodEmpresa").Value & Chr(39) & "-" & tRs("parFilNroFilial").Value & ")")
                     fMontaProcUnif = True
-                    Exit Function
+                    GoTo MontaProcUnificado_Sair
                 End If
 
                 tRs.MoveNext()
@@ -150,7 +152,7 @@ Partial Friend Class f76Dirf2015RRA
         Else
             MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica")
             fMontaProcUnif = True
-            Exit Function
+            GoTo MontaProcUnificado_Sair
         End If
 
         fMontaProcUnif = 0
