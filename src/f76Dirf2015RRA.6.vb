@@ -29,10 +29,9 @@ Partial Class f76Dirf2015RRA
             Exit Function
         End If
 
-        ' The identification line is written when any of these six totals is nonzero. The blocks
-        ' from ParcIsentaAposent14 onward are gated only by their own values and play no part in
-        ' this test.
-        If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Then
+        ' The identification line is written when any of these totals is nonzero, so it comes
+        ' before every other line written for the beneficiary.
+        If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Or oDrf.ParcIsentaAposent14 <> 0 Or oDrf.DiariasAjudaCusto14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Or oDrf.AbonoPecuniario14 <> 0 Or oDrf.PensaoAposRefor14 <> 0 Or oDrf.VoluntarioFifa14 <> 0 Or oDrf.MedicoResidente14 <> 0 Or oDrf.LucrosDividPagos1996 <> 0 Or oDrf.VlrPagTitualSocioEPP <> 0 Or oDrf.OutrRendIsentos14 <> 0 Then
 
             If oDrf.TipoPessoa = 1 Then
                 ' The 60- and 150-character limits apply to the text returned by fElimEsp. The
@@ -306,8 +305,8 @@ Partial Class f76Dirf2015RRA
 
         End If
 
-        ' IR14 alone gates this line. It is the last of the six blocks that can follow the
-        ' identification line.
+        ' IR14 alone gates this line. It is the last of the six blocks whose code depends on
+        ' chkExigSusp.
         If oDrf.IR14 <> 0 Then
             With oDrf
                 RegDirf02.Dir02Rend01 = VB.Left(VB6.Format6(.IR01, "00000000000.00", 0, 0), 11) & VB.Right(VB6.Format6(.IR01, "00000000000.00", 0, 0), 2)
@@ -357,8 +356,8 @@ Partial Class f76Dirf2015RRA
 
         ' From here on, each block uses one fixed code that does not depend on chkExigSusp: RIP65,
         ' RIDAC, RIIRP, RIAP, RIMOG, RIVC and RIBMR, in that order. Each is written only when its
-        ' own 14 total is nonzero. None of them is part of the test that writes the identification
-        ' line.
+        ' own 14 total is nonzero. Each of them is also part of the test that writes the
+        ' identification line.
         If oDrf.ParcIsentaAposent14 <> 0 Then
             With oDrf
                 RegDirf02.Dir02Rend01 = VB.Left(VB6.Format6(.ParcIsentaAposent01, "00000000000.00", 0, 0), 11) & VB.Right(VB6.Format6(.ParcIsentaAposent01, "00000000000.00", 0, 0), 2)
