@@ -440,6 +440,7 @@ Partial Friend Class f76Dirf2015RRA
             TotRendIsentos = TotRendIsentos + vtDirfGlo(14, J + 30)
         Next J
         ' Sums row 14 columns 50 to 59 into TotRRA for the skip tests below.
+        TotRRA = 0
         For J = 50 To 59
             TotRRA = TotRRA + vtDirfGlo(14, J)
         Next J
@@ -521,7 +522,7 @@ Partial Friend Class f76Dirf2015RRA
                 vtDirfGlo(i, 39) = 0
                 vtDirfGlo(i, 40) = 0
                 For J = 41 To 120
-                    vtDirf(i, J) = 0
+                    vtDirfGlo(i, J) = 0
                 Next J
             Next i
         End If
