@@ -32,7 +32,10 @@ Partial Friend Class f76Dirf2016ES
         End If
 
         'Para Filiais com SitEst=E, o 01 já foi gravado e os demais não devem ser gerados
-        If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Then
+        If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 _
+            Or oDrf.ParcIsentaAposent14 <> 0 Or oDrf.DiariasAjudaCusto14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Or oDrf.AbonoPecuniario14 <> 0 _
+            Or oDrf.PensaoAposRefor14 <> 0 Or oDrf.VoluntarioFifa14 <> 0 Or oDrf.MedicoResidente14 <> 0 _
+            Or oDrf.LucrosDividPagos1996 <> 0 Or oDrf.VlrPagTitualSocioEPP <> 0 Or oDrf.OutrRendIsentos14 <> 0 Then
             ' TipoPessoa 1 gets the BPFDEC layout, with the name cut to 60 characters and an extra
             ' empty field (two closing pipes). Every other value gets BPJDEC, with 150 characters
             ' and a single closing pipe. The cut is applied after fElimEsp, so the limit counts
