@@ -503,7 +503,7 @@ GravaCol:
 12420:          vtDirfGlo(e, 39) = 0
 12425:          vtDirfGlo(e, 40) = 0
 12430:          For f = 41 To 260
-12435:              vtDirf(e, f) = 0
+12435:              vtDirfGlo(e, f) = 0
 12440:          Next
 12445:      Next
 12450:  End If
