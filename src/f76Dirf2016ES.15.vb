@@ -76,6 +76,7 @@ Partial Friend Class f76Dirf2016ES
 		Dim sSqlT As String
 		Dim rsT As ADODB.Recordset
 		Dim iCont As Short
+		Dim iRet As Short
 		Dim sEmpresaUnificada As String
 		
 		fPesqCgcCompl = ""
@@ -143,8 +144,8 @@ Trata_Sair:
 Trata_Erro: 
 		' A handler result of 4 retries the failing statement and 5 skips it; anything else
 		' returns "-1".
-		iCont = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
-		Select Case iCont
+		iRet = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
+		Select Case iRet
 			Case 4
 				Resume
 			Case 5
@@ -441,12 +442,16 @@ Trata_Erro:
 			Sql = Sql & " )"
 		End If
 		Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+		rs.Close()
 		rs = HSIS.BDConexao.Execute(Sql)
 		While Not rs.EOF
 			Sql = "SELECT * FROM PARAMETRO_FILIAL WHERE"
 			Sql = Sql & " parFilCodEmpresa = '" & Replace("" & rs.Fields("filCodEmpresa").Value, "'", "''") & "'"
 			Sql = Sql & " AND parFilNroFilial = " & rs.Fields("FilNroFilial").Value
 			Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
+			If Not rs1 Is Nothing Then
+				rs1.Close()
+			End If
 			rs1 = HSIS.BDConexao.Execute(Sql)
 			' With neither option selected, a branch without parameters 14 and 15 is simply
 			' skipped; with either selected, the first such branch stops the whole check with a
@@ -526,6 +531,13 @@ Trata_Prox_Fil:
 		End If
 
 Trata_Sair:
+		On Error Resume Next
+		If Not rs Is Nothing Then
+			rs.Close()
+		End If
+		If Not rs1 Is Nothing Then
+			rs1.Close()
+		End If
 		rs = Nothing
 		rs1 = Nothing
 		Exit Function
