@@ -58,6 +58,8 @@ Partial Friend Class f76Dirf2016ES
         SQL = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         SQL = SQL & " AND parEmpConteudoParam = ?"
 
+        rs.Close()
+        rs = Nothing
         rs = fExecutaParam(SQL, sCodEmpUnif)
         wCnt = 0
         Do Until rs.EOF
@@ -94,6 +96,8 @@ Partial Friend Class f76Dirf2016ES
 
         ' A String() passed to the ParamArray binds as the whole array, one value per placeholder
         ' in order.
+        rs.Close()
+        rs = Nothing
         rs = fExecutaParam(SQL, tbParam)
 
         If rs.EOF = False Then
