@@ -590,6 +590,7 @@ Partial Friend Class f76Dirf2016ES
 12630:		Sql = Sql & " AND depBenefPenJudic = 1"
 12635:		rAux5 = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 12640:		iNroRegs = 0 & rAux5.Fields("c").Value
+			rAux5.Close()
 			
 12645:		Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 12650:		Sql = Sql & " AND depBenefPenJudic = 1"
@@ -600,7 +601,8 @@ Partial Friend Class f76Dirf2016ES
 12665:		If rAux5.EOF Then
 12670:			iRet = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 12675:			fGravaRegDirf = True
-12680:			Exit Function
+				rAux5.Close()
+				GoTo 13155
 12685:		End If
 			' Fim 1860
 			
@@ -617,7 +619,8 @@ Partial Friend Class f76Dirf2016ES
 12725:			If iNroRegs > 1 And iIdSubGrupo = 0 Then
 12730:				iRet = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rAux5.Fields("depNroDepend").Value)
 12735:				fGravaRegDirf = True
-12740:				Exit Function
+					rAux5.Close()
+					GoTo 13155
 12745:			End If
 				' Fim 1860
 				
@@ -715,6 +718,7 @@ Partial Friend Class f76Dirf2016ES
 13125:			rAux5.MoveNext()
 13130:		Loop 
 			
+			rAux5.Close()
 13135:		If oDrf51.DedPensaoAl14 <> dVlrDep Then
 13140:			iRet = fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia Salário por dependente não confere com o valor total assinalado")
 13145:		End If
@@ -1127,6 +1131,7 @@ Partial Friend Class f76Dirf2016ES
 14955:			Sql = Sql & " AND depBenefPenJudic = 1"
 14960:			rAux5 = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 14965:			iNroRegs = 0 & rAux5.Fields("c").Value
+				rAux5.Close()
 				
 14970:			Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 14975:			Sql = Sql & " AND depBenefPenJudic = 1"
@@ -1136,6 +1141,7 @@ Partial Friend Class f76Dirf2016ES
 14990:			If rAux5.EOF Then
 14995:				iRet = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 15000:				fGravaRegDirf = True
+					rAux5.Close()
 15005:				Exit Function
 15010:			End If
 15015:			dVlrDep = 0
@@ -1149,6 +1155,7 @@ Partial Friend Class f76Dirf2016ES
 15050:				If iNroRegs > 1 And iIdSubGrupo = 0 Then
 15055:					iRet = fGravaOccorDepPAlim("Há dependente para pensão sobre PLR sem indicação de subgrupo. Nro. Dep.: " & rAux5.Fields("depNroDepend").Value)
 15060:					fGravaRegDirf = True
+						rAux5.Close()
 15065:					Exit Function
 15070:				End If
 					
@@ -1245,6 +1252,7 @@ Partial Friend Class f76Dirf2016ES
 					
 15450:				rAux5.MoveNext()
 15455:			Loop 
+				rAux5.Close()
 				
 15460:			If oDrf51.DedPensaoAl14 <> dVlrDep Then
 15465:				iRet = fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia PLR por dependente não confere com o valor total assinalado")
