@@ -1493,7 +1493,7 @@ Testa_Proximo_Registro:
 
                             If Not bAchou Then
 
-                                iNrBens = iNrBens + 1
+                                iNrBens = VB6ArrayMethods.UBound6(vtRegBenef) + 1
                                 ReDim Preserve vtRegBenef(iNrBens)
 
                             End If
@@ -1536,7 +1536,7 @@ Testa_Proximo_Registro:
 
                             If Not bAchou Then
 
-                                iNrBens = iNrBens + 1
+                                iNrBens = VB6ArrayMethods.UBound6(vtRegBenef) + 1
                                 ReDim Preserve vtRegBenef(iNrBens)
 
                             End If
@@ -1587,7 +1587,7 @@ Testa_Proximo_Registro:
 
                         If Not bAchou Then
 
-                            iNrBens = iNrBens + 1
+                            iNrBens = VB6ArrayMethods.UBound6(vtRegBenef) + 1
                             ReDim Preserve vtRegBenef(iNrBens)
 
                         End If
