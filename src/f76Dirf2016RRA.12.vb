@@ -408,6 +408,7 @@ Partial Friend Class f76Dirf2016RRA
 11945:  End If
 
 11950:  TotRendIsentos = 0
+        TotRRA = 0
 
 11955:  For nc = 1 To 10
 11960:      TotRendIsentos = TotRendIsentos + vtDirfGlo(14, 20 + nc)
@@ -502,7 +503,7 @@ Partial Friend Class f76Dirf2016RRA
 12425:      End If
         End If
 ' This label is reached only when the payee is kept. With chkExigSusp on, monthly columns 1 to 7
-' and 21 to 40 of vtDirfGlo are cleared, while columns 11, 14 and 16 and the row 14 totals already
+' and 21 to 260 of vtDirfGlo are cleared, while columns 11, 14 and 16 and the row 14 totals already
 ' summed are left as they are.
 CalculaManter:
 12430:  If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbChecked Then
@@ -535,7 +536,7 @@ CalculaManter:
 12565:          vtDirfGlo(nl, 39) = 0
 12570:          vtDirfGlo(nl, 40) = 0
 12575:          For nc = 41 To 260
-12580:              vtDirf(nl, nc) = 0
+12580:              vtDirfGlo(nl, nc) = 0
 12585:          Next
 12590:      Next
 12595:  End If
