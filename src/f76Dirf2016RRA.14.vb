@@ -95,6 +95,7 @@ Partial Friend Class f76Dirf2016RRA
         Dim I As Short
         Dim dseT As ADODB.Recordset
         Dim sEmp As String = ""
+        Dim iResp As Short
 
         On Error GoTo L3
 
@@ -120,6 +121,8 @@ L0:
             Else
 80:             For I = (I + 1) To UBound6(tbEmpUnif, 1)
 90:                 sEmp = tbEmpUnif(I)
+                    dseT.Close()
+                    dseT = Nothing
 100:                GoTo L0
                 Next I
 110:            MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sEmp & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
@@ -162,8 +165,8 @@ L2:
 ' CR_TrataErros decides what happens next. 4 retries the failing statement, 5 skips it, and any
 ' other value returns "-1" after the recordset is closed.
 L3:
-300:    I = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
-310:    Select Case I
+300:    iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
+310:    Select Case iResp
             Case 4
 320:            Resume
             Case 5
@@ -222,6 +225,8 @@ L0:
             Else
 90:             For X = (X + 1) To UBound6(tbEmpUnif, 1)
 100:                sEmp = tbEmpUnif(X)
+                    dseT.Close()
+                    dseT = Nothing
 110:                GoTo L0
                 Next X
 120:            MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sEmp & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
