@@ -78,6 +78,7 @@ Partial Friend Class f76Dirf2016RRA
             ' Only parameters 14 (read into vrRegRec) and 15 (read into vrSitEst) are loaded.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 
+            If Not oRsPrmFil Is Nothing AndAlso oRsPrmFil.State <> ADODB.ObjectStateEnum.adStateClosed Then oRsPrmFil.Close()
             oRsPrmFil = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
             If oRsPrmFil.EOF = True Then
@@ -157,6 +158,7 @@ PROXIMO:
 
 FIM_Renamed:
         oRs = Nothing
+        If Not oRsPrmFil Is Nothing AndAlso oRsPrmFil.State <> ADODB.ObjectStateEnum.adStateClosed Then oRsPrmFil.Close()
         oRsPrmFil = Nothing
         Exit Function
 
