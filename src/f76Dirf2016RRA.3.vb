@@ -580,6 +580,7 @@ Partial Friend Class f76Dirf2016RRA
 			' A leading "0" is concatenated and the text is converted back to Short, so a count of
 			' 3 becomes "03" and then 3.
 			iQtdeDep = 0 & rsDep.Fields("c").Value
+			rsDep.Close()
 			Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 			Sql = Sql & " AND depBenefPenJudic = 1"
 			Sql = Sql & " ORDER BY depNroDepend ASC"
@@ -590,6 +591,7 @@ Partial Friend Class f76Dirf2016RRA
 			If rsDep.EOF Then
 				' Erro sem dependentes.
 				fGravaRegDirf = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
+				rsDep.Close()
 				Exit Function
 			End If
 			dSomatorio = 0
@@ -606,6 +608,7 @@ Partial Friend Class f76Dirf2016RRA
 				If iQtdeDep > 1 And iIdSubGrupo = 0 Then
 					' Erro com dependente sem subgrupo.
 					fGravaRegDirf = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. " & "Nro. Dep.: " & rsDep.Fields("depNroDepend").Value)
+					rsDep.Close()
 					Exit Function
 				End If
 				' Obtém dados da DIRF - Dependentes - Previamente incluídos pelo Lote.
@@ -687,6 +690,7 @@ Partial Friend Class f76Dirf2016RRA
 				oDrfDet.Salva(1)
 				rsDep.MoveNext()
 			Loop 
+			rsDep.Close()
 			' The comparison is exact on Doubles, so a split must add up to the total itself, not
 			' merely to the same cents. A mismatch only logs an occurrence; processing continues,
 			' and the method can still return True at the end.
@@ -1068,6 +1072,7 @@ Partial Friend Class f76Dirf2016RRA
 				Sql = Sql & " AND depBenefPenJudic = 1"
 				rsDep = HSIS.BDConexao.Execute(Sql, , 0)
 				iQtdeDep = 0 & rsDep.Fields("c").Value
+				rsDep.Close()
 				Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 				Sql = Sql & " AND depBenefPenJudic = 1"
 				Sql = Sql & " ORDER BY depNroDepend ASC"
@@ -1075,6 +1080,7 @@ Partial Friend Class f76Dirf2016RRA
 				If rsDep.EOF Then
 					' Erro sem dependentes.
 					fGravaRegDirf = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
+					rsDep.Close()
 					Exit Function
 				End If
 				dSomatorio = 0
@@ -1087,6 +1093,7 @@ Partial Friend Class f76Dirf2016RRA
 					If iQtdeDep > 1 And iIdSubGrupo = 0 Then
 						' Erro com dependente sem subgrupo.
 						fGravaRegDirf = fGravaOccorDepPAlim("Há dependente para pensão sobre PLR sem indicação de subgrupo. " & "Nro. Dep.: " & rsDep.Fields("depNroDepend").Value)
+						rsDep.Close()
 						Exit Function
 					End If
 					' Obtém dados da DIRF - Dependentes - Previamente incluídos pelo Lote.
@@ -1159,6 +1166,7 @@ Partial Friend Class f76Dirf2016RRA
 					oDrfDet.Salva(1)
 					rsDep.MoveNext()
 				Loop 
+				rsDep.Close()
 				If oDirf.DedPensaoAl14 <> dSomatorio Then
 					' Erro somatório diferente.
 					fGravaRegDirf = fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia PLR por dependente não confere " & "com o valor total assinalado")
@@ -1355,6 +1363,7 @@ Partial Friend Class f76Dirf2016RRA
 				oDrfRRA.QTMESES11 = IIf(vtDirfAux(11, 50 + oDrfRRA.NrRRA), vtDirfAux(11, 50 + oDrfRRA.NrRRA), vtDirfGlo(11, 50 + oDrfRRA.NrRRA))
 				oDrfRRA.QTMESES12 = IIf(vtDirfAux(12, 50 + oDrfRRA.NrRRA), vtDirfAux(12, 50 + oDrfRRA.NrRRA), vtDirfGlo(12, 50 + oDrfRRA.NrRRA))
 				oDrfRRA.QTMESES13 = IIf(vtDirfAux(13, 50 + oDrfRRA.NrRRA), vtDirfAux(13, 50 + oDrfRRA.NrRRA), vtDirfGlo(13, 50 + oDrfRRA.NrRRA))
+				oDrfRRA.QTMESES14 = IIf(vtDirfAux(14, 50 + oDrfRRA.NrRRA), vtDirfAux(14, 50 + oDrfRRA.NrRRA), vtDirfGlo(14, 50 + oDrfRRA.NrRRA))
 				' RRA amounts are added, as in the main record. Example: stored RTRT 1000 plus
 				' this run's 500 gives 1500.
 				oDrfRRA.RTRT01 = vtDirfGlo(1, 60 + oDrfRRA.NrRRA) + vtDirfAux(1, 60 + oDrfRRA.NrRRA)
@@ -1452,6 +1461,7 @@ Partial Friend Class f76Dirf2016RRA
 					Sql = Sql & " AND depBenefPenJudic = 1"
 					rsDep = HSIS.BDConexao.Execute(Sql, , 0)
 					iQtdeDep = 0 & rsDep.Fields("c").Value
+					rsDep.Close()
 					Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 					Sql = Sql & " AND depBenefPenJudic = 1"
 					Sql = Sql & " ORDER BY depNroDepend ASC"
@@ -1459,6 +1469,7 @@ Partial Friend Class f76Dirf2016RRA
 					If rsDep.EOF Then
 						' Erro sem dependentes.
 						fGravaRegDirf = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
+						rsDep.Close()
 						Exit Function
 					End If
 					dSomatorio = 0
@@ -1471,6 +1482,7 @@ Partial Friend Class f76Dirf2016RRA
 						If iQtdeDep > 1 And iIdSubGrupo = 0 Then
 							' Erro com dependente sem subgrupo.
 							fGravaRegDirf = fGravaOccorDepPAlim("Há dependente para pensão sobre RRA sem indicação de subgrupo. " & "Nro. Dep.: " & rsDep.Fields("depNroDepend").Value)
+							rsDep.Close()
 							Exit Function
 						End If
 						' Obtém dados da DIRF - Dependentes - Previamente incluídos pelo Lote.
@@ -1513,6 +1525,7 @@ Partial Friend Class f76Dirf2016RRA
 						oDrfDet.Salva(1)
 						rsDep.MoveNext()
 					Loop 
+					rsDep.Close()
 					' The message names the RRA slot. As with the other sums, a mismatch only
 					' logs.
 					If oDrfRRA.RTPA14 <> dSomatorio Then
@@ -1531,6 +1544,9 @@ Partial Friend Class f76Dirf2016RRA
 CR_TrataErros: 
 		NROLINHAERRO = VB.Erl
 		Call oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação do Reg. da DIRF - Filial: " & oDrf.NroFilial & " Matr.: " & oDrf.NroMatrExterno)
+		If Not rsDep Is Nothing Then
+			If rsDep.State = ADODB.ObjectStateEnum.adStateOpen Then rsDep.Close()
+		End If
 		fGravaRegDirf = False
 		
 	End Function
