@@ -5,8 +5,9 @@ Partial Friend Class f76Dirf2016RRA
 
     ''' <summary>
     ''' Reads the reimbursements paid in the period for one operator registration and one holder
-    ''' CPF, sums them per care provider and writes one line per provider. Returns True when the
-    ''' query finds no rows, and False when a write returns -1 or an error is not resumed.
+    ''' CPF, sums them per care provider and writes one line per provider. Returns True when every
+    ''' line is written or the query finds no rows, and False when a write returns -1 or an error is
+    ''' not resumed.
     ''' </summary>
     Private Function fBuscaReembolsos(ByVal pTpBenef As Short, ByVal pCnpjOper As String, ByVal pCpfTitular As String, ByVal pCPFBenef As String, ByVal pNomeBenef As String, ByVal pDataNasc As String) As Boolean
 
@@ -162,7 +163,7 @@ Partial Friend Class f76Dirf2016RRA
                     'Grava registro
                     iResult = fGravaDirf(RegDirf01Tx)
                     ' On a write failure the function stops, so later providers are not written.
-                    If iResult = -1 Then Return False
+                    If iResult = -1 Then fBuscaReembolsos = False : GoTo EndFunction
                     'voltando contadores para zero
                     vlrReembAnoAtu = 0
                     vlrReembAnoAnt = 0
@@ -212,9 +213,10 @@ EndWhile:
 
                 'Grava registro
                 iResult = fGravaDirf(RegDirf01Tx)
-                If iResult = -1 Then Return False
+                If iResult = -1 Then fBuscaReembolsos = False : GoTo EndFunction
             End If
 
+            fBuscaReembolsos = True
         End If
 EndFunction:
 		' Reached on normal end and after an error, so the recordset is closed on both paths.
