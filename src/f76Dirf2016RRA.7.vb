@@ -1845,7 +1845,7 @@ FimRRA:
                                 End If
                             Next
                             If UltimoRegBenef = False Then
-                                i_Dep = i_Dep + 1
+                                i_Dep = UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(i_Dep) 'tem q alocar +1
                             End If
                         End If
@@ -1888,7 +1888,7 @@ FimRRA:
                                 End If
                             Next
                             If UltimoRegBenef = False Then
-                                i_Dep = i_Dep + 1
+                                i_Dep = UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(i_Dep) 'tem q alocar +1
                             End If
                         End If
@@ -1943,7 +1943,7 @@ FimRRA:
                             End If
                         Next
                         If UltimoRegBenef = False Then
-                            i_Dep = i_Dep + 1
+                            i_Dep = UBound6(vtRegBenef, 1) + 1
                             ReDim Preserve vtRegBenef(i_Dep) 'tem q alocar +1
                         End If
                     End If
