@@ -554,7 +554,7 @@ Partial Class f76Dirf2017ES
 12275:      End If
 12280:  End If
 ' Reached only when the previous person qualifies for output. With chkExigSusp checked, columns 1
-' to 7 and 21 to 40 are cleared for rows 1 to 13, but the row 14 totals already computed are kept.
+' to 7 and 21 to 260 are cleared for rows 1 to 13, but the row 14 totals already computed are kept.
 ' A person whose identifier was empty or null is never written and falls through to L1. vtDirfAux
 ' must be cleared before fGravaRegDirf runs. On a failed write the function returns -1 before L1,
 ' so the previous-person state and vtDirfGlo are not replaced by the current record.
@@ -593,7 +593,7 @@ L0:
 12425:          vtDirfGlo(NroMes, 40) = 0
                 'informações de getRendimentosSufBenef
 12430:          For NroLin = 41 To 260
-12435:              vtDirf(NroMes, NroLin) = 0
+12435:              vtDirfGlo(NroMes, NroLin) = 0
 12440:          Next NroLin
 12445:      Next NroMes
 12450:  End If
