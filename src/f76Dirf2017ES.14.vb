@@ -76,7 +76,7 @@ Partial Friend Class f76Dirf2017ES
 
         Sql = ""
 
-        f76Dirf2016ES = Nothing
+        My.Forms.f76Dirf2017ES = Nothing
 
         Me.MousePointer = VBRUN.MousePointerConstants.vbDefault
 
@@ -463,6 +463,7 @@ DeuErro:
         ' The order by company and then branch decides which branch is reported first when a
         ' parameter check fails.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+        rds.Close()
         rds = HSIS.BDConexao.Execute(Sql)
 
         Do While Not rds.EOF
@@ -472,6 +473,7 @@ DeuErro:
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
             ' Parameters 14 (recovery register) and 15 (status) are read per branch, using the
             ' branch's own company code.
+            If Not rt Is Nothing AndAlso rt.State <> ADODB.ObjectStateEnum.adStateClosed Then rt.Close()
             rt = HSIS.BDConexao.Execute(Sql)
 
             ' A branch with neither parameter 14 nor 15 is reported by company and branch, and the
@@ -556,6 +558,8 @@ DeuErro:
         End If
 
 Final:
+        If Not rds Is Nothing AndAlso rds.State <> ADODB.ObjectStateEnum.adStateClosed Then rds.Close()
+        If Not rt Is Nothing AndAlso rt.State <> ADODB.ObjectStateEnum.adStateClosed Then rt.Close()
         rds = Nothing
         rt = Nothing
         Exit Function
