@@ -79,6 +79,8 @@ Partial Friend Class f76Dirf2017ES
         ' This selects every company whose parameter 30 names the same head company. Quotes are
         ' doubled so an apostrophe stays inside the literal.
         sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+        rsRegistro.Close()
+        rsRegistro = Nothing
         rsRegistro = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
 
         'Verificando Empresas para processamento unificado
@@ -117,6 +119,8 @@ Partial Friend Class f76Dirf2017ES
             sSql = sSql & " AND parFilNroSequencial = 39"
             sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
 
+            rsRegistro.Close()
+            rsRegistro = Nothing
             rsRegistro = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
 
             'Verificando a existencia do parâmetro da filial
