@@ -603,6 +603,7 @@ Partial Friend Class f76Dirf2017ES
 12630:			Sql = Sql & " AND depBenefPenJudic = 1"
 12635:			rs = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 12640:			iParcelas = 0 & rs.Fields("c").Value
+			rs.Close()
 				
 12645:			Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 12650:			Sql = Sql & " AND depBenefPenJudic = 1"
@@ -612,6 +613,7 @@ Partial Friend Class f76Dirf2017ES
 12665:			If rs.EOF Then
 12670:				lRet = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 12675:				fGravaRegDirf = True
+				rs.Close()
 12680:				Exit Function
 12685:			End If
 				
@@ -625,6 +627,7 @@ Partial Friend Class f76Dirf2017ES
 12725:				If (iParcelas > 1 And iIdSubGrupo = 0) Then
 12730:					lRet = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rs.Fields("depNroDepend").Value)
 12735:					fGravaRegDirf = True
+					rs.Close()
 12740:					Exit Function
 12745:				End If
 					
@@ -716,6 +719,7 @@ Partial Friend Class f76Dirf2017ES
 					
 13125:				rs.MoveNext()
 13130:			End While
+			rs.Close()
 				
 13135:			If .DedPensaoAl14 <> dRendTot Then
 13140:				lRet = fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia Salário por dependente não confere com o valor total assinalado")
@@ -1123,6 +1127,7 @@ Partial Friend Class f76Dirf2017ES
 14955:				Sql = Sql & " AND depBenefPenJudic = 1"
 14960:				rs = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 14965:				iParcelas = 0 & rs.Fields("c").Value
+				rs.Close()
 					
 14970:				Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 14975:				Sql = Sql & " AND depBenefPenJudic = 1"
@@ -1132,6 +1137,7 @@ Partial Friend Class f76Dirf2017ES
 14990:				If rs.EOF Then
 14995:					lRet = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 15000:					fGravaRegDirf = True
+					rs.Close()
 15005:					Exit Function
 15010:				End If
 					
@@ -1145,6 +1151,7 @@ Partial Friend Class f76Dirf2017ES
 15050:					If (iParcelas > 1 And iIdSubGrupo = 0) Then
 15055:						lRet = fGravaOccorDepPAlim("Há dependente para pensão sobre PLR sem indicação de subgrupo. Nro. Dep.: " & rs.Fields("depNroDepend").Value)
 15060:						fGravaRegDirf = True
+						rs.Close()
 15065:						Exit Function
 15070:					End If
 						
@@ -1235,6 +1242,7 @@ Partial Friend Class f76Dirf2017ES
 						
 15450:					rs.MoveNext()
 15455:				End While
+				rs.Close()
 					
 15460:				If .DedPensaoAl14 <> dRendTot Then
 15465:					lRet = fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia PLR por dependente não confere com o valor total assinalado")
@@ -1256,6 +1264,7 @@ L0:
 		' the branch and registration of oDrf.
 		NROLINHAERRO = Erl()
 15505:	CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação do Reg. da DIRF - Filial: " & oDrf.NroFilial & " Matr.: " & oDrf.NroMatrExterno & " Linha: " & Erl())
+		If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
 		
 15515:	Exit Function
 	End Function
