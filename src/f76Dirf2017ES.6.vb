@@ -241,6 +241,9 @@ Partial Friend Class f76Dirf2017ES
 ' Restart point after a drive or path error on the first file. LFim_Cp = 0 marks that no output
 ' file is open.
 LbReStart: 'Para recomeço do arquivo
+		If LFim_Cp = -1 Then
+			VB6FileMethods.FileClose6(ArqMagto)
+		End If
 		LFim_Cp = 0
 		oCmDialog.DialogTitle = "Salva arquivo DIRF como"
 		oCmDialog.Filter = "DIRF.TXT"
@@ -1695,7 +1698,7 @@ LeoProxDecl:
                             If Not achou Then
 
                                 'endereçando um novo registro do dependente da operadora de plano de saude
-                                LIndBen = LIndBen + 1
+                                LIndBen = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(LIndBen)
 
                             End If
@@ -1745,7 +1748,7 @@ LeoProxDecl:
                             If Not achou Then
 
                                 'endereçando um novo registro do dependente da operadora de plano de saude
-                                LIndBen = LIndBen + 1
+                                LIndBen = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(LIndBen)
 
                             End If
@@ -1809,7 +1812,7 @@ LeoProxDecl:
                         If Not achou Then
 
                             'endereçando um novo registro do dependente da operadora de plano de saude
-                            LIndBen = LIndBen + 1
+                            LIndBen = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                             ReDim Preserve vtRegBenef(LIndBen)
 
                         End If
@@ -1947,7 +1950,7 @@ LbRelOcorr:
 
 
 
-            Report1.SetFormula("NomEmpr= '" & CR77LibLogin.HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= '" & Replace(CR77LibLogin.HSIS.NomeEmpresa, "'", "''") & "'", 1)
 
             Report1.ReportFileName = CR77Lib.CR_f76MontaNomeExterno("rrocdf", False, 0)
 
