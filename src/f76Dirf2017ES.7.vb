@@ -175,7 +175,7 @@ Partial Friend Class f76Dirf2017ES : Inherits VBLibrary.VB6Form
                     lRet = fGravaDirf(RegDirf01Tx)
                     If lRet = -1 Then
                         fBuscaReembolsos = False
-                        Exit Function
+                        GoTo TrataFim
                     End If
 
                     lVlrReembAnoAtuTmp = 0
@@ -225,7 +225,7 @@ TrataPx:
                 lRet = fGravaDirf(RegDirf01Tx)
                 If lRet = -1 Then
                     fBuscaReembolsos = False
-                    Exit Function
+                    GoTo TrataFim
                 End If
 
             End If
