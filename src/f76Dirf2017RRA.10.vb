@@ -1049,10 +1049,11 @@ ProcBenefExtFis:
                     iMesBE = dsetdet.Fields("bedMesRef").Value
                 End If
 
-                ' The INSS deduction is kept per month. It is cleared whenever the month differs
-                ' from the previous row's month.
+                ' The INSS deduction and the dependant amount are kept per month. They are cleared
+                ' whenever the month differs from the previous row's month.
                 If dsetdet.Fields("bedMesRef").Value <> lin Then
                     valTotDedINSS = 0
+                    valDepend = 0
                 End If
 
                 ' For external beneficiaries the row index comes from bedMesRef in the detail.
@@ -1303,12 +1304,9 @@ ProcFimBenefExt:
         'Primeiro Loop para totalização de Qtde de Registros
         qtOcorr = 0
 
-        ' In global mode the stored rows are read back under company code "000".
-        If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        ' Each pass reads back only its own company's stored rows. In global mode the table
+        ' keeps the rows of the companies already written, which are not written again.
+        oDrf.CodEmpresa = sCodEmp
         oDrf.TotalSet = True
         ' When nothing is stored, message 289 is shown. The RRA and health-plan sections are also
         ' skipped for this company.
