@@ -475,7 +475,8 @@ Partial Friend Class f76Dirf2017RRA
             TotRendIsentos = TotRendIsentos + vtDirfGlo(14, j + 30)
         Next j
 
-        ' TotRRA sums row 14 columns 50 to 59 onto the value it already holds.
+        ' TotRRA sums row 14 columns 50 to 59 for the group being flushed.
+        TotRRA = 0
         For j = 50 To 59
             TotRRA = TotRRA + vtDirfGlo(14, j)
         Next
@@ -593,7 +594,7 @@ Partial Friend Class f76Dirf2017RRA
 L0:
         ' With exigibility suspended, columns 1 to 7 and 21 to 40 of rows 1 to 13 are cleared
         ' before writing, while columns 11, 14 and 16 are kept and row 14 keeps its totals. The 41
-        ' to 260 loop clears vtDirf.
+        ' to 260 loop clears those columns of rows 1 to 13 too.
         If chkExigSusp.Value = VBLibrary.VBRUN.CheckBoxConstants.vbChecked Then
             For i = 1 To 13
                 vtDirfGlo(i, 1) = 0
@@ -624,7 +625,7 @@ L0:
                 vtDirfGlo(i, 39) = 0
                 vtDirfGlo(i, 40) = 0
                 For j = 41 To 260
-                    vtDirf(i, j) = 0
+                    vtDirfGlo(i, j) = 0
                 Next j
             Next i
         End If
