@@ -62,7 +62,7 @@ Partial Friend Class f76Dirf2017RRA
         dsetdet.Close()
         dsetdet = Nothing
         Sql = ""
-        f76Dirf2016RRA = Nothing
+        My.Forms.f76Dirf2017RRA = Nothing
         Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbDefault
 		CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo - 1
 		
@@ -75,7 +75,7 @@ Partial Friend Class f76Dirf2017RRA
 	Private Function fPesqCgcCompl(ByRef PNroFilial As Object) As String
 		Dim rsFil As ADODB.Recordset
 		Dim PNmFil, PEmpresa As String
-		Dim iCod As Short
+		Dim iCod, iMsg As Short
 		
 		On Error GoTo CGCCOMPL_TRAP
 		
@@ -103,6 +103,8 @@ ProximaEmpresa:
 				' and returns -1.
 				For iCod = iCod + 1 To VBLibrary.VB6ArrayMethods.UBound6((Me.tbEmpUnif), 1)
 					PEmpresa = Me.tbEmpUnif(iCod)
+					rsFil.Close()
+					rsFil = Nothing
 					GoTo ProximaEmpresa
 				Next 
                 Call VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & PEmpresa & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
@@ -143,8 +145,8 @@ CGCCOMPL_TRAP:
 		
         ' A return of 4 retries the failing statement and 5 skips it. Any other value returns -1
         ' through Sair.
-        iCod = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
-		Select Case iCod
+        iMsg = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
+		Select Case iMsg
 			Case 4
 				Resume
 			Case 5
@@ -202,6 +204,8 @@ ProximaEmpresa:
 				' and returns -1.
 				For iCod = iCod + 1 To VBLibrary.VB6ArrayMethods.UBound6((Me.tbEmpUnif), 1)
 					PEmpresa = Me.tbEmpUnif(iCod)
+					RStemp.Close()
+					RStemp = Nothing
 					GoTo ProximaEmpresa
 				Next 
                 Call VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & PEmpresa & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
