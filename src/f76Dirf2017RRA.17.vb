@@ -77,6 +77,7 @@ Partial Friend Class f76Dirf2017RRA
             Sql = Sql & " )"
         End If
 		Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+        If rsTMP IsNot Nothing AndAlso rsTMP.State <> ObjectStateEnum.adStateClosed Then rsTMP.Close()
         rsTMP = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
 		Do While Not rsTMP.EOF
@@ -85,6 +86,7 @@ Partial Friend Class f76Dirf2017RRA
 			Sql = Sql & " AND parFilNroFilial = " & rsTMP.Fields("FilNroFilial").Value
 			' Sequence 14 holds the value for vtRegRec and sequence 15 the value for vtSitEst.
 			Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
+            If rsParamFil IsNot Nothing AndAlso rsParamFil.State <> ObjectStateEnum.adStateClosed Then rsParamFil.Close()
             rsParamFil = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 			
 			' A branch with neither parameter fails only if an option that needs one is selected.
@@ -168,6 +170,8 @@ PesquisaParâmFilial_ProximoReg:
 		
 PesquisaParâmFilial_Fim: 
 		
+        If rsTMP IsNot Nothing AndAlso rsTMP.State <> ObjectStateEnum.adStateClosed Then rsTMP.Close()
+        If rsParamFil IsNot Nothing AndAlso rsParamFil.State <> ObjectStateEnum.adStateClosed Then rsParamFil.Close()
         rsTMP = Nothing
         rsParamFil = Nothing
 		
