@@ -65,11 +65,11 @@ Partial Friend Class f76Dirf2017RRA
 			For i = 2 To VB6ArrayMethods.UBound6(vtRegBenef, 1) ' OS TITULARES SÃO COLOCADOS NO INICIO
                 If (cont = 1 And [Trim](vtRegBenef(i).CPF) = "") Then
 
-                    GeraDependente(i, sValor, RsFun)
+                    If GeraDependente(i, sValor, RsFun) = -1 Then GoTo ExitRot
 
                 ElseIf (cont = 2 And [Trim](vtRegBenef(i).CPF) <> "") Then
 
-                    GeraDependente(i, sValor, RsFun)
+                    If GeraDependente(i, sValor, RsFun) = -1 Then GoTo ExitRot
 
                 End If
 
