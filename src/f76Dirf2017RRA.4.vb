@@ -44,6 +44,7 @@ Partial Class f76Dirf2017RRA
         ' company matched the first query, so it is one of them.
         sSQL = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSQL = sSQL & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+        oRs.Close()
         oRs = HSIS.BDConexao.Execute(sSQL)
         iCtEmp = 0
         While Not oRs.EOF
@@ -74,6 +75,7 @@ Partial Class f76Dirf2017RRA
         sSQL = sSQL & " AND parFilNroSequencial = 39"
         ' Sorting by company and then branch makes the arrays below come out in that order.
         sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+        oRs.Close()
         oRs = HSIS.BDConexao.Execute(sSQL)
         ' One branch with an empty value or an unknown name stops the whole setup.
         If Not oRs.EOF Then
@@ -116,7 +118,7 @@ Partial Class f76Dirf2017RRA
 
         fMontaProcUnif = 0
 Finalizar:
-        If Not oRs Is Nothing Then : oRs.Close() : End If : oRs = Nothing
+        If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then : oRs.Close() : End If : oRs = Nothing
         sSQL = ""
         Return fMontaProcUnif
 TrataErro:
