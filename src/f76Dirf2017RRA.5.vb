@@ -594,6 +594,7 @@ Partial Friend Class f76Dirf2017RRA
 				' Concatenating with 0 turns a null count into "0" before the conversion to Short;
 				' a count of 3 becomes "03" and then 3.
 				i = 0 & oRs.Fields("c").Value
+				oRs.Close()
 
 				'Pega grava os dados das dependentes
 				Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
@@ -605,6 +606,7 @@ Partial Friend Class f76Dirf2017RRA
 				' records have not yet been read or deleted, so they stay as stored.
 				If oRs.EOF Then
 					fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
+					oRs.Close()
 					fGravaRegDirf = True
 					Exit Function
 				Else
@@ -622,6 +624,7 @@ Partial Friend Class f76Dirf2017RRA
 						' the rows already saved for them. A single dependant needs no subgroup.
 						If i > 1 And iIdSubGrupo = 0 Then
 							fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & oRs.Fields("depNroDepend").Value)
+							oRs.Close()
 							fGravaRegDirf = True
 							Exit Function
 						End If
@@ -718,6 +721,7 @@ Partial Friend Class f76Dirf2017RRA
 						oRs.MoveNext()
 					End While
 				End If
+				oRs.Close()
 
 				' A mismatch is only logged, and the rows already saved stay as they are. For
 				' example, a total of 1200.00 split as 700.00 and 450.00 sums to 1150.00 and is
@@ -1136,6 +1140,7 @@ Partial Friend Class f76Dirf2017RRA
 					oRs = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 					' Same null handling as the count for the main record: a null count becomes 0.
 					i = 0 & oRs.Fields("c").Value
+					oRs.Close()
 
 					'Pega grava os dados das dependentes
 					Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
@@ -1146,6 +1151,7 @@ Partial Friend Class f76Dirf2017RRA
 					' untouched, since they are read only further down.
 					If oRs.EOF Then
 						fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
+						oRs.Close()
 						fGravaRegDirf = True
 						Exit Function
 					Else
@@ -1161,6 +1167,7 @@ Partial Friend Class f76Dirf2017RRA
 							' depNroDepend order.
 							If i > 1 And iIdSubGrupo = 0 Then
 								fGravaOccorDepPAlim("Há dependente para pensão sobre PLR sem indicação de subgrupo. Nro. Dep.: " & oRs.Fields("depNroDepend").Value)
+								oRs.Close()
 								fGravaRegDirf = True
 								Exit Function
 							End If
@@ -1242,6 +1249,7 @@ Partial Friend Class f76Dirf2017RRA
 							oRs.MoveNext()
 						End While
 					End If
+					oRs.Close()
 
 					' Logged only; the PLR rows saved above are kept.
 					If oDrf.DedPensaoAl14 <> nTotDeduc Then
@@ -1469,6 +1477,7 @@ Partial Friend Class f76Dirf2017RRA
 					.QTMESES11 = IIf(vtDirfAux(11, 50 + .NrRRA) <> 0, vtDirfAux(11, 50 + .NrRRA), vtDirfGlo(11, 50 + .NrRRA))
 					.QTMESES12 = IIf(vtDirfAux(12, 50 + .NrRRA) <> 0, vtDirfAux(12, 50 + .NrRRA), vtDirfGlo(12, 50 + .NrRRA))
 					.QTMESES13 = IIf(vtDirfAux(13, 50 + .NrRRA) <> 0, vtDirfAux(13, 50 + .NrRRA), vtDirfGlo(13, 50 + .NrRRA))
+					.QTMESES14 = IIf(vtDirfAux(14, 50 + .NrRRA) <> 0, vtDirfAux(14, 50 + .NrRRA), vtDirfGlo(14, 50 + .NrRRA))
 					' The amounts are summed, stored plus computed, in every period and in row 14.
 					.RTRT01 = vtDirfGlo(1, 60 + .NrRRA) + vtDirfAux(1, 60 + .NrRRA)
 					.RTRT02 = vtDirfGlo(2, 60 + .NrRRA) + vtDirfAux(2, 60 + .NrRRA)
@@ -1575,6 +1584,7 @@ Partial Friend Class f76Dirf2017RRA
 						oRs = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 						' A null count again becomes 0 through the concatenation.
 						i = 0 & oRs.Fields("c").Value
+						oRs.Close()
 
 
 						'Pega grava os dados das dependentes
@@ -1582,12 +1592,12 @@ Partial Friend Class f76Dirf2017RRA
 						Sql = Sql & " AND depBenefPenJudic = 1"
 						Sql = Sql & " ORDER BY depNroDepend ASC"
 						oRs = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
-						' All stored 1889 records were deleted in the read loop, so slots after
-						' this one are not saved again in this call when it returns here.
+						' All stored 1889 records were deleted in the read loop, so the loop
+						' goes on to the next slot when no dependant is found here.
 						If oRs.EOF Then
 							fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
-							fGravaRegDirf = True
-							Exit Function
+							oRs.Close()
+							Continue For
 						Else
 							nTotDeduc = 0
 							While Not oRs.EOF
@@ -1599,6 +1609,7 @@ Partial Friend Class f76Dirf2017RRA
 
 								If i > 1 And iIdSubGrupo = 0 Then
 									fGravaOccorDepPAlim("Há dependente para pensão sobre RRA sem indicação de subgrupo. Nro. Dep.: " & oRs.Fields("depNroDepend").Value)
+									oRs.Close()
 									fGravaRegDirf = True
 									Exit Function
 								End If
@@ -1652,8 +1663,9 @@ Partial Friend Class f76Dirf2017RRA
 								oRs.MoveNext()
 							End While
 						End If
+						oRs.Close()
 
-						If oDrfDet.RTPA14 <> nTotDeduc Then
+						If oDrfRRA.RTPA14 <> nTotDeduc Then
 							fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia RRA por dependente não confere com o valor total assinalado RRA Nro.: " & oDrfRRA.NrRRA)
 						End If
 					End If
