@@ -184,6 +184,7 @@ Proximo:
                     GoTo Sai_Funcao
                 End If
             End If
+            fBuscaReembolsos = True
 
         End If
 
