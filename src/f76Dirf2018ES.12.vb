@@ -228,6 +228,7 @@ Partial Friend Class f76Dirf2018ES
       For j = 1 To 7
         vtDirfGlo(14, j) = vtDirfGlo(14, j) + vtDirfGlo(i, j)
       Next
+      vtDirfGlo(14, 11) = vtDirfGlo(14, 11) + vtDirfGlo(i, 11)
       vtDirfGlo(14, 21) = vtDirfGlo(14, 21) + vtDirfGlo(i, 21)
       vtDirfGlo(14, 22) = vtDirfGlo(14, 22) + vtDirfGlo(i, 22)
       vtDirfGlo(14, 23) = vtDirfGlo(14, 23) + vtDirfGlo(i, 23)
