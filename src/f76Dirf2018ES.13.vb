@@ -111,6 +111,8 @@ Proxima:
                 ' upper bound of tbEmpUnif. The message then names the last code tried.
                 If Not (iNumRegLinha > VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)) Then
                     empresaUnif = tbEmpUnif(iNumRegLinha)
+                    rdoPesqCgcCompl.Close()
+                    rdoPesqCgcCompl = Nothing
                     GoTo Proxima
                 End If
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & empresaUnif & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
@@ -204,6 +206,8 @@ Proxima:
 
                 If Not (iNumRegLinha > VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)) Then
                     empresaUnif = tbEmpUnif(iNumRegLinha)
+                    rdoPesqFil.Close()
+                    rdoPesqFil = Nothing
                     GoTo Proxima
                 End If
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & empresaUnif & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
