@@ -583,6 +583,7 @@ Partial Friend Class f76Dirf2018ES
 12630:     Sql += " AND depBenefPenJudic = 1"
 12635:     rs1 = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 12640:     j = 0 & rs1.Fields("c").Value
+           rs1.Close()
 
 12645:     Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 12650:     Sql += " AND depBenefPenJudic = 1"
@@ -592,6 +593,7 @@ Partial Friend Class f76Dirf2018ES
 12665:     If rs1.EOF Then
 12670:       i = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 12675:       fGravaRegDirf = True
+             rs1.Close()
 12680:       Exit Function
 12685:
            End If
@@ -610,6 +612,7 @@ Partial Friend Class f76Dirf2018ES
 12725:       If j > 1 And iIdSubGrupo = 0 Then
 12730:         i = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rs1.Fields("depNroDepend").Value)
 12735:         fGravaRegDirf = True
+               rs1.Close()
 12740:         Exit Function
 12745:
              End If
@@ -713,6 +716,7 @@ Partial Friend Class f76Dirf2018ES
 13125:       rs1.MoveNext()
 13130:
            Loop
+           rs1.Close()
 
 13135:     If .DedPensaoAl14 <> nSomat Then
 13140:       i = fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia Salário por dependente não confere com o valor total assinalado")
@@ -1116,6 +1120,7 @@ Partial Friend Class f76Dirf2018ES
 14955:       Sql += " AND depBenefPenJudic = 1"
 14960:       rs1 = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 14965:       j = 0 & rs1.Fields("c").Value
+             rs1.Close()
 
 14970:       Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
 14975:       Sql += " AND depBenefPenJudic = 1"
@@ -1125,6 +1130,7 @@ Partial Friend Class f76Dirf2018ES
 14990:       If rs1.EOF Then
 14995:         i = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 15000:         fGravaRegDirf = True
+               rs1.Close()
 15005:         Exit Function
 15010:
              End If
@@ -1143,6 +1149,7 @@ Partial Friend Class f76Dirf2018ES
 15050:         If j > 1 And iIdSubGrupo = 0 Then
 15055:           i = fGravaOccorDepPAlim("Há dependente para pensão sobre PLR sem indicação de subgrupo. Nro. Dep.: " & rs1.Fields("depNroDepend").Value)
 15060:           fGravaRegDirf = True
+                 rs1.Close()
 15065:           Exit Function
 15070:
                End If
@@ -1246,6 +1253,7 @@ Partial Friend Class f76Dirf2018ES
 15450:         rs1.MoveNext()
 15455:
              Loop
+             rs1.Close()
 
 15460:       If .DedPensaoAl14 <> nSomat Then
 15465:         i = fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia PLR por dependente não confere com o valor total assinalado")
