@@ -272,6 +272,7 @@ proxEvento:
 				GoTo FimBuscaReembolso
 			End If
 		End If
+		fBuscaReembolsos = True
 
 FimBuscaReembolso: 
 		' All exits reach this point, including errors through Resume, so the recordset is always
