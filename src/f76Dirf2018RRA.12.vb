@@ -35,10 +35,10 @@ Partial Friend Class f76Dirf2018RRA
 			
 		End If
 		
-		' The header line is written only when one of these eight annual totals (index 14) is
-		' non-zero. The totals tested after the alimony loop, for the RIP65, RIDAC, RIAP, RIMOG,
-		' RIVC, RIBMR, RIL96 and RIPTS lines, are not among them.
-		If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Or oDrf.OutrRendIsentos14 <> 0 Then
+		' The header line is written only when one of these annual totals is non-zero. They
+		' include the totals tested after the alimony loop, for the RIP65, RIDAC, RIAP, RIMOG,
+		' RIVC, RIBMR, RIL96 and RIPTS lines.
+		If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Or oDrf.OutrRendIsentos14 <> 0 Or oDrf.ParcIsentaAposent14 <> 0 Or oDrf.DiariasAjudaCusto14 <> 0 Or oDrf.AbonoPecuniario14 <> 0 Or oDrf.PensaoAposRefor14 <> 0 Or oDrf.VoluntarioFifa14 <> 0 Or oDrf.MedicoResidente14 <> 0 Or oDrf.LucrosDividPagos1996 <> 0 Or oDrf.VlrPagTitualSocioEPP <> 0 Then
 			
             ' TipoPessoa 1 gives a BPFDEC header, and any other value gives BPJDEC.
             If oDrf.TipoPessoa = 1 Then
@@ -331,16 +331,20 @@ Partial Friend Class f76Dirf2018RRA
 				RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTSP", "ESSP")
 			ElseIf Val(sTpRendBenef) = 4 Then 
 				RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTEP", "ESEP")
+			Else
+				RegDirf02Tx = ""
 			End If
 			
-			' RegDirf02Tx already holds the code chosen just above, and the thirteen amounts are
-			' added after it.
-			RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
-				fGeraReg2 = -1
-				Exit Function
+			' When a code was chosen just above, RegDirf02Tx holds it and the thirteen amounts are
+			' added after it. With no code chosen, no amounts line is written.
+			If RegDirf02Tx <> "" Then
+				RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
+				
+				iRetForn = fGravaDirf(RegDirf02Tx)
+				If iRetForn = -1 Then
+					fGeraReg2 = -1
+					Exit Function
+				End If
 			End If
 			
 		End If
