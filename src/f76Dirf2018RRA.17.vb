@@ -104,6 +104,7 @@ Partial Friend Class f76Dirf2018RRA
         Dim tbSql As String
         Dim rdoTmp As ADODB.Recordset
         Dim vl_retorno As String
+        Dim Erro As Short
         Dim i As Short
         Dim sCodEmp_unif As String
 
@@ -131,6 +132,8 @@ Re_pesq:
                 ' order is sCodEmp first, then tbEmpUnif(1) onward; index 0 is never searched.
                 For i = i + 1 To UBound6(tbEmpUnif, 1)
                     sCodEmp_unif = tbEmpUnif(i)
+                    rdoTmp.Close()
+                    rdoTmp = Nothing
                     GoTo Re_pesq
                 Next i
 
@@ -182,10 +185,10 @@ Exit_PesquisaCgcFilial:
         Exit Function
 
 TrataErro:
-        i = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
+        Erro = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
         ' 4 retries the failing statement and 5 skips it. Any other answer ends the lookup with
         ' "-1".
-        Select Case i
+        Select Case Erro
             Case 4
                 Resume
             Case 5
@@ -241,6 +244,8 @@ Re_pesq:
                 ' each miss continuing after the last code tried.
                 For i = i + 1 To UBound6(tbEmpUnif, 1)
                     sCodEmp_unif = tbEmpUnif(i)
+                    rdoTmp.Close()
+                    rdoTmp = Nothing
                     GoTo Re_pesq
                 Next i
 
