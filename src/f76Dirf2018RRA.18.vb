@@ -84,6 +84,7 @@ Partial Friend Class f76Dirf2018RRA
         End If
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
+        oRs1.Close()
         oRs1 = HSIS.BDConexao.Execute(Sql)
 
         While Not oRs1.EOF
@@ -92,6 +93,7 @@ Partial Friend Class f76Dirf2018RRA
             Sql = Sql & " AND parFilNroFilial = " & oRs1.Fields("FilNroFilial").Value
             ' Only parameter 14 (recovery regime) and parameter 15 (state status) are read.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
+            If Not oRs2 Is Nothing AndAlso oRs2.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs2.Close()
             oRs2 = HSIS.BDConexao.Execute(Sql)
 
             ' A branch with neither parameter fails at once, naming the company and branch, but
@@ -168,6 +170,8 @@ Partial Friend Class f76Dirf2018RRA
         End If
 
 PesquisaParamFilFinish: 
+        If Not oRs1 Is Nothing AndAlso oRs1.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs1.Close()
+        If Not oRs2 Is Nothing AndAlso oRs2.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs2.Close()
         oRs1 = Nothing
         oRs2 = Nothing
         Exit Function
