@@ -109,7 +109,7 @@ Partial Friend Class f76Dirf2018RRA
 						
 						sNomFil = oModObj.CR_fGetNomeFilial(rsAux.Fields("parFilNroFilial").Value)
 						If Trim(sNomFil) = "" Then
-							Call MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsAux.Fields("parFilCodEmpresa").Value & "'-" & rsAux.Fields("parFilCodEmpresa").Value & ")")
+							Call MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsAux.Fields("parFilCodEmpresa").Value & "'-" & rsAux.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = True
 							GoTo Final_Padrao
 						End If
@@ -125,12 +125,12 @@ Partial Friend Class f76Dirf2018RRA
 						tbFilUni(i) = rsAux.Fields("parFilConteudoParam").Value
 						
 					Else
-						Call MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsAux.Fields("parFilCodEmpresa").Value & "'-" & rsAux.Fields("parFilCodEmpresa").Value & ")")
+						Call MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsAux.Fields("parFilCodEmpresa").Value & "'-" & rsAux.Fields("parFilNroFilial").Value & ")")
 						fMontaProcUnif = True
 						GoTo Final_Padrao
 					End If
 				Else
-					Call MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsAux.Fields("parFilCodEmpresa").Value & "'-" & rsAux.Fields("parFilCodEmpresa").Value & ")")
+					Call MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsAux.Fields("parFilCodEmpresa").Value & "'-" & rsAux.Fields("parFilNroFilial").Value & ")")
 					fMontaProcUnif = True
 					GoTo Final_Padrao
 				End If
