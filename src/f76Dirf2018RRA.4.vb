@@ -346,6 +346,7 @@ Partial Friend Class f76Dirf2018RRA
             ' Short. Example: a count of 3 becomes "03", which is 3. A null count becomes "0",
             ' which is 0.
             nNroDep = 0 & rs.Fields("c").Value
+            rs.Close()
             Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & CStr(codPesAnt)
             Sql = Sql & " AND depBenefPenJudic = 1"
             ' Dependents are processed in depNroDepend order. If a later dependent fails the
@@ -358,6 +359,7 @@ Partial Friend Class f76Dirf2018RRA
                 ' and also skips the clearing of vtDirfAux. The caller still gets True, so the
                 ' problem is reported only through the occurrence that fGravaOccorDepPAlim
                 ' records.
+                rs.Close()
                 Return True
             End If
             nPensaoSalario = 0
@@ -376,6 +378,7 @@ Partial Friend Class f76Dirf2018RRA
                 ' rewritten, and they stay that way.
                 If nNroDep > 1 And iIdSubGrupo = 0 Then
                     vReserv = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rs.Fields("depNroDepend").Value)
+                    rs.Close()
                     Return True
                 End If
                 'apaga detalhe da pessoa na RRA
@@ -464,6 +467,7 @@ Partial Friend Class f76Dirf2018RRA
                 End With
                 rs.MoveNext()
             Loop
+            rs.Close()
             ' The per-dependent annual totals must add up to DedPensaoAl14. The comparison is an
             ' exact Double equality, so a one-cent difference also counts. Example: a total of
             ' 1,500.00 against dependents of 800.00 and 600.00 (1,400.00) records an occurrence,
@@ -844,12 +848,14 @@ Partial Friend Class f76Dirf2018RRA
                     Sql = Sql & " AND depBenefPenJudic = 1"
                     rs = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
                     nNroDep = 0 & rs.Fields("c").Value
+                    rs.Close()
                     Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & CStr(codPesAnt)
                     Sql = Sql & " AND depBenefPenJudic = 1"
                     Sql = Sql + " ORDER BY depNroDepend ASC"
                     rs = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
                     If rs.EOF Then
                         vReserv = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
+                        rs.Close()
                         Return True
                     End If
                     nPensaoSalario = 0
@@ -861,6 +867,7 @@ Partial Friend Class f76Dirf2018RRA
                         End If
                         If nNroDep > 1 And iIdSubGrupo = 0 Then
                             vReserv = fGravaOccorDepPAlim("Há dependente para pensão sobre PLR sem indicação de subgrupo. Nro. Dep.: " & rs.Fields("depNroDepend").Value)
+                            rs.Close()
                             Return True
                         End If
                         'apaga detalhe da pessoa na RRA
@@ -938,6 +945,7 @@ Partial Friend Class f76Dirf2018RRA
                         End With
                         rs.MoveNext()
                     Loop
+                    rs.Close()
                     If poDrfDig.DedPensaoAl14 <> nPensaoSalario Then
                         vReserv = fGravaOccorDepPAlim("Somatórios da Pensão Alimentícia PLR por dependente não confere com o valor total assinalado")
                     End If
@@ -1264,8 +1272,12 @@ Partial Friend Class f76Dirf2018RRA
                 vtDirfAux(13, 110 + .NrRRA) = .DAJUD13
                 vtDirfAux(14, 110 + .NrRRA) = .DAJUD14
                 .Exclui(1)
-                ' Only TpDet is changed before this delete. oDrfDet keeps every other key value it
-                ' was last given in the sections above.
+                ' Exclui(1) deletes by company, branch, retention code and identification, so these
+                ' are set for this beneficiary's 1889 details before the delete.
+                oDrfDet.CodEmpresa = sCodEmp
+                oDrfDet.NroFilial = filialAnt
+                oDrfDet.CodRetencao = "1889"
+                oDrfDet.Identificacao = identifAnt
                 oDrfDet.TpDet = 3
                 oDrfDet.Exclui(1)
                 .LeProximo()
@@ -1416,12 +1428,14 @@ Partial Friend Class f76Dirf2018RRA
                         Sql = Sql & " AND depBenefPenJudic = 1"
                         rs = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
                         nNroDep = 0 & rs.Fields("c").Value
+                        rs.Close()
                         Sql = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & CStr(codPesAnt)
                         Sql = Sql & " AND depBenefPenJudic = 1"
                         Sql = Sql + " ORDER BY depNroDepend ASC"
                         rs = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
                         If rs.EOF Then
                             vReserv = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
+                            rs.Close()
                             Return True
                         End If
                         nPensaoSalario = 0
@@ -1434,6 +1448,7 @@ Partial Friend Class f76Dirf2018RRA
                             If nNroDep > 1 And iIdSubGrupo = 0 Then
                                 vReserv = fGravaOccorDepPAlim("Há dependente para pensão sobre RRA sem indicação de subgrupo. Nro. Dep.: " & rs.Fields("depNroDepend").Value)
                                 ' Returning here also skips the RRA slots after the current one.
+                                rs.Close()
                                 Return True
                             End If
                             'insere dependente
@@ -1480,6 +1495,7 @@ Partial Friend Class f76Dirf2018RRA
                             End With
                             rs.MoveNext()
                         Loop
+                        rs.Close()
                         ' This is inside With oDrfRRA, so the entry's RTPA14 is compared with the
                         ' sum of its dependents. A mismatch adds an occurrence that carries the
                         ' RRA number and does not stop the loop.
