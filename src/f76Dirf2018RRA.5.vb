@@ -148,7 +148,7 @@ Partial Friend Class f76Dirf2018RRA
                 iCodErr = fGravaDirf(RegDirf01Tx)
                 If iCodErr = -1 Then
                     fBuscaReembolsos = False
-                    Exit Function
+                    GoTo Sair
                 End If
                 ' Resets the sums only after a successful write, so the current row starts the new
                 ' group at zero.
@@ -189,9 +189,10 @@ FimDoLoop:
             iCodErr = fGravaDirf(RegDirf01Tx)
             If iCodErr = -1 Then
                 fBuscaReembolsos = False
-                Exit Function
+                GoTo Sair
             End If
         End If
+        fBuscaReembolsos = True
 Sair:
         ' State 1 means the recordset is open. Closing a recordset that is not open would raise an
         ' error inside the cleanup.
