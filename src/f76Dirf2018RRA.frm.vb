@@ -1281,10 +1281,11 @@ ProcExtPF:
                     iMesBE = dsetdet.Fields("bedMesRef").Value
                 End If
 
-                ' vm3 restarts at each new month so one month's subgroup 101 value does not carry
-                ' into the next.
+                ' vm3 and DedPrev restart at each new month so one month's subgroup 101 or 108
+                ' value does not carry into the next.
                 If dsetdet.Fields("bedMesRef").Value <> q Then
                     vm3 = 0
+                    DedPrev = 0
                 End If
 
                 ' Here the row index comes from bedMesRef, not from a payment date, so it must not
@@ -2070,10 +2071,10 @@ PlanoSaude:
                                 End If
                             Next h
 
-                            ' With no match, the slot after indexpos is taken and the array is
+                            ' With no match, the slot after the last one is taken and the array is
                             ' grown to it.
                             If Not indBenRegSaudetrat Then 'SS62072
-                                indexpos += 1
+                                indexpos = UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(indexpos)
                             End If
                         End If
@@ -2115,7 +2116,7 @@ PlanoSaude:
                             Next h
 
                             If Not indBenRegSaudetrat Then 'SS62072
-                                indexpos += 1 'SS77759
+                                indexpos = UBound6(vtRegBenef, 1) + 1 'SS77759
                                 ReDim Preserve vtRegBenef(indexpos)
                             End If
                         End If
@@ -2169,7 +2170,7 @@ PlanoSaude:
                             End If
                         Next h
                         If Not indBenRegSaudetrat Then 'SS62072
-                            indexpos += 1
+                            indexpos = UBound6(vtRegBenef, 1) + 1
                             ReDim Preserve vtRegBenef(indexpos)
                         End If
                     End If
