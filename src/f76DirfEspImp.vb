@@ -116,7 +116,7 @@ Friend Class f76DirfEspImp
         '
         ' FORMULAS
         '---------------------------
-        Report1.SetFormula("NomEmpr= '" & CR77LibLogin.HSIS.NomeEmpresa & "'", 0)
+        Report1.SetFormula("NomEmpr= '" & Replace(CR77LibLogin.HSIS.NomeEmpresa, "'", "''") & "'", 0)
         ' Formula com o formato da Mascara CPF
         Report1.SetFormula("maskImpCPF= '" & maskImpCPF & "'", 1)
         ' Formula com o formato da Mascara CNPJ
