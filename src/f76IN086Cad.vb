@@ -116,7 +116,7 @@ L1:
                 HSIS.BDConexao.Execute(.CR_SQLGerado)
             Else
                 CR_Erro = oErr.CR_ExibeErros(1019, .CR_MsgErro & vbCrLf & .CR_SQLGerado, 16, "Instr. Normativa SRF 086/2001", 0)
-                GoTo L14
+                GoTo L11
             End If
         End With
 
@@ -150,7 +150,7 @@ L1:
                 oRs = HSIS.BDConexao.Execute(.CR_SQLGerado, , 0)
             Else
                 CR_Erro = oErr.CR_ExibeErros(1019, .CR_MsgErro & vbCrLf & .CR_SQLGerado, 16, "Instr. Normativa SRF 086/2001", 0)
-                GoTo L14
+                GoTo L11
             End If
         End With
         vrNrMaxReg = oRs.Fields("c").Value
@@ -183,7 +183,7 @@ L1:
                 oRs = HSIS.BDConexao.Execute(.CR_SQLGerado, , 0)
             Else
                 CR_Erro = oErr.CR_ExibeErros(1019, .CR_MsgErro & vbCrLf & .CR_SQLGerado, 16, "Instr. Normativa SRF 086/2001", 0)
-                GoTo L14
+                GoTo L11
             End If
         End With
 
@@ -560,7 +560,7 @@ L9:
                 HSIS.BDConexao.Execute(.CR_SQLGerado)
             Else
                 CR_Erro = oErr.CR_ExibeErros(1019, .CR_MsgErro & vbCrLf & .CR_SQLGerado, 16, "Instr. Normativa SRF 086/2001", 0)
-                GoTo L14
+                GoTo L11
             End If
         End With
 ' Return point for the stack-based subroutine calls. Each caller pushes a code before jumping to
