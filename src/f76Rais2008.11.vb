@@ -132,6 +132,7 @@ Partial Friend Class f76Rais2008
             Sql = Sql & " GROUP BY grrCodSubGrupo"
             Sql = Sql & " ORDER BY grrCodSubGrupo ASC"
 
+            If Not d2ndFichaFinanc Is Nothing AndAlso d2ndFichaFinanc.State = ADODB.ObjectStateEnum.adStateOpen Then d2ndFichaFinanc.Close()
             d2ndFichaFinanc = HSIS.BDConexao.Execute(Sql, , 0)
 
             ' vtRais is cleared for each header record, so only that record's amounts are added
@@ -310,7 +311,9 @@ Partial Friend Class f76Rais2008
 
 GetRmsDone:
 
+        If Not d1stFichaFinanc Is Nothing AndAlso d1stFichaFinanc.State = ADODB.ObjectStateEnum.adStateOpen Then d1stFichaFinanc.Close()
         d1stFichaFinanc = Nothing
+        If Not d2ndFichaFinanc Is Nothing AndAlso d2ndFichaFinanc.State = ADODB.ObjectStateEnum.adStateOpen Then d2ndFichaFinanc.Close()
         d2ndFichaFinanc = Nothing
 
         Sql = ""
@@ -426,7 +429,9 @@ TrataErro:
         Sql = "SELECT * FROM CES_CARGO WHERE CodCargo = '" & pffCodCargo & "'"
         Sql = Sql & " AND CodEmpresa = '" & CodCargoEmp & "'"
 
-        ' The same recordset variable is reused, so only this result is closed at GetSalDone.
+        ' The same recordset variable is reused, so the history result is closed before it.
+        d1stCESHisSal.Close()
+        d1stCESHisSal = Nothing
         d1stCESHisSal = HSIS.BDConexao.Execute(Sql, , 0)
 
         If Not d1stCESHisSal.EOF Then
