@@ -138,6 +138,9 @@ Trata_Erro:
             ShpEspelho.Visible = False
         End If
 
+        ' Form_Unload takes one off this count of open generation forms.
+        I_ProcGeracaoAtivo = I_ProcGeracaoAtivo + 1
+
         ' Obtém as mascaras para edição
         If oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat) > 0 Then
             Call oErr.CR_Msg(30, 64, "Crítica")
@@ -174,9 +177,6 @@ Trata_Erro:
         End If
 
         oAudit.CR_Registra("RAIS")
-
-        ' Form_Unload takes one off this count of open generation forms.
-        I_ProcGeracaoAtivo = I_ProcGeracaoAtivo + 1
 
     End Sub
 
@@ -249,6 +249,8 @@ ProximaEmp:
                 ' tbEmpUnif(1). The message below only shows once every company has been tried.
                 For vUnif = vUnif + 1 To UBound6(tbEmpUnif) Step 1
                     X_Emp = tbEmpUnif(vUnif)
+                    rs.Close()
+                    rs = Nothing
                     GoTo ProximaEmp
                 Next
                 MsgBox6("Filial inexistente no Cadastro de Filiais! RAIS - PesquisaFilial " & X_Emp & "-" & CStr(PNroFilial), MsgBoxStyle.Critical, "Crítica")
