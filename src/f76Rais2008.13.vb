@@ -85,6 +85,8 @@ Partial Friend Class f76Rais2008
 		End If
 		' This order fixes the row order of vtPrFil and vtFil.
 		Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+		rsTMP.Close()
+		rsTMP = Nothing
         rsTMP = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 		While Not rsTMP.EOF
 			'PASSA PARAMETROS PARA VETOR
@@ -93,6 +95,10 @@ Partial Friend Class f76Rais2008
 			Sql = Sql & " AND parFilNroFilial = " & rsTMP.Fields("FilNroFilial").Value
 			' Only sequences 20 to 68 are read.
 			Sql = Sql & " AND (parFilNroSequencial > 19 AND parFilNroSequencial < 69)"
+			If Not rs Is Nothing Then
+				rs.Close()
+				rs = Nothing
+			End If
             rs = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 			nLinha = nLinha + 1
 			' Reset per branch. iErro is not reset, but the scan stops at the first branch that
