@@ -112,7 +112,7 @@ LbFim:
 Erro_fGetSalFichaFinanc:
 		' A result of 4 retries the failing statement and 5 skips it; any other result returns
 		' True through the cleanup.
-		Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+		Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratNroFilial").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
 			Case 4
 				Resume
 			Case 5
