@@ -64,6 +64,8 @@ Partial Friend Class f76Rais2008
         sSQL = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSQL = sSQL & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
 
+        rs.Close()
+        rs = Nothing
         rs = HSIS.BDConexao.Execute(sSQL)
         i = 0
         Do While Not rs.EOF
@@ -94,6 +96,8 @@ Partial Friend Class f76Rais2008
         sSQL = sSQL & " AND parFilNroSequencial = 39"
 
         sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+        rs.Close()
+        rs = Nothing
         rs = HSIS.BDConexao.Execute(sSQL)
         If Not rs.EOF Then
             y = 0
@@ -106,7 +110,7 @@ Partial Friend Class f76Rais2008
                         oModObj.CR_CodEmpresa = rs.Fields("parFilCodEmpresa").Value
                         sEndFil1 = oModObj.CR_fGetNomeFilial(rs.Fields("parFilNroFilial").Value)
                         If Trim(sEndFil1) = "" Then
-                            VBLibrary.VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilCodEmpresa").Value & ")")
+                            VBLibrary.VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = True
                             GoTo TrataSaida
                         End If
