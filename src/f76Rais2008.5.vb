@@ -952,7 +952,7 @@ Fase3_Loop:
                                         .CausaDeslig = "31"
                                     End If
                                 Else
-                                    .DtDeslig = VB6Methods.Format6(CR77Lib.oLib.CR_fUltimoDiaMes(VincAux, CShort(txeAnoRef.Text)), "00") & VB6Methods.Format6(Month(CDate(MesAux)), "00")
+                                    .DtDeslig = VB6Methods.Format6(CR77Lib.oLib.CR_fUltimoDiaMes(VincAux, CShort(txeAnoRef.Text)), "00") & VB6Methods.Format6(VincAux, "00")
                                     .CausaDeslig = "31"
                                 End If
                             Else
@@ -2077,9 +2077,11 @@ Erro_Imprimir_Click:
 					If Err.Number = 71 Then '** Disquete não preparado **'
 						VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração RAIS: Rotina Principal")
 
+						If ArqAberto Then VB6FileMethods.FileClose6(ArqMagto)
 						Resume Seleciona_Arquivo
                     ElseIf Err.Number = 76 Then '** Permite ao usuário informar outro caminho **'
                         VB6Methods.MsgBox6("Caminho inexistente!", MsgBoxStyle.Critical, "Geração RAIS: Rotina Principal")
+                        If ArqAberto Then VB6FileMethods.FileClose6(ArqMagto)
                         Resume Seleciona_Arquivo
                     End If
                 End If
