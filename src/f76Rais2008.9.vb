@@ -164,7 +164,7 @@ Erro_Busca:
                     ' A leave starting the day after the previous entry ends, with the same
                     ' reason, extends that entry instead of adding one. For example, 1–10 March
                     ' followed by 11–20 March becomes one entry, 1–20 March.
-                    If VB6Methods.Format6(RsAux.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(vDtIniCompara, "yyyy/mm/dd", 0, 0) And Trim(RsAux.Fields("hafCodAfastRais").Value) = vt_RaisAfast(ii).MotvoAfa Then
+                    If VB6Methods.Format6(RsAux.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(vDtIniCompara, "yyyy/mm/dd", 0, 0) And Trim(RsAux.Fields("hafCodAfastRais").Value) = Trim(vt_RaisAfast(ii).MotvoAfa) Then
                         If IsDBNull(RsAux.Fields("hafDataRetorno").Value) Then
                             vt_RaisAfast(ii).DtFimAfa = pDtFimAfa
                             GoTo Continua
