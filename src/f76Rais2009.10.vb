@@ -186,6 +186,7 @@ Partial Friend Class f76Rais2009
                 End If
 				dsRubrica.MoveNext()
 			End While
+			dsRubrica.Close()
 			
 			
 			' '''Reclassificacao dos subgrupos para folha de 13o e adiantamento
