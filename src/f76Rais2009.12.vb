@@ -59,6 +59,8 @@ Partial Friend Class f76Rais2009
 		ReDim vtFil(rsEmp.Fields("c").Value)
 		'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsEmp.Fields(c).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 		NroFil = rsEmp.Fields("c").Value
+		rsEmp.Close()
+		rsEmp = Nothing
 		' -------------------------------------------- Resgata Filiais ---------
 		Sql = "SELECT *" & " FROM FILIAL" & " WHERE"
 		If chkProcUnif.Value = 0 Then
@@ -81,7 +83,7 @@ Partial Friend Class f76Rais2009
 		Do While Not rsEmp.EOF
 			Sql = "SELECT *" & " FROM PARAMETRO_FILIAL" & " WHERE"
 			'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsEmp.Fields(FilCodEmpresa).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-			Sql = Sql & " parFilCodEmpresa = '" & rsEmp.Fields("filCodEmpresa").Value & "'"
+			Sql = Sql & " parFilCodEmpresa = '" & Replace(rsEmp.Fields("filCodEmpresa").Value, "'", "''") & "'"
 			'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsEmp.Fields(FilNroFilial).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 			Sql = Sql & " AND parFilNroFilial = " & rsEmp.Fields("FilNroFilial").Value
 			' Reads sequences 20 to 68. Sequences 34 to 49 pass this filter but have no Case
@@ -266,6 +268,8 @@ Partial Friend Class f76Rais2009
 				End Select
 				rsPrF.MoveNext()
 			Loop 
+			rsPrF.Close()
+			rsPrF = Nothing
 			' Eleven is the number of required sequences counted in A. A counts rows, so a
 			' sequence stored twice counts twice toward the eleven.
 			If A < 11 Or iFlg = -1 Then
