@@ -64,6 +64,8 @@ Partial Friend Class f76Rais2009
         sSQL = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSQL = sSQL & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
 
+        rdoP.Close()
+        rdoP = Nothing
         rdoP = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 
         j = 0
@@ -97,6 +99,8 @@ Partial Friend Class f76Rais2009
         sSQL = sSQL & " AND parFilNroSequencial = 39"
 		sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
 		
+		rdoP.Close()
+		rdoP = Nothing
 		rdoP = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 		
 		If rdoP.EOF() = False Then
