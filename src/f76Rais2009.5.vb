@@ -268,6 +268,9 @@ Partial Friend Class f76Rais2009
 ' Errors 71 and 76 raised while the first file is in use come back here and ask for the path
 ' again.
 L2:
+        If iTipo = -1 Then
+            VB6FileMethods.FileClose6(ArqMagto)
+        End If
         iTipo = 0
         oCmDialog.DialogTitle = "Salva arquivo RAIS como"
         oCmDialog.Filter = "RAIS" & CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef)
@@ -736,7 +739,7 @@ L6:
 
                     ' The arrival year is kept only for a nationality other than 10. Otherwise, or
                     ' with no arrival date, it is 0000.
-                    If Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
+                    If IsDBNull(dsetrat.Fields("pfiNacionalidade").Value) OrElse Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
                         If Not IsDBNull(dsetrat.Fields("pfiDtChegada").Value) Then
                             .AnoCheg = VB6Methods.Format6(DateAndTime.Year(CDate(dsetrat.Fields("pfiDtChegada").Value)), "0000", 0, 0)
                         Else
