@@ -122,6 +122,7 @@ Partial Friend Class f76Rais2009
                         Sql = Sql + " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
                         Sql = Sql + " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
                         Sql = Sql + " ORDER BY hmvDataMovimentacao DESC"
+                        If Not dscod1 Is Nothing AndAlso dscod1.State <> ADODB.ObjectStateEnum.adStateClosed Then dscod1.Close()
                         dscod1 = HSIS.BDConexao.Execute(Sql)
                         If Not dscod1.EOF Then
                             Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
@@ -189,7 +190,10 @@ Partial Friend Class f76Rais2009
 
         ' False converts to 0 in the Short result.
         fGetDtEntr = False
-L0:     dscod = Nothing
+L0:     If Not dscod Is Nothing AndAlso dscod.State <> ADODB.ObjectStateEnum.adStateClosed Then dscod.Close()
+        If Not dscod1 Is Nothing AndAlso dscod1.State <> ADODB.ObjectStateEnum.adStateClosed Then dscod1.Close()
+        If Not ds Is Nothing AndAlso ds.State <> ADODB.ObjectStateEnum.adStateClosed Then ds.Close()
+        dscod = Nothing
         dscod1 = Nothing
         ds = Nothing
 
