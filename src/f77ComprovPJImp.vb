@@ -84,7 +84,7 @@ Friend Class f77ComprovPJImp
                 cIErrMode = 64
                 cSErrMsg = "Crítica"
                 CR77Lib.oErr.CR_Msg(cICodErro, cIErrMode, cSErrMsg)
-                Me.txeIdentificacao.SetFocus()
+                Me.cmdPLst(0).SetFocus()
                 Exit Sub
             End If
 
