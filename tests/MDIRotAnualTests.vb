@@ -115,7 +115,7 @@ Public Class MDIRotAnualTests
     End Sub
 
     ' Timer1 as CR_f77Inicializa starts it for a restricted-hours installation: a user in a restricted hour is
-    ' locked out, and the re-login (the stand-in's, at once) lets the user in again.
+    ' locked out, and the re-login (the stand-in's, at once) lets the user in again; a manual lock outlasts it.
     <Fact>
     Public Sub HorarioRestritoBloqueiaEReloginLibera()
         Executa("INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('OPER', 0, 1)",
@@ -137,8 +137,18 @@ Public Class MDIRotAnualTests
             Assert.Equal(1L, Valor(Auditoria & "'Módulo desbloqueado'"))
             Assert.True(FMDI.mnuRotAnuais.Enabled)
             Assert.Equal("ATIVO", FMDI.stBar.Panels(3).Text)
+            FMDI.mnuArqOpc_003.PerformClick()
+            FMDI.Timer1.Enabled = True
+            limite = Now.AddSeconds(5)
+            Do While Valor(Auditoria & "'Módulo desbloqueado'") = 1 AndAlso Now < limite
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+            FMDI.Timer1.Enabled = False
+            Assert.Equal({False, True, "BLOQUEADO"}, {FMDI.mnuRotAnuais.Enabled, FMDI.mnuArqOpc(3).Enabled, FMDI.stBar.Panels(3).Text})
         Finally
             FMDI.Timer1.Enabled = False
+            If FMDI.mnuArqOpc(3).Tag = "B" Then FMDI.mnuArqOpc_003.PerformClick()
             I_RestricaoHorario = 0
             Executa("DELETE FROM SIS_USUARIO WHERE Codigo = 'OPER'", "DELETE FROM SIS_USUARIO_RECURSO WHERE CodUsuario = 'OPER'",
                     "DELETE FROM SIS_PERFIL WHERE Codigo = 'NOITE'", "DELETE FROM SIS_USUARIO_PERFIL WHERE CodUsuario = 'OPER'",
