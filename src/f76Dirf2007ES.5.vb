@@ -1090,14 +1090,8 @@ H:
 
         ' catalogando os registros do arquivo 1
         vnSequencial8 = 0
-        ' In global mode the records of all companies are catalogued under company "000", so the
-        ' set is read from there.
-        If chkGlobal.Value = VBLibrary.VBRUN.CheckBoxConstants.vbChecked Then
-            'step 1 (todas empresas, grava tudo na empresa 000)
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        ' Each pass, in global mode too, reads only the records of the company being processed.
+        oDrf.CodEmpresa = sCodEmp
         oDrf.TotalSet = True 'com estatisticas abertas
         vnSequencial8 = oDrf.CalcNroRegs()
         ' A company with no DIRF records shows a message and skips generation. In global mode the
@@ -1238,7 +1232,7 @@ H:
 ' list runs out. A single company falls through and writes the type 9 record once.
 FIMARQ:
         If chkGlobal.Value = VBLibrary.VBRUN.CheckBoxConstants.vbChecked Then
-            GoTo PROXEMP 'step 1 (todas empresas, grava tudo na empresa 000)
+            GoTo PROXEMP
         End If
 GERAFIM:
         msgRet = fGeraReg9()
