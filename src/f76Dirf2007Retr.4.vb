@@ -1309,12 +1309,8 @@ FimBenefExt:
 
         vNumTrab = 0
 
-        If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
-            ' In global mode the work records are read under company code "000".
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        ' Each pass, in global mode too, reads only the work records of the company being processed.
+        oDrf.CodEmpresa = sCodEmp
 
         oDrf.TotalSet = True
 
