@@ -1213,13 +1213,8 @@ L71:
         vr_Tp2_Tot = 0
 
         qtd_linha = 0
-        ' In global mode the stored DIRF set is read with company code "000" instead of the
-        ' current company.
-        If chkGlobal.Value = CheckBoxConstants.vbChecked Then
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        ' Each pass, in global mode too, reads only the stored DIRF set of the current company.
+        oDrf.CodEmpresa = sCodEmp
         oDrf.TotalSet = True
         qtd_linha = oDrf.CalcNroRegs()
         ' With nothing stored for this run, message 289 is shown and the company is skipped.
