@@ -1155,13 +1155,8 @@ Err_ProxEmp:
         Next ind
         vr_Tp2_Tot = 0
         NumReg = 0
-        If chkGlobal.Value = CheckBoxConstants.vbChecked Then
-            ' In global mode, rows are read under company "000" rather than under each company
-            ' code.
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        ' Each pass, in global mode too, reads only the rows of the company being processed.
+        oDrf.CodEmpresa = sCodEmp
         oDrf.TotalSet = True
         NumReg = oDrf.CalcNroRegs()
         ' When oDrf has no rows, message 289 is shown and the whole writing section, the
