@@ -1261,13 +1261,8 @@ S9:
 		vr_Tp2_Tot = 0
 		' Gera Set
 		nTotRegs = 0
-		' Global mode reads DIRF rows under company "000"; single mode reads them under the
-		' current company.
-		If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
-			oDrf.CodEmpresa = "000"
-		Else
-			oDrf.CodEmpresa = sCodEmp
-		End If
+		' Each pass, in global mode too, reads only the DIRF rows of the current company.
+		oDrf.CodEmpresa = sCodEmp
 		oDrf.TotalSet = True
 		nTotRegs = oDrf.CalcNroRegs()
 
