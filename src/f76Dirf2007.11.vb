@@ -358,7 +358,7 @@ PROXFASEEXT:
         End If
         sZeraDirf(False)
         vr_Tp2_Tot = 0
-        oDrf.CodEmpresa = If(chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked, "000", sCodEmp)
+        oDrf.CodEmpresa = sCodEmp
         oDrf.TotalSet = True
         vnQtdLin = oDrf.CalcNroRegs()
         If vnQtdLin = 0 Then
