@@ -1440,6 +1440,10 @@ L13:
                 ' at L14.
                 If vrRegDisq > 1900 Then
                     RetCodigo = fGeraRegFimDirf()
+                    If RetCodigo = -1 Then
+                        Call CR_sResetProgresso()
+                        GoTo L22
+                    End If
                     reg.Push(2)
                     GoTo L27
                 End If
