@@ -1368,6 +1368,10 @@ S11:
 					' next file once vrRegDisq passes 1900.
 					If vrRegDisq > 1900 Then
 						i_ej = fGeraRegFimDirf()
+						If i_ej = -1 Then
+							CR_sResetProgresso()
+							GoTo L13
+						End If
 						TrocaDisq(vExiste, NErr, vNReg, vNArq, vsNomeArq)
 						If vNReg = -1 Then
 							GoTo L11
