@@ -473,8 +473,7 @@ Trata_Saida:
         Exit Function
 Trata_Erro:
         '----------------------------------------------------
-        k = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
-        Select Case k
+        Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
             Case 4 : Resume
             Case 5 : Resume Next
         End Select
