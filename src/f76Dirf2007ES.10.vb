@@ -548,8 +548,7 @@ Saida:
         Exit Function
 
 MsgTrataErro:
-        X = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
-        Select Case X
+        Select Case CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
             Case 4
                 Resume
             Case 5
