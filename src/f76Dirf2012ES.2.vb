@@ -296,7 +296,7 @@ TrataErro:
                         'Obs - O haxfil não é utilizado no programa, sendo assim não é alterado. A referencia mais antiga do parâmetro 39 é a empresa.
                         sNomeFil = oModObj.CR_fGetNomeFilial(CInt(RsParFilial.Fields("parFilNroFilial").Value))
 						If Trim(sNomeFil) = "" Then
-                            MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RsParFilial.Fields("parFilCodEmpresa").Value & "'-" & RsParFilial.Fields("parFilCodEmpresa").Value & ")")
+                            MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RsParFilial.Fields("parFilCodEmpresa").Value & "'-" & RsParFilial.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = True
 							GoTo MontaProcUnif_Exit
 						End If
@@ -311,12 +311,12 @@ TrataErro:
 						' error handler.
 						tbFilUni(j) = RsParFilial.Fields("parFilConteudoParam").Value
 					Else 'Caso exista Parametro porém não tenha valor imputado.
-                        MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RsParFilial.Fields("parFilCodEmpresa").Value & "'-" & RsParFilial.Fields("parFilCodEmpresa").Value & ")")
+                        MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RsParFilial.Fields("parFilCodEmpresa").Value & "'-" & RsParFilial.Fields("parFilNroFilial").Value & ")")
 						fMontaProcUnif = True
 						GoTo MontaProcUnif_Exit
 					End If
 				Else 'Caso exista Parametro porém não tenha valor imputado.
-                    MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RsParFilial.Fields("parFilCodEmpresa").Value & "'-" & RsParFilial.Fields("parFilCodEmpresa").Value & ")")
+                    MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RsParFilial.Fields("parFilCodEmpresa").Value & "'-" & RsParFilial.Fields("parFilNroFilial").Value & ")")
 					fMontaProcUnif = True
 					GoTo MontaProcUnif_Exit
 				End If
