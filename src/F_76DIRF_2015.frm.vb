@@ -1865,7 +1865,7 @@ L20:
             Else
                 Report1.SelectionFormula = "{DIRF_OCORR.dfoCodEmpresa} = '" & sCodEmp & "'"
             End If
-            Report1.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
             Report1.ReportFileName = CR_f76MontaNomeExterno("rrocdf", False, 0)
             If Report1.Action(1) = False Then
                 RetCodigo = oErr.CR_ExibeErros(Report1.CodErro, Report1.MsgErro, 16, "Impressão", 0)
