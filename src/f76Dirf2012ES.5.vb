@@ -1696,7 +1696,7 @@ L11:
 			Else
 				Report1.SelectionFormula = "{DIRF_OCORR.dfoCodEmpresa} = '" & sCodEmp & "'"
 			End If
-			Report1.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+			Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
 			Report1.ReportFileName = CR_f76MontaNomeExterno("rrocdf", False, 0)
 			If Not Report1.Action(1) Then
 				' Tratamento de erro
