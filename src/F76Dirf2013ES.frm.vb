@@ -908,9 +908,9 @@ Gera_Pagto_Autonomo_Unica_Fonte:
                     End If
                     iMesBE = dsetdet.Fields("bedMesRef").Value
                 End If
-                ' Vlr is cleared on a month change so that one month's tax is not copied into
-                ' column 4 of the next month.
-                If dsetdet.Fields("bedMesRef").Value <> mes Then Vlr = 0
+                ' Vlr and vrMonetar are cleared on a month change so that one month's values are
+                ' not copied into column 4 or 34 of the next month.
+                If dsetdet.Fields("bedMesRef").Value <> mes Then Vlr = 0 : vrMonetar = 0
                 ind = dsetdet.Fields("bedMesRef").Value
                 mes = ind
                 dirfVal = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
