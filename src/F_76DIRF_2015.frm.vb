@@ -1906,10 +1906,12 @@ L24:
             ' is open.
             If Err.Number = 71 Then
                 MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração DIRF")
+                If N_Arq = -1 Then FileClose6(ArqMagto)
                 Resume L2
             End If
             If Err.Number = 76 Then
                 MsgBox6("Caminho inexistente!", MsgBoxStyle.Critical, "Geração DIRF")
+                If N_Arq = -1 Then FileClose6(ArqMagto)
                 Resume L2
             End If
         End If
