@@ -1643,12 +1643,13 @@ ErrorHandler:
                 VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração DIRF")
                 ' On the first file (iCont = 1), a drive that is not ready (71) or a missing
                 ' path (76) resumes at label 2. The Save As dialog is then shown again so
-                ' another path can be chosen. Sucesso is set back to 0 there, so no handle is
-                ' closed that was never opened.
+                ' another path can be chosen. A file already open is closed first.
+                If Sucesso = True Then VB6FileMethods.FileClose6(ArqMagto)
                 Resume 2
             End If
             If Err.Number = 76 Then
                 VB6Methods.MsgBox6("Caminho inexistente!", MsgBoxStyle.Critical, "Geração DIRF")
+                If Sucesso = True Then VB6FileMethods.FileClose6(ArqMagto)
                 Resume 2
             End If
 Erro:
