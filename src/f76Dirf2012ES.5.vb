@@ -1737,10 +1737,12 @@ L15:		' Erros...
 				If Err.Number = 71 Then
 					' "Não preparado
 					VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração DIRF")
+					If vExiste = -1 Then VB6FileMethods.FileClose6(ArqMagto)
 					Resume L2
 				End If
 				If Err.Number = 76 Then
 					VB6Methods.MsgBox6("Caminho inexistente!", MsgBoxStyle.Critical, "Geração DIRF")
+					If vExiste = -1 Then VB6FileMethods.FileClose6(ArqMagto)
 					Resume L2
 				End If
 			End If
