@@ -1553,9 +1553,11 @@ ErroGera:
         Else
             If Err.Number = 71 Then
                 VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração DIRF")
+                If vArq = -1 Then VB6FileMethods.FileClose6(ArqMagto)
                 Resume Inicio
             ElseIf Err.Number = 76 Then
                 VB6Methods.MsgBox6("Caminho inexistente!", MsgBoxStyle.Critical, "Geração DIRF")
+                If vArq = -1 Then VB6FileMethods.FileClose6(ArqMagto)
                 Resume Inicio
             End If
         End If
