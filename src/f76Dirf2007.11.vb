@@ -454,6 +454,7 @@ TratErro:
         If Err.Number = 71 Or Err.Number = 76 Then
             MsgBox6(If(Err.Number = 71, "Unidade não preparada!", "Caminho inexistente!"), MsgBoxStyle.Critical, "Geração DIRF")
             If y1 > 1 Then Resume FIMTRAT
+            If JaAcessou = -1 Then FileClose6(ArqMagto)
             Resume INICIO
         End If
         Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF")
