@@ -543,7 +543,7 @@ sai_fGrvDirfCol:
 err_fGrvDirfCol:
         ' The reported identifier and registration belong to the group being written, not
         ' necessarily to the current record.
-        CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
+        CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
         fGrvDirfCol = -1
         Resume sai_fGrvDirfCol
         
