@@ -274,7 +274,7 @@ GravaVt:
 Trata_Saida:
         Exit Function
 Trata_Erro:
-        w = oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
+        w = oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
         ' 4 retries the failing statement, 5 skips it, and any other answer returns -1.
         Select Case w
             Case 4 : Resume
