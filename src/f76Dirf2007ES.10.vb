@@ -354,7 +354,7 @@ errotrata:
         '*****************************************************************************
 
 
-        iCodErro = oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
+        iCodErro = oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
         ' Result 4 retries the failing statement, 5 continues after it; anything else returns -1.
         Select Case iCodErro
             Case 4
