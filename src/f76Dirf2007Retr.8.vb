@@ -581,7 +581,7 @@ GrvDirfColContinua:
 GrvDirfColRet:
         Exit Function
 GrvDirfColAbend:
-        CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
+        CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
         fGrvDirfCol = -1
         Resume GrvDirfColRet
     End Function
