@@ -310,7 +310,7 @@ Trata_Erro:
 
         ' Handler result 4 retries the failing statement and 5 skips it. Anything else returns -1
         ' through LabelSaiGrv.
-        Select Case CR77Lib.oErr.CR_TrataErros(Err().Number, Err().Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
+        Select Case CR77Lib.oErr.CR_TrataErros(Err().Number, Err().Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
             Case 4
                 Resume
             Case 5
