@@ -509,7 +509,7 @@ L1:
 		Exit Function
 		
 L2: 
-		CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & CStr(matrExtAnt))
+		CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & CStr(matrExtAnt))
 		
 		fGrvDirfCol = -1
 		Resume L1
