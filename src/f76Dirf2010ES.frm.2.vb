@@ -439,7 +439,7 @@ FimGrvDirfExt:
 TrataErro:
         ' A handler result of 4 retries the failing line and 5 carries on with the next one. Any
         ' other result returns -1.
-        Select Case oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
+        Select Case oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
             Case 4 : Resume
             Case 5 : Resume Next
         End Select
