@@ -352,7 +352,7 @@ Ultima_Instrucao:
 
 Trata_Erro: 
 
-		l_Registro = CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & CStr(matrExtAnt))
+		l_Registro = CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & CStr(matrExtAnt))
 		' A result of 4 retries the failing line and 5 continues after it. Any other value returns
 		' -1.
 		Select Case l_Registro
