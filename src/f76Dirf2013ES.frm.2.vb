@@ -407,7 +407,7 @@ Sair:
 Trata_Erro: 
 		' A handler answer of 4 retries the failing line and 5 skips it. Any other answer ends
 		' with -1.
-		iResp = CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
+		iResp = CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
 		Select Case iResp
 			Case 4
 				Resume
