@@ -1177,6 +1177,7 @@ Err_ProxEmp:
                     filial_ant = oDrf.NroFilial
                     cdret_ant = oDrf.CodRetencao
                     cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+                    If Trim(cgcDecl) = "-1" Then GoTo Rotina_Erro
                     filialCGCCompleto = cgcDecl
                     Retorno = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
                     If Retorno = -1 Then
@@ -1222,6 +1223,7 @@ Err_ProxEmp:
                         filial_ant = oDrf.NroFilial
                         cdret_ant = oDrf.CodRetencao
                         cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+                        If Trim(cgcDecl) = "-1" Then GoTo Rotina_Erro
                         filialCGCCompleto = cgcDecl
                         Retorno = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
                         If Retorno = -1 Then
