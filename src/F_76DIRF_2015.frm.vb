@@ -1354,6 +1354,7 @@ L12:
                 filial_ant = oDrf.NroFilial
                 cdret_ant = oDrf.CodRetencao
                 cgcDecl = fPesqCgcCompl(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+                If Trim(cgcDecl) = "-1" Then GoTo L22
                 filialCGCCompleto = cgcDecl
                 RetCodigo = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
                 If RetCodigo = -1 Then
@@ -1398,6 +1399,7 @@ L9:
                 filial_ant = oDrf.NroFilial
                 cdret_ant = oDrf.CodRetencao
                 cgcDecl = fPesqCgcCompl(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+                If Trim(cgcDecl) = "-1" Then GoTo L22
                 filialCGCCompleto = cgcDecl
                 RetCodigo = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
                 If RetCodigo = -1 Then
