@@ -1240,6 +1240,7 @@ L80:
             filial_ant = oDrf.NroFilial
             cdret_ant = oDrf.CodRetencao
             cgcDecl = fPesqCgcCompl(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+            If Trim(cgcDecl) = "-1" Then GoTo sai
             filialCGCCompleto = cgcDecl
             sMsg1 = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
             If sMsg1 = -1 Then
@@ -1295,6 +1296,7 @@ L83:
         filial_ant = oDrf.NroFilial
         cdret_ant = oDrf.CodRetencao
         cgcDecl = fPesqCgcCompl(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+        If Trim(cgcDecl) = "-1" Then GoTo sai
         filialCGCCompleto = cgcDecl
         sMsg1 = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
         If sMsg1 = -1 Then
