@@ -1340,6 +1340,7 @@ FimBenefExt:
                 filial_ant = oDrf.NroFilial
                 cdret_ant = oDrf.CodRetencao
                 cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+                If Trim(cgcDecl) = "-1" Then GoTo ErrorLoad
                 filialCGCCompleto = cgcDecl
                 vRet = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
                 If vRet = -1 Then
@@ -1395,6 +1396,7 @@ InicioQueb:
                 filial_ant = oDrf.NroFilial
                 cdret_ant = oDrf.CodRetencao
                 cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+                If Trim(cgcDecl) = "-1" Then GoTo ErrorLoad
                 filialCGCCompleto = cgcDecl
                 vRet = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
                 If vRet = -1 Then
