@@ -395,6 +395,7 @@ NOVAFIL:
         filial_ant = oDrf.NroFilial
         cdret_ant = oDrf.CodRetencao
         cgcDecl = fPesqCgcCompl(oDrf.NroFilial)
+        If Trim(cgcDecl) = "-1" Then GoTo FIMTRAT
         filialCGCCompleto = cgcDecl
         If fPesqFil(oDrf.NroFilial) = -1 OrElse fGeraReg1() = -1 Then GoTo FIMTRAT
 REG2:
