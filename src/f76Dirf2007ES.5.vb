@@ -1117,6 +1117,7 @@ H:
             filial_ant = oDrf.NroFilial
             cdret_ant = oDrf.CodRetencao
             cgcDecl = fPesqCgcCompl(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+            If Trim(cgcDecl) = "-1" Then GoTo FIMTRAT
             filialCGCCompleto = cgcDecl
             msgRet = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
             If msgRet = -1 Then
@@ -1177,6 +1178,7 @@ H:
         filial_ant = oDrf.NroFilial
         cdret_ant = oDrf.CodRetencao
         cgcDecl = fPesqCgcCompl(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+        If Trim(cgcDecl) = "-1" Then GoTo FIMTRAT
         filialCGCCompleto = cgcDecl
         msgRet = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
         If msgRet = -1 Then
