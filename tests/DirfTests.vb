@@ -353,4 +353,19 @@ Public Class DirfTests
         Assert.Contains("Fórmula 2: DtEmissao= '28/02/2024'", r)
     End Sub
 
+    ' A company name with an apostrophe reaches the mirror's NomEmpr formula with the quote doubled.
+    <Fact>
+    Public Sub EspelhoComApostrofoNoNomeDaEmpresa()
+        Dim f = Abre()
+        Dim e = RotAnu.My.MyProject.Forms.f76DirfEspImp
+        f.cmdRelEsp.PerformClick()
+        HSIS.NomeEmpresa = "D'AVILA LTDA"
+        Try
+            Clica(e.CRTBAR1, "IMPRIME")
+        Finally
+            HSIS.NomeEmpresa = "EMPRESA DE TESTE"
+        End Try
+        Assert.Contains("Fórmula 0: NomEmpr= 'D''AVILA LTDA'", Relatorio("rresdf"))
+    End Sub
+
 End Class
