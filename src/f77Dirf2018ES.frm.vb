@@ -324,7 +324,9 @@ Partial Class f76Dirf2018ES
             End If
 
             ' Only a nature of 1 to 4 selects the record code for the private-pension line. The
-            ' prefix follows the same RT/ES rule as the other taxable blocks.
+            ' prefix follows the same RT/ES rule as the other taxable blocks. Any other nature has
+            ' no record code, so it raises the error a malformed expression raises.
+            If Val(vNaturezaRecebimento) <> 1 And Val(vNaturezaRecebimento) <> 2 And Val(vNaturezaRecebimento) <> 3 And Val(vNaturezaRecebimento) <> 4 Then Err.Raise(5)
             If (Val(vNaturezaRecebimento) = 1) Then
                 RegDirf02Tx = If(chkExigSusp.Value = 0, "RTPP", "ESPP")
             ElseIf (Val(vNaturezaRecebimento) = 2) Then
