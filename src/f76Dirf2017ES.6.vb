@@ -1432,6 +1432,10 @@ Segue:
                 If vrRegDisq > 1900 Then
 
                     LFim_Eq = fGeraRegFimDirf()
+                    If LFim_Eq = -1 Then
+                        CR77Lib.CR_sResetProgresso()
+                        GoTo LbFim
+                    End If
                     stkPilha.Push(2)
                 Else
                     GoTo LeoProxDecl
