@@ -1696,7 +1696,7 @@ L9:
                                         End If
                                     Next baa
                                     If Not aux_flag Then
-                                        aux_conta = aux_conta + 1
+                                        aux_conta = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                         ReDim Preserve vtRegBenef(aux_conta)
                                     End If
                                 End If
@@ -1733,7 +1733,7 @@ L9:
                                         End If
                                     Next baa
                                     If Not aux_flag Then
-                                        aux_conta = aux_conta + 1
+                                        aux_conta = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                         ReDim Preserve vtRegBenef(aux_conta)
                                     End If
                                 End If
@@ -1779,7 +1779,7 @@ L9:
                                     End If
                                 Next baa
                                 If Not aux_flag Then
-                                    aux_conta = aux_conta + 1
+                                    aux_conta = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                     ReDim Preserve vtRegBenef(aux_conta)
                                 End If
                             End If
