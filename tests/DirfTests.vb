@@ -368,4 +368,23 @@ Public Class DirfTests
         Assert.Contains("Fórmula 0: NomEmpr= 'D''AVILA LTDA'", Relatorio("rresdf"))
     End Sub
 
+    ' A dependant already listed who comes back under another provider code of the same operator keeps
+    ' its entry, and the dependants listed after it keep theirs.
+    <Fact>
+    Public Sub PlanoDeSaudeDependenteRepetidoEmOutroPrestadorDaOperadora()
+        Sessao.Executa("INSERT INTO PRESTADOR_BENEFICIO VALUES ('33444555000166', 'P1', '" & Emp & "', 'SAUDE LTDA', '123456'), ('33444555000166', 'P2', '" & Emp & "', 'SAUDE LTDA', '123456')",
+            "INSERT INTO DEPENDENTE VALUES (90201, 0, 2, 'DF', 0, '', 'CAIO', '2012-01-01'), (90201, 0, 3, 'DF', 0, '', 'DUDA', '2016-01-01')",
+            "INSERT INTO FICHAFINANC_DETALHE_BENEF (finCodFornecedor, finBenefCPFTitular, finBenefCPF, finBenefDataNascimento, finCodPessoa, finNroDependente, finValorMonetario, finVlrCoparticipacao, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finDataPagto, finCodigoRubrica) VALUES " &
+                "('P1', '52998224725', '52998224725', '1980-01-01', 90201, 0, 200, 0, 202301, '01', 'DF01', '2023-01-01', 1, '2023-01-31', 9), " &
+                "('P1', '52998224725', '', '2012-01-01', 90201, 2, 60, 0, 202301, '01', 'DF01', '2023-01-01', 1, '2023-01-31', 9), " &
+                "('P1', '52998224725', '', '2015-05-10', 90201, 1, 100, 0, 202301, '01', 'DF01', '2023-01-01', 1, '2023-01-31', 9), " &
+                "('P2', '52998224725', '', '2012-01-01', 90201, 2, 40, 0, 202301, '01', 'DF01', '2023-01-01', 1, '2023-01-31', 9), " &
+                "('P2', '52998224725', '', '2016-01-01', 90201, 3, 30, 0, 202301, '01', 'DF01', '2023-01-01', 1, '2023-01-31', 9)")
+        Dim f = Abre()
+        f.chkIdPlanoPrivAssistSaude.Value = 1
+        Dim l = Gera(f)
+        Assert.Equal({"TPSE|52998224725|ANA|20000|", "DTPSE||20120101|CAIO|03|10000|", "DTPSE||20150510|BIA|03|10000|",
+                      "DTPSE||20160101|DUDA|03|3000|", "FIMDirf|"}, l.Skip(l.Length - 5))
+    End Sub
+
 End Class
