@@ -1885,7 +1885,7 @@ L12:
                     Report1.SelectionFormula = "{DIRF_OCORR.dfoCodEmpresa} = '" & sCodEmp & "'"
                 End If
 
-                Report1.SetFormula("NomEmpr= '" & CR77LibLogin.HSIS.NomeEmpresa & "'", 1)
+                Report1.SetFormula("NomEmpr= '" & Replace(CR77LibLogin.HSIS.NomeEmpresa, "'", "''") & "'", 1)
 
                 Report1.ReportFileName = CR77Lib.CR_f76MontaNomeExterno("rrocdf", False, 0)
                 If Not Report1.Action(1) Then
