@@ -81,6 +81,7 @@ Partial Friend Class f76Dirf2018ES
         ' order.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
+        R1.Close()
         R1 = HSIS.BDConexao.Execute(Sql, , 0)
 
         Do While Not R1.EOF
@@ -92,6 +93,7 @@ Partial Friend Class f76Dirf2018ES
             ' Case below reads them.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 
+            If Not rr Is Nothing AndAlso rr.State <> ADODB.ObjectStateEnum.adStateClosed Then rr.Close()
             rr = HSIS.BDConexao.Execute(Sql, , 0)
 
             ' A branch with no rows for 14 or 15 fails only when the option needing that value is
@@ -178,6 +180,8 @@ Partial Friend Class f76Dirf2018ES
 ' Both the normal and the error path release the recordset references here.
 SaiDaSub:
         ' DB Rec Closes
+        If Not R1 Is Nothing AndAlso R1.State <> ADODB.ObjectStateEnum.adStateClosed Then R1.Close()
+        If Not rr Is Nothing AndAlso rr.State <> ADODB.ObjectStateEnum.adStateClosed Then rr.Close()
         R1 = Nothing
         rr = Nothing
         Exit Function
