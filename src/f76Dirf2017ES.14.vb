@@ -118,6 +118,8 @@ NovoCodEmp:
                 ' tried.
                 For iDestino = iDestino + 1 To VB6ArrayMethods.UBound6(tbEmpUnif, 1)
                     sCodEmpAux = tbEmpUnif(iDestino)
+                    rds.Close()
+                    rds = Nothing
                     GoTo NovoCodEmp
                 Next iDestino
                 MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sCodEmpAux & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
@@ -212,6 +214,8 @@ NovoCodEmp:
                 ' only after the last company also has no such branch.
                 For iDestino = iDestino + 1 To VB6ArrayMethods.UBound6(tbEmpUnif, 1)
                     sCodEmpAux = tbEmpUnif(iDestino)
+                    rds.Close()
+                    rds = Nothing
                     GoTo NovoCodEmp
                 Next iDestino
                 MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sCodEmpAux & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
