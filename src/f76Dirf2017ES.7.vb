@@ -12,8 +12,8 @@ Partial Friend Class f76Dirf2017ES : Inherits VBLibrary.VB6Form
 #End Region
 
     ''' <summary>
-    ''' Returns True when no reimbursement rows match. Records are written per provider for one
-    ''' beneficiary of one plan operator and holder.
+    ''' Returns True when no reimbursement rows match or every record is written. Records are written
+    ''' per provider for one beneficiary of one plan operator and holder.
     ''' </summary>
     Private Function fBuscaReembolsos(ByVal pTpBenef As Int16, ByVal pCnpjOper As String, ByVal pCpfTitular As String, ByVal pCPFBenef As String, ByVal pNomeBenef As String, ByVal pDataNasc As String) As Boolean
 
@@ -230,6 +230,7 @@ TrataPx:
 
             End If
 
+            fBuscaReembolsos = True
         End If
 
 TrataFim:
