@@ -301,6 +301,7 @@ Partial Friend Class f76Dirf2017ES
 			For codMes = 1 To 7 Step 1
 				vtDirfGlo(14, codMes) = vtDirfGlo(14, codMes) + vtDirfGlo(codInd, codMes)
 			Next codMes
+			vtDirfGlo(14, 11) = vtDirfGlo(14, 11) + vtDirfGlo(codInd, 11)
 			vtDirfGlo(14, 21) = vtDirfGlo(14, 21) + vtDirfGlo(codInd, 21)
 			vtDirfGlo(14, 22) = vtDirfGlo(14, 22) + vtDirfGlo(codInd, 22)
 			vtDirfGlo(14, 23) = vtDirfGlo(14, 23) + vtDirfGlo(codInd, 23)
