@@ -387,4 +387,17 @@ Public Class DirfTests
                       "DTPSE||20160101|DUDA|03|3000|", "FIMDirf|"}, l.Skip(l.Length - 5))
     End Sub
 
+    ' A private-pension nature other than 1 to 4 (grouping 207) has no record code: the generation stops
+    ' with the error naming the beneficiary instead of writing a malformed line.
+    <Fact>
+    Public Sub PrevidenciaPrivadaDeNaturezaSemCodigoParaAGeracao()
+        Sessao.Executa("INSERT INTO GRUPAMENTO VALUES ('" & Emp & "', 7, 207, '207', 'PREVIDENCIA PRIVADA', '5#045#PLANO X')",
+            "INSERT INTO GRUPAMENTO_RUBRICA VALUES (207, 1, 1, '" & Emp & "', 7, 7)",
+            "INSERT INTO FICHAFINANC_DETALHE VALUES (100, 90201, 202301, '01', 'DF01', '2023-01-01', 1, 7, 0)")
+        d.Resposta = DialogResult.Abort
+        Dim l = Gera(Abre())
+        Assert.DoesNotContain(l, Function(x) x.StartsWith("INFPC|045|PLANO X||"))
+        Assert.StartsWith("Geração DIRF - Reg2 -11222333000181 Matr.: 201: Erro nº 5", d.Vistas.Single())
+    End Sub
+
 End Class
