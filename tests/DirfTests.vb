@@ -400,4 +400,15 @@ Public Class DirfTests
         Assert.StartsWith("Geração DIRF - Reg2 -11222333000181 Matr.: 201: Erro nº 5", d.Vistas.Single())
     End Sub
 
+    ' In unified processing a branch whose parameter 39 is empty is named by its company and number.
+    <Fact>
+    Public Sub ProcessamentoUnificadoNomeiaAFilialSemParametro39()
+        Sessao.Executa("INSERT INTO PARAMETRO_EMPRESA VALUES ('" & Emp & "', 30, '" & Emp & "')",
+            "INSERT INTO PARAMETRO_FILIAL VALUES ('" & Emp & "', 1, 39, '')")
+        Dim f = Abre()
+        f.chkProcUnif.Value = 1
+        Gera(f)
+        Assert.Equal("Crítica ('901'-1): Parâmentro de Filial 39 inexistente!", d.Vistas.Single())
+    End Sub
+
 End Class
