@@ -48,7 +48,7 @@ Partial Friend Class f76Dirf2016RRA
     End If
 
     '01 Rendimentos Tributáveis, Contribuição Previdenciária Oficial e Contribuição a Entidades de Previdência Complementar, pagas com recursos do trabalhador:
-    If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Then
+    If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Or oDrf.ParcIsentaAposent14 <> 0 Or oDrf.DiariasAjudaCusto14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Or oDrf.AbonoPecuniario14 <> 0 Or oDrf.PensaoAposRefor14 <> 0 Or oDrf.VoluntarioFifa14 <> 0 Or oDrf.MedicoResidente14 <> 0 Or oDrf.LucrosDividPagos1996 <> 0 Or oDrf.VlrPagTitualSocioEPP <> 0 Or oDrf.OutrRendIsentos14 <> 0 Then
       'Regiso 02 - Beneficiário - BPFDEC
       If oDrf.TipoPessoa = 1 Then
         ' A person's name is cut to 60 characters and the line ends with an extra empty field
@@ -59,9 +59,8 @@ Partial Friend Class f76Dirf2016RRA
         RegDirf02Tx = "BPJDEC|" & oDrf.Identificacao & "|" & Strings.Left(fElimEsp(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NomeBenef)), 150) & "|"
       End If
 
-      ' This header goes out once, before any value record, and only when one of the six values
-      ' tested above is not 0. The exempt-income values tested further down do not take part in
-      ' this test.
+      ' This header goes out once, before any value record, and only when one of the values
+      ' tested above is not 0, so it comes before every other line written for the beneficiary.
       nRet = fGravaDirf(RegDirf02Tx)
       ' Only -1 stops the run. It is passed straight back to the caller, and nothing written
       ' earlier for this beneficiary is undone here. Any other return from fGravaDirf lets the
