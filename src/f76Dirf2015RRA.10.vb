@@ -458,7 +458,7 @@ GravDirfGlob:
 				vtDirfGlo(iCont, 39) = 0
 				vtDirfGlo(iCont, 40) = 0
 				For iErro = 41 To 120
-					vtDirf(iCont, iErro) = 0
+					vtDirfGlo(iCont, iErro) = 0
 				Next iErro
 			Next iCont
 		End If
