@@ -325,7 +325,7 @@ Partial Friend Class f76Dirf2016RRA
 
 ImprimeReg:
 
-        ' With suspension checked, rows 1 to 13 of columns 1 to 7 and 21 to 40 are cleared before
+        ' With suspension checked, rows 1 to 13 of columns 1 to 7 and 21 to 260 are cleared before
         ' writing. Row 14 totals and columns 11, 14 and 16 are kept.
         If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbChecked Then
             For i = 1 To 13
@@ -357,7 +357,7 @@ ImprimeReg:
                 vtDirfGlo(i, 39) = 0
                 vtDirfGlo(i, 40) = 0
                 For j = 41 To 260
-                    vtDirf(i, j) = 0
+                    vtDirfGlo(i, j) = 0
                 Next
             Next i
         End If
