@@ -1147,7 +1147,7 @@ Partial Class f76Dirf2015RRA
 
                 ' Month counts follow the opposite priority to the dependent deductions above. The
                 ' stored count wins when it is not zero, and the computed count is used only
-                ' otherwise. Counts are never summed, and there is no QTMESES14.
+                ' otherwise. Counts are never summed.
                 oDirfRRA.QTMESES01 = IIf(vtDirfAux(1, 50 + iIndex) <> 0, vtDirfAux(1, 50 + iIndex), vtDirfGlo(1, 50 + iIndex))
                 oDirfRRA.QTMESES02 = IIf(vtDirfAux(2, 50 + iIndex) <> 0, vtDirfAux(2, 50 + iIndex), vtDirfGlo(2, 50 + iIndex))
                 oDirfRRA.QTMESES03 = IIf(vtDirfAux(3, 50 + iIndex) <> 0, vtDirfAux(3, 50 + iIndex), vtDirfGlo(3, 50 + iIndex))
@@ -1161,6 +1161,7 @@ Partial Class f76Dirf2015RRA
                 oDirfRRA.QTMESES11 = IIf(vtDirfAux(11, 50 + iIndex) <> 0, vtDirfAux(11, 50 + iIndex), vtDirfGlo(11, 50 + iIndex))
                 oDirfRRA.QTMESES12 = IIf(vtDirfAux(12, 50 + iIndex) <> 0, vtDirfAux(12, 50 + iIndex), vtDirfGlo(12, 50 + iIndex))
                 oDirfRRA.QTMESES13 = IIf(vtDirfAux(13, 50 + iIndex) <> 0, vtDirfAux(13, 50 + iIndex), vtDirfGlo(13, 50 + iIndex))
+                oDirfRRA.QTMESES14 = IIf(vtDirfAux(14, 50 + iIndex) <> 0, vtDirfAux(14, 50 + iIndex), vtDirfGlo(14, 50 + iIndex))
 
                 ' The RRA amounts in the 60 to 110 blocks are summed as stored plus computed for
                 ' all 14 rows, including row 14, which is not recomputed from the months.
