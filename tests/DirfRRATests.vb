@@ -50,7 +50,8 @@ Public Class DirfRRATests
     Private Sub Limpa()
         Sessao.Executa(
             "UPDATE EMPRESA SET empTipoEmpresa = NULL WHERE empCodEmpresa = '901'",
-            "UPDATE FILIAL SET filTelefone = NULL WHERE filCodEmpresa = '901'",
+            "UPDATE FILIAL SET filTelefone = NULL, filCPFNumero = NULL, filEndRua = NULL, filEndNumero = NULL, filEndComplem = NULL, filEndBairro = NULL, " &
+            "filEndCEP = NULL, filEndCidade = NULL, filEndEstado = NULL WHERE filCodEmpresa = '901'",
             "DELETE FROM MASCARA_EDICAO WHERE masNroCampo IN (4, 6)",
             "DELETE FROM CDRETIR WHERE cadCodDetAssunto IN ('0561', '1889')",
             "DELETE FROM GRUPO WHERE grpCodEmpresa = '901'",
@@ -201,6 +202,39 @@ Public Class DirfRRATests
         Dim linhas = File.ReadAllLines(Arq)
         Assert.Equal("DECPJ|11222333000181|EMPRESA DE TESTE|0|11144477735|N|N|N|N|N|N|N|S|20180315|", linhas(2))
         Assert.Contains("RRA|1|00012345620175020001|1|12345678000195|ADVOGADOS ASSOCIADOS|150000|", linhas)
+    End Sub
+
+    ' An earlier year's form (nothing in the program opens it), filled and run as a user would.
+    Private Function GeraAnoAnterior(f As Object) As String()
+        Using d As New Dialogos
+            f.Show()
+            f.txeAnoRef.Focus()
+            f.txeAnoRef.Text = "2018"
+            f.txNomeResp.Focus()
+            f.txNomeResp.Text = "RESPONSAVEL"
+            f.txeCPF.Text = "11144477735"
+            f.txTel.Text = "11-55556666"
+            f.txVal.Text = "1903,98"
+            f.txValAnualMinimo.Text = "28559,70"
+            d.Arquivo = Arq
+            f.cmdGera.PerformClick()
+            f.Close()
+        End Using
+        Return File.ReadAllLines(Arq)
+    End Function
+
+    ' The 2015 and 2016 forms: ANA ISENTA's small payment stays out after MARIA's RRA; with only exempt
+    ' income she is declared, her exempt line after her own identification line.
+    <Theory, InlineData(2015), InlineData(2016)>
+    Public Sub AnoAnteriorIsentoDeclaradoEPequenoPagamentoFora(ano As Integer)
+        Sessao.Executa("UPDATE FILIAL SET filCPFNumero = '', filEndRua = 'RUA A', filEndNumero = '10', filEndComplem = '', filEndBairro = 'CENTRO', " &
+                       "filEndCEP = '01001000', filEndCidade = 'SAO PAULO', filEndEstado = 'SP' WHERE filCodEmpresa = '901'")
+        Dim linhas = GeraAnoAnterior(If(ano = 2015, CObj(New f76Dirf2015RRA), New f76Dirf2016RRA))
+        Assert.Contains("QTMESES||||||240|||||||", linhas)
+        Assert.DoesNotContain(linhas, Function(l) l.Contains("86288366757"))
+        Sessao.Executa("UPDATE FICHAFINANC_DETALHE SET finCodigoRubrica = 508, finValorMonetario = 30000.00 WHERE finCodPessoa = 9103")
+        linhas = GeraAnoAnterior(If(ano = 2015, CObj(New f76Dirf2015RRA), New f76Dirf2016RRA))
+        Assert.Equal("RIO|3000000|OUTROS ISENTOS|", linhas(Array.IndexOf(linhas, "BPFDEC|86288366757|ANA ISENTA||") + 1))
     End Sub
 
 End Class
