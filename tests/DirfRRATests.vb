@@ -62,7 +62,9 @@ Public Class DirfRRATests
             "DELETE FROM GRUPAMENTO_RUBRICA WHERE grrCodEmpresa = '901'",
             "DELETE FROM TIPO_PESSOA WHERE tppCodTipoPessoa = '01'",
             "DELETE FROM TIPOFOLHA WHERE tflCodEmpresa = '901'",
-            "DELETE FROM DEPENDENTE WHERE depCodPessoa = 9102",
+            "DELETE FROM DEPENDENTE WHERE depCodPessoa IN (9101, 9102)",
+            "DELETE FROM PRESTADOR_BENEFICIO WHERE prsCodEmpresa = '901'",
+            "DELETE FROM FICHAFINANC_DETALHE_BENEF WHERE finCodPessoa = 9101",
             "DELETE FROM TIPO_DEPEND WHERE tdpTipoDepend = 'F'",
             "DELETE FROM PESSOA_PESS WHERE pesCodPessoa IN (9101, 9102, 9103)",
             "DELETE FROM PESSOA_FISICA WHERE pfiCodPessoa IN (9101, 9102, 9103)",
@@ -222,6 +224,25 @@ Public Class DirfRRATests
         End Using
         Return File.ReadAllLines(Arq)
     End Function
+
+    ' The 2016 form's health plan: each of a titular's dependants keeps its own line, also when a row of an
+    ' earlier one (LUIZ again, under another number) comes between them.
+    <Fact>
+    Public Sub PlanoDeSaude2016CadaDependenteEmSuaLinha()
+        Sessao.Executa("UPDATE FILIAL SET filCPFNumero = '', filEndRua = 'RUA A', filEndNumero = '10', filEndComplem = '', filEndBairro = 'CENTRO', " &
+                       "filEndCEP = '01001000', filEndCidade = 'SAO PAULO', filEndEstado = 'SP' WHERE filCodEmpresa = '901'",
+            "INSERT INTO DEPENDENTE VALUES (9101, 0, 1, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 2, 'F', 0, '', 'RITA', '2010-01-01'), " &
+            "(9101, 0, 3, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 4, 'F', 0, '', 'CAIO', '2012-01-01')",
+            "INSERT INTO PRESTADOR_BENEFICIO VALUES ('33444555000166', 'P1', '901', 'SAUDE LTDA', '123456')",
+            "INSERT INTO FICHAFINANC_DETALHE_BENEF (finCodFornecedor, finBenefCPFTitular, finBenefCPF, finBenefDataNascimento, finCodPessoa, finNroDependente, finValorMonetario, finVlrCoparticipacao, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finDataPagto, finCodigoRubrica) " &
+            "SELECT 'P1', '52998224725', c, n, 9101, d, v, 0, 201801, '1', '0001', DATE '2018-01-01', 1, DATE '2018-01-05', 9 FROM (VALUES ('52998224725', DATE '1980-01-01', 0, 400), " &
+            "('', DATE '2010-01-01', 1, 100), ('', DATE '2010-01-01', 2, 200), ('', DATE '2010-01-01', 3, 50), ('', DATE '2012-01-01', 4, 300)) x(c, n, d, v)")
+        Dim f As New f76Dirf2016RRA
+        f.chkIdPlanoPrivAssistSaude.Value = 1
+        Dim linhas = GeraAnoAnterior(f)
+        Assert.Equal({"TPSE|52998224725|JOSE ORDINARIO|40000|", "DTPSE||20100101|LUIZ|3|15000|", "DTPSE||20100101|RITA|3|20000|",
+                      "DTPSE||20120101|CAIO|3|30000|", "FIMDirf|"}, linhas.Skip(linhas.Length - 5))
+    End Sub
 
     ' The 2015 and 2016 forms: ANA ISENTA's small payment stays out after MARIA's RRA; with only exempt
     ' income she is declared, her exempt line after her own identification line.
