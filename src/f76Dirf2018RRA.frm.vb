@@ -1617,11 +1617,9 @@ FimProc:
         'Calcula o numero de registros totais
         i = 0
         With oDrf
-            If chkGlobal.Value = 1 Then
-                .CodEmpresa = "000"
-            Else
-                .CodEmpresa = sCodEmp
-            End If
+            ' Each pass reads back only its own company's stored rows. In global mode the table
+            ' keeps the rows of the companies already written, which are not written again.
+            .CodEmpresa = sCodEmp
 
             'Abaixo inclui set de empresa selecionada
             .TotalSet = True
