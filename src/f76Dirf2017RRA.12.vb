@@ -45,11 +45,13 @@ Partial Friend Class f76Dirf2017RRA
 
         ' REGISTRO IDENTIFICACAO DO BENEFICIARIO'
         If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or
-           oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Then
+           oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Or
+           oDrf.ParcIsentaAposent14 <> 0 Or oDrf.DiariasAjudaCusto14 <> 0 Or oDrf.AbonoPecuniario14 <> 0 Or
+           oDrf.PensaoAposRefor14 <> 0 Or oDrf.VoluntarioFifa14 <> 0 Or oDrf.MedicoResidente14 <> 0 Or
+           oDrf.LucrosDividPagos1996 <> 0 Or oDrf.VlrPagTitualSocioEPP <> 0 Or oDrf.OutrRendIsentos14 <> 0 Then
 
-            ' Only the seven totals tested just above bring out this identification record; the
-            ' categories from ParcIsentaAposent14 onward are not part of that test. TipoPessoa 1
-            ' selects the individual layout, any other value the company layout.
+            ' Every category written below brings out this identification record first.
+            ' TipoPessoa 1 selects the individual layout, any other value the company layout.
             If oDrf.TipoPessoa = 1 Then
                 ' fElimEsp runs before the cut, so the 60-character limit applies to the cleaned
                 ' name. The closing "||" leaves one empty field between the name and the two "S"
@@ -371,19 +373,24 @@ Partial Friend Class f76Dirf2017RRA
                     RegDirf02Tx = If(chkExigSusp.Value = 0, "RTSP", "ESSP")
                 Case 4
                     RegDirf02Tx = If(chkExigSusp.Value = 0, "RTEP", "ESEP")
+                Case Else
+                    RegDirf02Tx = ""
             End Select
 
-            RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03
-            RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
-            RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07
-            RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
-            RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
-            RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
+            ' With no tag chosen, no values line is written.
+            If RegDirf02Tx <> "" Then
+                RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03
+                RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
+                RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07
+                RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
+                RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
+                RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            X1 = fGravaDirf(RegDirf02Tx)
-            If X1 = -1 Then
-                fGeraReg2 = -1
-                Exit Function
+                X1 = fGravaDirf(RegDirf02Tx)
+                If X1 = -1 Then
+                    fGeraReg2 = -1
+                    Exit Function
+                End If
             End If
 
         End If
