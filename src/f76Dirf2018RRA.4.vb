@@ -1312,7 +1312,6 @@ Partial Friend Class f76Dirf2018RRA
                     ' Month counts are not summed. The stored value (vtDirfAux) is taken when it
                     ' is nonzero, otherwise the new one (vtDirfGlo). This is the opposite
                     ' precedence from the DedDp fields of the salary record, where vtDirfGlo wins.
-                    ' Only months 01 to 13 are assigned here.
                     .QTMESES01 = IIf(vtDirfAux(1, 50 + .NrRRA), vtDirfAux(1, 50 + .NrRRA), vtDirfGlo(1, 50 + .NrRRA))
                     .QTMESES02 = IIf(vtDirfAux(2, 50 + .NrRRA), vtDirfAux(2, 50 + .NrRRA), vtDirfGlo(2, 50 + .NrRRA))
                     .QTMESES03 = IIf(vtDirfAux(3, 50 + .NrRRA), vtDirfAux(3, 50 + .NrRRA), vtDirfGlo(3, 50 + .NrRRA))
@@ -1326,6 +1325,7 @@ Partial Friend Class f76Dirf2018RRA
                     .QTMESES11 = IIf(vtDirfAux(11, 50 + .NrRRA), vtDirfAux(11, 50 + .NrRRA), vtDirfGlo(11, 50 + .NrRRA))
                     .QTMESES12 = IIf(vtDirfAux(12, 50 + .NrRRA), vtDirfAux(12, 50 + .NrRRA), vtDirfGlo(12, 50 + .NrRRA))
                     .QTMESES13 = IIf(vtDirfAux(13, 50 + .NrRRA), vtDirfAux(13, 50 + .NrRRA), vtDirfGlo(13, 50 + .NrRRA))
+                    .QTMESES14 = IIf(vtDirfAux(14, 50 + .NrRRA), vtDirfAux(14, 50 + .NrRRA), vtDirfGlo(14, 50 + .NrRRA))
 
                     ' Amounts are added, stored plus new. Example: a stored RTRT05 of 2,000.00
                     ' plus a new 500.00 is saved as 2,500.00.
@@ -1433,10 +1433,12 @@ Partial Friend Class f76Dirf2018RRA
                         Sql = Sql & " AND depBenefPenJudic = 1"
                         Sql = Sql + " ORDER BY depNroDepend ASC"
                         rs = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
+                        ' The stored RRA entries were all deleted in the read loop, so the slots
+                        ' after this one are still written when no dependent is found here.
                         If rs.EOF Then
                             vReserv = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
                             rs.Close()
-                            Return True
+                            Continue For
                         End If
                         nPensaoSalario = 0
                         Do While Not rs.EOF
