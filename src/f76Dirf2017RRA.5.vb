@@ -1422,6 +1422,12 @@ Partial Friend Class f76Dirf2017RRA
 
 				.Exclui(1)
 
+				' Exclui(1) deletes by company, branch, retention code and identification, so these
+				' are set for this beneficiary's 1889 details before the delete.
+				oDrfDet.CodEmpresa = sCodEmp
+				oDrfDet.NroFilial = filialAnt
+				oDrfDet.CodRetencao = "1889"
+				oDrfDet.Identificacao = identifAnt
 				oDrfDet.TpDet = 3
 				oDrfDet.Exclui(1)
 
