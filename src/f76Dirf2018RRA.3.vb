@@ -62,6 +62,7 @@ Partial Friend Class f76Dirf2018RRA
 		' This finds every company whose setting 30 names the same lead company, the current one
 		' included.
 		sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+		rsAux.Close()
 		rsAux = HSIS.BDConexao.Execute(sSql)
 		i = 0
 		Do While Not rsAux.EOF()
@@ -93,6 +94,7 @@ Partial Friend Class f76Dirf2018RRA
 		sSql = sSql & ")"
 		sSql = sSql & " AND parFilNroSequencial = 39"
 		sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+		rsAux.Close()
 		rsAux = HSIS.BDConexao.Execute(sSql)
 		
 		If Not rsAux.EOF() Then
@@ -147,9 +149,10 @@ Partial Friend Class f76Dirf2018RRA
 		
 		fMontaProcUnif = False
 		
-' Reached on success and failure alike. rsAux is Nothing only if the first query failed.
+' Reached on success and failure alike. rsAux is Nothing only if the first query failed, and
+' closed if a later one failed.
 Final_Padrao: 
-		If Not rsAux Is Nothing Then
+		If Not rsAux Is Nothing AndAlso rsAux.State <> ADODB.ObjectStateEnum.adStateClosed Then
 			rsAux.Close()
 		End If
 		rsAux = Nothing
