@@ -1744,7 +1744,7 @@ fimseg_parte:
                                 End If
                             Next
                             If Not JaExiste Then
-                                nTagPreenchido = nTagPreenchido + 1
+                                nTagPreenchido = UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(nTagPreenchido)
                             End If
                         End If
@@ -1782,7 +1782,7 @@ fimseg_parte:
                                 End If
                             Next
                             If Not JaExiste Then
-                                nTagPreenchido = nTagPreenchido + 1
+                                nTagPreenchido = UBound6(vtRegBenef, 1) + 1
                                 ReDim Preserve vtRegBenef(nTagPreenchido)
                             End If
                         End If
@@ -1829,7 +1829,7 @@ fimseg_parte:
                             End If
                         Next
                         If Not JaExiste Then
-                            nTagPreenchido = nTagPreenchido + 1
+                            nTagPreenchido = UBound6(vtRegBenef, 1) + 1
                             ReDim Preserve vtRegBenef(nTagPreenchido)
                         End If
                     End If
