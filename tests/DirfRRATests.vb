@@ -258,4 +258,35 @@ Public Class DirfRRATests
         Assert.Equal("RIO|3000000|OUTROS ISENTOS|", linhas(Array.IndexOf(linhas, "BPFDEC|86288366757|ANA ISENTA||") + 1))
     End Sub
 
+    ' A payee whose only income is exempt (a resident doctor's grant, subgroup 509) is declared
+    ' under its own header.
+    <Fact>
+    Public Sub SoRendimentoIsentoTemCabecalho()
+        Sessao.Executa("UPDATE FICHAFINANC_DETALHE SET finCodigoRubrica = 509 WHERE finCodPessoa = 9103",
+                       "INSERT INTO GRUPAMENTO_RUBRICA VALUES (509, 1, 1, '901', 7, 509)")
+        Using d As New Dialogos
+            Gera(d).Close()
+            Assert.Empty(d.Vistas)
+        End Using
+        Dim linhas = File.ReadAllLines(Arq).ToList()
+        Dim i = linhas.FindIndex(Function(l) l.StartsWith("RIBMR|"))
+        Assert.Equal({"BPFDEC|86288366757|ANA ISENTA||S|N|", "RIBMR||||||100000||||||||"}, linhas.Skip(i - 1).Take(2))
+    End Sub
+
+    ' A person's second RRA process is still stored when the first one's alimony has no flagged
+    ' dependant, and each process keeps its own yearly month count.
+    <Fact>
+    Public Sub SegundoRRAComPensaoSemDependente()
+        Sessao.Executa("UPDATE DEPENDENTE SET depBenefPenJudic = 0 WHERE depCodPessoa = 9102",
+            "INSERT INTO GRUPAMENTO (gsgCodEmpresa, gsgCodGrupo, gsgCodGrupamento, gsgReserva) VALUES ('000', 7, '802', '1889#1#00054321020175020002#1#12345678000195#ADVOGADOS ASSOCIADOS#RECLAMATORIA TRABALHISTA#500,00')",
+            "INSERT INTO GRUPAMENTO_RUBRICA VALUES (802, 1, 1, '901', 7, 802), (812, 1, 1, '901', 7, 812)",
+            "INSERT INTO FICHAFINANC_DETALHE (finCodPessoa, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finCodigoRubrica, finValorMonetario) " &
+            "VALUES (9102, 201806, '1', '0001', DATE '2018-01-01', 1, 802, 12), (9102, 201806, '1', '0001', DATE '2018-01-01', 1, 812, 5000.00)")
+        Using d As New Dialogos
+            Gera(d).Close()
+            Assert.Empty(d.Vistas)
+        End Using
+        Assert.Equal("1|24|2|12", Linha("SELECT string_agg(drfNrRRA || '|' || drfQTMESES14::float8, '|' ORDER BY drfNrRRA) FROM DIRF_RRA"))
+    End Sub
+
 End Class
