@@ -368,7 +368,7 @@ Grava_DIRF:
 				vtDirfGlo(x, 39) = 0
 				vtDirfGlo(x, 40) = 0
 				For j = 41 To 260 Step 1
-					vtDirf(x, j) = 0
+					vtDirfGlo(x, j) = 0
 				Next 
 			Next 
 		End If
