@@ -232,6 +232,7 @@ Partial Friend Class f76Dirf2015ES
 
         w_cod_erro = 2
 L2:
+        If errf = -1 Then errf = 0 : VB6FileMethods.FileClose6(ArqMagto)
         errf = 0 'var (errf <> 0 -> Saiu com erro)
         'Selecionar arquivo
         oCmDialog.DialogTitle = "Salva arquivo DIRF como"
@@ -1447,6 +1448,10 @@ L8:
             filial_ant = oDrf.NroFilial
             cdret_ant = oDrf.CodRetencao
             cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+            If Trim(cgcDecl) = "-1" Then
+                CR_sResetProgresso()
+                GoTo L21
+            End If
             filialCGCCompleto = cgcDecl
             P = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
             If P = -1 Then
@@ -1498,6 +1503,10 @@ L10:
         filial_ant = oDrf.NroFilial
         cdret_ant = oDrf.CodRetencao
         cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+        If Trim(cgcDecl) = "-1" Then
+            CR_sResetProgresso()
+            GoTo L21
+        End If
         filialCGCCompleto = cgcDecl
         P = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
         If P = -1 Then
@@ -1544,6 +1553,10 @@ L12:
             ' next part is opened. Return point 2 resumes at L14 with the next record.
             If vrRegDisq > 1900 Then
                 P = fGeraRegFimDirf()
+                If P = -1 Then
+                    CR_sResetProgresso()
+                    GoTo L21
+                End If
                 dds.Push(2)
                 GoTo L26
             End If
