@@ -215,6 +215,7 @@ Partial Friend Class f76Dirf2016ES
 
 Gera_Novo_Disquete:
 
+        If nr = -1 Then nr = 0 : VB6FileMethods.FileClose6(ArqMagto)
         nr = 0
 
         oCmDialog.DialogTitle = "Salva arquivo DIRF como"
@@ -1239,6 +1240,7 @@ Grava_Proximo_Registro:
             cdret_ant = oDrf.CodRetencao
 
             cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+            If Trim(cgcDecl) = "-1" Then CR77Lib.CR_sResetProgresso() : GoTo Erro_Geracao
             filialCGCCompleto = cgcDecl
 
             Erro = fPesqFil(oDrf.NroFilial) : If Erro = -1 Then CR77Lib.CR_sResetProgresso() : GoTo Erro_Geracao
@@ -1280,6 +1282,7 @@ Monta_Nova_Declaracao:
         filial_ant = oDrf.NroFilial
         cdret_ant = oDrf.CodRetencao
         cgcDecl = fPesqCgcCompl(oDrf.NroFilial)
+        If Trim(cgcDecl) = "-1" Then CR77Lib.CR_sResetProgresso() : GoTo Erro_Geracao
         filialCGCCompleto = cgcDecl
 
         Erro = fPesqFil(oDrf.NroFilial) : If Erro = -1 Then CR77Lib.CR_sResetProgresso() : GoTo Erro_Geracao
@@ -1306,7 +1309,7 @@ Grava_Reg_Proxima_Dset:
 
         If Not opMgDest(0).Value Then        'Nao e arquivo magnetico
             If vrRegDisq > 1900 Then
-                Erro = fGeraRegFimDirf()
+                Erro = fGeraRegFimDirf() : If Erro = -1 Then CR77Lib.CR_sResetProgresso() : GoTo Erro_Geracao
                 pilhaRetorno.Push(2)
             Else
                 GoTo Proximo_Reg
