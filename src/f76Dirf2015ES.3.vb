@@ -110,9 +110,9 @@ Partial Friend Class f76Dirf2015ES
                 If Not IsDBNull(tb.Fields("parFilConteudoParam").Value) Then
                     If Trim(CType(tb.Fields("parFilConteudoParam").Value, String)) <> "" Then
 
-                        ' Set for each row because the rows span several companies.
-                        oModObj.CR_CodEmpresa = CType(tb.Fields("parFilCodEmpresa").Value, String)
-                        sNomFilUnif = oModObj.CR_fGetNomeFilial(CType(tb.Fields("parFilNroFilial").Value, Integer))
+                        ' The branch that parameter 39 names belongs to the unified company.
+                        oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sNomFilUnif = oModObj.CR_fGetNomeFilial(CType(tb.Fields("parFilConteudoParam").Value, Integer))
 
                         If Trim(sNomFilUnif) = "" Then
                             VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & tb.Fields("parFilCodEmpresa").Value & "'-" & tb.Fields("parFilNroFilial").Value & ")")
