@@ -109,10 +109,9 @@ Partial Friend Class f76Dirf2016ES
                 ' company and branch.
                 If IsDBNull(rs.Fields("parFilConteudoParam").Value) = False Then
                     If Trim(rs.Fields("parFilConteudoParam").Value) <> "" Then
-                        ' Updated on every row ahead of the name lookup, because the rows span
-                        ' several companies.
-                        CR77Lib.oModObj.CR_CodEmpresa = rs.Fields("parFilCodEmpresa").Value
-                        Dim sNomeFil As String = CR77Lib.oModObj.CR_fGetNomeFilial(rs.Fields("parFilNroFilial").Value)
+                        ' The branch that parameter 39 names belongs to the unified company.
+                        CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+                        Dim sNomeFil As String = CR77Lib.oModObj.CR_fGetNomeFilial(rs.Fields("parFilConteudoParam").Value)
                         If Trim(sNomeFil) = "" Then
                             MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Crítica" & " (" & "'" & rs.Fields("parFilCodEmpresa").Value & "'" & "-" & rs.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = -1
