@@ -152,6 +152,8 @@ Repluga:
                 ' skipped and the not-found message is shown.
                 For linha = linha To VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
                     empresa = tbEmpUnif(linha)
+                    rstem.Close()
+                    rstem = Nothing
                     GoTo Repluga
                 Next
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & empresa & "-" & PNroFilial, vbCritical, "Crítica")
@@ -250,6 +252,8 @@ Repluga:
                 linha = linha + 1
                 For linha = linha To VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
                     empresa = tbEmpUnif(linha)
+                    rstem.Close()
+                    rstem = Nothing
                     GoTo Repluga
                 Next
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & empresa & "-" & PNroFilial, vbCritical, "Crítica")
