@@ -101,6 +101,8 @@ Repete_sql:
 				' reached only after every entry from index 1 to the upper bound has been tried.
 				For iCont = iCont + 1 To UBound6(tbEmpUnif, 1)
 					sEmpresaUnificada = tbEmpUnif(iCont)
+					rsT.Close()
+					rsT = Nothing
 					GoTo Repete_sql
 				Next iCont
 				MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sEmpresaUnificada & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
@@ -198,6 +200,8 @@ Repete_sql:
 				' company has this branch.
 				For i = i + 1 To UBound6(tbEmpUnif, 1)
 					sEmpresaUnificada = tbEmpUnif(i)
+					rs.Close()
+					rs = Nothing
 					GoTo Repete_sql
 				Next i
 				MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sEmpresaUnificada & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
