@@ -1831,7 +1831,7 @@ Final:
             Else
                 Report1.SelectionFormula = "{DIRF_OCORR.dfoCodEmpresa} = '" & sCodEmp & "'"
             End If
-            Report1.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
             Report1.ReportFileName = CR77Lib.CR_f76MontaNomeExterno("rrocdf", False, 0)
 
             If Not Report1.Action(1) Then
