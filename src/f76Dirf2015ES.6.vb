@@ -2048,7 +2048,7 @@ L19:
                 Report1.SelectionFormula = "{DIRF_OCORR.dfoCodEmpresa} = '" & sCodEmp & "'"
             End If
 
-            Report1.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
 
             Report1.ReportFileName = CR_f76MontaNomeExterno("rrocdf", False, 0)
 
