@@ -1297,13 +1297,9 @@ Fim_prc_Benef_ext:
 
         Qtd = 0
 
-        ' Global runs read the DIRF rows under company code 000; single runs read their own
-        ' company.
-        If Me.chkGlobal.Value = 1 Then
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        ' Each pass, in global runs too, reads only the DIRF rows of the company being
+        ' processed.
+        oDrf.CodEmpresa = sCodEmp
 
         oDrf.TotalSet = True
         Qtd = oDrf.CalcNroRegs()
