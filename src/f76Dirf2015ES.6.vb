@@ -1405,12 +1405,9 @@ L7:
 
         X = 0
 
-        ' In global mode, the DIRF records are read under company code "000".
-        If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        ' Each pass, in global mode too, reads only the DIRF records of the company being
+        ' processed.
+        oDrf.CodEmpresa = sCodEmp
 
         oDrf.TotalSet = True
 
