@@ -1207,11 +1207,7 @@ Busca_Dados_Complementares:
         vr_Tp2_Tot = 0
 
         iNroRegs = 0
-        If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
-            oDrf.CodEmpresa = "000"
-        Else
-            oDrf.CodEmpresa = sCodEmp
-        End If
+        oDrf.CodEmpresa = sCodEmp
 
         oDrf.TotalSet = True
 
