@@ -169,7 +169,7 @@ Partial Module CR77Lib
             End If
 
             lRelatorio.SelectionFormula = lFormulaRelatorio
-            lRelatorio.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+            lRelatorio.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
 
             lRelatorio.ReportFileName = CR_f76MontaNomeExterno(lNomePaginaWeb, False, 0)
 
