@@ -222,7 +222,7 @@ Partial Module CR77Lib
 			End If
 			
 			oRelat.SelectionFormula = sSelecao
-			oRelat.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+			oRelat.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
 			oRelat.ReportFileName = CR_f76MontaNomeExterno(sNomeRelatorio, False, 0)
 			
 			' On failure the report manager's own error code and message are shown.
