@@ -2083,7 +2083,7 @@ FimGeracao:
                 Report1.SelectionFormula = "{DIRF_OCORR.dfoCodEmpresa} = '" & sCodEmp & "'"
             End If
 
-            Report1.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
             Report1.ReportFileName = CR_f76MontaNomeExterno("rrocdf", False, 0)
             If Not Report1.Action(1) Then
                 erro = oErr.CR_ExibeErros(Report1.CodErro, Report1.MsgErro, vbCritical, "Impressão", 0)
