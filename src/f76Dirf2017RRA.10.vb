@@ -1940,7 +1940,7 @@ ProcAux:
                 ' occurrences.
                 Report1.SelectionFormula = "{DIRF_OCORR.dfoCodEmpresa} = '" & sCodEmp & "'"
             End If
-            Report1.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
             Report1.ReportFileName = CR_f76MontaNomeExterno("rrocdf", False, 0)
             If Not Report1.Action(1) Then
                 iFlag = oErr.CR_ExibeErros(Report1.CodErro, Report1.MsgErro, 16, "Impressão", 0)
