@@ -2285,7 +2285,7 @@ L13:
             End If
 
             'SS59643
-            Report1.SetFormula("NomEmpr= " & "'" & HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= " & "'" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
 
             Report1.ReportFileName = CR_f76MontaNomeExterno("rrocdf", False, 0)
 
