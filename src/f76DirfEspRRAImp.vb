@@ -155,7 +155,7 @@ Friend Class f76DirfEspRRAImp
 		
 		Report1.SelectionFormula = txSelect
 		
-		Report1.SetFormula("NomEmpr= '" & CR77LibLogin.HSIS.NomeEmpresa & "'", 0) 'Empresa Emitente
+		Report1.SetFormula("NomEmpr= '" & Replace(CR77LibLogin.HSIS.NomeEmpresa, "'", "''") & "'", 0) 'Empresa Emitente
 		Report1.SetFormula("maskImpCPF= '" & maskImpCPF & "'", 1)
 		Report1.SetFormula("maskImpFilial= '" & maskImpFilial & "'", 2)
 		
