@@ -799,7 +799,7 @@ FimProc:
                 Report1.SelectionFormula = "{COMPR_REND_OCORR.cpoCodEmpresa} = '" & sCodEmp & "'"
             End If
 
-            Report1.SetFormula("NomEmpr= '" & CR77LibLogin.HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= '" & Replace(CR77LibLogin.HSIS.NomeEmpresa, "'", "''") & "'", 1)
             Report1.ReportFileName = CR77Lib.CR_f76MontaNomeExterno("rroccp", False, 0)
 
             If Report1.Action(2) = False Then
@@ -858,7 +858,7 @@ FimProc:
 
         Report1.SelectionFormula = sFormulaRep
 
-        Report1.SetFormula("NomEmpr= '" & CR77LibLogin.HSIS.NomeEmpresa & "'", 0)
+        Report1.SetFormula("NomEmpr= '" & Replace(CR77LibLogin.HSIS.NomeEmpresa, "'", "''") & "'", 0)
 
         Report1.SetFormula("maskImpCPF= '" & vMaskCPF & "'", 1)
 
