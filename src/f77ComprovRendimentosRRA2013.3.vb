@@ -779,7 +779,7 @@ FimEmp:
             Else
                 Report1.SelectionFormula = "{COMPR_REND_OCORR.cpoCodEmpresa} = '" & sCodEmp & "'"
             End If
-            Report1.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 1)
+            Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 1)
 
             Report1.ReportFileName = CR_f76MontaNomeExterno("rroccp", False, 0)
             If Not Report1.Action(2) Then
@@ -833,7 +833,7 @@ FimEmp:
 
         Report1.SelectionFormula = sObsProc
 
-        Report1.SetFormula("NomEmpr= '" & HSIS.NomeEmpresa & "'", 0)
+        Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 0)
         Report1.SetFormula("maskImpCPF= '" & sMAFilial & "'", 1)
         Report1.SetFormula("maskImpFilial= '" & sMAEmpr & "'", 2)
         Report1.SetFormula("AnoBase= '" & CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) & "'", 3)
