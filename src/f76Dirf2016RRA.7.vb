@@ -1414,13 +1414,9 @@ FimFil:
 
         j = 0
         Dim xDirf3 As oDirf2011 = oDrf
-        If chkGlobal.Value = vbChecked Then
-            ' In global mode the set is opened with company code "000" instead of the current
-            ' company.
-            xDirf3.CodEmpresa = "000"
-        Else
-            xDirf3.CodEmpresa = sCodEmp
-        End If
+        ' Each pass reads back only its own company's stored rows. In global mode the table
+        ' keeps the rows of the companies already written, which are not written again.
+        xDirf3.CodEmpresa = sCodEmp
         xDirf3.TotalSet = True
         j = xDirf3.CalcNroRegs()
         If j = 0 Then
