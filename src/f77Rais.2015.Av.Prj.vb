@@ -258,9 +258,9 @@ Partial Friend Class f77Rais2015AvPrj
 
 
             If Trim(grpMesDtBase) <> "" Then
-                Reg1.Rais01DtBase.Value = VB6.Format6(Trim(grpMesDtBase), "0000", 0, 0)
+                Reg1.Rais01DtBase.Value = VB6.Format6(Trim(grpMesDtBase), "00", 0, 0)
             Else
-                Reg1.Rais01DtBase.Value = VB6.Format6(Trim(vtPrFil(erg, 4)), "0000", 0, 0)
+                Reg1.Rais01DtBase.Value = VB6.Format6(Trim(vtPrFil(erg, 4)), "00", 0, 0)
             End If
 
         End If

@@ -260,9 +260,9 @@ Partial Friend Class f77Rais2017AvPrj
 				Reg1.Rais01Prop.Value = Format6(Trim(vtPrFil(iFilial, 3)), "0000")
 			End If
 			If Trim(grpMesDtBase) <> "" Then
-				Reg1.Rais01DtBase.Value = Format6(Trim(grpMesDtBase), "0000")
+				Reg1.Rais01DtBase.Value = Format6(Trim(grpMesDtBase), "00")
 			Else
-				Reg1.Rais01DtBase.Value = Format6(Trim(vtPrFil(iFilial, 4)), "0000")
+				Reg1.Rais01DtBase.Value = Format6(Trim(vtPrFil(iFilial, 4)), "00")
 			End If
 		End If
 		
