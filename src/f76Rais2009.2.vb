@@ -136,7 +136,7 @@ saidaProc:
         Exit Function
 errfGetSalFichaFinanc:
         Dim erro As Short
-        erro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat("ratCodPessoa").Value & " Matr.: " & dsetrat("pesMatrExterna").Value)
+        erro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat("ratNroFilial").Value & " Matr.: " & dsetrat("pesMatrExterna").Value)
         ' Answer 4 resumes after the failing statement. Any other answer returns -1 through the
         ' cleanup.
         Select Case erro

@@ -130,7 +130,7 @@ Final:
         Exit Function
 Trata_Erro:
         Dim lIntResultado As Short
-        lIntResultado = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        lIntResultado = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratNroFilial").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
         Select Case lIntResultado
             ' Result 4 retries the failing line and 5 skips it. Any other result returns -1.
             Case 4 ' Retorna

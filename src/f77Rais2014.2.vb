@@ -111,7 +111,7 @@ L_FechaArqGetSal:
         Sql = ""
         Exit Function
 Trata_Erro:
-        lErro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        lErro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratNroFilial").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
         Select Case lErro
             Case 4
                 ' Resume retries the failing statement and Resume Next skips it. Any other result

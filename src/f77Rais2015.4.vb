@@ -124,7 +124,7 @@ Sai:
 TrataErro:
         ' A result of 4 retries the failing statement and 5 skips it. Any other result returns
         ' True and cleans up at Sai.
-        x = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        x = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratNroFilial").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
         Select Case x
             Case 4
                 Resume

@@ -133,7 +133,7 @@ Trata_Fim:
         Sql = ""
         Exit Function
 Trata_Erro:
-        Dim ErrRes As Short = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat!ratCodPessoa & " Matr.: " & dsetrat!pesMatrExterna)
+        Dim ErrRes As Short = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat!ratNroFilial & " Matr.: " & dsetrat!pesMatrExterna)
         ' 4 retries the failing statement, 5 skips it; any other answer returns -1.
         Select Case ErrRes
             Case 4
