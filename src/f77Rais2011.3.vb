@@ -122,7 +122,7 @@ Partial Friend Class f77Rais2011
 						sNomeFil = CR77Lib.oModObj.CR_fGetNomeFilial(CInt(RegPar.Fields.Item("parFilNroFilial").Value))
 
 						If Trim(sNomeFil) = "" Then
-							MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RegPar.Fields.Item("parFilCodEmpresa").Value & "'-" & RegPar.Fields.Item("parFilCodEmpresa").Value & ")")
+							MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RegPar.Fields.Item("parFilCodEmpresa").Value & "'-" & RegPar.Fields.Item("parFilNroFilial").Value & ")")
 							fMontaProcUnif = -1
 							GoTo Fim
 						Else
