@@ -909,7 +909,7 @@ L6:
                                         .CausaDeslig = "31"
                                     End If
                                 Else
-                                    .DtDeslig = VB6Methods.Format6(oLib.CR_fUltimoDiaMes(indcargo, txeAnoRef.Text), "00", 0, 0) & VB6Methods.Format6(DateAndTime.Month(CDate(dtcalculo)), "00", 0, 0)
+                                    .DtDeslig = VB6Methods.Format6(oLib.CR_fUltimoDiaMes(indcargo, txeAnoRef.Text), "00", 0, 0) & VB6Methods.Format6(indcargo, "00", 0, 0)
                                     .CausaDeslig = "31"
                                 End If
                             Else

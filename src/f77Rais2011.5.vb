@@ -966,7 +966,7 @@ ProxEmp2:
 										.CausaDeslig = "31"
 									End If
 								Else
-									.DtDeslig = VB6Methods.Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iNumVinc, CShort(Me.txeAnoRef.Text)), "00", 0, 0) & VB6Methods.Format6(Month(CDate(vrDtSaida)), "00", 0, 0)
+									.DtDeslig = VB6Methods.Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iNumVinc, CShort(Me.txeAnoRef.Text)), "00", 0, 0) & VB6Methods.Format6(iNumVinc, "00", 0, 0)
 									.CausaDeslig = "31"
 								End If
 							Else

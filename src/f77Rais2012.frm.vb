@@ -878,7 +878,7 @@ LabProx4: ' Próx. registro
 13525:                 .CausaDeslig = "31"
 13530:               End If
 13535:             Else
-13540:               .DtDeslig = VBLibrary.VB6Methods.Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iIndMes, CShort(txeAnoRef.Text)), "00") & VBLibrary.VB6Methods.Format6(Month(CDate(dtVinc)), "00")
+13540:               .DtDeslig = VBLibrary.VB6Methods.Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iIndMes, CShort(txeAnoRef.Text)), "00") & VBLibrary.VB6Methods.Format6(iIndMes, "00")
 13545:               .CausaDeslig = "31"
 13550:             End If
 13555:           Else

@@ -837,7 +837,7 @@ L60:
 13570:                              .CausaDeslig = "31"
 13575:                          End If
 13580:                      Else
-13585:                          .DtDeslig = Format6(oLib.CR_fUltimoDiaMes(vl_MesVinc, txeAnoRef.Text), "00") & Format6(Month(vl_Data1), "00")
+13585:                          .DtDeslig = Format6(oLib.CR_fUltimoDiaMes(vl_MesVinc, txeAnoRef.Text), "00") & Format6(vl_MesVinc, "00")
 13590:                          .CausaDeslig = "31"
 13595:                      End If
 13600:                  Else

@@ -943,7 +943,7 @@ ProxMeses1:
                                     End If
 
                                 Else
-                                    .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text), "00") & Format6(Microsoft.VisualBasic.Month(CDate(DataEntrada)), "00")
+                                    .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text), "00") & Format6(iMesVinc, "00")
                                     .CausaDeslig = "31"
 
 

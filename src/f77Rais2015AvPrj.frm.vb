@@ -1086,7 +1086,7 @@ ProxVinc:
                                     .CausaDeslig = "31"
                                 End If
                             Else
-                                .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(xNroFilial, CShort(txeAnoRef.Text)), "00") & Format6(VB.Month(vetorProRat), "00")
+                                .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(xNroFilial, CShort(txeAnoRef.Text)), "00") & Format6(xNroFilial, "00")
                                 .CausaDeslig = "31"
                             End If
                         Else

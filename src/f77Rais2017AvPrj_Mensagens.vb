@@ -1016,7 +1016,7 @@ L48:
 13785:                                  .CausaDeslig = "31"
                                     End If
                                 Else
-13800:                              .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iInd1, txeAnoRef.Text), "00") & Format6(Month(CDate(sDtCalc)), "00")
+13800:                              .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iInd1, txeAnoRef.Text), "00") & Format6(iInd1, "00")
 13805:                              .CausaDeslig = "31"
                                 End If
                             Else

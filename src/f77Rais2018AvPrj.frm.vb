@@ -1633,7 +1633,7 @@ PROX_HIST:
 13795:
 								Else
 13800:
-									.DtDeslig = Format6(oLib.CR_fUltimoDiaMes(iMesVinc, CShort(txeAnoRef.Text)), "00") & Format6(Month(CDate(vDtRef)), "00")
+									.DtDeslig = Format6(oLib.CR_fUltimoDiaMes(iMesVinc, CShort(txeAnoRef.Text)), "00") & Format6(iMesVinc, "00")
 13805:
 									.CausaDeslig = "31"
 13810:
