@@ -771,7 +771,7 @@ Fase3_Loop:
                     .Nacion = If(IsDBNull(dsetrat.Fields("pfiNacionalidade").Value), "00", dsetrat.Fields("pfiNacionalidade").Value)
                     ' The arrival year is kept only for a nationality other than "10". It is 0000
                     ' otherwise, or when pfiDtChegada is missing.
-                    If Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
+                    If IsDBNull(dsetrat.Fields("pfiNacionalidade").Value) OrElse Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
                         If Not IsDBNull(dsetrat.Fields("pfiDtChegada").Value) Then
                             .AnoCheg = VB6Methods.Format6(Year(dsetrat.Fields("pfiDtChegada").Value), "0000")
                         Else

@@ -801,7 +801,7 @@ ProxEmp2:
 						.Nacion = If(IsDBNull(dsetrat.Fields("pfiNacionalidade").Value), "00", dsetrat.Fields("pfiNacionalidade").Value)
 						' Only a nationality other than 10 with an arrival date gets the arrival
 						' year. All others get "0000".
-						If Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
+						If IsDBNull(dsetrat.Fields("pfiNacionalidade").Value) OrElse Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
 							If Not IsDBNull(dsetrat.Fields("pfiDtChegada").Value) Then
 								.AnoCheg = VB6Methods.Format6(Year(CDate(dsetrat.Fields("pfiDtChegada").Value)), "0000", 0, 0)
 							Else

@@ -728,7 +728,7 @@ LabProx4: ' Próx. registro
 12810:       .DtNasc = VBLibrary.VB6Methods.Format6(Day(CDate(dsetrat.Fields.Item("pfiDataNascim").Value)), "00") & VBLibrary.VB6Methods.Format6(Month(CDate(dsetrat.Fields.Item("pfiDataNascim").Value)), "00") & VBLibrary.VB6Methods.Format6(Year(CDate(dsetrat.Fields.Item("pfiDataNascim").Value)), "0000")
 12815:       .Nacion = If(IsDBNull(dsetrat.Fields.Item("pfiNacionalidade").Value), "00", dsetrat.Fields.Item("pfiNacionalidade").Value)
              '
-12820:       If Trim(dsetrat.Fields.Item("pfiNacionalidade").Value) <> "10" Then
+12820:       If IsDBNull(dsetrat.Fields.Item("pfiNacionalidade").Value) OrElse Trim(dsetrat.Fields.Item("pfiNacionalidade").Value) <> "10" Then
 12825:         If Not IsDBNull(dsetrat.Fields.Item("pfiDtChegada").Value) Then
 12830:           .AnoCheg = VBLibrary.VB6Methods.Format6(Year(CDate(dsetrat.Fields.Item("pfiDtChegada").Value)), "0000")
 12835:         Else

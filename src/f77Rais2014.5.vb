@@ -686,7 +686,7 @@ L60:
 12850:          .Nome = Mid(Trim(vl_NomeExt), 1, 52)
 12855:          .DtNasc = Format6(Day(dsetrat.Fields("pfiDataNascim").Value), "00") & Format6(Month(dsetrat.Fields("pfiDataNascim").Value), "00") & Format6(Year(dsetrat.Fields("pfiDataNascim").Value), "0000")
 12860:          .Nacion = CStr(If(IsDBNull(dsetrat.Fields("pfiNacionalidade").Value), "00", dsetrat.Fields("pfiNacionalidade").Value))
-12865:          If Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
+12865:          If IsDBNull(dsetrat.Fields("pfiNacionalidade").Value) OrElse Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
 12870:              If Not IsDBNull(dsetrat.Fields("pfiDtChegada").Value) Then
 12875:                  .AnoCheg = Format6(Year(dsetrat.Fields("pfiDtChegada").Value), "0000")
 12880:              Else

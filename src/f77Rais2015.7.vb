@@ -758,7 +758,7 @@ ProxMeses1:
                     .Nacion = If(IsDBNull(dsetrat.Fields("pfiNacionalidade").Value), "00", dsetrat.Fields("pfiNacionalidade").Value)
                     ' The arrival year is sent only for nationalities other than "10" that have an
                     ' arrival date; everyone else gets "0000".
-                    If Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
+                    If IsDBNull(dsetrat.Fields("pfiNacionalidade").Value) OrElse Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
                         If IsDBNull(dsetrat.Fields("pfiDtChegada").Value) = False Then
                             .AnoCheg = Format6(Microsoft.VisualBasic.Year(CDate(dsetrat.Fields("pfiDtChegada").Value)), "0000")
                         Else

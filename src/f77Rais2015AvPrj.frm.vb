@@ -889,7 +889,7 @@ ProxVinc:
 
                 ' The arrival year is filled only for a nationality other than "10" that has an
                 ' arrival date; otherwise it is "0000".
-                If Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
+                If IsDBNull(dsetrat.Fields("pfiNacionalidade").Value) OrElse Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
                     If Not IsDBNull(dsetrat.Fields("pfiDtChegada").Value) Then
                         .AnoCheg = Format6(VB.Year(dsetrat.Fields("pfiDtChegada").Value), "0000")
                     Else

@@ -857,7 +857,7 @@ L48:
 
 13075:              .Nacion = If(IsDBNull(dsetrat.Fields("pfiNacionalidade").Value), "00", dsetrat.Fields("pfiNacionalidade").Value)
 
-13080:              If Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
+13080:              If IsDBNull(dsetrat.Fields("pfiNacionalidade").Value) OrElse Trim(dsetrat.Fields("pfiNacionalidade").Value) <> "10" Then
 13085:                  If Not IsDBNull(dsetrat.Fields("pfiDtChegada").Value) Then
 13090:                      .AnoCheg = Format6(Year(dsetrat.Fields("pfiDtChegada").Value), "0000")
                         Else

@@ -1330,7 +1330,7 @@ PROX_HIST:
 13080:
 					' A year of arrival is reported only for nationality codes other than "10".
 					' Otherwise it is "0000".
-					If Trim(CStr(dsetrat.Fields("pfiNacionalidade").Value)) <> "10" Then
+					If IsDBNull(dsetrat.Fields("pfiNacionalidade").Value) OrElse Trim(CStr(dsetrat.Fields("pfiNacionalidade").Value)) <> "10" Then
 13085:
 						If Not IsDBNull(dsetrat.Fields("pfiDtChegada").Value) Then
 13090:
