@@ -144,7 +144,7 @@ TrataErro:
 					dData1 = VB6VariantMethods.DateAdd6("d", 1, vt_RaisAfast(K1).DtFimAfa)
 					' Dates are compared as "yyyy/mm/dd" strings so text order equals date order
 					' and any time part is ignored.
-					If VB6Methods.Format6(drst.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(dData1, "yyyy/mm/dd", 0, 0) And Trim(drst.Fields("hafCodAfastRais").Value) = vt_RaisAfast(K1).MotvoAfa Then
+					If VB6Methods.Format6(drst.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(dData1, "yyyy/mm/dd", 0, 0) And Trim(drst.Fields("hafCodAfastRais").Value) = Trim(vt_RaisAfast(K1).MotvoAfa) Then
 						If IsDbNull(drst.Fields("hafDataRetorno").Value) Then
 							vt_RaisAfast(K1).DtFimAfa = pDtFimAfa
 						Else

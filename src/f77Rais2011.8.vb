@@ -198,7 +198,7 @@ erro:
 					' A record that starts the day after the previous end, with the same reason,
 					' extends that entry. Dates compare as yyyy/mm/dd text, so text order matches
 					' date order.
-					If VB6Methods.Format6(rsAfa.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(vDtAux, "yyyy/mm/dd", 0, 0) And Trim(rsAfa.Fields("hafCodAfastRais").Value) = vt_RaisAfast(vI).MotvoAfa Then
+					If VB6Methods.Format6(rsAfa.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(vDtAux, "yyyy/mm/dd", 0, 0) And Trim(rsAfa.Fields("hafCodAfastRais").Value) = Trim(vt_RaisAfast(vI).MotvoAfa) Then
 						If IsDBNull(rsAfa.Fields("hafDataRetorno").Value) Then
 							vt_RaisAfast(vI).DtFimAfa = pDtFimAfa
 						Else

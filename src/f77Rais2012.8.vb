@@ -138,7 +138,7 @@ TrataErro:
                     ' the same RAIS reason, extends that entry instead of opening a new one. For
                     ' example, 01/03–10/03 followed by 11/03–20/03 with the same reason becomes a
                     ' single 01/03–20/03 entry.
-                    If VB6Methods.Format6(RdoAfast.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(dtProxDiaAfa, "yyyy/mm/dd", 0, 0) And Trim(RdoAfast.Fields("hafCodAfastRais").Value) = vt_RaisAfast(iAux).MotvoAfa Then
+                    If VB6Methods.Format6(RdoAfast.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(dtProxDiaAfa, "yyyy/mm/dd", 0, 0) And Trim(RdoAfast.Fields("hafCodAfastRais").Value) = Trim(vt_RaisAfast(iAux).MotvoAfa) Then
                         If IsDBNull(RdoAfast.Fields("hafDataRetorno").Value) Then
                             vt_RaisAfast(iAux).DtFimAfa = pDtFimAfa
                         Else

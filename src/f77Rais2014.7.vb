@@ -156,7 +156,7 @@ Erro_Funcao:
                 ' A row with the same reason that starts the day after the last kept period ends
                 ' extends that period instead of adding a new one. Dates are compared as
                 ' "yyyy/mm/dd" strings so the text order matches date order.
-                If VB6Methods.Format6(rsAfast.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(vDtInicio, "yyyy/mm/dd", 0, 0) And Trim(rsAfast.Fields("hafCodAfastRais").Value) = vt_RaisAfast(ix).MotvoAfa Then
+                If VB6Methods.Format6(rsAfast.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = VB6Methods.Format6(vDtInicio, "yyyy/mm/dd", 0, 0) And Trim(rsAfast.Fields("hafCodAfastRais").Value) = Trim(vt_RaisAfast(ix).MotvoAfa) Then
                     If IsDBNull(rsAfast.Fields("hafDataRetorno").Value) Then
                         '* Ainda se encontra Afastado
                         vt_RaisAfast(ix).DtFimAfa = pDtFimAfa

@@ -160,7 +160,7 @@ Erro:
                     ' A row is folded into the previous period only when it starts the day after
                     ' that period ends and has the same cause, so back-to-back records count as
                     ' one leave.
-                    If Format6(vrRsLoc.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = Format6(vDtIniPadrao, "yyyy/mm/dd", 0, 0) And Trim(vrRsLoc.Fields("hafCodAfastRais").Value) = vt_RaisAfast(vContador).MotvoAfa Then
+                    If Format6(vrRsLoc.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = Format6(vDtIniPadrao, "yyyy/mm/dd", 0, 0) And Trim(vrRsLoc.Fields("hafCodAfastRais").Value) = Trim(vt_RaisAfast(vContador).MotvoAfa) Then
                         If IsDBNull(vrRsLoc.Fields("hafDataRetorno").Value) Then
                             vt_RaisAfast(vContador).DtFimAfa = pDtFimAfa
                             GoTo Prox

@@ -120,7 +120,7 @@ Trata_Erro:
                     dtAux = DateAdd6("d", 1, vt_RaisAfast(iFl).DtFimAfa)
                     ' Dates are compared as "yyyy/mm/dd" strings, so text order matches date
                     ' order.
-                    If Format6(recAfast.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd") = Format6(dtAux, "yyyy/mm/dd") And Trim(recAfast.Fields("hafCodAfastRais").Value) = vt_RaisAfast(iFl).MotvoAfa Then
+                    If Format6(recAfast.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd") = Format6(dtAux, "yyyy/mm/dd") And Trim(recAfast.Fields("hafCodAfastRais").Value) = Trim(vt_RaisAfast(iFl).MotvoAfa) Then
                         If IsDBNull(recAfast.Fields("hafDataRetorno").Value) Then
                             vt_RaisAfast(iFl).DtFimAfa = pDtFimAfa
                         Else

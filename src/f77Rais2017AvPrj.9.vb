@@ -170,7 +170,7 @@ PROC_ERR:
                     ' instead of opening a new one.
                     If VB6Methods.Format6(rsAfast.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) _
                        = VB6Methods.Format6(dtIni_Aux, "yyyy/mm/dd", 0, 0) And Trim(rsAfast.Fields("hafCodAfastRais").Value) _
-                       = vt_RaisAfast(i).MotvoAfa Then
+                       = Trim(vt_RaisAfast(i).MotvoAfa) Then
 
 
                         If IsDBNull(rsAfast.Fields("hafDataRetorno").Value) Then

@@ -154,7 +154,7 @@ ErrorHandler:
                 'Verifica se tem período sem retorno
                 If i > 0 Then
                     dtMaxFimAfa = DateAdd6("d", 1, vt_RaisAfast(i).DtFimAfa)
-                    If Format6(rstsql.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = Format6(dtMaxFimAfa, "yyyy/mm/dd", 0, 0) And Trim(rstsql.Fields("hafCodAfastRais").Value) = vt_RaisAfast(i).MotvoAfa Then
+                    If Format6(rstsql.Fields("hafDataInicioAfast").Value, "yyyy/mm/dd", 0, 0) = Format6(dtMaxFimAfa, "yyyy/mm/dd", 0, 0) And Trim(rstsql.Fields("hafCodAfastRais").Value) = Trim(vt_RaisAfast(i).MotvoAfa) Then
                         If IsDBNull(rstsql.Fields("hafDataRetorno").Value) Then
                             vt_RaisAfast(i).DtFimAfa = pDtFimAfa
                         Else
