@@ -70,7 +70,7 @@ Partial Friend Class f77Rais2015AvPrj
 
         Do While tbFil.EOF = False
             Sql = "SELECT * FROM PARAMETRO_FILIAL WHERE"
-            Sql = Sql & " parFilCodEmpresa = '" & tbFil.Fields("filCodEmpresa").Value & "'"
+            Sql = Sql & " parFilCodEmpresa = '" & Replace(tbFil.Fields("filCodEmpresa").Value, "'", "''") & "'"
 
             Sql = Sql & " AND parFilNroFilial = " & tbFil.Fields("FilNroFilial").Value
             ' The strict bounds select sequences 20 to 68 inclusive.
