@@ -1113,7 +1113,7 @@ Trata_Tipo_Folha:
 999000:
 1000000:        '-->A rubrica 650 de desconto gera também a de provento
 1001000:        If Me.chkInclAux.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
-1002000:            If dset.Fields("finCodigoRubrica").Value = 650 And Trim(vrComplemento) = Trim(txDesc.Text) Then
+1002000:            If dset.Fields("finCodigoRubrica").Value = 650 And Trim(vrComplemento) = Trim(txDesc.Text) And RegK300.IND_PROV_DESC.Value = "D" Then
 1002500:                RegK300.COD_RUBRICA = vrComplemento
 1003000:                GoTo 699000
 1004000:            End If
