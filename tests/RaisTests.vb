@@ -185,6 +185,31 @@ Public Class RaisTests
         Assert.Equal(2L, CLng(rs.Fields("n").Value))
     End Sub
 
+    ' Ana's nationality unknown; Bruno's January and February paid under GPS 2, a lower CEI (a link of its
+    ' own, ending in February, with no department history after it), and his leave kept as 05/02 to 20/02 and
+    ' 21/02 to 28/02 under a reason stored with trailing spaces.
+    <Fact>
+    Public Sub NacionalidadeNulaVinculoDoCEIEAfastamentoEmDoisTrechos()
+        Sessao.Executa("UPDATE PESSOA_FISICA SET pfiNacionalidade = NULL WHERE pfiCodPessoa = 90101",
+                       "INSERT INTO GPRS VALUES ('901', 2, 'OBRA', '2', 'OBRA', '1', '', '', '1', '123456789012', '155', 'RUA DA OBRA', '10', '', 'CENTRO', '01310100', '3550308', 'SAO PAULO', 'SP', '11-32145678')",
+                       "UPDATE FICHAFINANC_HEADER SET fihCodGRPS = 2 WHERE fihCodPessoa = 90102 AND fihDataCompet < 201803",
+                       "UPDATE HIST_AFASTAMENTO SET hafCodAfastRais = '40 ' WHERE hafCodPessoa = 90102",
+                       "INSERT INTO HIST_AFASTAMENTO VALUES ('R9', 90102, '2018-02-21', '2018-02-28', '40 ')")
+        Using d As New Dialogos With {.Arquivo = Arquivo}
+            Dim f = Abre(d, "2018", "52998224725")
+            f.opAgrupColab(1).Value = True
+            f.cmdGeraRAIS.PerformClick()
+            Assert.Empty(d.Vistas)
+        End Using
+        Dim r = File.ReadAllLines(Arquivo), Trab = "6 14 2 1 11 52 8 2 4 2 11 8 5 8 2 9 1 2 6 2 2 4 " & Pagas
+        Assert.Equal(7, r.Length)
+        ' Ana: nationality 00 and no arrival year. Bruno: the CEI link ends on the last day of its own last month
+        ' (cause 31), and the two spans make one leave of 24 days.
+        Assert.Contains("|ANA LUCIA|05031990|00|0000|", Campos(r(2), Trab))
+        Assert.Contains("|411005|10|31|2802|", Campos(r(5), Trab))
+        Assert.Contains("|1|40|0502|2802|00|0000|0000|00|0000|0000|024|", Campos(r(3), Trab))
+    End Sub
+
     <Theory>
     <InlineData("2018", "", 2)>
     <InlineData("2011", "52998224725", 0)>
