@@ -189,6 +189,25 @@ Public Class ManadTests
         Next
     End Sub
 
+    ' The same code chosen for both: the row still goes out once as discount and once as provision.
+    <Fact>
+    Public Sub Rubrica650ComOMesmoCodigoParaDescontoEProvisao()
+        For Each i As Short In {0, 1}
+            Using d As New Dialogos
+                Dim f = Gera(d, i, Sub(x)
+                                       x.SSTab1.Tab = 1
+                                       x.chkInclAux.Value = 0
+                                       x.chkProcRub650.Value = 1
+                                       d.Escolhe("651") : x.cmdPLst(0).PerformClick()
+                                       x.cmdPLst(1).PerformClick()
+                                   End Sub)
+                f.Close()
+            End Using
+            Assert.Equal({"651|700,00|D|3|8", "651|700,00|P|3|8"},
+                         Linhas().Where(Function(x) x.StartsWith("K300") AndAlso x.Contains("|651|")).Select(Function(x) String.Join("|", x.Split("|"c).Reverse().Take(5).Reverse())))
+        Next
+    End Sub
+
     ' Version 1.0.0.2/1.0.0.3: the payment-date criterion disables the framing options; the GPS pick list
     ' chooses the GPS scope; the MANAD payroll codes come from the list ("(Tp: n)"), and give IND_FL.
     <Fact>
