@@ -126,12 +126,12 @@ Partial Friend Class f76Rais2008
                         tbFilUni(y) = rs.Fields("parFilConteudoParam").Value
 
                     Else
-                        VBLibrary.VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilCodEmpresa").Value & ")")
+                        VBLibrary.VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilNroFilial").Value & ")")
                         fMontaProcUnif = True
                         GoTo TrataSaida
                     End If
                 Else
-                    VBLibrary.VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilCodEmpresa").Value & ")")
+                    VBLibrary.VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilNroFilial").Value & ")")
                     fMontaProcUnif = True
                     GoTo TrataSaida
                 End If
