@@ -138,12 +138,12 @@ Partial Friend Class f77Rais2011
 							GoTo Proximo2
 						End If
 					Else
-						MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RegPar.Fields.Item("parFilCodEmpresa").Value & "'-" & RegPar.Fields.Item("parFilCodEmpresa").Value & ")")
+						MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RegPar.Fields.Item("parFilCodEmpresa").Value & "'-" & RegPar.Fields.Item("parFilNroFilial").Value & ")")
 						fMontaProcUnif = -1
 						GoTo Fim
 					End If
 				Else
-					MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RegPar.Fields.Item("parFilCodEmpresa").Value & "'-" & RegPar.Fields.Item("parFilCodEmpresa").Value & ")")
+					MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RegPar.Fields.Item("parFilCodEmpresa").Value & "'-" & RegPar.Fields.Item("parFilNroFilial").Value & ")")
 					fMontaProcUnif = -1
 					GoTo Fim
 				End If
