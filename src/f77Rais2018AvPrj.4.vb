@@ -98,7 +98,7 @@ Partial Friend Class f77Rais2018AvPrj
                         CR77Lib.oModObj.CR_CodEmpresa = Rst.Fields("parFilCodEmpresa").Value
                         sNomeFil = CR77Lib.oModObj.CR_fGetNomeFilial(Rst.Fields("parFilNroFilial").Value)
                         If Trim(sNomeFil) = "" Then
-                            VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial " & "39" & " inexistente!", MsgBoxStyle.Critical, "Crítica ('" & Rst.Fields("parFilCodEmpresa").Value & "'-" & Rst.Fields("parFilCodEmpresa").Value & ")")
+                            VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial " & "39" & " inexistente!", MsgBoxStyle.Critical, "Crítica ('" & Rst.Fields("parFilCodEmpresa").Value & "'-" & Rst.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = -1
                             GoTo SaiFuncao
                         End If
@@ -114,12 +114,12 @@ Partial Friend Class f77Rais2018AvPrj
                         tbFil(scont) = Rst.Fields("parFilNroFilial").Value
                         tbFilUni(scont) = Rst.Fields("parFilConteudoParam").Value
                     Else
-                        VB6Methods.MsgBox6("Parâmentro de Filial " & "39" & " inexistente!", MsgBoxStyle.Critical, "Crítica ('" & Rst.Fields("parFilCodEmpresa").Value & "'-" & Rst.Fields("parFilCodEmpresa").Value & ")")
+                        VB6Methods.MsgBox6("Parâmentro de Filial " & "39" & " inexistente!", MsgBoxStyle.Critical, "Crítica ('" & Rst.Fields("parFilCodEmpresa").Value & "'-" & Rst.Fields("parFilNroFilial").Value & ")")
                         fMontaProcUnif = -1
                         GoTo SaiFuncao
                     End If
                 Else
-                    VB6Methods.MsgBox6("Parâmentro de Filial " & "39" & " inexistente!", MsgBoxStyle.Critical, "Crítica ('" & Rst.Fields("parFilCodEmpresa").Value & "'-" & Rst.Fields("parFilCodEmpresa").Value & ")")
+                    VB6Methods.MsgBox6("Parâmentro de Filial " & "39" & " inexistente!", MsgBoxStyle.Critical, "Crítica ('" & Rst.Fields("parFilCodEmpresa").Value & "'-" & Rst.Fields("parFilNroFilial").Value & ")")
                     fMontaProcUnif = -1
                     GoTo SaiFuncao
                 End If
