@@ -1698,7 +1698,7 @@ L21:
                                 End If
                             Next iPos
                             If Flag = False Then
-                                x_record = x_record + 1
+                                x_record = UBound6(vtRegBenef) + 1
                                 ReDim Preserve vtRegBenef(x_record)
                             End If
                         End If
@@ -1731,7 +1731,7 @@ L21:
                                 End If
                             Next iPos
                             If Flag = False Then
-                                x_record = x_record + 1
+                                x_record = UBound6(vtRegBenef) + 1
                                 ReDim Preserve vtRegBenef(x_record)
                             End If
                         End If
@@ -1772,7 +1772,7 @@ L21:
                             End If
                         Next iPos
                         If Flag = False Then
-                            x_record = x_record + 1
+                            x_record = UBound6(vtRegBenef) + 1
                             ReDim Preserve vtRegBenef(x_record)
                         End If
                     End If
