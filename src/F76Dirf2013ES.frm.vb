@@ -1446,10 +1446,10 @@ Err_ProxEmp:
                                         Exit For
                                     End If
                                 Next ind
-                                ' With no matching slot, qtdeDep is raised by one and the
-                                ' array is resized to it with Preserve.
+                                ' With no matching slot, a new slot is added after the last
+                                ' one with Preserve.
                                 If Not Achou Then
-                                    qtdeDep = CShort(qtdeDep + 1)
+                                    qtdeDep = CShort(VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1)
                                     ReDim Preserve vtRegBenef(qtdeDep)
                                 End If
                             End If
@@ -1481,7 +1481,7 @@ Err_ProxEmp:
                                     End If
                                 Next ind
                                 If Not Achou Then
-                                    qtdeDep = CShort(qtdeDep + 1)
+                                    qtdeDep = CShort(VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1)
                                     ReDim Preserve vtRegBenef(qtdeDep)
                                 End If
                             End If
@@ -1519,7 +1519,7 @@ Err_ProxEmp:
                                 End If
                             Next ind
                             If Not Achou Then
-                                qtdeDep = CShort(qtdeDep + 1)
+                                qtdeDep = CShort(VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1)
                                 ReDim Preserve vtRegBenef(qtdeDep)
                             End If
                         End If
