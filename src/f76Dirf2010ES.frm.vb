@@ -1535,7 +1535,7 @@ L81:
                                     End If
                                 Next i
                                 If Not achei Then
-                                    indice_benef = indice_benef + 1
+                                    indice_benef = UBound6(vtRegBenef) + 1
                                     ReDim Preserve vtRegBenef(indice_benef)
                                 End If
                             End If
@@ -1565,7 +1565,7 @@ L81:
                                         End If
                                     Next i
                                     If Not achei Then
-                                        indice_benef = indice_benef + 1
+                                        indice_benef = UBound6(vtRegBenef) + 1
                                         ReDim Preserve vtRegBenef(indice_benef)
                                     End If
                                 End If
@@ -1601,7 +1601,7 @@ L81:
                                     End If
                                 Next i
                                 If Not achei Then
-                                    indice_benef = indice_benef + 1
+                                    indice_benef = UBound6(vtRegBenef) + 1
                                     ReDim Preserve vtRegBenef(indice_benef)
                                 End If
                             End If
