@@ -1538,7 +1538,7 @@ S11:
 									End If
 								Next vi1
 								If lgIgual = False Then
-									vi4 = vi4 + 1
+									vi4 = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
 									ReDim Preserve vtRegBenef(vi4)
 								End If
 							End If
@@ -1570,7 +1570,7 @@ S11:
 									End If
 								Next vi1
 								If lgIgual = False Then
-									vi4 = vi4 + 1
+									vi4 = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
 									ReDim Preserve vtRegBenef(vi4)
 								End If
 							End If
@@ -1605,7 +1605,7 @@ S11:
 								End If
 							Next vi1
 							If lgIgual = False Then
-								vi4 = vi4 + 1
+								vi4 = VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
 								ReDim Preserve vtRegBenef(vi4)
 							End If
 						End If
