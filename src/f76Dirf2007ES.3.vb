@@ -147,9 +147,9 @@ Partial Friend Class f76Dirf2007ES
                     ' Testa conteudo
                     If VB.Trim(rcUnif.Fields("parFilConteudoParam").Value) <> "" Then
                         ' Seta Empresa
-                        oModObj.CR_CodEmpresa = rcUnif.Fields("parFilCodEmpresa").Value
+                        oModObj.CR_CodEmpresa = sCodEmpUnif
                         ' Testa se existe Filial Unificadora
-                        sNomeFil = oModObj.CR_fGetNomeFilial(rcUnif.Fields("parFilNroFilial").Value)
+                        sNomeFil = oModObj.CR_fGetNomeFilial(rcUnif.Fields("parFilConteudoParam").Value)
                         If VB.Trim(sNomeFil) = "" Then
                             Call MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", VB.MsgBoxStyle.Critical, "Crítica ('" & rcUnif.Fields("parFilCodEmpresa").Value & "'-" & rcUnif.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = True
