@@ -292,10 +292,10 @@ TrataErro:
 					
 					If Trim(rsParEmp.Fields("parFilConteudoParam").Value) <> "" Then
 						
-						' The branch-name lookup takes only the branch number, so the company of
-						' this row is set on the shared object first.
-						CR77Lib.oModObj.CR_CodEmpresa = rsParEmp.Fields("parFilCodEmpresa").Value
-						sFilNome = CR77Lib.oModObj.CR_fGetNomeFilial(rsParEmp.Fields("parFilNroFilial").Value)
+						' The branch-name lookup takes only the branch number, so the unified
+						' company, whose branch parameter 39 names, is set on the shared object first.
+						CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+						sFilNome = CR77Lib.oModObj.CR_fGetNomeFilial(rsParEmp.Fields("parFilConteudoParam").Value)
 						
 						If Trim(sFilNome) = "" Then
 							VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilNroFilial").Value & ")")
