@@ -289,12 +289,12 @@ TrataErro:
 			Do While Not RsParFilial.EOF
 				If Not IsDBNull(RsParFilial.Fields("parFilConteudoParam").Value) Then
 					If Trim(RsParFilial.Fields("parFilConteudoParam").Value) <> "" Then
-						' The branch-name lookup receives only the branch number, so the company
-						' of this row is set on oModObj first.
-						oModObj.CR_CodEmpresa = CStr(RsParFilial.Fields("parFilCodEmpresa").Value)
+						' The branch-name lookup receives only the branch number, so the unified
+						' company, whose branch parameter 39 names, is set on oModObj first.
+						oModObj.CR_CodEmpresa = sCodEmpUnif
 						'Busca o Nome da Filial Nro 1, do contratante.
                         'Obs - O haxfil não é utilizado no programa, sendo assim não é alterado. A referencia mais antiga do parâmetro 39 é a empresa.
-                        sNomeFil = oModObj.CR_fGetNomeFilial(CInt(RsParFilial.Fields("parFilNroFilial").Value))
+                        sNomeFil = oModObj.CR_fGetNomeFilial(CInt(RsParFilial.Fields("parFilConteudoParam").Value))
 						If Trim(sNomeFil) = "" Then
                             MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RsParFilial.Fields("parFilCodEmpresa").Value & "'-" & RsParFilial.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = True
