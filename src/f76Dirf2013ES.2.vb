@@ -238,10 +238,10 @@ TrataErro:
 			Do While Not qy2.EOF
 				If Not IsDBNull(qy2.Fields("parFilConteudoParam").Value) Then
 					If Trim(qy2.Fields("parFilConteudoParam").Value) <> "" Then
-						' Only the branch number is passed to the name lookup, so the row's
-						' company is set first. oModObj is left holding the last row's company.
-						oModObj.CR_CodEmpresa = qy2.Fields("parFilCodEmpresa").Value
-						vNomeEmp = oModObj.CR_fGetNomeFilial(qy2.Fields("parFilNroFilial").Value)
+						' Only the branch number is passed to the name lookup, so the unified
+						' company that parameter 39 refers to is set first, and oModObj keeps it.
+						oModObj.CR_CodEmpresa = sCodEmpUnif
+						vNomeEmp = oModObj.CR_fGetNomeFilial(qy2.Fields("parFilConteudoParam").Value)
 						If Trim(vNomeEmp) = "" Then
 							VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = -1
