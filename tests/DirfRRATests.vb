@@ -244,6 +244,25 @@ Public Class DirfRRATests
                       "DTPSE||20120101|CAIO|3|30000|", "FIMDirf|"}, linhas.Skip(linhas.Length - 5))
     End Sub
 
+    ' The 2015 form's health plan: after a row of an earlier dependant (LUIZ again, under another number),
+    ' the next new one (CAIO) gets a line of its own and RITA keeps hers.
+    <Fact>
+    Public Sub PlanoDeSaude2015CadaDependenteEmSuaLinha()
+        Sessao.Executa("UPDATE FILIAL SET filCPFNumero = '', filEndRua = 'RUA A', filEndNumero = '10', filEndComplem = '', filEndBairro = 'CENTRO', " &
+                       "filEndCEP = '01001000', filEndCidade = 'SAO PAULO', filEndEstado = 'SP' WHERE filCodEmpresa = '901'",
+            "INSERT INTO DEPENDENTE VALUES (9101, 0, 1, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 2, 'F', 0, '', 'RITA', '2010-01-01'), " &
+            "(9101, 0, 3, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 4, 'F', 0, '', 'CAIO', '2012-01-01')",
+            "INSERT INTO PRESTADOR_BENEFICIO VALUES ('33444555000166', 'P1', '901', 'SAUDE LTDA', '123456')",
+            "INSERT INTO FICHAFINANC_DETALHE_BENEF (finCodFornecedor, finBenefCPFTitular, finBenefCPF, finBenefDataNascimento, finCodPessoa, finNroDependente, finValorMonetario, finVlrCoparticipacao, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finDataPagto, finCodigoRubrica) " &
+            "SELECT 'P1', '52998224725', c, n, 9101, d, v, 0, 201801, '1', '0001', DATE '2018-01-01', 1, DATE '2018-01-05', 9 FROM (VALUES ('52998224725', DATE '1980-01-01', 0, 400), " &
+            "('', DATE '2010-01-01', 1, 100), ('', DATE '2010-01-01', 2, 200), ('', DATE '2010-01-01', 3, 50), ('', DATE '2012-01-01', 4, 300)) x(c, n, d, v)")
+        Dim f As New f76Dirf2015RRA
+        f.chkIdPlanoPrivAssistSaude.Value = 1
+        Dim linhas = GeraAnoAnterior(f)
+        Assert.Equal({"TPSE|52998224725|JOSE ORDINARIO|40000|", "DTPSE||20100101|LUIZ|3|15000|", "DTPSE||20100101|RITA|3|20000|",
+                      "DTPSE||20120101|CAIO|3|30000|", "FIMDirf|"}, linhas.Skip(linhas.Length - 5))
+    End Sub
+
     ' The 2015 and 2016 forms: ANA ISENTA's small payment stays out after MARIA's RRA; with only exempt
     ' income she is declared, her exempt line after her own identification line.
     <Theory, InlineData(2015), InlineData(2016)>
