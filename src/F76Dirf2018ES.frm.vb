@@ -1350,13 +1350,9 @@ L36:
             nroregs = 0
             With oDrf
 
-                ' In global mode the consolidated set is read under company "000"; otherwise it is
-                ' read under the current company.
-                If chkGlobal.Value = 1 Then
-                    .CodEmpresa = "000"
-                Else
-                    .CodEmpresa = sCodEmp
-                End If
+                ' Each pass, in all-companies mode too, reads only the declaration rows of the company
+                ' being processed.
+                .CodEmpresa = sCodEmp
 
                 .TotalSet = True
 
