@@ -1296,13 +1296,9 @@ ProxSetFinanc5:
 		vr_Tp2_Tot = 0
 		Erro_TABELA = 0
 
-		' In global mode the declarations are read under the "000" code. Otherwise they are read
-		' under the company being processed.
-		If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
-			oDrf.CodEmpresa = "000"
-		Else 'Individual
-			oDrf.CodEmpresa = sCodEmp
-		End If
+		' Each pass, in all-companies mode too, reads only the declaration rows of the company
+		' being processed.
+		oDrf.CodEmpresa = sCodEmp
 
 
 		'PARTE 01 - GERAÇÃO DE CABEÇALHO E DECLARANTE
