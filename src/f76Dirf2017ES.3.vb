@@ -130,10 +130,9 @@ Partial Friend Class f76Dirf2017ES
                 While Not rsRegistro.EOF
                     If Not IsDBNull(rsRegistro.Fields("parFilConteudoParam").Value) Then
                         If Trim(rsRegistro.Fields("parFilConteudoParam").Value) <> "" Then
-                            ' The row's company is set before the branch-name lookup, because that
-                            ' call receives only the branch number.
-                            CR77Lib.oModObj.CR_CodEmpresa = rsRegistro.Fields("parFilCodEmpresa").Value
-                            sNomFilial = CR77Lib.oModObj.CR_fGetNomeFilial(rsRegistro.Fields("parFilNroFilial").Value)
+                            ' The branch that parameter 39 names belongs to the unified company.
+                            CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+                            sNomFilial = CR77Lib.oModObj.CR_fGetNomeFilial(rsRegistro.Fields("parFilConteudoParam").Value)
                             If Trim(sNomFilial) = "" Then
                                 MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsRegistro.Fields("parFilCodEmpresa").Value & "'-" & rsRegistro.Fields("parFilNroFilial").Value & ")")
                                 fMontaProcUnif = -1
