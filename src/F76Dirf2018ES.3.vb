@@ -141,8 +141,8 @@ CapturaE:
                     ' DBNull.
                     If Trim(rw.Fields("parFilConteudoParam").Value) <> "" Then
 
-                        CR77Lib.oModObj.CR_CodEmpresa = rw.Fields("parFilCodEmpresa").Value
-                        sFil = CR77Lib.oModObj.CR_fGetNomeFilial(rw.Fields("parFilNroFilial").Value)
+                        CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sFil = CR77Lib.oModObj.CR_fGetNomeFilial(rw.Fields("parFilConteudoParam").Value)
 
                         If Trim(sFil) = "" Then
                             MsgBox("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rw.Fields("parFilCodEmpresa").Value & "'-" & rw.Fields("parFilNroFilial").Value & ")")
