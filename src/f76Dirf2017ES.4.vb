@@ -614,7 +614,7 @@ Partial Friend Class f76Dirf2017ES
 12670:				lRet = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 12675:				fGravaRegDirf = True
 				rs.Close()
-12680:				Exit Function
+12680:				GoTo 13155
 12685:			End If
 				
 12690:			dRendTot = 0
@@ -628,7 +628,7 @@ Partial Friend Class f76Dirf2017ES
 12730:					lRet = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rs.Fields("depNroDepend").Value)
 12735:					fGravaRegDirf = True
 					rs.Close()
-12740:					Exit Function
+12740:					GoTo 13155
 12745:				End If
 					
 12750:				oDrfDet.CodEmpresa = sCodEmp
