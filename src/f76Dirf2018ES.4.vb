@@ -594,7 +594,7 @@ Partial Friend Class f76Dirf2018ES
 12670:       i = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 12675:       fGravaRegDirf = True
              rs1.Close()
-12680:       Exit Function
+12680:       GoTo 13155
 12685:
            End If
 
@@ -613,7 +613,7 @@ Partial Friend Class f76Dirf2018ES
 12730:         i = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rs1.Fields("depNroDepend").Value)
 12735:         fGravaRegDirf = True
                rs1.Close()
-12740:         Exit Function
+12740:         GoTo 13155
 12745:
              End If
 
@@ -1131,7 +1131,7 @@ Partial Friend Class f76Dirf2018ES
 14995:         i = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 15000:         fGravaRegDirf = True
                rs1.Close()
-15005:         Exit Function
+15005:         GoTo 15480
 15010:
              End If
 
@@ -1150,7 +1150,7 @@ Partial Friend Class f76Dirf2018ES
 15055:           i = fGravaOccorDepPAlim("Há dependente para pensão sobre PLR sem indicação de subgrupo. Nro. Dep.: " & rs1.Fields("depNroDepend").Value)
 15060:           fGravaRegDirf = True
                  rs1.Close()
-15065:           Exit Function
+15065:           GoTo 15480
 15070:
                End If
 
