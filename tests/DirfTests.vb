@@ -411,4 +411,19 @@ Public Class DirfTests
         Assert.Equal("Crítica ('901'-1): Parâmentro de Filial 39 inexistente!", d.Vistas.Single())
     End Sub
 
+    ' Alimony with no dependant marked for it is an occurrence, and the person's later records are still
+    ' written: CARLOS (alimony on his salary) keeps his profit sharing under 3562, SEM CPF (alimony on his
+    ' profit sharing) keeps his other income (subgroup 519) under 5952.
+    <Fact>
+    Public Sub PensaoSemDependenteMantemOsOutrosRegistrosDaPessoa()
+        Sessao.Executa("INSERT INTO GRUPAMENTO_RUBRICA VALUES (401, 1, 1, '" & Emp & "', 7, 10), (406, 1, 1, '" & Emp & "', 7, 12), (519, 1, 1, '" & Emp & "', 7, 13)",
+            "INSERT INTO FICHAFINANC_DETALHE VALUES (250, 90202, 202303, '01', 'DF01', '2023-01-01', 1, 6, 0)",
+            "UPDATE PESSOA_FISICA SET pfiCPFNumeroDigito = '86288366757' WHERE pfiCodPessoa = 90203")
+        Folha(90202, 202307, "2023-07-31", 0, 10, 3000)
+        Folha(90203, 202307, "2023-07-31", 0, 10, 3000, 12, 150, 13, 1000)
+        Dim l = Gera(Abre())
+        Assert.Equal({"IDREC|3562|", "BPFDEC|71428793860|CARLOS||S|N|", "RTRT|||||||300000|||||||", "BPFDEC|86288366757|SEM CPF||S|N|", "RTRT|||||||300000|||||||",
+                      "IDREC|5952|", "BPFDEC|86288366757|SEM CPF||S|N|", "RTRT|||||||100000|||||||", "FIMDirf|"}, l.Skip(l.Length - 9))
+    End Sub
+
 End Class
