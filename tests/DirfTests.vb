@@ -426,4 +426,16 @@ Public Class DirfTests
                       "IDREC|5952|", "BPFDEC|86288366757|SEM CPF||S|N|", "RTRT|||||||100000|||||||", "FIMDirf|"}, l.Skip(l.Length - 9))
     End Sub
 
+    ' In unified processing a parameter 39 naming a branch the unified company does not have stops the
+    ' generation with an empty file.
+    <Fact>
+    Public Sub ProcessamentoUnificadoComParametro39DeFilialInexistente()
+        Sessao.Executa("INSERT INTO PARAMETRO_EMPRESA VALUES ('" & Emp & "', 30, '" & Emp & "')",
+            "INSERT INTO PARAMETRO_FILIAL VALUES ('" & Emp & "', 1, 39, '7')")
+        Dim f = Abre()
+        f.chkProcUnif.Value = 1
+        Assert.Empty(Gera(f))
+        Assert.Equal("Crítica ('901'-1): Filial indicada pelo Parâmentro de Filial 39 inexistente!", d.Vistas.Single())
+    End Sub
+
 End Class
