@@ -136,10 +136,10 @@ Partial Friend Class f76Dirf2007
                 ' A single branch with a null or blank parameter 39 aborts the whole list.
                 If Not IsDBNull(rs.Fields("parFilConteudoParam").Value) Then
                     If Trim(rs.Fields("parFilConteudoParam").Value) <> "" Then
-                        ' This is reassigned on every row because the rows span several companies.
-                        ' After the loop it is left set to the last company read.
-                        oModObj.CR_CodEmpresa = rs.Fields("parFilCodEmpresa").Value
-                        sNomeFilUnif = oModObj.CR_fGetNomeFilial(rs.Fields("parFilNroFilial").Value)
+                        ' The unified company, whose branch parameter 39 names, is set before the
+                        ' branch-name lookup.
+                        oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sNomeFilUnif = oModObj.CR_fGetNomeFilial(rs.Fields("parFilConteudoParam").Value)
                         If Trim(sNomeFilUnif) = "" Then
                             MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!",
                                     MsgBoxStyle.Critical, _
