@@ -126,10 +126,10 @@ Partial Friend Class f76Dirf2007Retr
 			While Not R.EOF
 				If Not IsDBNull(R.Fields("parFilConteudoParam").Value) Then
 					If Trim(R.Fields("parFilConteudoParam").Value) <> "" Then
-						' The row's company is set on oModObj before the branch-name lookup for
-						' that row.
-						CR77Lib.oModObj.CR_CodEmpresa = R.Fields("parFilCodEmpresa").Value
-						sFilFantasia = CR77Lib.oModObj.CR_fGetNomeFilial(R.Fields("parFilNroFilial").Value)
+						' The unified company, whose branch parameter 39 names, is set on oModObj
+						' before the branch-name lookup.
+						CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+						sFilFantasia = CR77Lib.oModObj.CR_fGetNomeFilial(R.Fields("parFilConteudoParam").Value)
 						
 						If Trim(sFilFantasia) = "" Then
 							VBLibrary.VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & R.Fields("parFilCodEmpresa").Value & "'-" & R.Fields("parFilNroFilial").Value & ")")
