@@ -718,7 +718,7 @@ Partial Class f77ComprovRendimentos2013
                                     End If
                                 Next
                                 If bFaixaEtaria = False Then
-                                    iCpoBenPLS += 1
+                                    iCpoBenPLS = VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                     ReDim Preserve vtRegBenef(iCpoBenPLS)
                                 End If
 
@@ -754,7 +754,7 @@ Partial Class f77ComprovRendimentos2013
                                         End If
                                     Next
                                     If bFaixaEtaria = False Then
-                                        iCpoBenPLS += 1
+                                        iCpoBenPLS = VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                         ReDim Preserve vtRegBenef(iCpoBenPLS)
                                     End If
 
@@ -798,7 +798,7 @@ Partial Class f77ComprovRendimentos2013
                                     End If
                                 Next
                                 If bFaixaEtaria = False Then
-                                    iCpoBenPLS += 1
+                                    iCpoBenPLS = VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                     ReDim Preserve vtRegBenef(iCpoBenPLS)
                                 End If
 
