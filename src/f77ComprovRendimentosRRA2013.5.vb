@@ -795,7 +795,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                                 End If
                                             Next lin
                                             If Fim = False Then
-                                                iNroBenRBen = iNroBenRBen + 1
+                                                iNroBenRBen = VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                                 ReDim Preserve vtRegBenef(iNroBenRBen)
                                             End If
                                         End If
@@ -832,7 +832,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                                 End If
                                             Next lin
                                             If Fim = False Then
-                                                iNroBenRBen = iNroBenRBen + 1
+                                                iNroBenRBen = VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                                 ReDim Preserve vtRegBenef(iNroBenRBen)
                                             End If
                                         End If
@@ -875,7 +875,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                             End If
                                         Next lin
                                         If Fim = False Then
-                                            iNroBenRBen = iNroBenRBen + 1
+                                            iNroBenRBen = VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1) + 1
                                             ReDim Preserve vtRegBenef(iNroBenRBen)
                                         End If
                                     End If
