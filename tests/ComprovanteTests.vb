@@ -153,6 +153,24 @@ Public Class ComprovanteTests
             "44444444444 6/406 22,50 Imposto retido"}, Linhas())
     End Sub
 
+    ' A dependant who comes back under another provider code of the same operator keeps its own line, and
+    ' the next new dependant gets a line of its own.
+    <Fact>
+    Public Sub PlanoDeSaudeDependenteRepetidoEmOutroPrestadorDaOperadora()
+        Sessao.Executa("INSERT INTO PRESTADOR_BENEFICIO VALUES ('33444555000166', 'P2', '" & Emp & "', 'SAUDE LTDA', '')",
+            "INSERT INTO DEPENDENTE (depCodPessoa, depBenefPenJudic, depNroDepend, depCPFNumeroDigito, depNomeDepend) VALUES (90101, 0, 2, '55555555555', 'CAIO'), (90101, 0, 3, '66666666666', 'DUDA')",
+            "INSERT INTO FICHAFINANC_DETALHE_BENEF (finCodFornecedor, finBenefCPFTitular, finBenefCPF, finBenefDataNascimento, finCodPessoa, finNroDependente, finValorMonetario, finVlrCoparticipacao, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finDataPagto) VALUES " &
+                "('P1', '11111111111', '55555555555', '2016-01-01', 90101, 2, 60, 0, 202301, '01', 'CR01', '2023-01-01', 1, '2023-01-31'), " &
+                "('P2', '11111111111', '33333333333', '2015-05-10', 90101, 1, 40, 0, 202301, '01', 'CR01', '2023-01-01', 1, '2023-01-31'), " &
+                "('P2', '11111111111', '66666666666', '2017-01-01', 90101, 3, 30, 0, 202301, '01', 'CR01', '2023-01-01', 1, '2023-01-31')")
+        Assert.Empty(Imprime(5, Sub(f) f.chkIdPlanoPrivAssistSaude.Value = 1))
+        Assert.Equal({
+            "11111111111 998/2 140,00 [1,00] SAUDE LTDA  CNPJ: 33.444.555/0001-66   BIA  CPF: 333.333.333-33",
+            "11111111111 998/3 60,00 [1,00] SAUDE LTDA  CNPJ: 33.444.555/0001-66   CAIO  CPF: 555.555.555-55",
+            "11111111111 998/4 30,00 [1,00] SAUDE LTDA  CNPJ: 33.444.555/0001-66   DUDA  CPF: 666.666.666-66"},
+            Linhas().Where(Function(l) l.StartsWith("11111111111 998/") AndAlso Not l.StartsWith("11111111111 998/1 ")))
+    End Sub
+
     ' The pick lists (retention code and rubric group by their buttons, the registration by Enter in its box)
     ' choose the code, the group and the one collaborator; processing by branch forces the original CNPJ.
     <Fact>
