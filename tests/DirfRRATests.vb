@@ -206,8 +206,11 @@ Public Class DirfRRATests
         Assert.Contains("RRA|1|00012345620175020001|1|12345678000195|ADVOGADOS ASSOCIADOS|150000|", linhas)
     End Sub
 
-    ' An earlier year's form (nothing in the program opens it), filled and run as a user would.
+    ' An earlier year's form (nothing in the program opens it), filled and run as a user would; the branch
+    ' gets the address these forms write.
     Private Function GeraAnoAnterior(f As Object) As String()
+        Sessao.Executa("UPDATE FILIAL SET filCPFNumero = '', filEndRua = 'RUA A', filEndNumero = '10', filEndComplem = '', filEndBairro = 'CENTRO', " &
+                       "filEndCEP = '01001000', filEndCidade = 'SAO PAULO', filEndEstado = 'SP' WHERE filCodEmpresa = '901'")
         Using d As New Dialogos
             f.Show()
             f.txeAnoRef.Focus()
@@ -225,38 +228,17 @@ Public Class DirfRRATests
         Return File.ReadAllLines(Arq)
     End Function
 
-    ' The 2016 form's health plan: each of a titular's dependants keeps its own line, also when a row of an
-    ' earlier one (LUIZ again, under another number) comes between them.
-    <Fact>
-    Public Sub PlanoDeSaude2016CadaDependenteEmSuaLinha()
-        Sessao.Executa("UPDATE FILIAL SET filCPFNumero = '', filEndRua = 'RUA A', filEndNumero = '10', filEndComplem = '', filEndBairro = 'CENTRO', " &
-                       "filEndCEP = '01001000', filEndCidade = 'SAO PAULO', filEndEstado = 'SP' WHERE filCodEmpresa = '901'",
-            "INSERT INTO DEPENDENTE VALUES (9101, 0, 1, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 2, 'F', 0, '', 'RITA', '2010-01-01'), " &
+    ' The 2015 and 2016 forms' health plan: each of a titular's dependants keeps its own line, also when a
+    ' row of an earlier one (LUIZ again, under another number) comes between them.
+    <Theory, InlineData(2015), InlineData(2016)>
+    Public Sub PlanoDeSaudeAnoAnteriorCadaDependenteEmSuaLinha(ano As Integer)
+        Sessao.Executa("INSERT INTO DEPENDENTE VALUES (9101, 0, 1, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 2, 'F', 0, '', 'RITA', '2010-01-01'), " &
             "(9101, 0, 3, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 4, 'F', 0, '', 'CAIO', '2012-01-01')",
             "INSERT INTO PRESTADOR_BENEFICIO VALUES ('33444555000166', 'P1', '901', 'SAUDE LTDA', '123456')",
             "INSERT INTO FICHAFINANC_DETALHE_BENEF (finCodFornecedor, finBenefCPFTitular, finBenefCPF, finBenefDataNascimento, finCodPessoa, finNroDependente, finValorMonetario, finVlrCoparticipacao, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finDataPagto, finCodigoRubrica) " &
             "SELECT 'P1', '52998224725', c, n, 9101, d, v, 0, 201801, '1', '0001', DATE '2018-01-01', 1, DATE '2018-01-05', 9 FROM (VALUES ('52998224725', DATE '1980-01-01', 0, 400), " &
             "('', DATE '2010-01-01', 1, 100), ('', DATE '2010-01-01', 2, 200), ('', DATE '2010-01-01', 3, 50), ('', DATE '2012-01-01', 4, 300)) x(c, n, d, v)")
-        Dim f As New f76Dirf2016RRA
-        f.chkIdPlanoPrivAssistSaude.Value = 1
-        Dim linhas = GeraAnoAnterior(f)
-        Assert.Equal({"TPSE|52998224725|JOSE ORDINARIO|40000|", "DTPSE||20100101|LUIZ|3|15000|", "DTPSE||20100101|RITA|3|20000|",
-                      "DTPSE||20120101|CAIO|3|30000|", "FIMDirf|"}, linhas.Skip(linhas.Length - 5))
-    End Sub
-
-    ' The 2015 form's health plan: after a row of an earlier dependant (LUIZ again, under another number),
-    ' the next new one (CAIO) gets a line of its own and RITA keeps hers.
-    <Fact>
-    Public Sub PlanoDeSaude2015CadaDependenteEmSuaLinha()
-        Sessao.Executa("UPDATE FILIAL SET filCPFNumero = '', filEndRua = 'RUA A', filEndNumero = '10', filEndComplem = '', filEndBairro = 'CENTRO', " &
-                       "filEndCEP = '01001000', filEndCidade = 'SAO PAULO', filEndEstado = 'SP' WHERE filCodEmpresa = '901'",
-            "INSERT INTO DEPENDENTE VALUES (9101, 0, 1, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 2, 'F', 0, '', 'RITA', '2010-01-01'), " &
-            "(9101, 0, 3, 'F', 0, '', 'LUIZ', '2010-01-01'), (9101, 0, 4, 'F', 0, '', 'CAIO', '2012-01-01')",
-            "INSERT INTO PRESTADOR_BENEFICIO VALUES ('33444555000166', 'P1', '901', 'SAUDE LTDA', '123456')",
-            "INSERT INTO FICHAFINANC_DETALHE_BENEF (finCodFornecedor, finBenefCPFTitular, finBenefCPF, finBenefDataNascimento, finCodPessoa, finNroDependente, finValorMonetario, finVlrCoparticipacao, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finDataPagto, finCodigoRubrica) " &
-            "SELECT 'P1', '52998224725', c, n, 9101, d, v, 0, 201801, '1', '0001', DATE '2018-01-01', 1, DATE '2018-01-05', 9 FROM (VALUES ('52998224725', DATE '1980-01-01', 0, 400), " &
-            "('', DATE '2010-01-01', 1, 100), ('', DATE '2010-01-01', 2, 200), ('', DATE '2010-01-01', 3, 50), ('', DATE '2012-01-01', 4, 300)) x(c, n, d, v)")
-        Dim f As New f76Dirf2015RRA
+        Dim f As Object = If(ano = 2015, CObj(New f76Dirf2015RRA), New f76Dirf2016RRA)
         f.chkIdPlanoPrivAssistSaude.Value = 1
         Dim linhas = GeraAnoAnterior(f)
         Assert.Equal({"TPSE|52998224725|JOSE ORDINARIO|40000|", "DTPSE||20100101|LUIZ|3|15000|", "DTPSE||20100101|RITA|3|20000|",
@@ -267,8 +249,6 @@ Public Class DirfRRATests
     ' income she is declared, her exempt line after her own identification line.
     <Theory, InlineData(2015), InlineData(2016)>
     Public Sub AnoAnteriorIsentoDeclaradoEPequenoPagamentoFora(ano As Integer)
-        Sessao.Executa("UPDATE FILIAL SET filCPFNumero = '', filEndRua = 'RUA A', filEndNumero = '10', filEndComplem = '', filEndBairro = 'CENTRO', " &
-                       "filEndCEP = '01001000', filEndCidade = 'SAO PAULO', filEndEstado = 'SP' WHERE filCodEmpresa = '901'")
         Dim linhas = GeraAnoAnterior(If(ano = 2015, CObj(New f76Dirf2015RRA), New f76Dirf2016RRA))
         Assert.Contains("QTMESES||||||240|||||||", linhas)
         Assert.DoesNotContain(linhas, Function(l) l.Contains("86288366757"))
