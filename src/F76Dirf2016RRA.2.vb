@@ -276,10 +276,10 @@ fGeraRegInfOperAsistmedica_Err:
 				While Not rdoFilhote.EOF
 					If Not IsDBNull(rdoFilhote.Fields("parFilConteudoParam").Value) Then
 						If Trim(rdoFilhote.Fields("parFilConteudoParam").Value) <> "" Then
-							' The branch name is looked up under this row's company. CR_CodEmpresa
-							' is shared and stays set to the last company read.
-							CR77Lib.oModObj.CR_CodEmpresa = rdoFilhote.Fields("parFilCodEmpresa").Value
-							sNomFil = CR77Lib.oModObj.CR_fGetNomeFilial(rdoFilhote.Fields("parFilNroFilial").Value)
+							' The branch that parameter 39 names is looked up under the unified
+							' company. CR_CodEmpresa is shared and stays set to it.
+							CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+							sNomFil = CR77Lib.oModObj.CR_fGetNomeFilial(rdoFilhote.Fields("parFilConteudoParam").Value)
 							If Trim(sNomFil) = "" Then
 								' Any branch with an unknown name or a blank parameter 39 aborts
 								' the whole load with -1.
