@@ -114,10 +114,10 @@ Partial Friend Class f76Dirf2015RRA
             While Not tRs.EOF
                 If Not IsDBNull(tRs("parFilConteudoParam").Value) Then
                     If Trim(tRs("parFilConteudoParam").Value) <> "" Then
-                        ' The company is set on each row, before the branch name lookup, because
-                        ' the rows come from different companies of the set.
-                        CR77Lib.oModObj.CR_CodEmpresa = tRs("parFilCodEmpresa").Value
-                        sNomeFilUni = CR77Lib.oModObj.CR_fGetNomeFilial(tRs("parFilNroFilial").Value)
+                        ' The unified company, whose branch parameter 39 names, is set before the
+                        ' branch name lookup.
+                        CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sNomeFilUni = CR77Lib.oModObj.CR_fGetNomeFilial(tRs("parFilConteudoParam").Value)
 
                         If Trim(sNomeFilUni) = "" Then
                             MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & Chr(39) & tRs("parFilCodEmpresa").Value & Chr(39) & "-" & tRs("parFilNroFilial").Value & ")")
