@@ -83,9 +83,9 @@ Partial Class f76Dirf2017RRA
             While Not oRs.EOF
                 If Not IsDBNull(oRs("parFilConteudoParam").Value) Then
                     If Trim(oRs("parFilConteudoParam").Value) <> "" Then
-                        ' Set on each row because the rows can belong to different companies.
-                        oModObj.CR_CodEmpresa = oRs("parFilCodEmpresa").Value
-                        sNome = oModObj.CR_fGetNomeFilial(oRs("parFilNroFilial").Value)
+                        ' The unified company, whose branch parameter 39 names.
+                        oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sNome = oModObj.CR_fGetNomeFilial(oRs("parFilConteudoParam").Value)
                         If Trim(sNome) = "" Then
                             VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Crítica ('" & oRs("parFilCodEmpresa").Value & "'-" & oRs("parFilNroFilial").Value & ")")
                             fMontaProcUnif = -1 : GoTo Finalizar
