@@ -105,11 +105,11 @@ Partial Friend Class f76Dirf2018RRA
 					' branch.
 					If Trim(rsAux.Fields("parFilConteudoParam").Value) <> "" Then
 						
-						' Set for each row before the branch-name lookup, which takes only a
-						' branch number. It is left holding the last row's company.
-						oModObj.CR_CodEmpresa = rsAux.Fields("parFilCodEmpresa").Value
+						' The unified company, whose branch parameter 39 names, is set before the
+						' branch-name lookup, which takes only a branch number.
+						oModObj.CR_CodEmpresa = sCodEmpUnif
 						
-						sNomFil = oModObj.CR_fGetNomeFilial(rsAux.Fields("parFilNroFilial").Value)
+						sNomFil = oModObj.CR_fGetNomeFilial(rsAux.Fields("parFilConteudoParam").Value)
 						If Trim(sNomFil) = "" Then
 							Call MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rsAux.Fields("parFilCodEmpresa").Value & "'-" & rsAux.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = True
