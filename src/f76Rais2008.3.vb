@@ -105,10 +105,10 @@ Partial Friend Class f76Rais2008
                 If Not IsDBNull(rs.Fields("parFilConteudoParam").Value) Then
                     If Trim(rs.Fields("parFilConteudoParam").Value) <> "" Then
 
-                        ' The company is set before each branch lookup, because consecutive rows
-                        ' can come from different companies.
-                        oModObj.CR_CodEmpresa = rs.Fields("parFilCodEmpresa").Value
-                        sEndFil1 = oModObj.CR_fGetNomeFilial(rs.Fields("parFilNroFilial").Value)
+                        ' The unified company, whose branch parameter 39 names, is set before the
+                        ' branch lookup.
+                        oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sEndFil1 = oModObj.CR_fGetNomeFilial(rs.Fields("parFilConteudoParam").Value)
                         If Trim(sEndFil1) = "" Then
                             VBLibrary.VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = True
