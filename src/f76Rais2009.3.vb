@@ -117,9 +117,10 @@ Partial Friend Class f76Rais2009
                         fMontaProcUnif = -1
                         GoTo sFim
                     Else
-                        ' Set to this row's company before the branch name is looked up.
-                        CR77Lib.oModObj.CR_CodEmpresa = rdoP.Fields("parFilCodEmpresa").Value
-                        sRetorno = CR77Lib.oModObj.CR_fGetNomeFilial(CInt(rdoP.Fields("parFilNroFilial").Value))
+                        ' Set to the unified company, whose branch parameter 39 names, before the
+                        ' branch name is looked up.
+                        CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sRetorno = CR77Lib.oModObj.CR_fGetNomeFilial(CInt(rdoP.Fields("parFilConteudoParam").Value))
                         If Trim(sRetorno) = "" Then
                             VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rdoP.Fields("parFilCodEmpresa").Value & "'-" & rdoP.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = -1
