@@ -116,10 +116,10 @@ Partial Friend Class f77Rais2011
 				If Not IsDBNull(RegPar.Fields.Item("parFilConteudoParam").Value) Then
 					If Trim(RegPar.Fields.Item("parFilConteudoParam").Value) <> "" Then
 
-						' Set on every row, because rows from several companies of the group
-						' arrive in one result set.
-						CR77Lib.oModObj.CR_CodEmpresa = RegPar.Fields.Item("parFilCodEmpresa").Value
-						sNomeFil = CR77Lib.oModObj.CR_fGetNomeFilial(CInt(RegPar.Fields.Item("parFilNroFilial").Value))
+						' The unified company, whose branch parameter 39 names, is set before the
+						' branch name lookup.
+						CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+						sNomeFil = CR77Lib.oModObj.CR_fGetNomeFilial(CInt(RegPar.Fields.Item("parFilConteudoParam").Value))
 
 						If Trim(sNomeFil) = "" Then
 							MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RegPar.Fields.Item("parFilCodEmpresa").Value & "'-" & RegPar.Fields.Item("parFilNroFilial").Value & ")")
