@@ -92,8 +92,8 @@ Partial Friend Class f77Rais2012
 
                             ' The company code is set on the shared object before the branch name
                             ' is requested, because the request passes only the branch number.
-                            CR77Lib.oModObj.CR_CodEmpresa = TabPEP.Fields("parFilCodEmpresa").Value
-                            wNomeFil = CR77Lib.oModObj.CR_fGetNomeFilial((TabPEP.Fields("parFilNroFilial").Value))
+                            CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+                            wNomeFil = CR77Lib.oModObj.CR_fGetNomeFilial((TabPEP.Fields("parFilConteudoParam").Value))
                             If Trim(wNomeFil) = "" Then
                                 VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & TabPEP.Fields("parFilCodEmpresa").Value & "'-" & TabPEP.Fields("parFilNroFilial").Value & ")")
                                 fMontaProcUnif = -1
