@@ -93,9 +93,9 @@ Partial Friend Class f77Rais2014
                 ' partly filled.
                 If Not IsDBNull(tb.Fields("parFilConteudoParam").Value) Then
                     If Trim(tb.Fields("parFilConteudoParam").Value) <> "" Then
-                        ' Set on every row because the rows can come from several companies.
-                        oModObj.CR_CodEmpresa = tb.Fields("parFilCodEmpresa").Value
-                        sNomeFill = oModObj.CR_fGetNomeFilial(tb.Fields("parFilNroFilial").Value)
+                        ' The unified company, whose branch parameter 39 names.
+                        oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sNomeFill = oModObj.CR_fGetNomeFilial(tb.Fields("parFilConteudoParam").Value)
                         If Trim(sNomeFill) = "" Then
                             VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, _
                                   "Crítica" & " ('" & tb.Fields("parFilCodEmpresa").Value & "'-" _
