@@ -105,9 +105,9 @@ Partial Friend Class f77Rais2015
 					Else
 						' The company is set first because the branch-name lookup receives only
 						' the branch number.
-						CR77Lib.oModObj.CR_CodEmpresa = rs.Fields("parFilCodEmpresa").Value
+						CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
 						'Buscar Nome da Filial
-						sFilNome = CR77Lib.oModObj.CR_fGetNomeFilial(rs.Fields("parFilNroFilial").Value)
+						sFilNome = CR77Lib.oModObj.CR_fGetNomeFilial(rs.Fields("parFilConteudoParam").Value)
 						
 						If Trim(sFilNome) = "" Then
 							VBLibrary.VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilNroFilial").Value & ")")
