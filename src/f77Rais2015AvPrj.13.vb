@@ -91,8 +91,8 @@ Partial Friend Class f77Rais2015AvPrj
 						fMontaProcUnif = -1
 						GoTo TerminaFunc
 					Else
-						CR77Lib.oModObj.CR_CodEmpresa = rs.Fields("parFilCodEmpresa").Value
-						sFilNome = CR77Lib.oModObj.CR_fGetNomeFilial(rs.Fields("parFilNroFilial").Value)
+						CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+						sFilNome = CR77Lib.oModObj.CR_fGetNomeFilial(rs.Fields("parFilConteudoParam").Value)
 						
 						If Trim(sFilNome) = "" Then
 							VBLibrary.VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & rs.Fields("parFilCodEmpresa").Value & "'-" & rs.Fields("parFilNroFilial").Value & ")")
