@@ -99,10 +99,10 @@ Partial Friend Class f77Rais2017AvPrj
                     ' or blank value aborts the whole build.
                     If Not IsDBNull(hRdo.Fields("parFilConteudoParam").Value) Then
                         If Trim(hRdo.Fields("parFilConteudoParam").Value) <> "" Then
-                            ' The rows span several companies, so the company code is set on
-                            ' oModObj before each branch name lookup.
-                            oModObj.CR_CodEmpresa = hRdo.Fields("parFilCodEmpresa").Value
-                            sNomeFil = oModObj.CR_fGetNomeFilial(hRdo.Fields("parFilNroFilial").Value)
+                            ' The unified company, whose branch parameter 39 names, is set on
+                            ' oModObj before the branch name lookup.
+                            oModObj.CR_CodEmpresa = sCodEmpUnif
+                            sNomeFil = oModObj.CR_fGetNomeFilial(hRdo.Fields("parFilConteudoParam").Value)
                             If Trim(sNomeFil) = "" Then
                                 MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & hRdo.Fields("parFilCodEmpresa").Value & "'" & "-" & hRdo.Fields("parFilNroFilial").Value & ")")
                                 fMontaProcUnif = -1
