@@ -95,8 +95,8 @@ Partial Friend Class f77Rais2018AvPrj
 
                         ' The branch lookup receives only the branch number, so the company must
                         ' be set on the shared object before the call.
-                        CR77Lib.oModObj.CR_CodEmpresa = Rst.Fields("parFilCodEmpresa").Value
-                        sNomeFil = CR77Lib.oModObj.CR_fGetNomeFilial(Rst.Fields("parFilNroFilial").Value)
+                        CR77Lib.oModObj.CR_CodEmpresa = sCodEmpUnif
+                        sNomeFil = CR77Lib.oModObj.CR_fGetNomeFilial(Rst.Fields("parFilConteudoParam").Value)
                         If Trim(sNomeFil) = "" Then
                             VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial " & "39" & " inexistente!", MsgBoxStyle.Critical, "Crítica ('" & Rst.Fields("parFilCodEmpresa").Value & "'-" & Rst.Fields("parFilNroFilial").Value & ")")
                             fMontaProcUnif = -1
