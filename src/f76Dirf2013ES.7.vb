@@ -541,7 +541,7 @@ Exit_fGrvDirfCol:
         Exit Function
 
 Err_fGrvDirfCol:
-        ' identifAnt and matrExtAnt name the held group, which is the one being written when most
+        ' filialAnt and matrExtAnt name the held group, which is the one being written when most
         ' errors occur.
         CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & matrExtAnt)
         fGrvDirfCol = -1

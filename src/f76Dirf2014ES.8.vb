@@ -327,8 +327,8 @@ Partial Friend Class f76Dirf2014ES
 
         ' 07 - Rendimentos Isentos de Aposentadoria Idade 65 anos
         With oDrf
-            ' This total is not among the six tested before the header, yet its line is still
-            ' written here when it is non-zero.
+            ' This total is also among those tested before the header, and its line is written
+            ' here when it is non-zero.
             If .ParcIsentaAposent14 <> 0.0# Then
                 RegDirf02.Dir02Rend01 = Strings.Left(VB6Methods.Format6(.ParcIsentaAposent01, "00000000000.00", 0, 0), 11) & Strings.Right(VB6Methods.Format6(.ParcIsentaAposent01, "00000000000.00", 0, 0), 2)
                 RegDirf02.Dir02Rend02 = Strings.Left(VB6Methods.Format6(.ParcIsentaAposent02, "00000000000.00", 0, 0), 11) & Strings.Right(VB6Methods.Format6(.ParcIsentaAposent02, "00000000000.00", 0, 0), 2)
