@@ -25,11 +25,9 @@ Partial Friend Class f76Dirf2013ES
         Return 0
 
 L2:
-        Dim xx As Short
-        xx = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg3 - " & cgcDecl)
         ' A return of 4 from CR_TrataErros retries the failing statement and 5 skips it. Any other
         ' value makes the function return -1.
-        Select Case xx
+        Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg3 - " & cgcDecl)
             Case 4
                 Resume
             Case 5

@@ -528,9 +528,7 @@ neg:
         End If
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
-        If Not rstem Is Nothing AndAlso rstem.State = ADODB.ObjectStateEnum.adStateOpen Then
-            rstem.Close()
-        End If
+        rstem.Close()
         rstem = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
         Do While Not rstem.EOF
