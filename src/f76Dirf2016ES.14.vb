@@ -336,7 +336,7 @@ Partial Friend Class f76Dirf2016ES
 		End Select
 		GoTo Nao_Grava
 Grava_DIRF: 
-		' Columns 1 to 7 and 21 to 40 of rows 1 to 13 are cleared before writing. Row 14 keeps its
+		' Columns 1 to 7 and 21 to 260 of rows 1 to 13 are cleared before writing. Row 14 keeps its
 		' totals.
 		If chkExigSusp.Value = 1 Then
 			For x = 1 To 13 Step 1

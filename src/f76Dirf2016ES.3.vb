@@ -149,7 +149,7 @@ Partial Friend Class f76Dirf2016ES
         fMontaProcUnif = 0
 
 Sair:
-        ' rs is still Nothing when the error arrives before the first query returns.
+        ' rs is Nothing when the error arrives before a query returns.
         If rs Is Nothing = False Then
             rs.Close()
         End If
