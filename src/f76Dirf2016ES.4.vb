@@ -602,7 +602,7 @@ Partial Friend Class f76Dirf2016ES
 12670:			iRet = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
 12675:			fGravaRegDirf = True
 				rAux5.Close()
-				GoTo 13155
+12680:			GoTo 13155
 12685:		End If
 			' Fim 1860
 			
@@ -620,7 +620,7 @@ Partial Friend Class f76Dirf2016ES
 12730:				iRet = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rAux5.Fields("depNroDepend").Value)
 12735:				fGravaRegDirf = True
 					rAux5.Close()
-					GoTo 13155
+12740:				GoTo 13155
 12745:			End If
 				' Fim 1860
 				
