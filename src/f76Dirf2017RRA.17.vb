@@ -77,7 +77,7 @@ Partial Friend Class f76Dirf2017RRA
             Sql = Sql & " )"
         End If
 		Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
-        If rsTMP IsNot Nothing AndAlso rsTMP.State <> ObjectStateEnum.adStateClosed Then rsTMP.Close()
+        rsTMP.Close()
         rsTMP = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
 		Do While Not rsTMP.EOF
