@@ -592,7 +592,6 @@ Partial Friend Class f76Dirf2018ES
 
 12665:     If rs1.EOF Then
 12670:       i = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
-12675:       fGravaRegDirf = True
              rs1.Close()
 12680:       GoTo 13155
 12685:
@@ -611,7 +610,6 @@ Partial Friend Class f76Dirf2018ES
 
 12725:       If j > 1 And iIdSubGrupo = 0 Then
 12730:         i = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rs1.Fields("depNroDepend").Value)
-12735:         fGravaRegDirf = True
                rs1.Close()
 12740:         GoTo 13155
 12745:
@@ -1129,7 +1127,6 @@ Partial Friend Class f76Dirf2018ES
 
 14990:       If rs1.EOF Then
 14995:         i = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
-15000:         fGravaRegDirf = True
                rs1.Close()
 15005:         GoTo 15480
 15010:
@@ -1148,7 +1145,6 @@ Partial Friend Class f76Dirf2018ES
 
 15050:         If j > 1 And iIdSubGrupo = 0 Then
 15055:           i = fGravaOccorDepPAlim("Há dependente para pensão sobre PLR sem indicação de subgrupo. Nro. Dep.: " & rs1.Fields("depNroDepend").Value)
-15060:           fGravaRegDirf = True
                  rs1.Close()
 15065:           GoTo 15480
 15070:
