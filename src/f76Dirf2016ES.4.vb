@@ -600,7 +600,6 @@ Partial Friend Class f76Dirf2016ES
 			' Inicio 1860 - Coloquei em 18/10/2006
 12665:		If rAux5.EOF Then
 12670:			iRet = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
-12675:			fGravaRegDirf = True
 				rAux5.Close()
 12680:			GoTo 13155
 12685:		End If
@@ -618,7 +617,6 @@ Partial Friend Class f76Dirf2016ES
 				' e o campo subgrupo estiver vazio, devolver erro
 12725:			If iNroRegs > 1 And iIdSubGrupo = 0 Then
 12730:				iRet = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rAux5.Fields("depNroDepend").Value)
-12735:				fGravaRegDirf = True
 					rAux5.Close()
 12740:				GoTo 13155
 12745:			End If

@@ -612,7 +612,6 @@ Partial Friend Class f76Dirf2017ES
 				
 12665:			If rs.EOF Then
 12670:				lRet = fGravaOccorDepPAlim("Colaborador com Pensão Alimentícia mas sem dependente identificado.")
-12675:				fGravaRegDirf = True
 				rs.Close()
 12680:				GoTo 13155
 12685:			End If
@@ -626,7 +625,6 @@ Partial Friend Class f76Dirf2017ES
 12720:				End If
 12725:				If (iParcelas > 1 And iIdSubGrupo = 0) Then
 12730:					lRet = fGravaOccorDepPAlim("Há dependente para pensão sobre salário sem indicação de subgrupo. Nro. Dep.: " & rs.Fields("depNroDepend").Value)
-12735:					fGravaRegDirf = True
 					rs.Close()
 12740:					GoTo 13155
 12745:				End If
