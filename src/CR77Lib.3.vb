@@ -12,7 +12,6 @@ Imports VBLibrary.VB6VariantMethods
 Imports VisualBasic6_Support
 
 Partial Module CR77Lib
-    Private iIDUltimaCustom As Integer
 	
     ''' <summary>
     ''' Type 2 uses codes 3 (Normal) and 4 (Colet.), and the other listed types use 0 and 1. An
@@ -597,9 +596,7 @@ L2:
 
         End With
 
-        iIDUltimaCustom = 0
-        sAbreCustom(sTit, sExec, sParam)
-        Ret = iIDUltimaCustom
+        Ret = sAbreCustom(sTit, sExec, sParam)
 
         DoEvents6()
 
@@ -627,7 +624,7 @@ L2:
 
     End Sub
 
-    Private Sub sAbreCustom(ByVal Tit As String, ByVal EXE As String, ByVal param As String)
+    Private Function sAbreCustom(ByVal Tit As String, ByVal EXE As String, ByVal param As String) As Integer
 
         Try
             Dim oConexao As ADODB.Connection = oConexaoAtiva
@@ -664,7 +661,7 @@ L2:
 
             Dim p As Process = Process.Start(psi)
             Dim sOutput As IntPtr = p.Handle
-            iIDUltimaCustom = p.Id
+            sAbreCustom = p.Id
             p.BeginOutputReadLine()
             p.BeginErrorReadLine()
 
@@ -674,7 +671,7 @@ L2:
             Windows.Forms.MessageBox.Show(ex.Message & vbNewLine & ex.StackTrace, "Aviso", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
         End Try
 
-    End Sub
+    End Function
 
     Public Sub CR_s77FechaCustomizacoes()
         On Error Resume Next
