@@ -136,8 +136,8 @@ Partial Friend Class f76Dirf2007
                 ' A single branch with a null or blank parameter 39 aborts the whole list.
                 If Not IsDBNull(rs.Fields("parFilConteudoParam").Value) Then
                     If Trim(rs.Fields("parFilConteudoParam").Value) <> "" Then
-                        ' The unified company, whose branch parameter 39 names, is set before the
-                        ' branch-name lookup.
+                        ' Parameter 39 names a branch of the unified company, so that company is
+                        ' set before the branch-name lookup.
                         oModObj.CR_CodEmpresa = sCodEmpUnif
                         sNomeFilUnif = oModObj.CR_fGetNomeFilial(rs.Fields("parFilConteudoParam").Value)
                         If Trim(sNomeFilUnif) = "" Then
