@@ -156,10 +156,9 @@ Final:
 
         Exit Function
 TrataErro:
-        iDestino = oErr.CR_TrataErros(ERR.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
         ' 4 retries the failing statement and 5 skips it. Any other answer returns -1 after
         ' closing the recordset.
-        Select Case iDestino
+        Select Case oErr.CR_TrataErros(ERR.Number, ErrorToString(), 0, "PesquisaCgcFilial: " & PNroFilial)
             Case 4
                 Resume
             Case 5
