@@ -1327,6 +1327,7 @@ ProxSetFinanc5:
 				filial_ant = oDrf.NroFilial
 				cdret_ant = oDrf.CodRetencao
 				cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(Of Short)(oDrf.NroFilial))
+				If Trim(cgcDecl) = "-1" Then CR77Lib.CR_sResetProgresso() : GoTo LbFim
 
 
 				filialCGCCompleto = cgcDecl
@@ -1383,6 +1384,7 @@ Continua:
                     filial_ant = oDrf.NroFilial
                     cdret_ant = oDrf.CodRetencao
                     cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(Of Short)(oDrf.NroFilial))
+                    If Trim(cgcDecl) = "-1" Then CR77Lib.CR_sResetProgresso() : GoTo LbFim
                     filialCGCCompleto = cgcDecl
 
                     If fPesqFil(VB6SpecialMethods.ByVal6(Of Short)(oDrf.NroFilial)) = -1 Then ' CNPJ da Filial
