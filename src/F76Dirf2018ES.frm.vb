@@ -1381,6 +1381,7 @@ L36:
                         filial_ant = .NroFilial
                         cdret_ant = .CodRetencao
                         cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(.NroFilial))
+                        If Trim(cgcDecl) = "-1" Then CR77Lib.CR_sResetProgresso() : GoTo L14
                         filialCGCCompleto = cgcDecl
                         aux_baas = fPesqFil(VB6SpecialMethods.ByVal6(.NroFilial))
                         If aux_baas = -1 Then
@@ -1429,6 +1430,7 @@ L36:
                         filial_ant = .NroFilial
                         cdret_ant = .CodRetencao
                         cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(.NroFilial))
+                        If Trim(cgcDecl) = "-1" Then CR77Lib.CR_sResetProgresso() : GoTo L14
                         filialCGCCompleto = cgcDecl
                         aux_baas = fPesqFil(VB6SpecialMethods.ByVal6(.NroFilial))
                         If aux_baas = -1 Then
