@@ -1446,6 +1446,7 @@ FimFil:
                     cdret_ant = oDrf.CodRetencao
 
                     cgcDecl = fPesqCgcCompl(oDrf.NroFilial)
+                    If Trim(cgcDecl) = "-1" Then CR_sResetProgresso() : GoTo FimProg
                     filialCGCCompleto = cgcDecl
                     errors = fPesqFil(oDrf.NroFilial)
 
@@ -1499,6 +1500,7 @@ RetornoNovoArq:
                     cdret_ant = oDrf.CodRetencao
 
                     cgcDecl = fPesqCgcCompl(oDrf.NroFilial)
+                    If Trim(cgcDecl) = "-1" Then CR_sResetProgresso() : GoTo FimProg
                     filialCGCCompleto = cgcDecl
                     errors = fPesqFil(oDrf.NroFilial)
 
