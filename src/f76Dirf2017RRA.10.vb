@@ -1338,6 +1338,7 @@ ProcFimBenefExt:
                 cdret_ant = oDrf.CodRetencao
 
                 cgcDecl = fPesqCgcCompl(ByVal6(oDrf.NroFilial))
+                If Trim(cgcDecl) = "-1" Then CR_sResetProgresso() : GoTo FimRotina
                 filialCGCCompleto = cgcDecl
 
                 iFlag = fPesqFil(ByVal6(oDrf.NroFilial))
@@ -1396,6 +1397,7 @@ ProcNovaFilial:
                 cdret_ant = oDrf.CodRetencao
 
                 cgcDecl = fPesqCgcCompl(ByVal6(oDrf.NroFilial))
+                If Trim(cgcDecl) = "-1" Then CR_sResetProgresso() : GoTo FimRotina
                 filialCGCCompleto = cgcDecl
 
                 iFlag = fPesqFil(ByVal6(oDrf.NroFilial))
