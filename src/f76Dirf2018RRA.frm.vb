@@ -1651,6 +1651,7 @@ FimProc:
                     filial_ant = .NroFilial
                     cdret_ant = .CodRetencao
                     cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(.NroFilial))
+                    If Trim(cgcDecl) = "-1" Then CR_sResetProgresso() : GoTo L15
                     filialCGCCompleto = cgcDecl
                     k = fPesqFil(VB6SpecialMethods.ByVal6(.NroFilial))
                     If k = -1 Then
@@ -1701,6 +1702,7 @@ FimProc:
                     filial_ant = .NroFilial
                     cdret_ant = .CodRetencao
                     cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(.NroFilial))
+                    If Trim(cgcDecl) = "-1" Then CR_sResetProgresso() : GoTo L15
                     filialCGCCompleto = cgcDecl
                     k = fPesqFil(VB6SpecialMethods.ByVal6(.NroFilial))
                     If k = -1 Then
