@@ -868,7 +868,7 @@ FimProc:
 
         Report1.SetFormula("NatRend= '" & vrDescrRetIR & "'", 4)
         Report1.SetFormula("DtEmissao= '" & txeDtEmissao.Text & "'", 5)
-        Report1.SetFormula("FuncResp= '" & txNomFuncResp.Text & "'", 6)
+        Report1.SetFormula("FuncResp= '" & Replace(txNomFuncResp.Text, "'", "''") & "'", 6)
 
         Report1.SetFormula("Telefone= ''", 7)
 
