@@ -824,6 +824,7 @@ Partial Class f77ComprovRendimentos2013
             Else
                 'TITULAR NA CPFnfe
                 If GeraRegBenefAssMed(iSubGrupo, sNroFilialC) = -1 Then
+                    fGravaCprCol = -1
                     Exit Function
                 End If
 
@@ -857,6 +858,7 @@ Partial Class f77ComprovRendimentos2013
 
         '18/02/2011
         If GeraRegBenefAssMed(iSubGrupo, sNroFilialC) = -1 Then
+            fGravaCprCol = -1
             Exit Function
         End If
 
