@@ -270,12 +270,11 @@ BuscaEmp:
             ' "012", still 12.
             iRegTot = 0 & dsethea.Fields("c").Value ' Get total # of records.
 
-            ' With no records, all-companies mode moves to the next company from the second
-            ' company on. For the first company and for the other scopes the routine stops without
-            ' printing.
+            ' With no records, all-companies mode moves to the next company. For the other scopes
+            ' the routine stops without printing.
             If iRegTot = 0 Then
                 iRet = oErr.CR_Msg(289, 16, "Crítica (Empresa " & sCodEmp & ")")
-                If opAbrang(3).Value And iNrEmpProc > 1 Then
+                If opAbrang(3).Value Then
                     GoTo ProximaEmp
                 Else
                     Call CR_sResetProgresso()
@@ -583,7 +582,7 @@ proximoBenefInt:
 
             If iRegTot = 0 Then
                 iRet = oErr.CR_Msg(289, 16, "Crítica (Empresa " & sCodEmp & ")")
-                If opAbrang(3).Value And iNrEmpProc > 1 Then
+                If opAbrang(3).Value Then
                     GoTo ProximaEmp
                 Else
                     Call CR_sResetProgresso()
@@ -840,7 +839,7 @@ FimEmp:
         Report1.SetFormula("NatRend= '" & vrDescrRetIR & "'", 4)
         Report1.SetFormula("DtEmissao= '" & txeDtEmissao.Text & "'", 5)
 
-        Report1.SetFormula("FuncResp= '" & txNomFuncResp.Text & "'", 6)
+        Report1.SetFormula("FuncResp= '" & Replace(txNomFuncResp.Text, "'", "''") & "'", 6)
 
         Report1.SetFormula("Telefone= ''", 7)
         If opIdFilial(0).Value Then
