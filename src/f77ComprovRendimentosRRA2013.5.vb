@@ -898,6 +898,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                 ' The finished group is written. nctv and sPesPrFil are passed as
                                 ' left above; sPesPrFil is "" unless a central-branch lookup ran.
                                 If GeraRegBenefAssMed(nctv, sPesPrFil) = -1 Then
+                                    fGravaCprCol = -1
                                     Exit Function
                                 End If
                                 If Trim("" & dsetpsa("finBenefCPFTitular").Value) <> sCPFAntRegBenef Then
@@ -927,6 +928,7 @@ Partial Class f77ComprovRendimentosRRA2013
                         Loop
                         ' Writes the last group, which the loop leaves pending.
                         If GeraRegBenefAssMed(nctv, sPesPrFil) = -1 Then
+                            fGravaCprCol = -1
                             Exit Function
                         End If
                     End If
