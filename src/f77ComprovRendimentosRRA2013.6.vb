@@ -181,6 +181,7 @@ Partial Friend Class f77ComprovRendimentosRRA2013
 					' Text fields keep the stored value when it is non-empty and otherwise take
 					' the new one.
 					.CodRetencao = If(Trim(vtCprRRAAux(.NrRRA).CodRetencao) <> "", vtCprRRAAux(.NrRRA).CodRetencao, vtCprRRA(.NrRRA).CodRetencao)
+					If Trim(.CodRetencao) = "" Then .CodRetencao = "1889"
 					.DeclPagador = If(vtCprRRAAux(.NrRRA).DeclPagador <> "", vtCprRRAAux(.NrRRA).DeclPagador, Val(vtCprRRA(.NrRRA).DeclPagador))
 					.IdTpAdv = If(vtCprRRAAux(.NrRRA).IdTpAdv <> "", vtCprRRAAux(.NrRRA).IdTpAdv, Val(vtCprRRA(.NrRRA).IdTpAdv))
 					.InscrAdv = If(vtCprRRAAux(.NrRRA).InscrAdv <> "", vtCprRRAAux(.NrRRA).InscrAdv, vtCprRRA(.NrRRA).InscrAdv)
