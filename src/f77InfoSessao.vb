@@ -475,7 +475,7 @@ Erro:
                 ' copy first.
                 VB6FileMethods.FileOpen6(lvArq, (HSIS.DiretorioTemp & "Suporte.txt"),
                 OpenMode.Output, OpenAccess.Default, OpenShare.Default, -1)
-                VB6FileMethods.FilePrintLine6(lvArq, txDados.Text)
+                VB6FileMethods.FilePrintLine6(lvArq, If(txDados.Text.EndsWith(vbCrLf), Strings.Left(txDados.Text, Len(txDados.Text) - 2), txDados.Text))
             End If
         End If
 Fim:
