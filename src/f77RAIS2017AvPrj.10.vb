@@ -124,6 +124,7 @@ Partial Friend Class f77Rais2017AvPrj
 						Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
 						Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
 						Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
+						If Not rsHistEmp Is Nothing AndAlso rsHistEmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsHistEmp.Close()
 						rsHistEmp = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 						If Not rsHistEmp.EOF Then
 							'se tiver movimento de saída com essa empresa antes da entrada, testa se teve entrada com essa empresa antes da saída ter acontecido/foi informada
@@ -218,6 +219,9 @@ Partial Friend Class f77Rais2017AvPrj
 		End If
 		fGetDtEntr = False
 finaliza:
+		If Not rsHist Is Nothing AndAlso rsHist.State = ADODB.ObjectStateEnum.adStateOpen Then rsHist.Close()
+		If Not rsHistEmp Is Nothing AndAlso rsHistEmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsHistEmp.Close()
+		If Not rsMovEmp Is Nothing AndAlso rsMovEmp.State = ADODB.ObjectStateEnum.adStateOpen Then rsMovEmp.Close()
 		rsHist = Nothing
 		rsHistEmp = Nothing
 		rsMovEmp = Nothing
