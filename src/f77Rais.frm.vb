@@ -157,6 +157,8 @@ Partial Friend Class f77Rais2014
         Sql = Sql & " AND CodEmpresa = '" & Replace(vEmpCargo, "'", "''") & "'"
 
         ' All history fields have been read by now, because dsetsal is reused for the cargo query.
+        dsetsal.Close()
+        dsetsal = Nothing
         dsetsal = HSIS.BDConexao.Execute(Sql)
         If Not dsetsal.EOF Then
             ' cboColab is "0" both when the cargo is not registered and when its CBO is null.
@@ -306,6 +308,8 @@ TrataErro:
             Me.ShpEspelho.Visible = False
         End If
 
+        I_ProcGeracaoAtivo = I_ProcGeracaoAtivo + 1
+
         ''Obter Máscara e formato cadastrado para o CNPJ
         If oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat) > 0 Then
             With oErr
@@ -352,7 +356,6 @@ TrataErro:
         End If
 
         oAudit.CR_Registra("RAIS")
-        I_ProcGeracaoAtivo = I_ProcGeracaoAtivo + 1
 
     End Sub
     Private Sub Form_Unload(ByRef Cancel As Short) Handles Me.Unload
@@ -430,6 +433,8 @@ NovaFilialUnif:
                 ' 0 is never tried.
                 For xi = xi + 1 To UBound6(tbEmpUnif, 1)
                     strCodEmp = tbEmpUnif(xi)
+                    rsFil.Close()
+                    rsFil = Nothing
                     GoTo NovaFilialUnif
                 Next xi
 
