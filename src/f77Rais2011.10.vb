@@ -188,6 +188,7 @@ Partial Friend Class f77Rais2011
                 End If
                 rst2.MoveNext()
             Loop
+            rst2.Close()
             ' Payroll type 4 moves subgroup 1 into subgroup 3, which is totalled later as the
             ' thirteenth salary.
             If rstfin.Fields("tflTipoFolha").Value = 4 Then 'adt.13
