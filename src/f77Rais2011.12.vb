@@ -82,6 +82,8 @@ Partial Friend Class f77Rais2011
         End If
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
+        xRs.Close()
+        xRs = Nothing
         xRs = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 
         '** Lê todas os Parâmetros de Filiais definidos para verba em vtPrFil
@@ -142,6 +144,10 @@ Partial Friend Class f77Rais2011
             Sql = Sql & " AND parFilNroFilial = " & xRs.Fields("FilNroFilial").Value
             ' Only sequences 20–68 are read. Sequences 34–49 match no Case and are ignored.
             Sql = Sql & " AND (parFilNroSequencial > 19 AND parFilNroSequencial < 69)"
+            If Not xRs1 Is Nothing Then
+                xRs1.Close()
+            End If
+            xRs1 = Nothing
             xRs1 = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 
             ' Nr advances once per branch, even when the branch has no parameter rows. Such a
