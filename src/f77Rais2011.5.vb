@@ -2137,10 +2137,18 @@ GeraRAIS2011_Err:
 		Else
 			If Err.Number = 71 Then
 				VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração RAIS: Rotina Principal")
+				If Op_Arq = -1 Then
+					VB6FileMethods.FileClose6(ArqMagto)
+					Op_Arq = 0
+				End If
 				Resume Verifica
 			End If
 			If Err.Number = 76 Then
 				VB6Methods.MsgBox6("Caminho inexistente!", MsgBoxStyle.Critical, "Geração RAIS: Rotina Principal")
+				If Op_Arq = -1 Then
+					VB6FileMethods.FileClose6(ArqMagto)
+					Op_Arq = 0
+				End If
 				Resume Verifica
 			End If
 		End If
