@@ -150,10 +150,10 @@ Partial Friend Class f77Rais2011
 				Reg1.Rais01UF.Value = Trim("" & dsetrai.Fields("filEndEstado").Value)
 			End If
 			'------------------------------------------------------------------------------
-			vlTel = Trim(dsetrai.Fields("filTelefone").Value)
+			vlTel = Trim("" & dsetrai.Fields("filTelefone").Value)
 			' The phone must have the form area-hyphen-number with both parts numeric. Otherwise
-			' message 374 is shown and the record is not built. Unlike the address fields, no
-			' IsDBNull check comes before the read of filTelefone.
+			' message 374 is shown and the record is not built. A null filTelefone is read as
+			' empty text and also gets message 374.
 			i = InStr(vlTel, "-")
 			If i = 0 Then
 				Resp = CR77Lib.oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
