@@ -134,6 +134,7 @@ Partial Friend Class f77Rais2011
 
 						Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
 
+						FecharRecordset(tRecDtAdmExt)
 						tRecDtAdmExt = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 
 						If tRecDtAdmExt.EOF = False Then
@@ -211,10 +212,13 @@ Partial Friend Class f77Rais2011
 		fGetDtEntr = 0
 Saida: 
 		'UPGRADE_NOTE: Object dRecDtAdmEnt may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+		FecharRecordset(dRecDtAdmEnt)
 		dRecDtAdmEnt = Nothing
 		'UPGRADE_NOTE: Object tRecDtAdmExt may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+		FecharRecordset(tRecDtAdmExt)
 		tRecDtAdmExt = Nothing
 		'UPGRADE_NOTE: Object uRecDtAdmDEn may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+		FecharRecordset(uRecDtAdmDEn)
 		uRecDtAdmDEn = Nothing
 
 		Exit Function
@@ -233,4 +237,10 @@ Rotudentro:
 		Resume Saida
 		Resume
 	End Function
+
+	Private Sub FecharRecordset(ByRef rs As ADODB.Recordset)
+		If Not rs Is Nothing Then
+			If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+		End If
+	End Sub
 End Class
