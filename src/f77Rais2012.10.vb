@@ -198,6 +198,7 @@ Partial Class f77Rais2012
                 End If
                 dsetRais.MoveNext()
             Loop
+            dsetRais.Close()
 
             'Jogar a Rescisão junto com dissídio caso for tipo folha 4 - Dissídio
             If dsetFic.Fields("tflTipoFolha").Value = 4 Then
@@ -326,6 +327,8 @@ Partial Class f77Rais2012
 
 ' Both the success and failure paths pass here to release the recordsets.
 L3:
+        If Not dsetFic Is Nothing AndAlso dsetFic.State <> ObjectStateEnum.adStateClosed Then dsetFic.Close()
+        If Not dsetRais Is Nothing AndAlso dsetRais.State <> ObjectStateEnum.adStateClosed Then dsetRais.Close()
         dsetFic = Nothing
         dsetRais = Nothing
         Sql = ""
