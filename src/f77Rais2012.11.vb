@@ -4,6 +4,8 @@ Imports VB6 = VBLibrary
 Partial Friend Class f77Rais2012
     Inherits VBLibrary.VB6Form
 
+    Private bGeracaoContada As Boolean
+
     'variáveis exclusivas desta função
     'Conexão ao BD
 
@@ -100,6 +102,8 @@ Partial Friend Class f77Rais2012
 
         Sql = "SELECT * FROM CES_CARGO WHERE CodCargo = '" & Replace(CStr(codcargo), "'", "''") & "'"
         Sql = Sql & " AND CodEmpresa = '" & Replace(sCodEmpresa, "'", "''") & "'"
+        dsetSal.Close()
+        dsetSal = Nothing
         dsetSal = HSIS.BDConexao.Execute(Sql, , 0)
         If Not dsetSal.EOF Then
             ' "0" is written as the CBO when the job code is not found for that company.
@@ -299,6 +303,7 @@ TrataErro:
 
         ' Counts active generation screens. Form_Unload decrements it.
         I_ProcGeracaoAtivo += 1
+        bGeracaoContada = True
 
     End Sub
 
@@ -317,7 +322,8 @@ TrataErro:
         VB6.VB6Methods.DoEvents6()
         Me.MousePointer = VB6.VBRUN.MousePointerConstants.vbDefault
 
-        I_ProcGeracaoAtivo -= 1
+        If bGeracaoContada Then I_ProcGeracaoAtivo -= 1
+        bGeracaoContada = False
     End Sub
 
 #End Region
@@ -367,6 +373,8 @@ Pesquisa:
                 ' tried here; the first lookup used sCodEmp.
                 For i = i + 1 To VB6.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
                     sCodEmpPesq = tbEmpUnif(i)
+                    rsFil.Close()
+                    rsFil = Nothing
                     GoTo Pesquisa
                 Next
                 VB6.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! RAIS - PesquisaFilial " & sCodEmpPesq & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
