@@ -66,6 +66,8 @@ Partial Friend Class f77Rais2012
         End If
         ' Sorting fixes the order of rows, so row IFil is the same branch on every run.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+        RFil.Close()
+        RFil = Nothing
         RFil = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
         '
         Do While Not RFil.EOF
@@ -74,6 +76,10 @@ Partial Friend Class f77Rais2012
             Sql = Sql & " AND parFilNroFilial = " & RFil("FilNroFilial").Value
             ' Only sequences 20 to 68 are read. Sequences 35 to 49 match no Case and are ignored.
             Sql = Sql & " AND (parFilNroSequencial > 19 AND parFilNroSequencial < 69)"
+            If Not RPrFil Is Nothing Then
+                RPrFil.Close()
+                RPrFil = Nothing
+            End If
             RPrFil = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
             ' IFil advances for every branch, including one with no settings rows.
             IFil = IFil + 1
