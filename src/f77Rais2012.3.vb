@@ -52,6 +52,8 @@ Partial Friend Class f77Rais2012
         ' including the current one.
         sSQL = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSQL = sSQL & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+        TabPEP.Close()
+        TabPEP = Nothing
         TabPEP = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
         i = 0
         While Not TabPEP.EOF
@@ -80,6 +82,8 @@ Partial Friend Class f77Rais2012
             sSQL = sSQL & ")"
             sSQL = sSQL & " AND parFilNroSequencial = 39"
             sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+            TabPEP.Close()
+            TabPEP = Nothing
             TabPEP = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 
             ' A single branch with an empty or null parameter 39 aborts the whole run. No partial
