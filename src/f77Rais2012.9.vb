@@ -131,6 +131,7 @@ Partial Friend Class f77Rais2012
 								Sql = Sql & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
 								Sql = Sql & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
 								Sql = Sql & " ORDER BY hmvDataMovimentacao ASC"
+								ds2.Close()
 								ds2 = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 								If Not ds2.EOF Then
 									.dtAdm = VB6Methods.Format6(Day(ds2.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(ds2.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(ds2.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
@@ -210,6 +211,9 @@ Partial Friend Class f77Rais2012
 		End With
 		fGetDtEntr = 0
 SysExit:
+		If Not ds3 Is Nothing AndAlso ds3.State = ADODB.ObjectStateEnum.adStateOpen Then ds3.Close()
+		If Not ds2 Is Nothing AndAlso ds2.State = ADODB.ObjectStateEnum.adStateOpen Then ds2.Close()
+		If Not dss Is Nothing AndAlso dss.State = ADODB.ObjectStateEnum.adStateOpen Then dss.Close()
 		ds3 = Nothing
 		ds2 = Nothing
 		dss = Nothing
