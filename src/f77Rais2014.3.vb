@@ -51,6 +51,8 @@ Partial Friend Class f77Rais2014
         ' company itself appears only if it has that parameter.
         sSQL = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSQL = sSQL & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+        tb.Close()
+        tb = Nothing
         tb = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
 
         'Guardar as Empresas que serão impressas na matriz
@@ -85,6 +87,8 @@ Partial Friend Class f77Rais2014
         sSQL = sSQL & ")"
         sSQL = sSQL & " AND parFilNroSequencial = 39"
         sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+        tb.Close()
+        tb = Nothing
         tb = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
         If Not tb.EOF Then
             i = 0
