@@ -56,39 +56,39 @@ Partial Friend Class f77Rais2014
 			Select Case rsGRPS.Fields("parGrpNroSequencial").Value
 				
 				Case 20 'Natureza Jurídica
-					grpNatJurid = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpNatJurid = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 21 'Atividade Econômica
-					grpAtivEcon = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpAtivEcon = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 22 'CNPJ
-					grpNroProp = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpNroProp = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 23 '2 dígitos
-					grpMesDtBase = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpMesDtBase = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 24 'Opção Pagto.13º Salário
 					' Upper-cased so that later comparisons only need to check the upper-case
 					' form.
-					grpPag13Sal = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value)))
+					grpPag13Sal = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value)))
 				Case 29 'Participação no PAT?
-					grpPartPAT = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value)))
+					grpPartPAT = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value)))
 				Case 50 'Vínculo Inativo com + de 05 SMs 
-					grpVinc5SM = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpVinc5SM = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 51 'Acidentes c/ + de 05 SMs
-					grpVincAc5SM = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpVincAc5SM = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 52 'Porc. Prestação de serv. Própria?
-					grpPorcServProp = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpPorcServProp = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 53 'Porcentagem Adm. Cozinha Própria?
-					grpPorcAdmCozinha = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpPorcAdmCozinha = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 54 'Porcentagem Refeição convênio?
-					grpPorcRefConv = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpPorcRefConv = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 55 'Porcentagem Refeição transporte?
-					grpPorcRefTransp = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpPorcRefTransp = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 56 'Porcentagem cesta alimentação?
-					grpPorcCestaAlim = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpPorcCestaAlim = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 57 'Porcentagem Alimentação convênio?
-					grpPorcAlimConv = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpPorcAlimConv = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 58 'Indicativo Encerramento?
-					grpIndEncer = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpIndEncer = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 59 'Data Encerramento?
-					grpDtEncerr = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					grpDtEncerr = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 					' A date that fails IsDate6 is cleared, so later code sees either a valid date
 					' or an empty string.
 					If grpDtEncerr <> "" Then
@@ -99,23 +99,23 @@ Partial Friend Class f77Rais2014
 				Case 60 'Indic. Contr.Assoc?
 					' The CNPJ is cut to its first 14 characters. Longer content is dropped
 					' without a message.
-					grpCNPJSindPatrContrAssoc = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value), 14))
+					grpCNPJSindPatrContrAssoc = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value), 14))
 				Case 61 'Valor Contr.Assoc?
-					gprValorSindPatrContrAssoc = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					gprValorSindPatrContrAssoc = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 62 'Indic. Contr.Sind?
-					gprCNPJSindPatrContrSind = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value), 14))
+					gprCNPJSindPatrContrSind = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value), 14))
 				Case 63 'Valor Contr.Sind?
-					gprValorSindPatrContrSind = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					gprValorSindPatrContrSind = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 64 'Indic. Contr.Assist? 
-					gprCNPJSindPatrContrAssist = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value), 14))
+					gprCNPJSindPatrContrAssist = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value), 14))
 				Case 65 'Valor Contr.Assist? 
-					gprValorSindPatrContrAssist = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					gprValorSindPatrContrAssist = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 66 'Indic. Contr.Confed?
-					gprCNPJSindPatrContrConfed = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value), 14))
+					gprCNPJSindPatrContrConfed = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(rsGRPS.Fields("parGrpConteudoParametro").Value), 14))
 				Case 67 'Valor Contr.Confed?
-					gprValorSindPatrContrConfed = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					gprValorSindPatrContrConfed = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 				Case 68 'Atividade econômica?
-					gprAtividade = IIf(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
+					gprAtividade = If(IsDBNull(rsGRPS.Fields("parGrpConteudoParametro").Value), "", Trim(rsGRPS.Fields("parGrpConteudoParametro").Value))
 			End Select
 			rsGRPS.MoveNext()
 		Loop 
