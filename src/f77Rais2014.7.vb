@@ -310,6 +310,8 @@ BuscaFicha:
 Fim_Funcao:
         If Not rsMov Is Nothing Then rsMov.Close()
         rsMov = Nothing
+        If Not rsSaida Is Nothing Then rsSaida.Close()
+        rsSaida = Nothing
         Sql = ""
         Exit Function
 Erro_Funcao:
