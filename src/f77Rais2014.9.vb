@@ -169,6 +169,7 @@ Partial Friend Class f77Rais2014
       Sql = Sql & " AND finCodigoRubrica = grrCodigoRubrica"
       Sql = Sql & " GROUP BY grrCodSubGrupo"
       Sql = Sql & " ORDER BY grrCodSubGrupo ASC"
+      If Not dSetAux_Detalhe Is Nothing AndAlso dSetAux_Detalhe.State <> ADODB.ObjectStateEnum.adStateClosed Then dSetAux_Detalhe.Close()
       dSetAux_Detalhe = HSIS.BDConexao.Execute(Sql, , 0)
 
       'zerar vetor
@@ -443,6 +444,10 @@ Partial Friend Class f77Rais2014
     fGetRemun = False
 
 L3:   'Liberar memória
+    If Not dsetAux2 Is Nothing AndAlso dsetAux2.State <> ADODB.ObjectStateEnum.adStateClosed Then dsetAux2.Close()
+    If Not dsetAux Is Nothing AndAlso dsetAux.State <> ADODB.ObjectStateEnum.adStateClosed Then dsetAux.Close()
+    If Not dSetAux_Detalhe Is Nothing AndAlso dSetAux_Detalhe.State <> ADODB.ObjectStateEnum.adStateClosed Then dSetAux_Detalhe.Close()
+    dsetAux2 = Nothing
     dsetAux = Nothing
     dSetAux_Detalhe = Nothing
     Sql = ""
