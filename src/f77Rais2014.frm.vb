@@ -81,6 +81,9 @@ Partial Friend Class f77Rais2014
         ' Rows of vtPrFil and vtFil follow this order: company first, then branch number.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
+        tb.Close()
+        tb = Nothing
+
         tb = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
         Do While tb.EOF = False
@@ -90,6 +93,11 @@ Partial Friend Class f77Rais2014
             Sql = Sql & " AND parFilNroFilial = " & tb.Fields("FilNroFilial").Value
             ' The bounds are exclusive, so sequences 20 to 68 are read.
             Sql = Sql & " AND (parFilNroSequencial > 19" & " AND parFilNroSequencial < 69)"
+
+            If Not tb1 Is Nothing Then
+                tb1.Close()
+                tb1 = Nothing
+            End If
 
             tb1 = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
