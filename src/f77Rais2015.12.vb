@@ -172,6 +172,7 @@ Partial Friend Class f77Rais2015
                 End If
                 dset3.MoveNext()
             Loop
+            dset3.Close()
 
             If dset.Fields("tflTipoFolha").Value = 4 Then
                 For i = 1 To 12
