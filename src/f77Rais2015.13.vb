@@ -98,6 +98,8 @@ Partial Friend Class f77Rais2015
         Sql = "SELECT * FROM CES_CARGO WHERE CodCargo = '" & Replace(CStr(iCodCargo), "'", "''") & "'"
         Sql = Sql & " AND CodEmpresa = '" & Replace(sEmp, "'", "''") & "'"
 
+        rdset.Close()
+        rdset = Nothing
         rdset = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
         If Not rdset.EOF Then
             ' "0" is written when no occupation row exists or its CBO code is null.
@@ -234,8 +236,10 @@ vbalSQLError:
             ShpEspelho.Visible = False
         End If
         Dim iRet As Short
+        ' Paired with the decrement in Form_Unload.
+        CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
         ' Each mask must load. The first failure disables generation and ends the load, skipping
-        ' the audit entry and the counter increment below.
+        ' the audit entry below.
         iRet = CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat)
         If iRet > 0 Then
             CR77Lib.oErr.CR_Msg(30, MsgBoxStyle.Information, "Crítica")
@@ -274,8 +278,6 @@ vbalSQLError:
         End If
 
         CR77Lib.oAudit.CR_Registra("RAIS")
-        ' Paired with the decrement in Form_Unload.
-        CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
     End Sub
 	
 	Private Sub Form_Unload(ByRef Cancel As Short) Handles Me.Unload
@@ -323,6 +325,10 @@ vbalSQLError:
 		Do 
 300:        SqlFil = "SELECT * FROM FILIAL WHERE filCodEmpresa = '" & Replace(sEmp, "'", "''") & "'"
 304:        SqlFil = SqlFil & " AND filNroFilial = " & PNroFilial
+            If Not dsetFil Is Nothing Then
+                dsetFil.Close()
+                dsetFil = Nothing
+            End If
             dsetFil = CR77LibLogin.HSIS.BDConexao.Execute(SqlFil)
 306:        If dsetFil.EOF Then
                 ' Without unified processing, a missing branch fails at once with no retry.
