@@ -93,6 +93,8 @@ Partial Friend Class f77Rais2015
             ' Both bounds are exclusive, so only sequences 20 through 68 come back.
             Sql = Sql & " AND (parFilNroSequencial > 19 AND parFilNroSequencial < 69)"
 
+            If Not RdoPr77 Is Nothing Then RdoPr77.Close()
+            RdoPr77 = Nothing
             RdoPr77 = HSIS.BDConexao.Execute(Sql)
 
             ' i counts every branch read, whether or not it has parameter rows.
