@@ -57,6 +57,8 @@ Partial Friend Class f77Rais2015
 		' that includes the logged-in company itself.
 		sSQL = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
 		sSQL = sSQL & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+		If Not rs Is Nothing Then rs.Close()
+		rs = Nothing
 		
 		rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 		iLinha = 0
@@ -88,6 +90,8 @@ Partial Friend Class f77Rais2015
 		sSQL = sSQL & ")"
 		sSQL = sSQL & " AND parFilNroSequencial = 39"
 		sSQL = sSQL & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+		If Not rs Is Nothing Then rs.Close()
+		rs = Nothing
 		
 		rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 		If rs.EOF = False Then
