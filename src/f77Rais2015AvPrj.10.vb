@@ -91,6 +91,8 @@ Partial Friend Class f77Rais2015AvPrj
         Sql = Sql & " AND CodEmpresa = '" & Replace(vCodEmp, "'", "''") & "'"
         ' dsetSal is reused for the job query, so the cleanup at huExit closes whichever recordset
         ' is open.
+        dsetSal.Close()
+        dsetSal = Nothing
         dsetSal = HSIS.BDConexao.Execute(Sql, , 0)
         If Not dsetSal.EOF Then
             ' cboColab falls back to "0" when the job is missing or has no CBO code.
@@ -229,6 +231,8 @@ CRTBAR1_Err:
             cmdRelEsp.Visible = False
             ShpEspelho.Visible = False
         End If
+        ' Counts open generation processes. Form_Unload takes one back off.
+        CR77Lib.I_ProcGeracaoAtivo += 1
         Dim resp As Short
         '   CGC
         resp = CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat)
@@ -266,10 +270,8 @@ CRTBAR1_Err:
         Else
             txeCodMunIBGE.Mask = CodMnIBGEmask
         End If
-        'Auditoria Registra abertura e seta processo ativo
+        'Auditoria Registra abertura
         CR77Lib.oAudit.CR_Registra("RAIS")
-        ' Counts open generation processes. Form_Unload takes one back off.
-        CR77Lib.I_ProcGeracaoAtivo += 1
     End Sub
 
     '-------------------------------------------------------------------------------------
@@ -336,6 +338,8 @@ PesqFil_RefazSql:
                 ' is never tried twice. When the list runs out, the branch is reported missing.
                 For ix = ix + 1 To UBound6(tbEmpUnif, 1)
                     CodEmp = tbEmpUnif(ix)
+                    dsetfil.Close()
+                    dsetfil = Nothing
                     GoTo PesqFil_RefazSql
                 Next
                 MsgBox6("Filial inexistente no Cadastro de Filiais! RAIS - PesquisaFilial " & CodEmp & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
