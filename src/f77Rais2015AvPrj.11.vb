@@ -66,6 +66,8 @@ Partial Friend Class f77Rais2015AvPrj
         End If
         ' The order fixes the row index of each branch: by company, then by branch number.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+        tbFil.Close()
+        tbFil = Nothing
         tbFil = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 
         Do While tbFil.EOF = False
@@ -77,6 +79,10 @@ Partial Friend Class f77Rais2015AvPrj
             Sql = Sql & " AND (parFilNroSequencial > 19 AND parFilNroSequencial < 69)"
 
 
+            If Not tbPrFil Is Nothing Then
+                tbPrFil.Close()
+                tbPrFil = Nothing
+            End If
             tbPrFil = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
             ' The counter advances once per branch even when the branch has no parameter rows.
             ' This keeps row numbers aligned with the branch order of the ordered query.
