@@ -224,6 +224,8 @@ Prox1:
         ' Newest first, so only the latest CS, FS, IS or TS movement in the period for this branch
         ' is used.
         Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
+        If Not recDes Is Nothing Then recDes.Close()
+        recDes = Nothing
         recDes = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
         ' Origin "C", or no movement found, means no termination: cause "00", date "0000", last
         ' month 12, and the exit date set to the period end.
