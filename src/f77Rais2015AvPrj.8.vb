@@ -132,6 +132,7 @@ Partial Friend Class f77Rais2015AvPrj
                         Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
                         Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
                         Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
+                        If Not dsetrm Is Nothing AndAlso dsetrm.State = ADODB.ObjectStateEnum.adStateOpen Then dsetrm.Close()
                         dsetrm = HSIS.BDConexao.Execute(Sql, , 0)
 
                         If Not dsetrm.EOF Then
@@ -232,10 +233,13 @@ Partial Friend Class f77Rais2015AvPrj
             Loop
         End If
         fGetDtEntr = 0
-' Both success and unhandled errors pass through here, so all three recordset references are
+' Both success and unhandled errors pass through here, so all three recordsets are closed and
 ' released on either path.
 CloseRecordset:
 
+        If Not dsetrm0 Is Nothing AndAlso dsetrm0.State = ADODB.ObjectStateEnum.adStateOpen Then dsetrm0.Close()
+        If Not dsetrm Is Nothing AndAlso dsetrm.State = ADODB.ObjectStateEnum.adStateOpen Then dsetrm.Close()
+        If Not dsetsr Is Nothing AndAlso dsetsr.State = ADODB.ObjectStateEnum.adStateOpen Then dsetsr.Close()
         dsetrm0 = Nothing
         dsetrm = Nothing
         dsetsr = Nothing
