@@ -530,14 +530,18 @@ Partial Friend Class f77Rais2017AvPrj
 11510:	fGetRemun = 0
 		
 11515:
-' This point is reached on success, on early return and after an error. It releases the two
-' recordsets built by the header and detail queries.
+' This point is reached on success, on early return and after an error. It releases the
+' recordsets built by the dismissal, header and detail queries.
 Finaliza:
 		''''''''''''''''''''''
 		'''''  FINALIZA  '''''
 		''''''''''''''''''''''
 11520:	dset = Nothing
 11525:	dsetGlo = Nothing
+		If Not dsetHC Is Nothing Then
+			If dsetHC.State = ADODB.ObjectStateEnum.adStateOpen Then dsetHC.Close()
+		End If
+		dsetHC = Nothing
 11530:	Sql = ""
 		
 11535:	Exit Function
