@@ -1,6 +1,8 @@
 Partial Class f77Rais2017AvPrj
     Inherits VBLibrary.VB6Form
 
+    Private bProcAtivoContado As Boolean
+
     ''' <summary>
     ''' Finds the person's contractual salary as of pdtFimPesq and their job's CBO code, leaving
     ''' them in salContr and cboColab. Returns 0 (False) on success and -1 on failure.
@@ -82,6 +84,8 @@ Partial Class f77Rais2017AvPrj
         End If
         Sql = "SELECT * FROM CES_CARGO WHERE CodCargo = '" & Replace(CStr(w_CodCargo), "'", "''") & "'"
         Sql = Sql & " AND CodEmpresa = '" & Replace(w_CodEmp, "'", "''") & "'"
+        If Not w_dset Is Nothing Then w_dset.Close()
+        w_dset = Nothing
         w_dset = HSIS.BDConexao.Execute(Sql)
         ' A missing job or a null CodCBO gives "0" instead of failing.
         If Not w_dset.EOF Then
@@ -254,6 +258,7 @@ Trata_Erro:
 
         oAudit.CR_Registra("RAIS")
         I_ProcGeracaoAtivo = I_ProcGeracaoAtivo + 1
+        bProcAtivoContado = True
     End Sub
 
     Private Sub Form_Unload(ByRef Cancel As Short) Handles Me.Unload
@@ -275,7 +280,10 @@ Trata_Erro:
         MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbDefault
         f77Rais2015AvPrj = Nothing
         ' Matches the increment made at the end of Form_Load.
-        I_ProcGeracaoAtivo = I_ProcGeracaoAtivo - 1
+        If bProcAtivoContado Then
+            I_ProcGeracaoAtivo = I_ProcGeracaoAtivo - 1
+            bProcAtivoContado = False
+        End If
     End Sub
 
     ''' <summary>
@@ -322,6 +330,8 @@ NovaPesquisa:
                 ' fall through to the message.
                 For i = i + 1 To VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
                     wCodEmp = tbEmpUnif(i)
+                    w_dset.Close()
+                    w_dset = Nothing
                     GoTo NovaPesquisa
                 Next i
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! " & "RAIS - PesquisaFilial " & wCodEmp & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
