@@ -71,6 +71,8 @@ Partial Class f77Rais2017AvPrj
         ' The ordering fixes which branch lands in each row R: by company, then by branch number.
         ' Code that reads vtPrFil and vtFil by index depends on this order.
         Sql = Sql + " ORDER BY filCodEmpresa, filNroFilial ASC"
+        tbRetBanco.Close()
+        tbRetBanco = Nothing
         tbRetBanco = HSIS.BDConexao.Execute(Sql)
         '
         While Not tbRetBanco.EOF
@@ -81,6 +83,8 @@ Partial Class f77Rais2017AvPrj
             ' Sequences 35 to 49 match no case and are skipped.
             Sql = Sql & " AND (parFilNroSequencial > 19 AND parFilNroSequencial < 69)"
             '
+            If Not tbPrAdic Is Nothing Then tbPrAdic.Close()
+            tbPrAdic = Nothing
             tbPrAdic = HSIS.BDConexao.Execute(Sql)
             '
             R = R + 1
