@@ -55,6 +55,8 @@ Partial Friend Class f77Rais2017AvPrj
 
         ' Collects every company whose parameter 30 points at the same unifying company, so that
         ' all of them are reported together.
+        hRdo.Close()
+        hRdo = Nothing
         sSql = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
         sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
         hRdo = HSIS.BDConexao.Execute(sSql, , 0)
@@ -73,6 +75,8 @@ Partial Friend Class f77Rais2017AvPrj
             GoTo fMontaProcUnif_Sai
         Else
 
+            hRdo.Close()
+            hRdo = Nothing
             sSql = "SELECT * FROM PARAMETRO_FILIAL WHERE"
 
             For j = 1 To UBound6(tbEmpUnif, 1)
