@@ -375,6 +375,10 @@ PROC_CLOSEFILE:
             rsTransf.Close()
         End If
         rsTransf = Nothing
+        If Not rsRescisao Is Nothing Then
+            rsRescisao.Close()
+        End If
+        rsRescisao = Nothing
         Sql = ""
         Exit Function
 
