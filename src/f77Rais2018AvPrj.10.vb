@@ -242,6 +242,9 @@ Partial Friend Class f77Rais2018AvPrj
 Sair:
         ' Sair is reached from both the success path and the error path, so the recordsets are
         ' released either way.
+        If Not dsetmov Is Nothing AndAlso dsetmov.State = ObjectStateEnum.adStateOpen Then dsetmov.Close()
+        If Not dsetAux Is Nothing AndAlso dsetAux.State = ObjectStateEnum.adStateOpen Then dsetAux.Close()
+        If Not dsetAux2 Is Nothing AndAlso dsetAux2.State = ObjectStateEnum.adStateOpen Then dsetAux2.Close()
         dsetmov = Nothing
         dsetAux = Nothing
         dsetAux2 = Nothing
