@@ -104,6 +104,8 @@ Partial Class f77Rais2018AvPrj
         'pega o descritor tipo 7 ponto 1 do cargo (instituição)      
         Sql = "SELECT * FROM CES_CARGO WHERE CodCargo = '" & sCodCargo & "'"
         Sql = Sql & " AND CodEmpresa = '" & sCodEmpresa & "'"
+        dset.Close()
+        dset = Nothing
         dset = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
         ' No matching job row leaves the CBO code as "0".
@@ -250,6 +252,8 @@ cl_err_Barra:
             cmdRelEsp.Visible = False
         End If
 
+        CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
+
 
         'Formata o campo CGC de acordo com o valor e a mascara cadastrados no CDI
         If CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat) > 0 Then
@@ -294,10 +298,9 @@ cl_err_Barra:
         End If
         txeCodMunIBGE.Mask = CodMnIBGEmask
 
-        ' Audit and the active-generation counter are reached only when every mask loaded.
-        ' Form_Unload decrements the counter unconditionally.
+        ' Audit is reached only when every mask loaded. The active-generation counter is
+        ' incremented before the mask checks, and Form_Unload decrements it unconditionally.
         CR77Lib.oAudit.CR_Registra("RAIS")
-        CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
     End Sub
 
     Private Sub Form_Unload(ByRef Cancel As Short) Handles Me.Unload
@@ -332,7 +335,7 @@ cl_err_Barra:
         VB6Methods.DoEvents6()
 
         MousePointer = VBRUN.MousePointerConstants.vbDefault
-        f77Rais2015AvPrj = Nothing
+        My.Forms.f77Rais2018AvPrj = Nothing
         CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo - 1
     End Sub
 
@@ -389,6 +392,8 @@ cl_err_Barra:
                 'busca o próximo cód. da empresa
                 For x = CShort(x + 1) To CShort(VB6ArrayMethods.UBound6(tbEmpUnif, 1))
                     strCodUnif = tbEmpUnif(x)
+                    dset.Close()
+                    dset = Nothing
                     GoTo 100
                 Next x
                 VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! RAIS - PesquisaFilial " & strCodUnif & "-" & PNroFilial, vbCritical, "Crítica")
