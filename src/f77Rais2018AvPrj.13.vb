@@ -77,6 +77,8 @@ Partial Friend Class f77Rais2018AvPrj
         ' Rows of vtPrFil follow this order: company first, then branch number.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
 
+        rsFil.Close()
+        rsFil = Nothing
         rsFil = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 
         While Not rsFil.EOF
@@ -87,6 +89,10 @@ Partial Friend Class f77Rais2018AvPrj
             ' Only sequences 20 to 68 are fetched. Sequences 35 to 49 match no Case below and are
             ' ignored.
             Sql = Sql & " AND (parFilNroSequencial > 19 AND parFilNroSequencial < 69)"
+            If Not rsPrFil Is Nothing Then
+                rsPrFil.Close()
+                rsPrFil = Nothing
+            End If
             rsPrFil = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 
             ' K advances once per branch, even when the branch has no parameter rows. That row is
