@@ -399,8 +399,8 @@ Partial Class f77Rais2018AvPrj
             Else
                 Grp5SM = UCase(vtPrFil(i, 11))
             End If
-            If VB6Methods.IsNumeric6(grpVinc5SM) Then GrpVinc5SM = VB6Methods.Format6(Trim(grpVinc5SM), "000000", 0, 0)
-            If VB6Methods.IsNumeric6(grpVincAc5SM) Then GrpVincAc5SM = VB6Methods.Format6(Trim(grpVincAc5SM), "000000", 0, 0)
+            If VB6Methods.IsNumeric6(Me.grpVinc5SM) Then GrpVinc5SM = VB6Methods.Format6(Trim(Me.grpVinc5SM), "000000", 0, 0)
+            If VB6Methods.IsNumeric6(Me.grpVincAc5SM) Then GrpVincAc5SM = VB6Methods.Format6(Trim(Me.grpVincAc5SM), "000000", 0, 0)
         End If
         If Grp5SM = "S" Then
             If VB6Methods.IsNumeric6(GrpVinc5SM) Then
