@@ -324,6 +324,8 @@ ErrorHandlerErro:
 osair:
         If Not rstsql2 Is Nothing Then rstsql2.Close()
         rstsql2 = Nothing
+        If Not rstRescisao Is Nothing Then rstRescisao.Close()
+        rstRescisao = Nothing
 
         Sql = ""
         Exit Function
