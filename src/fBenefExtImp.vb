@@ -127,7 +127,7 @@ trataerro:
 		End If
 		If Trim(fBenefExt.txCdRetIR.Text) = "" Then
 			CRTBAR1.CR_SetBotao(CRToolBar80.crEnumTBBotoes.crTBIMPRIME, CRToolBar80.crEnumTBBotaoStatus.crBtnDesativado)
-		Else
+		ElseIf VB6Methods.Len6(CRLib80.CRBiblioteca.GetTextBoxValue(fBenefExt.txeAnoRef)) = 4 Then
 			CRTBAR1.CR_SetBotao(CRToolBar80.crEnumTBBotoes.crTBIMPRIME, CRToolBar80.crEnumTBBotaoStatus.crBtnHabilitado)
 		End If
 		' This option filters by Val of this text, so it is only offered when the text is numeric.
