@@ -91,6 +91,7 @@ Partial Friend Class fInNrArqMgFol
 		Dim vpMesPagto As Short
 		Dim vpValor425 As Double
 		Dim vpValor650 As Double
+		Dim vp650Prov As Boolean
 		Dim vpDifSeq As Integer
 		Dim vpAno As Short
 		Dim vpMes As Short
@@ -208,6 +209,7 @@ SelecionaArquivo:
 		Sql &= " AND grrCodGrupo = 5 AND grrCodSubGrupo = 1"
 		dset = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 		idx = 0
+		ReDim vtRubGrupo(0)
 		Do While Not dset.EOF
 			idx += 1
 			ReDim Preserve vtRubGrupo(idx)
@@ -225,7 +227,11 @@ SelecionaArquivo:
 				Sql &= " OR basCodigoRubricaBase = " & vtRubGrupo(idx)
 			End If
 		Next
-		Sql &= ")"
+		If VB6.VB6ArrayMethods.UBound6(vtRubGrupo, 1) > 0 Then
+			Sql &= ")"
+		Else
+			Sql &= " AND 1 = 0"
+		End If
 		dset = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 		' vtIncid is indexed by rubric code, so rubric codes must lie between 0 and 5000 both here
 		' and where records are flagged.
@@ -434,6 +440,7 @@ ProcessaDetalhe:
 			vpValor425 = CR77Lib.oLib.CR_fFormataValor(dset.Fields("finValorMonetario").Value)
 		End If
 		If dset.Fields("finCodigoRubrica").Value = 650 Then
+			vp650Prov = False
 			vpValor650 = CR77Lib.oLib.CR_fFormataValor(dset.Fields("finValorMonetario").Value)
 			If vpValor425 <> 0 Then
 				' Example: 650 = 1000.00 and 425 = 300.00 give 700.00. A negative result is
@@ -478,12 +485,10 @@ GravaDetalhe:
 			' decimals, e.g. 1234.50 becomes "000000000001234" & "50".
 			RegINFl.InNorFlValor.Value = VB.Left(VB6.VB6Methods.Format6(vpValor650, "000000000000000.00"), 15) & VB.Right(VB6.VB6Methods.Format6(vpValor650, "000000000000000.00"), 2)
 			If chkInclAux.Value = 0 Then
-				' For rubric 650 without auxiliary rubrics, the branch is chosen by the code still
-				' left in the record from the previous write. The first pass writes the value as
+				' For rubric 650 without auxiliary rubrics, the first pass writes the value as
 				' "D" under the Desconto code. The jump back after writing then makes a second
-				' pass, which now sees that code and writes the same value as "P" under the
-				' Provento code.
-				If Trim(RegINFl.InNorFlCodRubr.Value) = Trim(txDesc.Text) Then
+				' pass, which writes the same value as "P" under the Provento code.
+				If vp650Prov Then
 					RegINFl.InNorFlTpRubr.Value = "P"
 					RegINFl.InNorFlCodRubr.Value = VB6.VB6Methods.Format6(txProv.Text, "000")
 				Else
@@ -551,7 +556,8 @@ GravaRegistro:
 		If chkInclAux.Value = 0 Then
 			' Sends the Desconto copy of rubric 650 just written back to GravaDetalhe for its
 			' Provento copy. Each pass adds to vrNrSeq and vrRegDisq.
-			If dset.Fields("finCodigoRubrica").Value = 650 And Trim(RegINFl.InNorFlCodRubr.Value) = Trim(txDesc.Text) Then
+			If dset.Fields("finCodigoRubrica").Value = 650 And Not vp650Prov Then
+				vp650Prov = True
 				GoTo GravaDetalhe
 			End If
 		End If
