@@ -232,16 +232,17 @@ Cria_Erro:
         If ContArq > 1 Then
             If Err.Number = 71 Then
                 VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Instr. Nomativa SRF 086/2001")
-                GoTo Saida_Prinj
+                Resume Fim_Geracao
             ElseIf Err.Number = 76 Then
                 VB6Methods.MsgBox6("Caminho inexistente!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Instr. Nomativa SRF 086/2001")
-                GoTo Saida_Prinj
+                Resume Fim_Geracao
             End If
         Else
             ' Drive errors on the first file go back to choosing a path. After a volume change,
             ' the run is abandoned.
             If Err.Number = 71 Then
                 VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Instr. Nomativa SRF 086/2001")
+                If Wdrive = -1 Then VB6FileMethods.FileClose6(ArqMagto)
                 Resume Get_Driver
             End If
             If Err.Number = 76 Then
