@@ -86,6 +86,7 @@ Partial Friend Class fInNrEtq
 
 
         'texto 1 com cada tipo de arquivo
+        If Not dset Is Nothing AndAlso dset.State <> ADODB.ObjectStateEnum.adStateClosed Then dset.Close()
         If opTpAcomp.Item(0).Value Then
             Report1.SetFormula("TpAcomp= 1", 2)
             ' Doubling the quotes keeps a company code containing an apostrophe from breaking the
