@@ -108,6 +108,7 @@ Partial Friend Class fInNrRlAcomp
         Else
             If CR77Lib.oErr.CR_Msg(276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") = vbYes Then
             Else
+                SSTab1.Tab = 3
                 txeCPF.SetFocus()
                 Exit Sub
             End If
@@ -132,6 +133,7 @@ Partial Friend Class fInNrRlAcomp
         Else
             If CR77Lib.oErr.CR_Msg(276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") = vbYes Then
             Else
+                SSTab1.Tab = 3
                 txeCPFAnalistResp.SetFocus()
                 Exit Sub
             End If
@@ -193,6 +195,7 @@ Partial Friend Class fInNrRlAcomp
 
         ' Each tracking type reads the company's row of type 'C' from its own table. If there is
         ' no such row, printing stops with message 292.
+        If dset IsNot Nothing AndAlso dset.State = ADODB.ObjectStateEnum.adStateOpen Then dset.Close()
         If opTpAcomp(0).Value = True Then
             Call Report1.SetFormula("TpAcomp= 1", 4)
 
@@ -263,8 +266,8 @@ Partial Friend Class fInNrRlAcomp
         Call Report1.SetFormula("OutrosPar= '" & txOutrPar.Text & "'", 15)
         Call Report1.SetFormula("EmailContrib= '" & txEmailContrib.Text & "'", 16)
         Call Report1.SetFormula("CPFRespTecAux= '" & CRLib80.CRBiblioteca.GetTextBoxValue(txeCPFAnalistResp) & "'", 17)
-        Call Report1.SetFormula("NomFuncResp= '" & txNomFuncResp.Text & "'", 18)
-        Call Report1.SetFormula("NomAnalistResp= '" & txNomAnalistResp.Text & "'", 19)
+        Call Report1.SetFormula("NomFuncResp= '" & Replace(txNomFuncResp.Text, "'", "''") & "'", 18)
+        Call Report1.SetFormula("NomAnalistResp= '" & Replace(txNomAnalistResp.Text, "'", "''") & "'", 19)
         Call Report1.SetFormula("EmailRespTec= '" & txEmailAnalistResp.Text & "'", 22)
 
         Report1.ReportFileName = CR77Lib.CR_f76MontaNomeExterno("rrinra", False, 0)
