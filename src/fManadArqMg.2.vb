@@ -117,6 +117,8 @@ vErro:
             ' register code, the other keys and then the running sequence number. All are compared
             ' as text.
             Sql = Sql & " ORDER BY manChaveAux4, manChavePrincipal, manChaveAux1, manChaveAux2, manChaveAux3, manNroSequencia ASC"
+            dset.Close()
+            dset = Nothing
             dset = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 
             Retorno = CR77LibView.CR_fSetProgresso("Portaria MPS/SRP 58/2005...", 2, "Inicializando Fase 2/2... ", "", 0)
