@@ -13,6 +13,7 @@ Partial Friend Class fManadArqMg
    'Folhas de Pagto.
 
    'Variaveis de apoio
+   Private bProcMarcado As Boolean
 
    'CONTROLES
 
@@ -164,6 +165,7 @@ Trata_Erro:
 
       'Marca processo em andamento
       CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
+      bProcMarcado = True
 
    End Sub
 
@@ -174,7 +176,7 @@ Trata_Erro:
    Private Sub Form_Unload(ByRef Cancel As Short) Handles Me.Unload
 
       Me.MousePointer = 11
-      ' Errors are ignored from here on so the counter decrement at the end always runs, even
+      ' Errors are ignored from here on so the counter check at the end always runs, even
       ' though dset is normally already Nothing after sCarregaTpFol.
       On Error Resume Next
       ChDrive(HSIS.Drive)
@@ -187,7 +189,10 @@ Trata_Erro:
 
       Me.MousePointer = 0
       'Desmarca processo em andamento
-      CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo - 1
+      If bProcMarcado Then
+         CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo - 1
+         bProcMarcado = False
+      End If
 
    End Sub
 
