@@ -456,6 +456,7 @@ L0:
         If oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat) > 0 Then
             oErr.CR_Msg(30, , "Crítica")
             cmdGeraArquivo.Enabled = False
+            I_ProcGeracaoAtivo = I_ProcGeracaoAtivo + 1
             Exit Sub
         End If
         txeCGC.Mask = CGCMask
@@ -463,6 +464,7 @@ L0:
         If oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat) > 0 Then
             oErr.CR_Msg(32, , "Crítica")
             cmdGeraArquivo.Enabled = False
+            I_ProcGeracaoAtivo = I_ProcGeracaoAtivo + 1
             Exit Sub
         End If
         txeCPF.Mask = CPFMask
