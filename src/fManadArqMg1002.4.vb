@@ -215,6 +215,8 @@ Erro_Lista:
         ' ChaveAux4 sorts first, so the closing block records, all saved with "9", come after rows
         ' with a lower key. manNroSequencia keeps save order among rows with equal keys.
         vrLinha = vrLinha & " ORDER BY manChaveAux4, manChavePrincipal, manChaveAux1, manChaveAux2, manChaveAux3, manNroSequencia ASC"
+        dset.Close()
+        dset = Nothing
         dset = fExecutaSql(vrLinha, "" & HSIS.CodEmpresa)
 
         'L100, Manad (V.1.0.0.2./V.1.0.0.3.), Carrega Dataset
