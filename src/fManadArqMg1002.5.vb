@@ -83,6 +83,7 @@ Partial Friend Class fManadArqMg1002
 								' Any nonzero Retorno stops the routine at once with -1, and lines
 								' already saved in this run stay stored.
 								If .Retorno <> 0 Then
+									If Not dset Is Nothing Then dset.Close()
 									fGeraRegK150 = -1
 									Exit Function
 								End If
@@ -127,6 +128,7 @@ Partial Friend Class fManadArqMg1002
 									.RegParte1 = RegK150x
 									.Salva(1)
 									If .Retorno <> 0 Then
+										If Not dset Is Nothing Then dset.Close()
 										fGeraRegK150 = -1
 										Exit Function
 									End If
@@ -170,6 +172,7 @@ Partial Friend Class fManadArqMg1002
 										.RegParte1 = RegK150x
 										.Salva(1)
 										If .Retorno <> 0 Then
+											If Not dset Is Nothing Then dset.Close()
 											fGeraRegK150 = -1
 											Exit Function
 										End If
@@ -209,6 +212,7 @@ Partial Friend Class fManadArqMg1002
 									.RegParte1 = RegK150x
 									.Salva(1)
 									If .Retorno <> 0 Then
+										If Not dset Is Nothing Then dset.Close()
 										fGeraRegK150 = -1
 										Exit Function
 									End If
@@ -244,6 +248,7 @@ Trata_erro:
 				Resume Next
 		End Select
 
+		If Not dset Is Nothing AndAlso dset.State <> ADODB.ObjectStateEnum.adStateClosed Then dset.Close()
 		fGeraRegK150 = -1
 	End Function
 
