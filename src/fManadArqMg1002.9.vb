@@ -283,7 +283,7 @@ Partial Friend Class fManadArqMg1002
 162000: vtResp(LocResp).Fax = txFax.Text
 163000: vtResp(LocResp).EmailResp = txEmailResp.Text
 164000:
-165000: If chkRubricaMDO.Value = 1 And chkRubricaCodReceb.Value = 1 And chkRubricaTpPessoa.Value = 1 Then
+165000: If (chkRubricaMDO.Value = 1 And chkRubricaCodReceb.Value = 1) Or (chkRubricaMDO.Value = 1 And chkRubricaTpPessoa.Value = 1) Or (chkRubricaCodReceb.Value = 1 And chkRubricaTpPessoa.Value = 1) Then
 166000:     VB6Methods.MsgBox6("Somente uma das formas de concatenação da rubrica pode ser selecionado!", MsgBoxStyle.Critical, "Crítica")
 167000:     SSTab1.Tab = 3
 168000:     Exit Sub
