@@ -159,11 +159,12 @@ Partial Class fPrNrArqMgCad
 
             Else
                 rc = oErr.CR_ExibeErros(1019, .CR_MsgErro & vbNewLine & .CR_SQLGerado, 16, "Portaria INSS/DIREP 42/2003", 0)
-                GoTo Saida
+                GoTo FimProc
             End If
         End With
 
         i_Grav = dset.Fields!c.Value
+        dset.Close()
 
         ' The output file is already created by now. FimProc closes it and leaves it empty.
         If i_Grav = 0 Then
@@ -197,7 +198,7 @@ Partial Class fPrNrArqMgCad
 
             Else
                 rc = oErr.CR_ExibeErros(1019, .CR_MsgErro & vbNewLine & .CR_SQLGerado, 16, "Portaria INSS/DIREP 42/2003", 0)
-                GoTo Saida
+                GoTo FimProc
             End If
         End With
 
