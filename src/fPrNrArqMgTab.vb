@@ -251,7 +251,7 @@ LeReg:
 
             ' RegINTb still holds the code of the line written just before, so the first pass over
             ' rubric 650 writes the Desconto code and the repeat pass writes the Provento code.
-            If RegINTb.InNorTbCodigo.Value = Trim(Me.txDesc.Text) Then
+            If Trim(RegINTb.InNorTbCodigo.Value) = Trim(Format6(Me.txDesc.Text, "000")) Then
                 RegINTb.InNorTbCodigo.Value = Format6(Me.txProv.Text, "000")
                 RegINTb.InNorTbDescr.Value = oLib.CR_fEliminaAcentos(sProv, True)
             Else
@@ -289,7 +289,7 @@ VoltaSql:
         ' Rubric 650 is read again without MoveNext while the Desconto line was just written,
         ' which makes it two lines: Desconto first, then Provento.
         If CBool(dset.Fields("rubCodigoRubrica").Value = 650 _
-        And Trim(RegINTb.InNorTbCodigo.Value) = Trim(Me.txDesc.Text)) Then
+        And Trim(RegINTb.InNorTbCodigo.Value) = Trim(Format6(Me.txDesc.Text, "000"))) Then
             GoTo LeReg
         End If
         dset.MoveNext()
