@@ -577,7 +577,7 @@ Err_Renamed:
             Else
                 Call CR77Lib.oErr.CR_ExibeErros(45, "", 16, "Método: Salva", 1)
                 mvarRetorno = 2
-                Exit Sub
+                GoTo Err_Renamed
             End If
         Else
             If pModo <> 1 Then
@@ -585,7 +585,7 @@ Err_Renamed:
             Else
                 Call CR77Lib.oErr.CR_ExibeErros(15, "", 16, "Método: Salva", 1)
                 mvarRetorno = 2
-                Exit Sub
+                GoTo Err_Renamed
             End If
         End If
 
