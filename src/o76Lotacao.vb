@@ -1140,6 +1140,7 @@ TrataErro:
             mlotChaveAcesso = rsSET.Fields("lotCodLotacao").Value & VB6Methods.String6(17 - VB6Methods.Len6(rsSET.Fields("lotCodLotacao").Value), "0")
 
             sBuscaPai(rsSET.Fields("lotCodLotacao").Value)
+            If mvarRetorno = 2 Then GoTo Fim
 
             ' 221 characters is 13 segments of 17. A deeper chain stops the whole rebuild with
             ' error 721 and Retorno 2.
@@ -1242,6 +1243,7 @@ TrataErro:
             If rsNodo.Fields("lotNodoPai").Value <> rsNodo.Fields("lotCodLotacao").Value Then
                 mlotChaveAcesso = xNodo & mlotChaveAcesso
                 sBuscaPai(rsNodo.Fields("lotNodoPai").Value)
+                If mvarRetorno = 2 Then GoTo Fim
             Else
                 mlotChaveAcesso = xNodo & mlotChaveAcesso
             End If
@@ -1483,8 +1485,8 @@ TrataErro:
             If rsGeral.EOF Then
                 xSQL = "INSERT INTO WEB_LOTACAO VALUES ("
                 xSQL = xSQL & "'" & fTextoSQL(Me.mlotCodEmpresa)
-                xSQL = xSQL & "','" & fTextoSQL(Me.mlotNodoPai)
                 xSQL = xSQL & "','" & fTextoSQL(Me.mlotCodlotacao)
+                xSQL = xSQL & "','" & fTextoSQL(Me.mlotNodoPai)
                 xSQL = xSQL & "',0,'" & fTextoSQL(Me.mlotDenominacao)
                 xSQL = xSQL & "',0)"
                 HSIS.BDConexao.Execute(xSQL, , -1)
