@@ -108,6 +108,7 @@ Salva_Err:
         mSQL = mSQL & " ORDER BY parInsNroSequencial"
 
         ' The recordset stays open on this object so that LeProximo can step through it.
+        If Not mvarDset Is Nothing AndAlso mvarDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mvarDset.Close()
         Me.mvarDset = CR77LibLogin.HSIS.BDConexao.Execute(mSQL, , 0)
         ' An empty table returns 1 and leaves the properties unchanged.
         If mvarDset.EOF Then
@@ -118,7 +119,7 @@ Salva_Err:
         ' LeProximo call.
         mvarParNroSeq = mvarDset.Fields("parInsNroSequencial").Value
         mvarNomeParam = "" & mvarDset.Fields("parInsNomeParametro").Value
-        mvarParConteudo = Trim(mvarDset.Fields("parInsConteudoParam").Value)
+        mvarParConteudo = Trim("" & mvarDset.Fields("parInsConteudoParam").Value)
 
         mvarRetorno = 0
         Exit Sub
@@ -153,6 +154,7 @@ LeProximo_Err:
     End Sub
     Private Sub Class_Terminate_VB6()
         On Error Resume Next
+        If Not mvarDset Is Nothing AndAlso mvarDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mvarDset.Close()
         mvarDset = Nothing
     End Sub
     Public Sub New()
