@@ -122,6 +122,7 @@ Friend Class o76VersaoPrograma
         End If
 
         'Instanciando recordset.
+        If Not IsNothing(mvarDset) AndAlso mvarDset.State = 1 Then mvarDset.Close()
         mvarDset = Nothing
         mvarDset = New ADODB.Recordset
 
