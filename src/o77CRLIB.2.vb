@@ -31,7 +31,7 @@ Partial Friend Class o77CRLib
             If Not IsDBNull(tbPrinc.Fields("CodCargo").Value) Then
                 ' Dot and comma are rejected before the numeric test, so a value such as 12.5
                 ' makes the job codes non-numeric even if it parses as a number.
-                If ("" & tbPrinc.Fields("CodCargo").Value).ToString.IndexOf(".") > 0 Or ("" & tbPrinc.Fields("CodCargo").Value).ToString.IndexOf(",") > 0 Then
+                If ("" & tbPrinc.Fields("CodCargo").Value).ToString.IndexOf(".") >= 0 Or ("" & tbPrinc.Fields("CodCargo").Value).ToString.IndexOf(",") >= 0 Then
                     CR_f76CodCargoNumerico = False
                     Exit Do
                 Else
@@ -837,6 +837,7 @@ CR_Err:
 
 CR_Exit:
         'Descarrega o recordset
+        If tbPrinc IsNot Nothing Then tbPrinc.Close()
         tbPrinc = Nothing
 
         Exit Function
@@ -894,6 +895,8 @@ CR_Err:
         strSql = "SELECT * FROM BANCO_AGRUPAMENTO"
         strSql = strSql & " WHERE "
         strSql = strSql & " bcaCodAgrup =" & CStr(pCodGrupoBanco)
+        tbPrinc.Close()
+        tbPrinc = Nothing
         tbPrinc = CR77LibLogin.HSIS.BDConexao.Execute(strSql)
         ' The name is only filled when the chosen group exists in BANCO_AGRUPAMENTO. Otherwise
         ' pCodGrupoBanco is set while pNomeGrupoBanco stays "".
@@ -1052,6 +1055,8 @@ CR_Err:
                 strSql = "SELECT pffCodHorario FROM PESSOA_FIS_FUNC"
                 strSql = strSql & " WHERE pffCodPessoa=" & CStr(pCodPessoa)
 
+                tbPrinc.Close()
+                tbPrinc = Nothing
                 tbPrinc = CR77LibLogin.HSIS.BDConexao.Execute(strSql)
                 If Not tbPrinc.EOF Then
                     ' Adequação para pegar o tipo de jornada do horário
@@ -1073,6 +1078,8 @@ CR_Err:
                               "RGL_GRUPO.CodGrupo=RGL_HORARIO.CodGrupo ) " & vbCrLf
                     strSql = strSql & " and RGL_HORARIO.CodEmpresa='" & Replace("" & tbPrinc.Fields("pffCodHorario").Value, "'", "''") & "'"
                     strSql = strSql & " AND RGL_HORARIO.CodHorario='" & Replace("" & tbPrinc.Fields("pffCodHorario").Value, "'", "''") & "'"
+                    tbPrinc.Close()
+                    tbPrinc = Nothing
                     tbPrinc = CR77LibLogin.HSIS.BDConexao.Execute(strSql)
                     If Not tbPrinc.EOF Then
                         ' A blank RegimeJornada leaves the result at 0. Only the text "0" keeps it
