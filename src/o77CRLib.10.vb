@@ -406,6 +406,8 @@ Erro_Rotina:
                 sSql = "SELECT * FROM RES_PROC_SELETIVO"
                 sSql = sSql & " WHERE pslCodProcSeletivo = '" & Replace(sCodProcSeletivo, "'", "''") & "'"
 
+                rs.Close()
+                rs = Nothing
                 rs = HSIS.BDConexao.Execute(sSql)
 
                 If Not rs.EOF Then
@@ -596,7 +598,8 @@ Erro_Rotina:
                 ' For a version string such as "1234SP5", SP is found at position 5, so this gives
                 ' "1.2.34". The next line appends "(SP5) - " and the generation date as
                 ' dd/mm/yyyy.
-                If i > 4 Then sVer = Left$(sVerStr, 1) & "." & Mid$(sVerStr, 2, 1) & "." & Mid$(sVerStr, 3, 2)
+                If i = 0 Then i = Len(sVerStr) + 1
+                If i > 4 Then sVer = Left$(sVerStr, 1) & "." & Mid$(sVerStr, 2, 1) & "." & Mid$(sVerStr, 3, 2) Else sVer = ""
                 sVer = sVer & "(" & Mid$(sVerStr, i) & ") - " & sDataGer
 
                 ' Array com as versões
@@ -659,6 +662,9 @@ Erro_Rotina:
         End If
 
 Final:
+        If Not rs Is Nothing Then
+            rs.Close()
+        End If
         rs = Nothing
 
         Exit Function
