@@ -198,6 +198,8 @@ CR_f77VerifAtivExecCompetErr:
 				vSql = vSql & " AND TipoControle = " & pTipoCtrl
 				vSql = vSql & " AND DataPrevista < " & CR77Lib.oLib.CR_FormatData(vDataData, mvarTipoBanco)
 				vSql = vSql & " AND AtivRealizada = 0"
+				vRs.Close()
+				vRs = Nothing
 				vRs = CR77LibLogin.HSIS.BDConexao.Execute(vSql, , 0)
 				If vRs.EOF = False Then
 					CR_f77VerifAtivExecutada = False
@@ -577,7 +579,7 @@ CR_f77GetAgrupMatrErr:
 		vSql = vSql & " WHERE tppCodTipoPessoa = '" & Replace(pCodTpPes, "'", "''") & "'"
 		vRs = CR77LibLogin.HSIS.BDConexao.Execute(vSql, , 0)
 		If vRs.EOF = False Then
-			If IsDBNull(vRs.Fields("tppCodAgrupMatr").Value) = False Then
+			If IsDBNull(vRs.Fields("tppESTipoVinculo").Value) = False Then
 				' The "0" prefix makes a Null tppESTipoVinculo read as 0. The result is also 0
 				' when no row is found or an error occurs.
 				CR_f77GetTipoVinculo = 0 & vRs.Fields("tppESTipoVinculo").Value
