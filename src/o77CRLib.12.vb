@@ -580,6 +580,8 @@ Sair:
 
                 vSql = "SELECT * FROM RES_PROC_SELETIVO"
                 vSql = vSql & " WHERE pslCodProcSeletivo = '" & Replace(vCodProcSeletivo, "'", "''") & "'"
+                vRs.Close()
+                vRs = Nothing
                 vRs = CR77LibLogin.HSIS.BDConexao.Execute(vSql, , 0)
                 If Not vRs.EOF Then
                     pCodcargo = vRs.Fields("pslCodCargo").Value
