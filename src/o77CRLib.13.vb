@@ -201,7 +201,7 @@ TrataErro:
         Dim sSql As String
         Dim w_Tabela As String = ""
 
-        sSql = "SELECT CES_TABSAL_VIGENCIA.CodTabela"
+        sSql = "SELECT CES_TABSAL_VIGENCIA.CodGrupo, CES_TABSAL_VIGENCIA.CodTabela, CES_TABSAL_VIGENCIA.DataVigencia"
         CR_f77GetInfoTabelaSalarial = ""
         sSql = sSql & " FROM "
         sSql = sSql & "CES_CLASSE_CARGO, CES_TABSAL_VIGENCIA"
