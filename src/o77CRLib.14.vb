@@ -58,8 +58,8 @@ Partial Class o77CRLib
 			wSql = wSql & " '" & Replace(pEvento, "'", "''") & "', "
 			wSql = wSql & CStr(wGrupoEvento) & ", "
 			wSql = wSql & " '" & "ID" & pTpInscr & Replace(wInscr, "'", "''") & wDataEvento & wHoraEvento & VB6Methods.Format6(wSeqEvento, "00000", 0, 0) & "') "
+			CR77LibLogin.HSIS.BDConexao.Execute(wSql)
 		End If
-		CR77LibLogin.HSIS.BDConexao.Execute(wSql)
 		CR_f77GetIdEvento = "ID" & pTpInscr & wInscr & wDataEvento & wHoraEvento & VB6Methods.Format6(wSeqEvento, "00000", 0, 0)
 CR_Fim:
 		If Not (rsGetEvt Is Nothing) Then
