@@ -251,6 +251,7 @@ L1:
          lCodMed = 0 & rs.Fields("smdCodMedico").Value
       End If
 L0:
+      If Not rs Is Nothing Then rs.Close()
       rs = Nothing
       CR_f77GetMedicoPeloCRM = lCodMed
       Exit Function
@@ -464,6 +465,8 @@ L1:
             End If
             GoTo L1
          End If
+         rs.Close()
+         rs = Nothing
       End If
       '
       '   Verifica se é SUbstituto de função de confiança
