@@ -74,6 +74,10 @@ Partial Friend Class o77CRLib
                 vSql = "SELECT " & " * FROM SELECAO_RESCISAO WHERE "
                 vSql = vSql & " rscCodPessoa=" & CStr(pCodPessoa)
 
+                If vTabBusca IsNot Nothing Then
+                    vTabBusca.Close()
+                End If
+                vTabBusca = Nothing
                 vTabBusca = CR77LibLogin.HSIS.BDConexao.Execute(vSql)
 
                 If vTabBusca.EOF Then
@@ -273,6 +277,8 @@ Trata_Erro:
             If Not IsDBNull(vTabPes.Fields("pfuTipoContrato").Value) Then
                 vSql = "SELECT cadCodTipoContrTRCT FROM TIPCONTR "
                 vSql = vSql & " WHERE cadCodDetAssunto = '" & Replace(CStr(vTabPes.Fields("pfuTipoContrato").Value), "'", "''") & "'"
+                vTabPes.Close()
+                vTabPes = Nothing
 
                 vTabPes = CR77LibLogin.HSIS.BDConexao.Execute(vSql)
                 With vTabPes
