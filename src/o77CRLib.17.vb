@@ -490,6 +490,7 @@ cr_trata:
             pObjeto = ""
         End If
 
+        rs.Close()
         rs = Nothing
 
         Exit Function
