@@ -73,6 +73,7 @@ Partial Friend Class o77CRLib
             plObjeto.AddItem(vDescAux)
             rs.MoveNext()
         Loop
+        rs.Close()
         rs = Nothing
         Exit Sub
 
@@ -166,6 +167,7 @@ L_Err:
             End Select
             rs.MoveNext()
         Loop
+        rs.Close()
         rs = Nothing
         Exit Sub
 
@@ -341,7 +343,7 @@ L_Err:
             End If
         End With
 
-        CR_f77SalvaEntradaModulo = False
+        CR_f77SalvaEntradaModulo = True
 
 L_Exit:
         If rs Is Nothing Then
@@ -616,6 +618,8 @@ L_Err:
             ' compare like with like.
             vSql = vSql & " ORDER BY DataOcupacao DESC"
 
+            rs.Close()
+            rs = Nothing
             rs = HSIS.BDConexao.Execute(vSql, , 0)
             If Not rs.EOF Then
                 If rs.Fields("CodPessoa").Value <> pCodPessoa Then
