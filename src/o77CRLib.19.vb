@@ -128,6 +128,8 @@ L3:
                 iQtdDias = VB6VariantMethods.DateDiff6("d", CDate(pDtIniAfastAtual), CDate(pDtFimAfastAtual), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
                 iDiasNeutros = iQtdDias
                 pTipoRetorno = 0 'Verificação não encontrou Afast.Anterior com mesmo CID 
+                oRST.Close()
+                oRST = Nothing
                 oRST = HSIS.BDConexao.Execute(sSQL, , 0)
                 If oRST.EOF Then
                     CR_f77VerifAtestados = False
@@ -135,6 +137,12 @@ L3:
                 End If
 L4:
                 sReserva = "" & oRST.Fields("hafReserva").Value
+                If Not VB6Methods.IsDate6(oRST.Fields("hafDataRetorno").Value) Then
+                    'Entrar na demissão para analisar sem o mesmo CID:
+                    pTipoRetorno = 4
+                    iDiasNeutros = 999
+                    GoTo L6
+                End If
                 iQtdDias = VB6VariantMethods.DateDiff6("d", oRST.Fields("hafDataInicioAfast").Value, oRST.Fields("hafDataRetorno").Value, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) + 1
                 iDiasNeutros = iDiasNeutros + iQtdDias
                 oRST.MoveNext()
@@ -384,7 +392,7 @@ L1:
         strSelect = strSelect & " AND CodEmpLotacao= dcrCodEmpLotac"
         strSelect = strSelect & " AND CodLotacao='" & Replace(pCodLotacao, "'", "''") & "'"
         strSelect = strSelect & " AND TipoPessoa='" & Replace(pTipoPessoa, "'", "''") & "'"
-        strSelect = strSelect & " AND CodEmpLotacao= dcrCodEmpCargo"
+        strSelect = strSelect & " AND CodEmpCargo= dcrCodEmpCargo"
         strSelect = strSelect & " AND CodCargo='" & Replace(pCodcargo, "'", "''") & "'"
         strSelect = strSelect & " AND CompetenciaCriacao <= " & pCompet
         strSelect = strSelect & " AND (Desabilitada = 0"
@@ -425,7 +433,7 @@ L1:
         strSelect = strSelect & " AND CodEmpLotacao= dcrCodEmpLotac"
         strSelect = strSelect & " AND CodLotacao='" & Replace(pCodLotacao, "'", "''") & "'"
         strSelect = strSelect & " AND TipoPessoa='" & Replace(pTipoPessoa, "'", "''") & "'"
-        strSelect = strSelect & " AND CodEmpLotacao= dcrCodEmpCargo"
+        strSelect = strSelect & " AND CodEmpCargo= dcrCodEmpCargo"
         strSelect = strSelect & " AND CodCargo='" & Replace(pCodcargo, "'", "''") & "'"
         strSelect = strSelect & " AND Desabilitada = 0"
         strSelect = strSelect & " AND Ocupada = 0"
