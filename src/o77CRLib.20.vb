@@ -55,6 +55,8 @@ Partial Friend Class o77CRLib
                    lStrSQL = lStrSQL & "]"
 
                    If oSQL.CR_Traduz(lStrSQL, False) Then
+                       lRst.Close()
+                       lRst = Nothing
                        lRst = HSIS.BDConexao.Execute(oSQL.CR_SQLGerado)
                    Else
                        Call oErr.CR_ExibeErros(1019, oSQL.CR_MsgErro & vbNewLine & oSQL.CR_SQLGerado, 16, "VerificaEntradaEstação", 0)
@@ -345,6 +347,7 @@ Trap:
            Dim n As Short
            Dim lShtHoraRest As Short
            Dim lShtMinutoRest As Short
+           Dim lStrHoraAtual As String
 
            On Error GoTo Trap
 
@@ -389,6 +392,7 @@ Trap:
                Else
                    If lStrHora < lRst.Fields("InicioRestricao").Value Then
                        n = 0
+                       lStrHoraAtual = lStrHora
                        'Aviso em primeiro
                        Do While lStrHora < lRst.Fields("InicioRestricao").Value
                            ' The time is moved forward one minute per pass, and n counts the
@@ -408,6 +412,7 @@ Trap:
                            If n >= 6 Then Exit Do
                            lStrHora = VB.Right("0" & CStr(lShtHoraRest), 2) & VB.Right("0" & CStr(lShtMinutoRest), 2)
                        Loop
+                       lStrHora = lStrHoraAtual
                        ' The warning is shown only when pProcGeracaoAtivo is 0. In all other
                        ' cases this branch does nothing, and the function keeps returning False.
                        If n <= 5 Then
@@ -584,6 +589,8 @@ Trap:
                lStrSQL = lStrSQL & " AND matriculaESocial = '" & Replace(pMatrESocial, "'", "''") & "'"
                lStrSQL = lStrSQL & " AND NroCPF <> '" & Replace(lEmp, "'", "''") & "'"
 
+               lRst.Close()
+               lRst = Nothing
                lRst = HSIS.BDConexao.Execute(lStrSQL)
 
                If lRst.EOF Then
