@@ -813,7 +813,7 @@ CR_fExisteConteudo_Err:
         vComando = vComando & " AND rubCodigoRubrica = " & pRubCod
         Dim Tabela As Recordset
         Tabela = HSIS.BDConexao.Execute(vComando, , 0)
-        If Not Tabela.EOF Then
+        If Not Tabela Is Nothing AndAlso Not Tabela.EOF Then
             CR_fExisteRubrica = True
         End If
 
