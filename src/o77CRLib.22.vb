@@ -29,7 +29,7 @@ Partial Class o77CRLib
 		sSQL = sSQL & " AND rubTipo = '" & Replace(pTipo, "'", "''") & "'"
 		
 		rsT = HSIS.BDConexao.Execute(sSQL)
-		If Not rsT.EOF Then CR_fExisteRubricaTipo = True
+		CR_fExisteRubricaTipo = Not rsT.EOF
 		
 		rsT = Nothing
 	End Function
@@ -61,8 +61,6 @@ Partial Class o77CRLib
 			Else
 				CR_fFinVerifFeriado = False
 			End If
-			
-			CR_fFinVerifFeriado = True
 			
 		End If
 Sair: 
@@ -127,7 +125,7 @@ TrataErro:
 						' start minus one day equals the held return date. Example: 07 from 01/03
 						' to 10/03, then 02 from 11/03 to 20/03, gives one row: start 01/03, type
 						' 02, return 20/03, with the second row's motive codes.
-						If (rsT.Fields("hafTipoAfastamento").Value = "02" And wk_TpAfast = "07" And DateAdd6("d", - 1, rsT.Fields("hafDataInicioAfast").Value) = CDate(wk_DtRet)) Or (rsT.Fields("hafTipoAfastamento").Value = "03" And wk_TpAfast = "08" And DateAdd6("d", - 1, rsT.Fields("hafDataInicioAfast").Value) = CDate(wk_DtRet)) Then
+						If (rsT.Fields("hafTipoAfastamento").Value = "02" AndAlso wk_TpAfast = "07" AndAlso wk_DtRet <> "" AndAlso DateAdd6("d", - 1, rsT.Fields("hafDataInicioAfast").Value) = CDate(wk_DtRet)) OrElse (rsT.Fields("hafTipoAfastamento").Value = "03" AndAlso wk_TpAfast = "08" AndAlso wk_DtRet <> "" AndAlso DateAdd6("d", - 1, rsT.Fields("hafDataInicioAfast").Value) = CDate(wk_DtRet)) Then
 							pStack.Push(2)
 							pStack.Push(4)
 						Else
@@ -497,7 +495,7 @@ TrataErro:
 			If Not IsDBNull(rsT.Fields("pfiNroCamisa").Value) Then NroCamisa = rsT.Fields("pfiNroCamisa").Value
 			If Not IsDBNull(rsT.Fields("pfiFumante").Value) Then Fumante = rsT.Fields("pfiFumante").Value
 			If Not IsDBNull(rsT.Fields("pfiTipoDeficiencia").Value) Then TipoDeficiencia = rsT.Fields("pfiTipoDeficiencia").Value
-			CR_fGetCamFumTpDef = False
+			CR_fGetCamFumTpDef = True
 		Else
 			CR_fGetCamFumTpDef = False
 		End If
@@ -564,7 +562,7 @@ TrataErro:
 				Case 1 ' Número
 					If wk_Casas <= 9 Then
 						' UPGRADE_WARNING: Couldn't resolve default property of object rsT.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						pConteudo = CStr(CShort(CR77Lib.oLib.CR_fFormataValor(rsT.Fields.Item("cusValorInt").Value)))
+						pConteudo = CStr(CInt(CR77Lib.oLib.CR_fFormataValor(rsT.Fields.Item("cusValorInt").Value)))
 					Else
 						' UPGRADE_WARNING: Couldn't resolve default property of object rsT.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						' UPGRADE_WARNING: Couldn't resolve default property of object CR_fFormataValor(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
