@@ -10,7 +10,7 @@ Partial Class o77CRLib
         On Error GoTo pTrata
 
         ' The outputs are cleared first, so they come back empty both when no row matches and when
-        ' an error occurs. The return value is not set anywhere in this function.
+        ' an error occurs. The return value is True only when a row matches.
         pCodAssuntoRet = ""
         pDenominacaoRet = ""
 
@@ -24,6 +24,7 @@ Partial Class o77CRLib
         If Not gRs.EOF Then
             pCodAssuntoRet = "" & gRs("cadCodDetAssunto").Value
             pDenominacaoRet = "" & gRs("cadDenominacao").Value
+            CR_fGetCausaESocial = True
         End If
 
 pSai:
@@ -46,7 +47,7 @@ pTrata:
         On Error GoTo pTrata
 
         ' The outputs are cleared first, so they come back empty both when no row matches and when
-        ' an error occurs. The return value is not set anywhere in this function.
+        ' an error occurs. The return value is True only when a row matches.
         pCodAssuntoRet = ""
         pDenominacaoRet = ""
 
@@ -58,6 +59,7 @@ pTrata:
         If Not gRs.EOF Then
             pCodAssuntoRet = "" & gRs("cadCodDetAssunto").Value
             pDenominacaoRet = "" & gRs("cadDenominacao").Value
+            CR_fGetCausaHomologNet = True
         End If
 
 pSai:
