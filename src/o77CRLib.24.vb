@@ -12,11 +12,12 @@ Partial Friend Class o77CRLib
         Dim oRs As Recordset
         On Error GoTo Trata_Erro
         CR_fGetCodLegalTransf = False
-        ' The FGTS, RAIS and CAGED codes start empty, so a missing row or a NULL column hands back
-        ' "" for them.
+        ' The FGTS, RAIS, CAGED and eSocial codes start empty, so a missing row or a NULL column
+        ' hands back "" for them.
         pCodFGTS = ""
         pCodRAIS = ""
         pCodCAGED = ""
+        pCodESocial = ""
         sSql = "SELECT * FROM TIPO_MOVIMENTACAO "
         ' Doubling single quotes keeps a code containing an apostrophe inside the string literal.
         sSql = sSql & " WHERE tpmCodTipMovim ='" & Replace(pCod, "'", "''") & "'"
@@ -314,6 +315,7 @@ Trata_Erro:
             ' The outputs are left unchanged when no row matches, so callers should initialise
             ' them first.
             pDenominacaoRet = oRs.Fields("cadDenominacao").Value
+            CR_fGetDescrCaracPadrao = True
         End If
 Fim:
         If Not oRs Is Nothing Then oRs.Close()
