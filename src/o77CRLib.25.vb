@@ -232,6 +232,8 @@ Erro:
         v_sSQL = v_sSQL & " AND HC.Dia BETWEEN " & oLib.CR_FormatData(CStr(pDtInicio), HSIS.BDClasse)
         v_sSQL = v_sSQL & " AND " & oLib.CR_FormatData(CStr(pDtFinal), HSIS.BDClasse)
         v_sSQL = v_sSQL & " AND HC.TipoOcorrencia=2"
+        r_Consulta.Close()
+        r_Consulta = Nothing
         r_Consulta = HSIS.BDConexao.Execute(v_sSQL)
 
         If Not r_Consulta.EOF Then
@@ -297,6 +299,8 @@ Erro:
         ' pCont works as a flag. While it is 1, an error in the branch-calendar lookup resumes at
         ' NEXT_FLAG and falls back to the schedule calendar, instead of being reported and
         ' returning False.
+        r_Consulta.Close()
+        r_Consulta = Nothing
         pCont = 1
         r_Consulta = HSIS.BDConexao.Execute(v_sSQL)
         If Not r_Consulta.EOF Then
@@ -316,6 +320,8 @@ NEXT_FLAG:
         v_sSQL = v_sSQL & " AND H.CodHorario='" & Replace(pCodHorario, "'", "''") & "'"
         v_sSQL = v_sSQL & " AND HC.Dia = " & oLib.CR_FormatData(CStr(pData), HSIS.BDClasse)
         v_sSQL = v_sSQL & " AND (HC.TipoOcorrencia=1 OR HC.TipoOcorrencia=2)"
+        If Not r_Consulta Is Nothing Then r_Consulta.Close()
+        r_Consulta = Nothing
         r_Consulta = HSIS.BDConexao.Execute(v_sSQL)
         If Not r_Consulta.EOF Then
             CR_f77VerifDiaNaoTrab = True
