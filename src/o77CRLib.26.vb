@@ -199,6 +199,7 @@ TrataErro:
         mSQL = mSQL & " WHERE masNroCampo=" & pNMasc
         mSQL = mSQL & " AND masCampoDesemp='" & Replace(pCrit, "'", "''") & "'"
         rs = CR77LibLogin.HSIS.BDConexao.Execute(mSQL)
+        If rs Is Nothing Then GoTo TrataSaida
 
         If Not rs.EOF Then
             CR_fGetMascEdicao = 0
@@ -214,9 +215,11 @@ TrataErro:
 
                     mSQL = "SELECT bcoCodBancoAgencia FROM BANCO_AGENCIA WHERE bcoCodBanco = '" & Replace(pCodBco76, "'", "''") & "'"
                     mSQL = mSQL & " ORDER BY bcoCodBancoAgencia "
+                    rs.Close()
+                    rs = Nothing
                     rs = CR77LibLogin.HSIS.BDConexao.Execute(mSQL)
                     Dim n As Short = 0
-                    Do While Not rs.EOF
+                    Do While TypeOf rs Is ADODB.Recordset AndAlso Not rs.EOF
                         n += 1
                         ' Only the first ten branch codes, in ascending order, are tried. Reaching
                         ' the eleventh row stops the search with no mask and a result of 1.
@@ -227,10 +230,14 @@ TrataErro:
                         mSQL = "SELECT masEdicaoFormat, masEdicaoMask FROM MASCARA_EDICAO "
                         mSQL = mSQL & " WHERE masNroCampo=" & pNMasc
                         mSQL = mSQL & " AND masCampoDesemp ='" & Replace(Trim(rs.Fields("bcoCodBancoAgencia").Value), "'", "''") & "'" ' FAZ A BUSCA PARA TERMOS A MESMA SAIDA
+                        If TypeOf rsbco Is ADODB.Recordset Then
+                            rsbco.Close()
+                        End If
+                        rsbco = Nothing
                         rsbco = CR77LibLogin.HSIS.BDConexao.Execute(mSQL)
                         ' The first branch with a stored mask wins, so the ORDER BY on
                         ' bcoCodBancoAgencia decides which mask is returned.
-                        If Not rsbco.EOF Then
+                        If TypeOf rsbco Is ADODB.Recordset AndAlso Not rsbco.EOF Then
                             CR_fGetMascEdicao = 0
                             pFormato = rsbco.Fields("masEdicaoFormat").Value
                             pMascara = rsbco.Fields("masEdicaoMask").Value
