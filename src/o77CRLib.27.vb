@@ -564,6 +564,8 @@ L1:
             mcSQL = mcSQL & " SELECT craTextoAta "
             mcSQL = mcSQL & " FROM SAU_CIPA_REUNIAO_ORD_ATA, SAU_CIPA_REUNIAO_ORD "
             mcSQL = mcSQL & " WHERE craDataReuniao = croDataReuniao "
+            mcSQL = mcSQL & " AND craCodEmpresa = croCodEmpresa "
+            mcSQL = mcSQL & " AND craCodCIPA = croCodCipa "
             mcSQL = mcSQL & " AND croDataReuniaoEfetiva = " & CR77Lib.oLib.CR_FormatData(pDataReu, mvarTipoBanco)
             mcSQL = mcSQL & " AND craCodEmpresa = '" & Replace(pCodEmp, "'", "''") & "' "
             mcSQL = mcSQL & " AND craCodCIPA = '" & Replace(pCodCipa, "'", "''") & "' "
