@@ -54,6 +54,7 @@ Trata_Erro:
             CR_fGetCpfMedico = rsAUX.Fields("smdCPFNumeroDigito").Value
         End If
 Trata_Fim:
+        If rsAUX IsNot Nothing Then rsAUX.Close()
         rsAUX = Nothing
         Exit Function
 Trata_Erro:
@@ -77,6 +78,7 @@ Trata_Erro:
             CR_fGetNisMedico = rsAUX.Fields("smdNIS").Value
         End If
 Trata_Fim:
+        If rsAUX IsNot Nothing Then rsAUX.Close()
         rsAUX = Nothing
         Exit Function
 Trata_Erro:
