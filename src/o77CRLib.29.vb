@@ -103,6 +103,9 @@ Erro_Function:
             End If
         End If
 
+        rs.Close()
+        rs = Nothing
+
 		vSql = "SELECT * FROM CONTROLE_GLOBAL"
 
         rs = CR77LibLogin.HSIS.BDConexao.Execute(vSql, , 0)
@@ -178,6 +181,9 @@ Erro_Function:
 			CR_fGetProxMatrESocial = vNewNumero
 		Else
 		
+			rs.Close()
+			rs = Nothing
+
 			vSql = "SELECT Max(matriculaESocial) as M "
 			vSql = vSql & " FROM ESO_REG_PRELIMINAR"
 			vSql = vSql & " WHERE CodEmpresa = '" & Replace(pCodEmpresa, "'", "''") & "'"
