@@ -164,8 +164,8 @@ Erro:
 		vVerDB = ""
 		sSubVerDb = ""
 		sDtVerDb = ""
+		Dim TRs As ADODB.Recordset = Nothing
 		Try
-			Dim TRs As ADODB.Recordset
 			Dim Sp_Pos As Short
 			Dim vNroSp As Short
 			TRs = Nothing
@@ -206,6 +206,10 @@ Erro:
 		Catch excp As Exception
 			vVerDB = ""
 		Finally
+			If Not TRs Is Nothing Then
+				TRs.Close()
+			End If
+			TRs = Nothing
 			CR_f76GetDBVersao = vVerDB
 		End Try
 	End Function
@@ -268,9 +272,11 @@ Sql_aux:
 			' When mvarTipoBanco is 1, one retry compares UPPER(cmpNome). vPesquisaDB2 makes sure
 			' the jump back to Sql_aux happens at most once.
 			If mvarTipoBanco = 1 And Not vPesquisaDB2 Then
+				Tempregador.Close()
+				Tempregador = Nothing
 				vSQL = "SELECT cmpDescricao FROM DCN_CAMPO "
 				vSQL = vSQL & " WHERE cmpTabNome = '" & Replace(pTabela, "'", "''") & "' "
-				vSQL = vSQL & " AND UPPER(cmpNome) =  '" & Replace(pCodCampo, "'", "''") & "'"
+				vSQL = vSQL & " AND UPPER(cmpNome) =  '" & UCase(Replace(pCodCampo, "'", "''")) & "'"
 				vPesquisaDB2 = True
 				GoTo Sql_aux
 			End If
