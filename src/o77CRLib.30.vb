@@ -539,7 +539,9 @@ CR_fGetTipoBeneficiario_Error:
 
 CR_fGetTipoCmpUsr_Exit:
 		'fecha conexao
-		myRs01.Close()
+		If Not myRs01 Is Nothing Then
+			myRs01.Close()
+		End If
 		myRs01 = Nothing
 
 		Exit Function
@@ -571,6 +573,9 @@ CR_fGetTipoCmpUsr_Error:
             End If
         End If
 
+        If Not myRs Is Nothing Then
+            myRs.Close()
+        End If
         myRs = Nothing
 
     End Function
