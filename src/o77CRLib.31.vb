@@ -52,7 +52,7 @@ Partial Friend Class o77CRLib
 
     If Not RdoBco.EOF Then
       If IsDBNull(RdoBco("cadTipoSalHmlg").Value) Then
-        CR_fGetTipoSalHmlg = 0
+        CR_fGetTipoSalHmlg = ""
       Else
         CR_fGetTipoSalHmlg = RdoBco("cadTipoSalHmlg").Value
       End If
@@ -247,6 +247,7 @@ L1:
       ' error.
       pCodAssuntoRet = "" & RdoBco("cadCodDetAssunto").Value
       pDenominacaoRet = "" & RdoBco("cadDenominacao").Value
+      CR_fGetTpDepESocial = True
     End If
 
 L0:
