@@ -51,6 +51,8 @@ Partial Friend Class o77CRLib
             End If
             ' This is reached when the person has no row or has no dismissal date; a dismissal
             ' still in selection also counts.
+            rstFrP.Close()
+            rstFrP = Nothing
             whsSql = "SELECT rscCodPessoa FROM SELECAO_RESCISAO WHERE"
             whsSql = whsSql & " rscCodPessoa=" & pCPess
 
@@ -228,6 +230,8 @@ State_Err:
         rstRegs = HSIS.BDConexao.Execute(whsSql, , 0)
         ' Prefixing "0" turns a Null count into 0, while 12 becomes "012" and converts back to 12.
         pRegs = 0 & rstRegs.Fields("TotReg").Value
+        rstRegs.Close()
+        rstRegs = Nothing
 
 
         ' Absences with no return date are still running, so they count as overlapping any later
@@ -242,17 +246,18 @@ State_Err:
 
         rstRegs = HSIS.BDConexao.Execute(whsSql, , 0)
         pTotLPAfast = 0 & rstRegs.Fields("TotReg").Value
+        rstRegs.Close()
+        rstRegs = Nothing
 
-        ' This counts only this person's own scheduled leave overlapping the period, not the whole
-        ' branch, and leaves out the acquisition period being scheduled.
+        ' This counts the branch's scheduled leave overlapping the period, and leaves out this
+        ' person's acquisition period being scheduled.
         whsSql = "SELECT COUNT(plpCodPessoa) as TotReg "
         whsSql = whsSql & " FROM PROGRAMACAO_LIC_PREMIO WHERE "
-        whsSql = whsSql & " plpCodPessoa=" & pCPess
+        whsSql = whsSql & " (plpCodPessoa<>" & pCPess & " OR plpInicPerAquisitivo <> " & oLib.CR_FormatData(pDataIniAqs, mvarTipoBanco) & ")"
         whsSql = whsSql & " AND plpInicUsofruicao <= " & oLib.CR_FormatData(pDataFimUsu, mvarTipoBanco)
         whsSql = whsSql & " AND plpFimUsofruicao >= " & oLib.CR_FormatData(pDataIniUsu, mvarTipoBanco)
         whsSql = whsSql & " AND plpCodEmpresa = '" & Replace(pCodEmpresa, "'", "''") & "'"
         whsSql = whsSql & " AND plpNroFilial = " & pNroFilial
-        whsSql = whsSql & " AND plpInicPerAquisitivo <> " & oLib.CR_FormatData(pDataIniAqs, mvarTipoBanco)
 
         rstRegs = HSIS.BDConexao.Execute(whsSql, , 0)
 
@@ -646,9 +651,10 @@ State_Err:
         whsSql = "SELECT * FROM HIST_AFASTAMENTO, TIPO_AFASTAMENTO WHERE"
         whsSql = whsSql & " hafCodPessoa=" & pCodPessoa
         whsSql = whsSql & " AND hafDataInicioAfast <= " & oLib.CR_FormatData(pDataF, HSIS.BDClasse)
-        ' Unlike the other absence checks, a Null return date fails this comparison, so an open
-        ' absence is not counted here.
-        whsSql = whsSql & " AND hafDataRetorno >=" & oLib.CR_FormatData(pDataI, HSIS.BDClasse)
+        ' As in the other absence checks, an absence with no return date is still running and
+        ' is counted here.
+        whsSql = whsSql & " AND (hafDataRetorno >=" & oLib.CR_FormatData(pDataI, HSIS.BDClasse)
+        whsSql = whsSql & " OR hafDataRetorno is Null)"
         whsSql = whsSql & " AND hafTipoAfastamento = tafTipoAfastamento"
         ' Only absence types with stability indicator 9 count as contract suspension.
         whsSql = whsSql & " AND tafIndEstabilidade = 9"
