@@ -45,9 +45,10 @@ Partial Friend Class o77CRLib
                 Else
                     DI = rs.Fields("hafDataInicioAfast").Value
                 End If
-                ' The return date is not capped at pDataF, so months of the leave beyond the
-                ' period are counted too.
+                ' The return date is capped at pDataF, so months of the leave beyond the
+                ' period are not counted.
                 DR = rs.Fields("hafDataRetorno").Value
+                If DateDiff("d", pDataF, DR) > 0 Then DR = pDataF
                 DataAux = DI
                 ' Entitlement months start on the day of month of pDataI. DF becomes the start of
                 ' the month holding DI, in the same or the previous calendar month.
@@ -56,7 +57,7 @@ Partial Friend Class o77CRLib
                     ' first.
                     DF = CDate(Day(CDate(pDataI)) & "/" & VB6Methods.Format6(Month(DI), "0#", 0, 0) & "/" & Year(DI)).ToString("dd/MM/yyyy")
                 Else
-                    DF = CDate(Day(CDate(pDataI)) & "/" & VB6Methods.Format6(Month(DateAdd("m", -1, DI)), "0#", 0, 0) & "/" & Year(DateAdd("m", -1, DI))).ToString("dd/MM/yyyy")
+                    DF = DateAdd("m", DateDiff("m", CDate(pDataI), DateAdd("m", -1, DI)), CDate(pDataI)).ToString("dd/MM/yyyy")
                 End If
                 i = 0
                 Do While Not (DateDiff("d", DataAux, DR) < 0)
@@ -78,8 +79,8 @@ Partial Friend Class o77CRLib
                             vAvos = vAvos + 1
                         End If
                     End If
-                    DF = DateAdd("m", 1, DF)
-                    DataAux = CDate(Day(CDate(pDataI)) & "/" & VB6Methods.Format6(Month(DF), "0#", 0, 0) & "/" & Year(DF)).ToString("dd/MM/yyyy")
+                    DF = DateAdd("m", DateDiff("m", CDate(pDataI), DF) + 1, CDate(pDataI)).ToString("dd/MM/yyyy")
+                    DataAux = DF
                 Loop
                 rs.MoveNext()
             Loop
