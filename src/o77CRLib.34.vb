@@ -67,6 +67,8 @@ Partial Friend Class o77CRLib
         sTexto = "SELECT cipCodPessoa, cipDataFimEstabilidade "
         sTexto = sTexto & " FROM SAU_CIPA_MEMBRO WHERE cipCodPessoa = " & pCodPessoa
         sTexto = sTexto & " ORDER BY cipDataFimEstabilidade DESC "
+        RTabela.Close()
+        RTabela = Nothing
         RTabela = HSIS.BDConexao.Execute(sTexto)
         If Not RTabela.EOF Then
             If IsDBNull(RTabela.Fields("cipDataFimEstabilidade").Value) = False Then
@@ -82,6 +84,8 @@ Partial Friend Class o77CRLib
         sTexto = sTexto & " WHERE hafCodPessoa = " & pCodPessoa
         sTexto = sTexto & " ORDER BY hafDataInicioAfast DESC "
 
+        RTabela.Close()
+        RTabela = Nothing
         RTabela = HSIS.BDConexao.Execute(sTexto)
         If Not RTabela.EOF Then
             ' Rows come with the newest start first, and the loop stops at the first row that
@@ -187,6 +191,8 @@ L5:
         ' This check runs only when none of the table checks found stability.
         If iRetorno = 0 Then
             sTexto = "SELECT pfiEstabilidadePCD FROM PESSOA_FISICA WHERE pfiCodPessoa = " & pCodPessoa
+            If Not RTabela Is Nothing Then RTabela.Close()
+            RTabela = Nothing
             RTabela = HSIS.BDConexao.Execute(sTexto)
             If Not RTabela.EOF Then
                 ' Both sides are formatted as yyyymmdd, so string comparison follows date order.
