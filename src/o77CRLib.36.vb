@@ -22,9 +22,16 @@ Partial Class o77CRLib
         sSQL = "UPDATE PESSOA_FUNC"
         sSQL += " SET "
         sSQL += " pfuCodSecretaria1 = 0"
-        sSQL += ",pfuCodSecretaria2 = 0"
 
-        sSQL += " WHERE (pfuCodSecretaria1 = " & pCodPessoa & " Or pfuCodSecretaria2 = " & pCodPessoa & ")"
+        sSQL += " WHERE pfuCodSecretaria1 = " & pCodPessoa
+
+        CR77LibLogin.ZENTATRA.BDConexao.Execute(sSQL, , -1)
+
+        sSQL = "UPDATE PESSOA_FUNC"
+        sSQL += " SET "
+        sSQL += " pfuCodSecretaria2 = 0"
+
+        sSQL += " WHERE pfuCodSecretaria2 = " & pCodPessoa
 
         CR77LibLogin.ZENTATRA.BDConexao.Execute(sSQL, , -1)
         bRet = True
@@ -561,6 +568,9 @@ PROC_ERR:
                 oRs.MoveNext()
             End While
         End If
+
+        oRs.Close()
+        oRs = Nothing
 
         sSQL = "SELECT * FROM SOLIC_ALTERACAO_SALARIO "
         sSQL += " WHERE sasSituacao = 0"
