@@ -421,6 +421,8 @@ trata:
         SQLQuery = SQLQuery & " WHERE ttpCodEmpresa='" & Replace(pEmpTpFolha, "'", "''") & "'"
         SQLQuery = SQLQuery & " AND ttpTipoFolha='" & Replace(pTpFolha, "'", "''") & "'"
         SQLQuery = SQLQuery & " AND ttpTipoPessoa='" & Replace(vTpPessoa, "'", "''") & "'"
+        oRs.Close()
+        oRs = Nothing
 
         oRs = CR77LibLogin.HSIS.BDConexao.Execute(SQLQuery)
 
@@ -468,8 +470,8 @@ trataERR:
         If pDiasPrazo = 0 Then
         Else
 
-            ' The summary header is written only for 2 and is shown only if rows are found later.
-            If pTipoPesquisa = 2 Then
+            ' The summary header is written for any value other than 1 and is shown only if rows are found later.
+            If pTipoPesquisa <> 1 Then
                 oResumo = New CRResMgr80.CRGerenciadorResumos
 
                 With oResumo
