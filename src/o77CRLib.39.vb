@@ -200,6 +200,8 @@ LOCAL_ERROR:
     Else
       CR_fBuscaLotPonto = ""
     End If
+    mRs.Close()
+    mRs = Nothing
   End Function
 
   ''' <summary>
@@ -223,7 +225,11 @@ LOCAL_ERROR:
     If VBLibrary.VB6Methods.Len6(pHora) = 1 Then
       mHorario = "0" & pHora & ":00"
     ElseIf VBLibrary.VB6Methods.Len6(pHora) < 5 Then
-      If Mid(pHora, 3, 1) <> ":" Then
+      If VBLibrary.VB6Methods.Len6(pHora) = 2 Then
+        mHorario = pHora & ":00"
+      ElseIf VBLibrary.VB6Methods.Len6(pHora) = 4 And Mid(pHora, 2, 1) = ":" Then
+        mHorario = "0" & pHora
+      ElseIf Mid(pHora, 3, 1) <> ":" Then
         mHorario = Left(pHora, 2) & ":" & Right(pHora, 2)
       Else
         Exit Function
@@ -414,6 +420,8 @@ LOCAL_ERROR:
     Else
       CR_fGetDadosPessoa = -1
     End If
+    mRs.Close()
+    mRs = Nothing
 
   End Function
 
