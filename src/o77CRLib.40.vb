@@ -540,7 +540,7 @@ ErrorHandler:
 		
 		rs = ZENTATRA.BDConexao.Execute(sSql, , 0)
 		If Not rs.EOF Then
-			If Not IsDBNull(rs.Fields("tppCodAgrupMatr").Value) Then
+			If Not IsDBNull(rs.Fields("tppESTipoVinculo").Value) Then
 				' Prefixing "0" builds a numeric string that converts to Short. For example, 3
 				' becomes "03" and then 3.
 				CR_f77GetNroTipoVinculo = 0 & rs.Fields("tppESTipoVinculo").Value
