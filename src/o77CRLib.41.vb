@@ -266,14 +266,14 @@ Public Class Simple3Des
     End Function
 
     Public Function Cifrar(texto As String, chave As String) As String Implements ISimple3Des.Cifrar
-        Dim crypto As New Simple3Des(texto)
-        Return crypto.Cifrar(chave)
+        Dim crypto As New Simple3Des(chave)
+        Return crypto.Cifrar(texto)
     End Function
 
     Public Function Decifrar(texto As String, chave As String) As String Implements ISimple3Des.Decifrar
-        Dim crypto As New Simple3Des(texto)
+        Dim crypto As New Simple3Des(chave)
         Try
-            Return crypto.Decifrar(chave)
+            Return crypto.Decifrar(texto)
         Catch ex As CryptographicException
             System.Windows.Forms.MessageBox.Show("A senha informada não pode ser decifrada.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return ""
