@@ -652,6 +652,8 @@ ErrorResume:
             ' only that row is read.
             SQL = SQL & " ORDER BY DataAlteracao ASC"
 
+            rs.Close()
+            rs = Nothing
             rs = CR77LibLogin.HSIS.BDConexao.Execute(SQL)
 
             If Not rs.EOF Then
