@@ -562,7 +562,9 @@ CR_f76SalvaCodGrupoBanco_exit:
         Exit Function
 
 CR_f76SalvaCodGrupoBanco_err:
-        CR_f76SalvaCodGrupoBanco = 0
+        Dim resp As Short
+        resp = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Salva Grupo Banco", 0)
+        CR_f76SalvaCodGrupoBanco = -1
         Resume CR_f76SalvaCodGrupoBanco_exit
     End Function
 
