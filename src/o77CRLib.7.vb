@@ -10,7 +10,7 @@ Partial Friend Class o77CRLib
     Public Function CR_f76SomaVlrGPSTomador(ByVal pCodEmpresa As String, ByVal pNroFilial As Short, ByVal pTpTomador As String, ByVal pInscrTomador As String, ByVal pOpcao As Short, ByRef pValorRet As Double) As Boolean
         Dim sSQL As String = ""
         Dim rs As ADODB.Recordset
-        On Error Resume Next
+        On Error GoTo TrataErro
         ' Reset first so that a taker with no matching rows reports 0.
         pValorRet = 0
         sSQL = "SELECT * FROM GPRS WHERE grpCodEmpresa = '" & Replace(pCodEmpresa, "'", "''") & "' and"
@@ -48,6 +48,7 @@ SaiFuncao:
         End If
         rs = Nothing
         Exit Function
+TrataErro:
         CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Soma GPS Tomador")
         CR_f76SomaVlrGPSTomador = False
         Resume SaiFuncao
@@ -81,6 +82,8 @@ SaiFuncao:
             sSenhaUsr = CStr(rs.Fields("Senha").Value)
             sCodigoUsr = CStr(rs.Fields("Codigo").Value)
         End If
+        rs.Close()
+        rs = Nothing
         sSQL = "SELECT smdCodigoUsr, smdSenhaUsr FROM SAU_MEDICO WHERE smdCodEmpresa = $[" & pEmpExMed & "]"
         With CR77Lib.oSQL
             If .CR_Traduz(sSQL, False) Then
@@ -127,7 +130,7 @@ TrataErro:
     ''' this payroll code.
     ''' </summary>
     Public Function CR_f76VerifPerfilFolha(ByVal pCodFolha As String) As Boolean
-        On Error Resume Next
+        On Error GoTo TrataErro
         Dim sSQL As String = ""
         Dim rs As ADODB.Recordset
         If mvarUsrNivel = 0 Then
@@ -146,10 +149,16 @@ TrataErro:
                 CR_f76VerifPerfilFolha = True
             End If
         End If
+SaiFuncao:
         If Not rs Is Nothing Then
             rs.Close()
         End If
         rs = Nothing
+        Exit Function
+TrataErro:
+        CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Verifica Perfil Folha")
+        CR_f76VerifPerfilFolha = False
+        Resume SaiFuncao
     End Function
 
     ''' <summary>
@@ -198,6 +207,8 @@ TrataErro:
                     sSQL = sSQL & " AND Dia >= " & CR77Lib.oLib.CR_FormatData(sData, mvarTipoBanco)
                     sSQL = sSQL & " ORDER BY Dia ASC"
                 End If
+                rs.Close()
+                rs = Nothing
                 rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
                 ' Rows come ordered away from sVecto, and each one must fall on the next expected
                 ' day. For example, going forward from the 10th with the 10th and 11th listed, two
@@ -320,6 +331,8 @@ TrataErro:
         sSQL = "SELECT COUNT(1) AS TotReg" & sFrom
         rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
         Dim dTotReg As Double = Val(0 & rs.Fields("TotReg").Value)
+        rs.Close()
+        rs = Nothing
         If dTotReg = 0 Then
             CR_f77BuscaCodPessoaPeloCPF = 0
         ElseIf dTotReg > 1 Then
@@ -367,6 +380,8 @@ TrataErro:
             sFrom = sFrom & " Order by pfuDtInicioContrato"
             sSQL = "SELECT pfiCodPessoa" & sFrom
         End If
+        rs.Close()
+        rs = Nothing
         rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
         If rs.EOF Then
             CR_f77BuscaCodPessoaPeloCPF_PrefereAtivo = 0
@@ -403,6 +418,8 @@ TrataErro:
         sSQL = "SELECT COUNT(1) AS TotReg" & sFrom
         rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
         Dim dTotReg As Double = Val(0 & rs.Fields("TotReg").Value)
+        rs.Close()
+        rs = Nothing
         If dTotReg = 0 Then
             CR_f77BuscaCodPessoaAtivaPeloCPF = 0
             pCodPessoa = 0
