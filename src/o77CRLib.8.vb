@@ -57,6 +57,10 @@ Partial Friend Class o77CRLib
                 lSQL = lSQL & " AND hciDataInicio <= " & CR77Lib.oLib.CR_FormatData(lDtFim, CR77LibLogin.HSIS.BDClasse)
                 lSQL = lSQL & " AND hciDataFinal >= " & CR77Lib.oLib.CR_FormatData(lDtIni, CR77LibLogin.HSIS.BDClasse)
                 lSQL = lSQL & " ORDER BY hciCodConv ASC"
+                If Not (rs Is Nothing) Then
+                    rs.Close()
+                    rs = Nothing
+                End If
                 rs = CR77LibLogin.HSIS.BDConexao.Execute(lSQL)
                 If Not rs.EOF Then
                     Do While Not rs.EOF
@@ -153,6 +157,10 @@ L1:
                 lSQL = lSQL & " AND hciDataInicio <= " & CR77Lib.oLib.CR_FormatData(lDtFim, CR77LibLogin.HSIS.BDClasse)
                 lSQL = lSQL & " AND hciDataFinal >= " & CR77Lib.oLib.CR_FormatData(lDtIni, CR77LibLogin.HSIS.BDClasse)
                 lSQL = lSQL & " ORDER BY hciCodConv ASC"
+                If Not (rs Is Nothing) Then
+                    rs.Close()
+                    rs = Nothing
+                End If
                 rs = CR77LibLogin.HSIS.BDConexao.Execute(lSQL)
                 If Not rs.EOF Then
                     Do While Not rs.EOF
@@ -320,7 +328,8 @@ L0:
         rs = Nothing
         Exit Function
 L1:
-        ' Errors return 0 without any message.
+        ' Errors are passed to the error handler and return 0.
+        CR77Lib.oErr.CR_TrataErros(Err().Number, ErrorToString(), 0, "CR_f77SeExisteColabEmpFilLotCargo")
         CR_f77SeExisteColabEmpFilLotCargo = 0
         Resume L0
     End Function
