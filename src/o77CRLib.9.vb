@@ -440,6 +440,7 @@ L1:
             ' pCodMedico and pCodNIS keep the values the caller passed in.
             pCodMedico = 0 & oTabTrab.Fields("scrCodMedico").Value
             pCodNIS = "" & oTabTrab.Fields("scrNIT").Value
+            CR_f77BuscaMedicoRespMonitBio = True
         End If
 
 L0:
@@ -563,6 +564,9 @@ L1:
         End If
 
 L0:
+        If Not oTabTrab Is Nothing Then
+            oTabTrab.Close()
+        End If
         oTabTrab = Nothing
         Exit Function
 
@@ -593,6 +597,7 @@ L1:
         If Not oTabTrab.EOF Then
             pNomeUsr = "" & oTabTrab.Fields("Nome").Value
             pEmailUsr = "" & oTabTrab.Fields("Email").Value
+            CR_f77BuscaNomeUsr = (Err.Number = 0)
         End If
 
         If Not oTabTrab Is Nothing Then oTabTrab.Close()
