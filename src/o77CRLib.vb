@@ -74,6 +74,9 @@ Partial Friend Class o77CRLib
 
         CR_f77GetVlrRubFF = True
 Trata_Fim:
+        If Not RdoTmp Is Nothing Then
+            RdoTmp.Close()
+        End If
         RdoTmp = Nothing
         Exit Function
 
@@ -414,10 +417,11 @@ Trata_Erro:
         ' one competence to either selection.
         If pCompetFim = 0 Then
             If pCompetIni <> 0 Then
-                sSQL = sSQL & " WHERE gpsCompet = " & CStr(pCompetIni)
+                sSQL = sSQL & " WHERE (gpsCompet = " & CStr(pCompetIni)
                 If pCompet13S <> 0 Then
                     sSQL = sSQL & " OR gpsCompet = " & CStr(pCompet13S)
                 End If
+                sSQL = sSQL & ")"
             ElseIf pCompet13S <> 0 Then
                 sSQL = sSQL & " WHERE gpsCompet = " & CStr(pCompet13S)
             End If
@@ -638,6 +642,9 @@ Trata_Erro:
         CR_f77HistSalBuscaDataAltOriginal = 0
 
 Trata_Fim:
+        If Not RdoTmp Is Nothing Then
+            RdoTmp.Close()
+        End If
         RdoTmp = Nothing
         Exit Function
 
