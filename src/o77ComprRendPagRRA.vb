@@ -346,6 +346,9 @@ Friend Class o77ComprRendPagRRA
         End If
 
         ' A new call replaces the previous record set, so any earlier cursor position is lost.
+        If Not mDset Is Nothing Then
+            If (mDset.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then mDset.Close()
+        End If
         mDset = Nothing
         mDset = New ADODB.Recordset
         xSQL = "SELECT * FROM COMPR_REND_PAGOS_RRA"
@@ -454,6 +457,10 @@ Trata_Erro:
         mBuscaChave = True
 
 Sai_Funcao:
+        On Error Resume Next
+        If Not xr Is Nothing Then
+            If (xr.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then xr.Close()
+        End If
         xr = Nothing
         Exit Function
 
@@ -599,6 +606,7 @@ Recomeca:
                 mCnx.Execute(.CR_SQLGerado, , -1)
             Else
                 Call oErr.CR_ExibeErros(1019, .CR_MsgErro & vbNewLine & .CR_SQLGerado, e_Verbete.cr77sys, "Método: Salva", e_Severidade.cr77SeveridadeErroFatal)
+                mRetorno = 2
                 Exit Sub
             End If
         End With
@@ -909,8 +917,11 @@ Trata_Erro:
     End Sub
     '---------------------------------------------------------------
     Private Sub Class_Terminate_VB6()
-        ' Only references are dropped. The recordset and the connection are not closed here.
+        ' The recordset is closed here. The connection reference is only dropped, not closed.
         On Error Resume Next
+        If Not mDset Is Nothing Then
+            If (mDset.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then mDset.Close()
+        End If
         mDset = Nothing
         mCnx = Nothing
     End Sub
