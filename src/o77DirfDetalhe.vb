@@ -716,6 +716,7 @@ ProseguirSalvar:
 		Else
 			Dim tmpShort4 As Short
 			tmpShort4 = CR77Lib.oErr.CR_ExibeErros(1019, oSQL.CR_MsgErro & vbNewLine & oSQL.CR_SQLGerado, 16, "Método: Salva", 0)
+			mRetorno = 2
 			Exit Sub
 		End If
 		oSQL = Nothing
