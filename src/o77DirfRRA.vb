@@ -208,7 +208,7 @@ Friend Class o77DirfRRA
             ' drfNrRRA. The count therefore includes every sequence number for the same
             ' beneficiary. MontaSet and BuscaChave match a single sequence number.
             If Not mTotalSet Then
-                vSQL = vSQL & " AND drfNroFilial = " & CStr(mdrfNroFilial)
+                vSQL = vSQL & If(mdrfCodEmpresa = "000", " WHERE ", " AND ") & "drfNroFilial = " & CStr(mdrfNroFilial)
                 vSQL = vSQL & " AND drfCodRetencao ='" & Replace(mdrfCodRetencao, "'", "''") & "'"
                 vSQL = vSQL & " AND drfIdentificacao ='" & Replace(mdrfIdentificacao, "'", "''") & "'"
             End If
@@ -1499,6 +1499,7 @@ Method_Error:
         End If
         ' Any earlier recordset is released here, so a new MontaSet always restarts traversal from
         ' the first row.
+        If mDset IsNot Nothing AndAlso mDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mDset.Close()
         mDset = Nothing
         mDset = New ADODB.Recordset
         vSQL = "SELECT * FROM DIRF_RRA"
@@ -1586,6 +1587,7 @@ Method_Error:
         mBuscaChave = True
 
 FuncExit:
+        If oDsetLeitura IsNot Nothing AndAlso oDsetLeitura.State <> ADODB.ObjectStateEnum.adStateClosed Then oDsetLeitura.Close()
         oDsetLeitura = Nothing
         Exit Function
 
@@ -2055,9 +2057,8 @@ MontaSQL:
         End If
         With CR77Lib.oSQL
             ' In ADO, -1 is the unspecified option value, which leaves the provider to work out
-            ' the command type. When translation fails, the method exits here without setting
-            ' Retorno.
-            If .CR_Traduz(vSQL, False) Then Call mCnx.Execute(.CR_SQLGerado, , -1) Else Call CR77Lib.oErr.CR_ExibeErros(1019, .CR_MsgErro & vbCrLf & .CR_SQLGerado, 16, "Método: Salva", 0) : Exit Sub
+            ' the command type. When translation fails, the method exits here with Retorno 2.
+            If .CR_Traduz(vSQL, False) Then Call mCnx.Execute(.CR_SQLGerado, , -1) Else Call CR77Lib.oErr.CR_ExibeErros(1019, .CR_MsgErro & vbCrLf & .CR_SQLGerado, 16, "Método: Salva", 0) : mRetorno = 2 : Exit Sub
         End With
 
         ' Retorno becomes 0 only once the INSERT or UPDATE has run without raising an error.
@@ -2953,11 +2954,12 @@ Method_Error:
 
 
     ''' <summary>
-    ''' This only drops the references to the recordset and the connection. It does not close the
-    ''' connection, which stays open for whoever passed it in through BDConexao.
+    ''' This closes an open recordset and drops the references to it and the connection. It does
+    ''' not close the connection, which stays open for whoever passed it in through BDConexao.
     ''' </summary>
     Private Sub Class_Terminate_VB6()
         On Error Resume Next
+        If mDset IsNot Nothing AndAlso mDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mDset.Close()
         mDset = Nothing
         mCnx = Nothing
     End Sub
