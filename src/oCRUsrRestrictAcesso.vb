@@ -227,6 +227,7 @@ Trata_Erro:
         ' selects FIHTIPOPESSOA. With types A and B: " AND (PESTIPOPESSOA = 'A' OR PESTIPOPESSOA =
         ' 'B')".
         If pTipo = 2 Or pTipo = 3 Then
+            LngAdaptSQL = Sql
             If UCase(pTxFilial) = "FIHNROFILIAL" Then
                 Sql = Sql & " AND (FIHTIPOPESSOA = "
             Else
@@ -249,7 +250,11 @@ Trata_Erro:
                     End If
                 End If
             Next nEMP
-            Sql = Sql & ")"
+            If TpPessoa = "" Then
+                Sql = LngAdaptSQL
+            Else
+                Sql = Sql & ")"
+            End If
         End If
         CR_GetSqlAplRestricao = Sql
 
@@ -468,6 +473,8 @@ Trata_Erro:
             TpRest = TpRest & " ORDER BY PF.NroFilial ASC"
 
             ctEMP = 12
+            If Not RsAux Is Nothing Then RsAux.Close()
+            RsAux = Nothing
             RsAux = mvarCn.Execute(TpRest)
 
             ctEMP = 13
@@ -518,6 +525,8 @@ Trata_Erro:
             TpRest = TpRest & " ORDER BY PL.CodLotacao ASC"
 
             ctEMP = 25
+            If Not RsAux Is Nothing Then RsAux.Close()
+            RsAux = Nothing
             RsAux = mvarCn.Execute(TpRest)
 
             ctEMP = 26
@@ -553,6 +562,8 @@ Trata_Erro:
         TpRest = TpRest & " WHERE (E.empReserva Is Null Or E.empReserva <> '1')"
 
         ctEMP = 35
+        If Not RsAux Is Nothing Then RsAux.Close()
+        RsAux = Nothing
         RsAux = mvarCn.Execute(TpRest)
 
         ctEMP = 36
@@ -594,6 +605,8 @@ Trata_Erro:
             TpRest = TpRest & " ORDER BY PTP.CodTipoPessoa"
 
             ctEMP = 41
+            If Not RsAux Is Nothing Then RsAux.Close()
+            RsAux = Nothing
             RsAux = mvarCn.Execute(TpRest)
 
             ctEMP = 42
