@@ -28,6 +28,7 @@ Friend Class oCompRendOcor
 	Private mvarTotalSet As Boolean
 	Private mvarOrdemSet As Short
 	Private mvarTipoBanco As Short = -1
+	Private mvarPrimeiro As Boolean
 
 	''*************************************************************************************
 	'' Declaração das propriedades da classe.
@@ -174,7 +175,7 @@ Friend Class oCompRendOcor
 	''**********************************************************************************
 	Public Property BD() As Connection
 		Get
-			' The connection belongs to the caller. Dispose only drops the recordset reference
+			' The connection belongs to the caller. Dispose only closes the recordset
 			' and does not close or release mvarCn.
 			BD = mvarCn
 		End Get
@@ -255,6 +256,9 @@ Friend Class oCompRendOcor
 
 		' Each call replaces the previous recordset. Navigation then starts again from the new
 		' result.
+		If Not mvarDset Is Nothing Then
+			If mvarDset.State <> ObjectStateEnum.adStateClosed Then mvarDset.Close()
+		End If
 		mvarDset = Nothing
 		mvarDset = New Recordset
 		pDescCmd = "SELECT * FROM COMPR_REND_OCORR"
@@ -267,8 +271,9 @@ Friend Class oCompRendOcor
 		pDescCmd = pDescCmd & " AND cpoCodPessoa = " & CStr(mcpoCodPessoa)
 		' This leaves the cursor on the first matching row, but the row is not copied into the
 		' properties. Only sMoveDados does that, and it is reached here only through
-		' LeProximo, which moves forward before it copies.
+		' LeProximo, whose first call after this copies that row without moving.
 		mvarDset = mvarCn.Execute(pDescCmd, , 0)
+		mvarPrimeiro = True
 		' When EOF is already true right after opening, no row matched the four keys. That is
 		' reported as 1, not as an error.
 		If mvarDset.EOF Then
@@ -535,8 +540,7 @@ Excluir_Erro:
 	''
 	Public Sub LeProximo()
 
-		' Errors raised here do not reach CR_TrataErros. Only failures inside sMoveDados are
-		' shown and reported as 2.
+		' A failed move and failures inside sMoveDados are shown and reported as 2.
 		On Error Resume Next
 		''----------------------------------------------------------------------------------
 		If mvarDset Is Nothing Then
@@ -544,9 +548,18 @@ Excluir_Erro:
 			Exit Sub
 		End If
 
-		' The cursor moves before the copy. Each call therefore loads the row after the
-		' current cursor position, never the row the cursor is already on.
-		mvarDset.MoveNext()
+		' The cursor moves before the copy, except on the first call after MontaSet, which
+		' loads the row the cursor is already on.
+		If mvarPrimeiro Then
+			mvarPrimeiro = False
+		Else
+			mvarDset.MoveNext()
+		End If
+		If Err.Number <> 0 Then
+			oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: LeProximo")
+			mvarRetorno = 2
+			Exit Sub
+		End If
 		' After the last row, Retorno is 1 and the properties still hold the last row that was
 		' read.
 		If mvarDset.EOF Then
@@ -575,6 +588,9 @@ Excluir_Erro:
 		' Errors are ignored so that Dispose never raises while the recordset is released.
 		On Error Resume Next
 		' UPGRADE_NOTE: Object mvarDset may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
+		If Not mvarDset Is Nothing Then
+			If mvarDset.State <> ObjectStateEnum.adStateClosed Then mvarDset.Close()
+		End If
 		mvarDset = Nothing
 	End Sub
 	Public Sub New()
