@@ -252,6 +252,9 @@ Friend Class oCompRendPagos
 		End If
 		
 		'Cria um objeto Recordset
+		If Not mvarDset Is Nothing Then
+			If mvarDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mvarDset.Close()
+		End If
 		mvarDset = Nothing 
 		mvarDset = New ADODB.Recordset
 		
@@ -592,6 +595,9 @@ Erro:
 	End Sub
 	
 	Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
+		If disposing AndAlso Not mvarDset Is Nothing Then
+			If mvarDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mvarDset.Close()
+		End If
 		Class_Terminate_VB6()
 	End Sub
 End Class
