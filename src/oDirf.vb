@@ -8,7 +8,8 @@ Imports CR77Lib
 Friend Class oDirf
     Implements IDisposable
     ''' <summary>
-    ''' Existence result of the last BuscaChave, used by Salva to choose between INSERT and UPDATE.
+    ''' Existence result of the last BuscaChave or successful insert, used by Salva to choose between
+    ''' INSERT and UPDATE.
     ''' </summary>
     Private mvarChaveExiste As Boolean = False
     ''' <summary>
@@ -970,10 +971,11 @@ TrataErro:
             mvarDset = Nothing
         End If
         vSql = "SELECT * FROM " & mvarBDEsquema & "DIRF"
-        ' CodEmpresa "000" adds no WHERE clause, so MontaSet reads rows of every company.
+        ' CodEmpresa "000" adds no company filter, so MontaSet reads rows of every company.
         ' BuscaChave, Salva and Exclui have no such case and treat "000" as an ordinary code.
         Select Case mdrfCodEmpresa
             Case "000"
+                vSql = vSql & " WHERE 1=1"
             Case Else
                 vSql = vSql & " WHERE "
                 vSql = vSql & " drfCodEmpresa ='" & Replace(mdrfCodEmpresa, "'", "''") & "'"
@@ -1066,8 +1068,8 @@ TrataErro:
         Dim vInsere As Short
         Dim vSql As String = ""
 
-        ' Salva relies on mvarChaveExiste from the last BuscaChave. The flag stays set after a
-        ' successful search, so if a key property (CodEmpresa, NroFilial, CodRetencao,
+        ' Salva relies on mvarChaveExiste from the last BuscaChave or insert. The flag stays set
+        ' after a successful search, so if a key property (CodEmpresa, NroFilial, CodRetencao,
         ' Identificacao) changes, call BuscaChave again before Salva.
         If mvarBuscaChave = False Then
             VBLibrary.VB6Methods.MsgBox6("oDirf:" & "Método BuscaChave não executado!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Método: Salva")
@@ -1308,6 +1310,7 @@ TrataErro:
             vSql = vSql & " AND drfIdentificacao ='" & Replace(mdrfIdentificacao, "'", "''") & "'"
         End If
         mvarCn.Execute(vSql)
+        If vInsere = 1 Then mvarChaveExiste = True
         mvarRetorno = 0
 sai:
         Exit Sub
@@ -1338,6 +1341,7 @@ TrataErro:
         ' Same "000" rule as in MontaSet: no company filter is added for that code.
         Select Case mdrfCodEmpresa
             Case "000"
+                vSql = vSql & " WHERE 1=1"
             Case Else
                 vSql = vSql & " WHERE "
                 vSql = vSql & " drfCodEmpresa ='" & Replace(mdrfCodEmpresa, "'", "''") & "'"
