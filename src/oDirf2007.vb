@@ -1236,15 +1236,14 @@ MetodoErro:
 		End If
 		
 		mvarTrabSQL = "SELECT * "
-		mvarTrabSQL = mvarTrabSQL & "FROM " & mvarBDEsquema & "DIRF"
+		mvarTrabSQL = mvarTrabSQL & "FROM " & mvarBDEsquema & "DIRF WHERE 1 = 1"
 		' "000" drops the company filter, so the set spans every company in the table.
 		If Not mdrfCodEmpresa = "000" Then
-			mvarTrabSQL = mvarTrabSQL & " WHERE "
+			mvarTrabSQL = mvarTrabSQL & " AND "
 			mvarTrabSQL = mvarTrabSQL & " drfCodEmpresa ='" & fSqlTexto(mdrfCodEmpresa) & "'"
 		End If
-		' The single-key branch appends its conditions with " AND ". It therefore relies on the
-		' WHERE clause above, and needs a company code other than "000" whenever TotalSet is
-		' False.
+		' The single-key branch appends its conditions with " AND ". It relies on the WHERE
+		' clause that the FROM line always opens, so any company code works.
 		If Not mvarTotalSet Then
 			'Le somente o registro selecionado (Chave primaria)
 			mvarTrabSQL = mvarTrabSQL & " AND drfNroFilial = " & CStr(mdrfNroFilial)
@@ -1799,13 +1798,13 @@ MetodoErro:
 		
 		' The alias C is read back below as "c". ADO looks field names up without regard to case.
 		mvarTrabSQL = "SELECT Count(*) as C "
-		mvarTrabSQL = mvarTrabSQL & "FROM " & mvarBDEsquema & "DIRF"
+		mvarTrabSQL = mvarTrabSQL & "FROM " & mvarBDEsquema & "DIRF WHERE 1 = 1"
 		If Not mdrfCodEmpresa = "000" Then
-			mvarTrabSQL = mvarTrabSQL & " WHERE "
+			mvarTrabSQL = mvarTrabSQL & " AND "
 			mvarTrabSQL = mvarTrabSQL & " drfCodEmpresa ='" & fSqlTexto(mdrfCodEmpresa) & "'"
 		End If
 		' As in MontaSet, the single-key conditions begin with " AND ". They depend on the WHERE
-		' clause that a company code other than "000" adds.
+		' clause that the FROM line always opens.
 		If Not mvarTotalSet Then
 			'Le somente o registro selecionado (Chave primaria)
 			mvarTrabSQL = mvarTrabSQL & " AND drfNroFilial = " & CStr(mdrfNroFilial)
