@@ -23,7 +23,7 @@ Partial Friend Class oDirf2011
             sSQL = sSQL & " drfCodEmpresa ='" & Replace(mdrfCodEmpresa, "'", "''") & "'"
         End If
         If Not mvarTotalSet Then
-            sSQL = sSQL & " AND drfNroFilial = " & mdrfNroFilial
+            sSQL = sSQL & IIf(mdrfCodEmpresa <> "000", " AND ", " WHERE ") & "drfNroFilial = " & mdrfNroFilial
             sSQL = sSQL & " AND drfCodRetencao ='" & Replace(mdrfCodRetencao, "'", "''") & "'"
             sSQL = sSQL & " AND drfIdentificacao ='" & Replace(mdrfIdentificacao, "'", "''") & "'"
         End If
