@@ -822,7 +822,7 @@ Trata_Erro:
         If Not mvarTotalSet Then
             ' The branch is a Short, so it is written into the text as digits rather than bound as
             ' a parameter.
-            SQL = SQL & " AND drfNroFilial = " & CStr(mdrfNroFilial)
+            SQL = SQL & If(mdrfCodEmpresa <> "000", " AND", " WHERE") & " drfNroFilial = " & CStr(mdrfNroFilial)
             SQL = SQL & " AND drfCodRetencao = ?"
             Cmd.Parameters.Append(NovoParametro(Cmd, mdrfCodRetencao))
             SQL = SQL & " AND drfIdentificacao = ?"
