@@ -155,6 +155,12 @@ MontaSet_err:
 			End If
 		End If
 		
+		'Preparando o Recordset do banco
+		If Not mvarDset Is Nothing Then
+			mvarDset.Close()
+			mvarDset = Nothing
+		End If
+		
 		With CR77Lib.oSQL
 			If .CR_Traduz(sSql, False) Then
 				mvarDset = CR77LibLogin.HSIS.BDConexao.Execute(.CR_SQLGerado, , 0)
