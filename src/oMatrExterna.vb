@@ -77,6 +77,7 @@ Public Sub MontaSetAlfa(ByVal pTamBloco As Short, ByVal pArg As String, ByVal pM
 
     On Error GoTo MontaSet_Err
 
+    sFechaDset()
     mvarDset = Nothing
     mvarDset = New ADODB.Recordset()
 
@@ -166,6 +167,7 @@ Public Sub MontaSetEsp(ByVal pTamBloco As Short, ByVal pModo As Short)
 
     On Error GoTo MontaSet_Err
 
+    sFechaDset()
     mvarDset = New ADODB.Recordset()
 
     If mmteCandidato = 1 Then
@@ -357,6 +359,7 @@ Public Sub BuscaPessoa()
 
     On Error GoTo BuscaPessoa_Err
 
+    sFechaDset()
     mvarDset = Nothing
 
     wvarSql = "SELECT * FROM MATRICULA_EXTERNA "
@@ -395,6 +398,7 @@ Public Sub MontaSet()
 
     On Error GoTo MontaSet_Err
 
+    sFechaDset()
     mvarDset = Nothing
 
     wvarSql = "SELECT * FROM MATRICULA_EXTERNA "
@@ -455,6 +459,7 @@ Public Sub MontaSet_11647(ByVal pFiltro As String, Optional ByRef pRetCount As I
     End If
 
     If Not mvarDset Is Nothing Then
+        sFechaDset()
         mvarDset = Nothing
     End If
     
@@ -477,6 +482,7 @@ Public Sub MontaSet_11647(ByVal pFiltro As String, Optional ByRef pRetCount As I
 
     mvarDset = CR77LibLogin.HSIS.BDConexao.Execute(wvarSql, , 0)
     pRetCount = 0 & mvarDset.Fields("TotReg").Value
+    sFechaDset()
 
     ' Complementa o comando para pegar todos os campos retornados pela consulta
     wvarSql = "SELECT *"
@@ -567,6 +573,12 @@ Private Function fSqlTexto(ByVal pValor As String) As String
     fSqlTexto = Replace(pValor, "'", "''")
 End Function
 
+Private Sub sFechaDset()
+    If Not mvarDset Is Nothing Then
+        If mvarDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mvarDset.Close()
+    End If
+End Sub
+
 Private Sub sMoveDados()
 
     On Error GoTo MoveDados_Err
@@ -601,11 +613,11 @@ MoveDados_Exit:
     Exit Sub
 
 MoveDados_Err:
+    mvarRetorno = 2
     Select Case oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: MoveDados")
         Case 5 : Resume Next
         Case Else : Resume MoveDados_Exit
     End Select
-    mvarRetorno = 2
 End Sub
 
 Public Sub Exclui()
@@ -659,6 +671,7 @@ End Sub
     End Sub
     Private Sub Class_Terminate_VB6()
         On Error Resume Next
+        sFechaDset()
         mvarDset = Nothing
     End Sub
 
