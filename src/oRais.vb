@@ -1032,6 +1032,9 @@ Friend Class oRais
         End If
 
         'carrega
+        If Not mvarDset Is Nothing Then
+            If mvarDset.State = ADODB.ObjectStateEnum.adStateOpen Then mvarDset.Close()
+        End If
         mvarDset = Nothing
         mvarDset = New ADODB.Recordset
 
@@ -1087,13 +1090,16 @@ TrataErro:
 
         ' Only EOF is tested. The recordset returned here is not kept in mvarDset, so a walk
         ' started by MontaSet is not disturbed.
-        If mvarCn.Execute(sSql, , 0).EOF Then
+        Dim rsChave As ADODB.Recordset
+        rsChave = mvarCn.Execute(sSql, , 0)
+        If rsChave.EOF Then
             mvarChaveExiste = False
             BuscaChave = False
         Else
             mvarChaveExiste = True
             BuscaChave = True
         End If
+        rsChave.Close()
 
         mvarBuscaChave = True
 Sair:
@@ -1466,6 +1472,7 @@ TrataErro:
         mraiHorasTrabOut = 0
         mraiHorasTrabNov = 0
         mraiHorasTrabDez = 0
+        mraiIndSindicalizado = ""
         mraiVincAprGrav = ""
         mraiIdTrabParcial = ""
         mraiIdTeletrabalho = ""
