@@ -133,6 +133,9 @@ Friend Class oRaisTrab
 			Exit Sub
 		End If
 		
+		If Not mvarDset Is Nothing Then
+			If mvarDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mvarDset.Close()
+		End If
 		mvarDset = Nothing
 		mvarDset = New ADODB.Recordset
 		
@@ -198,10 +201,12 @@ Trata_Erro:
 		If dset.EOF Then
 			' não existem dados
 			RegaExiste = False
+			dset.Close()
 			Exit Function
 		Else
 			RegaExiste = True
 		End If
+		dset.Close()
 		
 		Exit Function
 		
@@ -354,6 +359,9 @@ Trata_Erro:
 		
 		On Error Resume Next
 		' Only the recordset is released. The connection given through BD is not closed here.
+		If Not mvarDset Is Nothing Then
+			If mvarDset.State <> ADODB.ObjectStateEnum.adStateClosed Then mvarDset.Close()
+		End If
 		mvarDset = Nothing
 		
 		Exit Sub
