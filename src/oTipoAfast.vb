@@ -218,6 +218,7 @@ Friend Class oTipoAfast
         ' Closes the recordset from a previous read before a new one replaces it.
         If Not mvarDset Is Nothing Then
             Call mvarDset.Close()
+            mvarDset = Nothing
         End If
 
         sSQL = "SELECT * FROM TIPO_AFASTAMENTO"
