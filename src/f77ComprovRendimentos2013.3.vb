@@ -245,9 +245,9 @@ TrataEmp:
 
             If K = 0 Then
                 lRetorno = CR77Lib.oErr.CR_Msg(289, 16, "Crítica (Empresa " & sCodEmp & ")")
-                ' Only from the second company on is an empty company skipped. An empty first
-                ' company, or an empty single company, ends the whole run.
-                If opAbrang(3).Value And iNrEmpProc > 1 Then
+                ' In all-companies mode an empty company is skipped. An empty single company
+                ' ends the run.
+                If opAbrang(3).Value Then
                     GoTo NxtEmp
                 End If
                 CR77Lib.CR_sResetProgresso()
@@ -565,7 +565,7 @@ NxtReg:
 
             If K = 0 Then
                 lRetorno = CR77Lib.oErr.CR_Msg(289, 16, "Crítica (Empresa " & sCodEmp & ")")
-                If opAbrang(3).Value And iNrEmpProc > 1 Then
+                If opAbrang(3).Value Then
                     GoTo NxtEmp
                 End If
                 CR77Lib.CR_sResetProgresso()
