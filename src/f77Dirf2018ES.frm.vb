@@ -5,8 +5,8 @@ Partial Class f76Dirf2018ES
 
     ''' <summary>
     ''' Writes every line for the current beneficiary in oDrf, in the order of the blocks below. It
-    ''' returns -1 only through the error handler. A result of -1 from fGravaDirf at any step stops
-    ''' the function before any later line is written.
+    ''' returns -1 through the error handler or when fGravaDirf fails. A result of -1 from fGravaDirf
+    ''' at any step stops the function before any later line is written.
     ''' </summary>
     Private Function fGeraReg2() As Short
 
@@ -31,6 +31,9 @@ Partial Class f76Dirf2018ES
         If (opSitEst(3).Value And (vtSitEst(oDrf.NroFilial) = "E")) Then
             Exit Function
         End If
+
+        ' Any exit before the end of the function from here on returns -1.
+        fGeraReg2 = -1
 
 
         ' Rendimentos sujeitos a tabela progressiva
