@@ -234,8 +234,8 @@ Public Class ComprovanteTests
     End Sub
 
     ' One RRA payment (CARLOS, May: 10 months, 12000 taxable, 900 withheld; the process in the '000' grouping's
-    ' expression): its RRA row and its observation line; ANA, with no RRA, gets the blank first RRA row. The
-    ' standard statement, opened before it, stays open when the RRA one is closed, and prints.
+    ' expression): its RRA row and its observation line; ANA, with no RRA, gets the blank first RRA row under
+    ' code 1889. The standard statement, opened before it, stays open when the RRA one is closed, and prints.
     <Fact>
     Public Sub RRAGravaOProcessoEOsValoresDoPagamentoEImprimeRrcprr()
         Sessao.Executa("INSERT INTO GRUPAMENTO VALUES ('000', 6, 800, '000', 'RRA', '1889#1#0001234-56.2020#1#12345678901#DR ADVOGADO#Trabalhista')",
@@ -251,7 +251,7 @@ Public Class ComprovanteTests
                                     "cprObservacao", "cprQTMESES", "cprRTRT", "cprRTIRF", "cprDAJUD"}.Select(Function(c) CStr(rs(c).Value))))
             rs.MoveNext()
         Loop
-        Assert.Equal({"11111111111||0|0||0|||||0|0|0|0",
+        Assert.Equal({"11111111111|1889|0|0||0|||||0|0|0|0",
                       "22222222222|1889|0|1|0001234-56.2020|1|12345678901|DR ADVOGADO|Trabalhista|RRA Processo: 0001234-56.2020  Mês/Meses de Pagamento: 5|10|12000|900|0"}, l)
         Assert.Contains("22222222222 997/0 0,00 RRA Processo: 0001234-56.2020  Mês/Meses de Pagamento: 5", Linhas())
         Assert.Contains("Seleção:  {COMPR_REND_PAGOS.cprCodRetencao} = '0561'  And {COMPR_REND_PAGOS.cprCodEmpresa} = '901'", File.ReadAllText(Relatorio("rrcprr")))
