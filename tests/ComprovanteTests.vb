@@ -219,6 +219,18 @@ Public Class ComprovanteTests
         Assert.False(File.Exists(Relatorio("rrcprd")))
     End Sub
 
+    ' A responsible employee whose name has an apostrophe: the report formula doubles it, so the name stays one
+    ' literal, in both statements.
+    <Fact>
+    Public Sub NomeDoResponsavelComApostrofoFicaInteiroNaFormulaDoRelatorio()
+        File.Delete(Relatorio("rrcprd"))
+        File.Delete(Relatorio("rrcprr"))
+        Assert.Empty(Imprime(5, Sub(f) f.txNomFuncResp.Text = "JOANA D'ARC"))
+        Assert.Contains("FuncResp= 'JOANA D''ARC'", File.ReadAllText(Relatorio("rrcprd")))
+        Assert.Empty(Imprime(6, Sub(f) f.txNomFuncResp.Text = "JOANA D'ARC"))
+        Assert.Contains("FuncResp= 'JOANA D''ARC'", File.ReadAllText(Relatorio("rrcprr")))
+    End Sub
+
     ' A collaborator without CPF goes to the occurrences and rroccp is printed; "only with withholding" leaves
     ' out CARLOS, who had none.
     <Fact>
