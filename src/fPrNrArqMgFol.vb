@@ -83,6 +83,7 @@ Friend Class fPrNrArqMgFol
         Dim Y As String = ""
         Dim vrDataCompet, vrDataCompetAux As Short
         Dim vrBase_IRRF_Det_C425, vrBase_IRRF_Det As Double
+        Dim vr650Prov As Boolean
         Dim VMes, vrMes As Short
         Dim vrMes_Pagto_Ant, vrMes_Pagto_Corr, vrAnoMes As Integer
         Dim vrNroEmpregado As String = ""
@@ -229,6 +230,7 @@ Friend Class fPrNrArqMgFol
         Sql = Sql & " AND grrCodGrupo = 5 AND grrCodSubGrupo = 1"
         dset = HSIS.BDConexao.Execute(Sql, , 0)
         i_tp = 0
+        ReDim ArrayOPSColIncidPS(0)
         While dset.EOF = False
             i_tp = i_tp + 1
             ReDim Preserve ArrayOPSColIncidPS(0 To i_tp)
@@ -244,7 +246,11 @@ Friend Class fPrNrArqMgFol
                 Sql = Sql & " OR basCodigoRubricaBase = " & ArrayOPSColIncidPS(i_tp)
             End If
         Next i_tp
-        Sql = Sql & ")"
+        If VB6ArrayMethods.UBound6(ArrayOPSColIncidPS, 1) > 0 Then
+            Sql = Sql & ")"
+        Else
+            Sql = Sql & " AND 1 = 0"
+        End If
         '
         dset = HSIS.BDConexao.Execute(Sql, , 0)
         Dim ArrayOPSColIncidPSSN(5000) As String
@@ -262,6 +268,7 @@ Friend Class fPrNrArqMgFol
         Sql = Sql & " AND grrCodGrupo = 5 AND grrCodSubGrupo = 2"
         dset = HSIS.BDConexao.Execute(Sql, , 0)
         i_tp = 0
+        ReDim ArrayOPSColIncidCC(0)
         While dset.EOF = False
             i_tp = i_tp + 1
             ReDim Preserve ArrayOPSColIncidCC(0 To i_tp)
@@ -277,7 +284,11 @@ Friend Class fPrNrArqMgFol
                 Sql = Sql & " OR basCodigoRubricaBase = " & ArrayOPSColIncidCC(i_tp)
             End If
         Next i_tp
-        Sql = Sql & ")"
+        If VB6ArrayMethods.UBound6(ArrayOPSColIncidCC, 1) > 0 Then
+            Sql = Sql & ")"
+        Else
+            Sql = Sql & " AND 1 = 0"
+        End If
         '
         dset = HSIS.BDConexao.Execute(Sql, , 0)
         Dim ArrayOPSColIncidCCSN(5000) As String
@@ -471,6 +482,7 @@ Friend Class fPrNrArqMgFol
                     vrBase_IRRF_Det_C425 = oLib.CR_fFormataValor(dset.Fields("finValorMonetario").Value)
                 End If
                 If dset.Fields("finCodigoRubrica").Value = 650 Then
+                    vr650Prov = False
                     vrBase_IRRF_Det = oLib.CR_fFormataValor(dset.Fields("finValorMonetario").Value)
                     If vrBase_IRRF_Det_C425 <> 0 Then
                         vrBase_IRRF_Det = VB6Methods.Format6(vrBase_IRRF_Det - vrBase_IRRF_Det_C425, "#,##0.00", 0, 0)
@@ -508,7 +520,7 @@ Escreve_Det:
                 If dset.Fields("finCodigoRubrica").Value = 650 Then
                     RegPRFlDet.PrNorFlValor.Value = Microsoft.VisualBasic.Left(VB6Methods.Format6(vrBase_IRRF_Det, "000000000000000.00", 0, 0), 15) & Microsoft.VisualBasic.Right(VB6Methods.Format6(vrBase_IRRF_Det, "000000000000000.00", 0, 0), 2)
                     If chkInclAux.Value = 0 Then
-                        If Trim(RegPRFlDet.PrNorFlCodRubr.Value) = Trim(txDesc.Text) Then
+                        If vr650Prov Then
                             RegPRFlDet.PrNorFlTpRubr.Value = "P"
                             RegPRFlDet.PrNorFlCodRubr.Value = VB6Methods.Format6(txProv.Text, "000", 0, 0)
                         Else
@@ -578,8 +590,8 @@ EscrevAqD:
                 vrNrSeqD = vrNrSeqD + 1
                 '
                 If chkInclAux.Value = 0 Then
-                    If dset.Fields("finCodigoRubrica").Value = 650 And _
-                       Trim(RegPRFlDet.PrNorFlCodRubr.Value) = Trim(txDesc.Text) Then
+                    If dset.Fields("finCodigoRubrica").Value = 650 And Not vr650Prov Then
+                        vr650Prov = True
                         GoTo Escreve_Det
                     End If
                 End If
