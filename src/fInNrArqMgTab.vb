@@ -163,7 +163,7 @@ Proc_Rubrica:
 			' For row 650, the code and description come from the picked items, not from the row.
 			' The choice depends on the code left in RegINTb by the previous record.
 			If dset.Fields("rubCodigoRubrica").Value = 650 Then
-				If RegINTb.InNorTbCodigo.Value = Trim(txDesc.Text) Then
+				If RegINTb.InNorTbCodigo.Value = VB6Methods.Format6(txDesc.Text, "000", 0, 0) Then
 					RegINTb.InNorTbCodigo.Value = VB6Methods.Format6(txProv.Text, "000", 0, 0)
 					RegINTb.InNorTbDescr.Value = CR77Lib.oLib.CR_fEliminaAcentos(sProv, True)
 				Else
@@ -197,7 +197,7 @@ LabelIF1:
 			
 LabelIF2: 
 			
-			If dset.Fields("rubCodigoRubrica").Value = 650 And Trim(RegINTb.InNorTbCodigo.Value) = Trim(txDesc.Text) Then GoTo Proc_Rubrica
+			If dset.Fields("rubCodigoRubrica").Value = 650 And Trim(RegINTb.InNorTbCodigo.Value) = Trim(VB6Methods.Format6(txDesc.Text, "000", 0, 0)) Then GoTo Proc_Rubrica
 			dset.MoveNext()
 			
 		End While
