@@ -190,6 +190,21 @@ Public Class In86Tests
         Assert.Equal("C|5|1", Tabela("INSTRNRTAB", "int").Last())
     End Sub
 
+    ' A company with no rubric in group 5.1 (the IRRF base) still gets its file, every rubric out of the base.
+    <Fact>
+    Public Sub FolhaIN86SemRubricaNaBaseDoIRRF()
+        Sessao.Executa("DELETE FROM GRUPAMENTO_RUBRICA WHERE grrCodEmpresa = '901' AND grrCodGrupo = 5 AND grrCodSubGrupo = 1")
+        CR77LibView.FMDI.mnuINGAMOpc(0).PerformClick()
+        Dim f = RotAnu.My.MyProject.Forms.fInNrArqMgFol
+        Periodo(f, "01/01/2023", "31/01/2023")
+        f.cmdSelTodos.PerformClick()
+        Assert.Equal({"386001       160120231401202300100000000000150000PN",
+                      "186001       010120230502202300100000000000300000PN",
+                      "186001       010120230502202350000000000000033000DN",
+                      "186002       010120230502202300100000000000200050PN"}, Gera(f.cmdGeraAMFol, "FOLPAGTO")(0))
+        Assert.Empty(d.Vistas)
+    End Sub
+
     ' One record per person, and one more when the dismissal, the job or the IR dependants change.
     <Fact>
     Public Sub CadastroIN86GeraOArquivoEATabela()
@@ -238,6 +253,34 @@ Public Class In86Tests
         f.chkInclAux.Value = 1
         Assert.Equal(a(1), Gera(f.cmdGeraAMFol, "FOLPGHED", "FOLPGDET")(1))
         Assert.Equal({"D|4|1", "E|1|1", "G|1|1", "H|3|1"}, Tabela("INSTRNRFOL", "inf"))
+    End Sub
+
+    ' Portaria 42: rubric 650 net of rubric 425 goes out as the Desconto and as the Provento picked, in the payroll
+    ' items and in the code table, also when the rubrics picked have codes of two digits.
+    <Fact>
+    Public Sub Rubrica650DaPortaria42ComRubricasDeDoisDigitos()
+        Sessao.Executa("INSERT INTO RUBRICA (rubCodEmpresa, rubCodigoRubrica, rubDenominacao, rubTipo) VALUES ('901', 425, 'DEDUÇÃO', 'D'), ('901', 650, 'BASE IRRF', 'B'), " &
+            "('901', 51, 'IRRF PROVENTO', 'A'), ('901', 52, 'IRRF DESCONTO', 'A')")
+        Detalhe(86002, "0101", "2023-01-01", 425, 300, 650, 1000)
+        CR77LibView.FMDI.mnuPrGAMOpc(0).PerformClick()
+        Dim f = RotAnu.My.MyProject.Forms.fPrNrArqMgFol
+        Periodo(f, "01/01/2023", "31/01/2023")
+        f.lstTpFol.Selected(0) = True
+        f.chkProcRub650.Value = 1
+        d.Escolhe("51") : f.cmdPlst(0).PerformClick()
+        d.Escolhe("52") : f.cmdPlst(1).PerformClick()
+        Assert.Equal({"186002       0101202342500000000000030000DNN", "186002       0101202305200000000000070000DNN",
+                      "186002       0101202305100000000000070000PNN"}, Gera(f.cmdGeraAMFol, "FOLPGHED", "FOLPGDET")(1).Skip(3))
+
+        CR77LibView.FMDI.mnuPrGAMOpc(2).PerformClick()
+        Dim t = RotAnu.My.MyProject.Forms.fPrNrArqMgTab
+        Digita(t.txeDtGeracao, "15/03/2023")
+        t.chkProcRub650.Value = 1
+        d.Escolhe("51") : t.cmdPlst(0).PerformClick()
+        d.Escolhe("52") : t.cmdPlst(1).PerformClick()
+        Assert.Equal({"15032023001SALARIO", "15032023051IRRF PROVENTO", "15032023052IRRF DESCONTO", "15032023425DEDUCAO", "15032023500INSS"},
+                     Gera(t.cmdGeraAMTab, "TABCODIG")(0).Select(Function(x) x.TrimEnd()).OrderBy(Function(x) x))
+        Assert.Empty(d.Vistas)
     End Sub
 
     ' One record per person, and one more only when the dismissal or the GFIP category changes.
