@@ -234,6 +234,21 @@ Public Class ManadTests
         Assert.All(Linhas().Where(Function(x) x.StartsWith("K250") Or x.StartsWith("K300")), Sub(x) Assert.Equal("6", x.Split("|"c)(2)))
     End Sub
 
+    ' Version 1.0.0.2/1.0.0.3: only one of the ways of suffixing the rubric codes may be ticked; with two, nothing is
+    ' generated.
+    <Fact>
+    Public Sub Versao1002RecusaDuasFormasDeConcatenarARubrica()
+        Using d As New Dialogos
+            Dim f = Gera(d, 1, Sub(x)
+                                   x.chkRubricaMDO.Value = 1
+                                   x.chkRubricaTpPessoa.Value = 1
+                               End Sub)
+            Assert.Equal({"Crítica: Somente uma das formas de concatenação da rubrica pode ser selecionado!"}, d.Vistas)
+            Assert.False(File.Exists(Arq))
+            f.Close()
+        End Using
+    End Sub
+
     ' Version 1.0.0.2/1.0.0.3, MANAD payroll codes "Manual": each payroll clicked in the list in turn takes the code
     ' typed for it (Enter), and its records carry that code (BRUNO's payroll moved to a second type, 03.03).
     <Fact>
