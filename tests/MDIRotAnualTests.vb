@@ -225,4 +225,26 @@ Public Class MDIRotAnualTests
         File.Delete(arq)
     End Sub
 
+    ' The note saved, reloaded and saved again after an edit stays as typed, with no blank line added at each save.
+    <Fact>
+    Public Sub SobreSalvaDeNovoSemAcrescentarLinhaEmBranco()
+        Dim arq = HSIS.DiretorioTemp & "Suporte.txt"
+        File.Delete(arq)
+        Using d As New Dialogos With {.OutraJanela = Function(f)
+                                                          Dim i = TryCast(f, f77InfoSessao)
+                                                          If i Is Nothing Then Return False
+                                                          i.txDados.Text = "Ramal 123"
+                                                          CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SALVA").PerformClick()
+                                                          i.txDados.Text = i.txDados.Text.Replace("123", "456")
+                                                          CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SALVA").PerformClick()
+                                                          CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SAI").PerformClick()
+                                                          Return True
+                                                      End Function}
+            FMDI.mnuAjuOpc_002.PerformClick()
+            Assert.Empty(d.Vistas)
+        End Using
+        Assert.Equal({"Ramal 456"}, File.ReadAllLines(arq))
+        File.Delete(arq)
+    End Sub
+
 End Class
