@@ -132,4 +132,23 @@ Public Class BibliotecasTests
         End Try
     End Sub
 
+    ' The installation parameters are read at company start even when the first one has no content: the others
+    ' still apply (here rubrics shared under company "000").
+    <Fact>
+    Public Sub ParametrosDeInstalacaoComOPrimeiroSemConteudo()
+        Executa("UPDATE PARAMETRO_INSTALACAO SET parInsConteudoParam = NULL WHERE parInsNroSequencial = 1",
+                "UPDATE PARAMETRO_INSTALACAO SET parInsConteudoParam = '1' WHERE parInsNroSequencial = 7")
+        Try
+            Using d As New Dialogos
+                Assert.True(CR_f76LeParamInicializacao())
+                Assert.Equal("000", P_EmpRubrica)
+                Assert.Empty(d.Vistas)
+            End Using
+        Finally
+            Executa("UPDATE PARAMETRO_INSTALACAO SET parInsConteudoParam = '0' WHERE parInsNroSequencial IN (1, 7)")
+            CR_f76LeParamInicializacao()
+        End Try
+        Assert.Equal(Sessao.Empresa, P_EmpRubrica)
+    End Sub
+
 End Class
