@@ -193,10 +193,10 @@ Erro:
 			If Trim(sSubVerDb) <> "" Then
 				Dim Pos_SP As Short
 				Pos_SP = InStr(sSubVerDb, "SP")
+				If Pos_SP = 0 Then Pos_SP = Len(sSubVerDb) + 1
 				' Where "SP" starts after the fourth character, the first four characters become a
 				' dotted version. For example, "7700SP12" gives "7.7.00(SP12) - " followed by the
-				' date. Without "SP", Mid gets start 0 and raises, so the Catch returns an empty
-				' string.
+				' date. Without "SP", the parentheses stay empty: "8000" gives "8.0.00() - ".
 				If Pos_SP > 4 Then
 					vVerDB = Left(sSubVerDb, 1) & "." & Mid(sSubVerDb, 2, 1) & "." & Mid(sSubVerDb, 3, 2)
 				End If
