@@ -247,4 +247,32 @@ Public Class MDIRotAnualTests
         File.Delete(arq)
     End Sub
 
+    ' A database version without a service pack marker is shown, as the version of the database
+    ' and among the update servers, with empty parentheses; it does not make the whole list fail.
+    <Fact>
+    Public Sub SobreListaVersaoDoBDSemServicePack()
+        Executa("DELETE FROM DB_VERSAO WHERE dbvVersao = '7700SP01'", "INSERT INTO DB_VERSAO VALUES ('8100', CURRENT_DATE)")
+        Dim linhas As New List(Of String)
+        Try
+            Using d As New Dialogos With {.OutraJanela = Function(f)
+                                                              Dim i = TryCast(f, f77InfoSessao)
+                                                              If i Is Nothing Then Return False
+                                                              For Each r As DataGridViewRow In i.grDados.DataGridView.Rows
+                                                                  linhas.Add(r.Cells(0).Value & "|" & r.Cells(1).Value)
+                                                              Next
+                                                              CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SAI").PerformClick()
+                                                              Return True
+                                                          End Function}
+                FMDI.mnuAjuOpc_002.PerformClick()
+                Assert.Empty(d.Vistas)
+            End Using
+        Finally
+            Executa("DELETE FROM DB_VERSAO WHERE dbvVersao = '8100'")
+        End Try
+        Dim hoje = Date.Today.ToString("dd/MM/yyyy")
+        Assert.Contains("Versão do BD|8.1.00() - " & hoje, linhas)
+        Assert.Contains("Serv.Atualização Princ.:|8.0.00(SP00) - " & hoje, linhas)
+        Assert.Contains("|8.1.00() - " & hoje, linhas)
+    End Sub
+
 End Class
