@@ -157,6 +157,43 @@ Public Class MDIRotAnualTests
         End Try
     End Sub
 
+    ' A restricted hour that begins in a few minutes only warns, once for each of the user's profiles restricted
+    ' from then: counting the minutes to the first start does not move the time the second one is checked against.
+    <Fact>
+    Public Sub HorarioRestritoProximoSoAvisa()
+        If Now.AddMinutes(3).Date <> Today Then Threading.Thread.Sleep(Today.AddDays(1).AddSeconds(1) - Now)
+        Dim inicio = Now.AddMinutes(3).ToString("HHmm")
+        Executa("INSERT INTO SIS_USUARIO (Codigo, Situacao, usrNvlAcesso) VALUES ('OPER', 0, 1)",
+                "INSERT INTO SIS_USUARIO_RECURSO VALUES ('OPER', 13, 'ROTANUAL', '1111')",
+                "INSERT INTO SIS_PERFIL VALUES ('NOITE', 1), ('PLANTAO', 1)",
+                "INSERT INTO SIS_USUARIO_PERFIL VALUES ('OPER', 'NOITE'), ('OPER', 'PLANTAO')",
+                "INSERT INTO SIS_PERFIL_RESTRICAO VALUES ('NOITE', " & Weekday(Today) & ", '" & inicio & "', '2359'), ('PLANTAO', " & Weekday(Today) & ", '" & inicio & "', '2359')")
+        Try
+            Entra("OPER")
+            I_RestricaoHorario = 1
+            Using d As New Dialogos
+                FMDI.Timer1.Enabled = True
+                Dim limite = Now.AddSeconds(5)
+                Do While d.Vistas.Count < 2 AndAlso Now < limite
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                Loop
+                FMDI.Timer1.Enabled = False
+                Assert.Equal(0L, Valor("SELECT COUNT(*) FROM SIS_AUDITORIA WHERE CodUsuario = 'OPER' AND Texto = 'Módulo bloqueado por entrada em horário restrito'"))
+                Assert.Equal({True, "ATIVO"}, {FMDI.mnuRotAnuais.Enabled, FMDI.stBar.Panels(3).Text})
+                Assert.Equal(2, d.Vistas.Count)
+                Assert.All(d.Vistas, Sub(v) Assert.StartsWith("Aviso  (", v))
+            End Using
+        Finally
+            FMDI.Timer1.Enabled = False
+            I_RestricaoHorario = 0
+            Executa("DELETE FROM SIS_USUARIO WHERE Codigo = 'OPER'", "DELETE FROM SIS_USUARIO_RECURSO WHERE CodUsuario = 'OPER'",
+                    "DELETE FROM SIS_PERFIL WHERE Codigo IN ('NOITE', 'PLANTAO')", "DELETE FROM SIS_USUARIO_PERFIL WHERE CodUsuario = 'OPER'",
+                    "DELETE FROM SIS_PERFIL_RESTRICAO WHERE CodPerfil IN ('NOITE', 'PLANTAO')", "DELETE FROM SIS_AUDITORIA WHERE CodUsuario = 'OPER'")
+            Entra(Sessao.Usuario)
+        End Try
+    End Sub
+
     ' CALC starts the calculator: calc.exe, the stand-in next to the program (the working directory). Mono gives no
     ' process a main window title, so its window is found by the process it keeps running.
     <Fact>
