@@ -695,10 +695,10 @@ Partial Friend Class f77Rais2011
 				Reg1.Rais01Atividade.Value = "2"
 			End If
 		Else
-			' A non-blank grpIndEncer sets this field as well as the closure indicator above, so
-			' the two always agree in that case.
-			If Trim(grpIndEncer) <> vbNullString Then
-				If UCase(Trim(grpIndEncer)) = "S" Then
+			' A non-blank group activity setting decides this field; column 33 is read only when
+			' it is blank.
+			If Trim(gprAtividade) <> vbNullString Then
+				If UCase(Trim(gprAtividade)) = "S" Then
 					Reg1.Rais01Atividade.Value = "1"
 				Else
 					Reg1.Rais01Atividade.Value = "2"
