@@ -640,10 +640,10 @@ Partial Friend Class f76Rais2008
          End If
 
       Else
-         ' In the group path the activity indicator follows grpIndEncer, the same flag used for
-         ' closure; column 33 is read only when grpIndEncer is blank.
-         If Trim(grpIndEncer) <> "" Then
-            If UCase(Trim(grpIndEncer)) = "S" Then
+         ' In the group path the activity indicator follows the group's own activity setting;
+         ' column 33 is read only when it is blank.
+         If Trim(gprAtividade) <> "" Then
+            If UCase(Trim(gprAtividade)) = "S" Then
                Reg1.Rais01Atividade.Value = "1" ' atividade da empresa durante o ano base
             Else
                Reg1.Rais01Atividade.Value = "2" ' atividade da empresa durante o ano base
