@@ -601,8 +601,8 @@ Partial Class f76Rais2009
                 Reg1.Rais01Atividade.Value = "2"
             End If
         Else  'Opção Usar Grupo
-            If Trim(grpIndEncer) <> "" Then
-                If UCase(Trim(grpIndEncer)) = "S" Then
+            If Trim(gprAtividade) <> "" Then
+                If UCase(Trim(gprAtividade)) = "S" Then
                     Reg1.Rais01Atividade.Value = "1"
                 Else
                     Reg1.Rais01Atividade.Value = "2"
