@@ -137,7 +137,7 @@ On Error GoTo ErrTrata
             ' The phone must have the form "area-number", with both parts numeric. A missing dash
             ' or a non-numeric part shows message 374 with the branch number and aborts the
             ' record.
-            icTelef = Trim(dsetrai.Fields("filTelefone").Value)
+            icTelef = Trim("" & dsetrai.Fields("filTelefone").Value)
             iNroTelefone = CShort(InStr(icTelef, "-"))
             If iNroTelefone = 0 Then
                 iResp = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
