@@ -189,7 +189,7 @@ Partial Friend Class f77Rais2012
 
             ' DDD + Nro Telefone.: 225-235
             '    filTelefone         (filiais)
-            TelefoneFil = Trim(dsetrai.Fields!filTelefone.Value)
+            TelefoneFil = Trim("" & dsetrai.Fields!filTelefone.Value)
             PosHif = InStr(TelefoneFil, "-")
             If PosHif = 0 Then
                 iOpc = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields!FilNroFilial.Value)
