@@ -141,7 +141,7 @@ Partial Friend Class f76Rais2008
          ' The phone must be "DDD-number" with both parts numeric; otherwise message 374 is shown
          ' and the record is abandoned. For "011-33334444" the DDD is "011" and the number
          ' "33334444".
-         cTel = Trim(dsetrai.Fields("filTelefone").Value)
+         cTel = Trim("" & dsetrai.Fields("filTelefone").Value)
          nPos = InStr(cTel, "-")
          If nPos = 0 Then
             oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
