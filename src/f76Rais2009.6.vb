@@ -138,7 +138,7 @@ Partial Class f76Rais2009
             ' The phone must be stored as area code, hyphen, number. A missing hyphen or a
             ' non-numeric part on either side raises message 374 and ends the record with -1.
             ' Example: "011-34567890" gives area code "011" and number "34567890".
-            wTelefone = Trim(dsetrai.Fields("filTelefone").Value)
+            wTelefone = Trim("" & dsetrai.Fields("filTelefone").Value)
             Li = InStr(wTelefone, "-")
             If Li = 0 Then
                 'Erro
