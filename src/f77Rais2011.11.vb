@@ -256,8 +256,11 @@ Trata_Erro:
             ShpEspelho.Visible = False
         End If
 
+        ' Form_Unload decrements this counter, so it is counted before any early exit below.
+        CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
+
         ' Each mask failure disables report generation and stops the rest of the load. The later
-        ' masks, the audit entry and the counter increment are then skipped.
+        ' masks and the audit entry are then skipped.
         rc = CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat)
         If rc > 0 Then
             rc2 = CR77Lib.oErr.CR_Msg(30, vbInformation, "Crítica")
@@ -296,8 +299,6 @@ Trata_Erro:
         txeCodMunIBGE.Mask = CodMnIBGEmask
 
         CR77Lib.oAudit.CR_Registra("RAIS")
-        ' Form_Unload decrements this counter.
-        CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
     End Sub
 
     Private Sub Form_Unload(ByRef Cancel As Short) Handles Me.Unload
