@@ -237,6 +237,10 @@ L0:
             ShpEspelho.Visible = False
         End If
 
+        ' This increment is paired with the decrement in Form_Unload, so it comes before any
+        ' early exit below.
+        CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
+
         'Mascaras de CNPJ, CPF e CEI
         If CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat) > 0 Then
             CR77Lib.oErr.CR_Msg(30, 64, "Crítica")
@@ -273,9 +277,6 @@ L0:
         End If
 
         CR77Lib.oAudit.CR_Registra("RAIS")
-
-        ' This increment is paired with the decrement in Form_Unload.
-        CR77Lib.I_ProcGeracaoAtivo = CR77Lib.I_ProcGeracaoAtivo + 1
     End Sub
 
     Private Sub Form_Unload(ByRef Cancel As Short) Handles Me.Unload
