@@ -105,7 +105,7 @@ Partial Friend Class f76Rais2009
 					' ----------------------- Carrega parâmetros ------------------
 					Case 20
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 1) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 1) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						' A null value becomes "", which IsNumeric rejects, so a missing value
 						' fails the same way as a non-numeric one.
 						If Not IsNumeric(vtPrFil(iFl, 1)) Then
@@ -114,28 +114,28 @@ Partial Friend Class f76Rais2009
 						A = A + 1
 					Case 21
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 2) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 2) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						If Not IsNumeric(vtPrFil(iFl, 2)) Then
 							iFlg = -1
 						End If
 						A = A + 1
 					Case 22
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 3) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 3) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						If Not IsNumeric(vtPrFil(iFl, 3)) Then
 							iFlg = -1
 						End If
 						A = A + 1
 					Case 23
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 4) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 4) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						If Not IsNumeric(vtPrFil(iFl, 4)) Then
 							iFlg = -1
 						End If
 						A = A + 1
 					Case 24
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 5) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
+						vtPrFil(iFl, 5) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						' The value is upper-cased before the test, so "s" or "n" passes; null or
 						' empty fails.
 						If vtPrFil(iFl, 5) <> "S" And vtPrFil(iFl, 5) <> "N" Then
@@ -144,13 +144,13 @@ Partial Friend Class f76Rais2009
 						A = A + 1
 					Case 25
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 6) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 6) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 26
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 7) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 7) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 27
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 8) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 8) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						' Compared as text, so only exactly "1" or "2" passes.
 						If vtPrFil(iFl, 8) <> "1" And vtPrFil(iFl, 8) <> "2" Then
 							iFlg = -1
@@ -158,35 +158,35 @@ Partial Friend Class f76Rais2009
 						A = A + 1
 					Case 28
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 9) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
+						vtPrFil(iFl, 9) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 9) <> "S" And vtPrFil(iFl, 9) <> "N" Then
 							iFlg = -1
 						End If
 						A = A + 1
 					Case 29
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 11) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
+						vtPrFil(iFl, 11) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 11) <> "S" And vtPrFil(iFl, 11) <> "N" Then
 							iFlg = -1
 						End If
 						A = A + 1
 					Case 30
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 12) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
+						vtPrFil(iFl, 12) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 12) <> "S" And vtPrFil(iFl, 12) <> "N" Then
 							iFlg = -1
 						End If
 						A = A + 1
 					Case 31
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 13) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
+						vtPrFil(iFl, 13) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 13) <> "S" And vtPrFil(iFl, 13) <> "N" Then
 							iFlg = -1
 						End If
 						A = A + 1
 					Case 32
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 14) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
+						vtPrFil(iFl, 14) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 14) <> "S" And vtPrFil(iFl, 14) <> "N" Then
 							iFlg = -1
 						End If
@@ -195,40 +195,40 @@ Partial Friend Class f76Rais2009
 					' row can still pass.
 					Case 33
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 34) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
+						vtPrFil(iFl, 34) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 34) <> "S" And vtPrFil(iFl, 34) <> "N" Then
 							iFlg = -1
 						End If
 					Case 50
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 15) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 15) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 51
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 16) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 16) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 52
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 17) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 17) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 53
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 18) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 18) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 54
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 19) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 19) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 55
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 20) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 20) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 56
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 21) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 21) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 57
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 22) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 22) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 58
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 23) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 23) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 59
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 24) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 24) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						' Empty or null is allowed; only a non-empty value that is not a date
 						' fails.
 						If Trim(vtPrFil(iFl, 24)) <> "" Then
@@ -240,31 +240,31 @@ Partial Friend Class f76Rais2009
 					' trimming.
 					Case 60
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 25) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
+						vtPrFil(iFl, 25) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
 					Case 61
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 26) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 26) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 62
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 27) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
+						vtPrFil(iFl, 27) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
 					Case 63
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 28) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 28) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 64
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 29) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
+						vtPrFil(iFl, 29) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
 					Case 65
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 30) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 30) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 66
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 31) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
+						vtPrFil(iFl, 31) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Strings.Left(Trim(rsPrF.Fields("parFilConteudoParam").Value), 14))
 					Case 67
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 32) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 32) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 					Case 68
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-						vtPrFil(iFl, 33) = IIf(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
+						vtPrFil(iFl, 33) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 				End Select
 				rsPrF.MoveNext()
 			Loop 
