@@ -69,6 +69,8 @@ Partial Friend Class f77Rais2011
 		sMensagem = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
 		sMensagem = sMensagem & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
 
+		RegPar.Close()
+		RegPar = Nothing
 		RegPar = CR77LibLogin.HSIS.BDConexao.Execute(sMensagem)
 
 		i = 0
@@ -107,6 +109,8 @@ Partial Friend Class f77Rais2011
 		sMensagem = sMensagem & " AND parFilNroSequencial = 39"
 		sMensagem = sMensagem & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
 
+		RegPar.Close()
+		RegPar = Nothing
 		RegPar = CR77LibLogin.HSIS.BDConexao.Execute(sMensagem)
 
 		If Not RegPar.EOF Then
@@ -153,7 +157,7 @@ Proximo2:
 				RegPar.MoveNext()
 			Loop
 		Else
-			MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica ('" & RegPar.Fields.Item("parFilCodEmpresa").Value & "'-" & RegPar.Fields.Item("parFilCodEmpresa").Value & ")")
+			MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica")
 			fMontaProcUnif = -1
 			GoTo Fim
 		End If
