@@ -79,6 +79,8 @@ Partial Friend Class f77Rais2015
         ' The same filter as the count query, so both see the same branches. The ordering fixes
         ' which row index i each branch gets.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
+        rdoFil.Close()
+        rdoFil = Nothing
         rdoFil = HSIS.BDConexao.Execute(Sql)
 
         '************************************************************************************
