@@ -138,6 +138,7 @@ Partial Friend Class f77Rais2018AvPrj
                         Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
                         Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
                         Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
+                        If Not dsetAux Is Nothing AndAlso dsetAux.State = ObjectStateEnum.adStateOpen Then dsetAux.Close()
                         dsetAux = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
                         If Not dsetAux.EOF Then
 
