@@ -54,6 +54,8 @@ Partial Friend Class f77Rais2018AvPrj
         ' current company's own row matches too, so at least one row is expected.
         sParamGrade = "SELECT * FROM PARAMETRO_EMPRESA" & " WHERE parEmpNroSequencial = 30"
         sParamGrade = sParamGrade & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+        Rst.Close()
+        Rst = Nothing
         Rst = CR77LibLogin.HSIS.BDConexao.Execute(sParamGrade, , 0)
 
         scont = 0
@@ -83,6 +85,8 @@ Partial Friend Class f77Rais2018AvPrj
         sParamGrade = sParamGrade & ")"
         sParamGrade = sParamGrade & " AND parFilNroSequencial = 39"
         sParamGrade = sParamGrade & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+        Rst.Close()
+        Rst = Nothing
         Rst = CR77LibLogin.HSIS.BDConexao.Execute(sParamGrade, , 0)
 
         ' Any branch row with a null or blank parameter 39 aborts the whole run. That branch is
