@@ -309,8 +309,10 @@ Partial Friend Class f77Rais2015AvPrj
         End If
 
 ' L24 is where a drive error on the first file brings the user back to choose the path again.
+' The file that error left open is closed first.
 L24:
 
+        If ArqSeq = -1 Then FileClose6(ArqMagto)
         ArqSeq = 0
         oCmDialog.DialogTitle = "Salva arquivo RAIS como"
 
