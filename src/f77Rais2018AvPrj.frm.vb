@@ -503,9 +503,10 @@ Partial Friend Class f77Rais2018AvPrj
 		End If
 11155:
 ' The error handler resumes here to let the user pick another target after a drive or path error
-' on the first disk.
+' on the first disk. The file that error left open is closed first.
 SALVA_ARQ:
 11160:
+		If iArqAberto = -1 Then FileClose6(ArqMagto)
 		iArqAberto = 0
 11165:
 		oCmDialog.DialogTitle = "Salva arquivo RAIS como"
