@@ -126,7 +126,7 @@ Partial Friend Class f77Rais2017AvPrj
 			Else
 				Reg1.Rais01UF.Value = Trim(dsetRAI.Fields("filEndEstado").Value)
 			End If
-			wTelefone = Trim(dsetRAI.Fields("filTelefone").Value)
+			wTelefone = Trim("" & dsetRAI.Fields("filTelefone").Value)
 			' The phone must be "area-number" with a hyphen and both sides numeric. Otherwise
 			' message 374 names the branch and nothing is written. For example, "011-32145678"
 			' passes, and "01132145678" stops here.
