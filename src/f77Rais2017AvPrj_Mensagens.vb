@@ -603,7 +603,7 @@ L29:
 12005:                      Exit For
                         End If
                     Next
-12020:              If iRet > NroFil Then
+12020:              If iRet > UBound6(tbEmp) Then
 12025:                  MsgBox6("Filial Inexistente! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value & " (Matr." & dset.Fields("mteNroMatrExterno").Value & ")", vbCritical + vbOKOnly, "RAIS")
 12030:                  GoTo L72
                     End If
