@@ -203,7 +203,7 @@ Partial Class f77Rais2018AvPrj
             End If
             ' The branch phone must read as area code, hyphen, number, with both parts numeric.
             ' Any other form shows message 374 and returns -1.
-            Mens = Trim(dsetrai.Fields("filTelefone").Value)
+            Mens = Trim("" & dsetrai.Fields("filTelefone").Value)
             ind = InStr(Mens, "-")
             If ind = 0 Then
                 Ai = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
