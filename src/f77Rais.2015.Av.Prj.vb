@@ -142,7 +142,7 @@ Partial Friend Class f77Rais2015AvPrj
 
             ' The phone must be written as "area-number" with both parts numeric. A missing hyphen
             ' or a non-numeric part shows message 374 and aborts the record.
-            sTexto = Trim(dsetrai.Fields("filTelefone").Value)
+            sTexto = Trim("" & dsetrai.Fields("filTelefone").Value)
             lin1 = InStr(sTexto, "-")
             If lin1 = 0 Then
                 er = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value) : fGeraReg1 = -1 : Exit Function
