@@ -131,7 +131,7 @@ Partial Class f77Rais2015
             End If
             ' The branch phone must be "DDD-number" with both parts numeric. A missing hyphen or a
             ' non-numeric part stops generation with message 374 naming the branch.
-            wTelefone = Trim(dsetrai.Fields.Item("filTelefone").Value)
+            wTelefone = Trim("" & dsetrai.Fields.Item("filTelefone").Value)
             traco = InStr(wTelefone, "-")
             If traco = 0 Then
                 Msg = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields.Item("FilNroFilial").Value) 'Telefone invalido
