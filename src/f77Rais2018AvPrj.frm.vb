@@ -880,7 +880,7 @@ PROX_EMP:
 12015:
 					Next iInd
 12020:
-					If iInd > NroFil Then
+					If iInd > UBound6(tbEmp) Then
 12025:
 						MsgBox6("Filial Inexistente! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value & " (Matr." & dset.Fields("mteNroMatrExterno").Value & ")", MsgBoxStyle.Critical, "RAIS")
 12030:
