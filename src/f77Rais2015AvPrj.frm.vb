@@ -571,7 +571,7 @@ ProxEmp:
                         End If
                     Next
 
-                    If iInd > NroFil Then
+                    If iInd > UBound6(tbEmp, 1) Then
                         MsgBox6("Filial Inexistente! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value & " (Matr." & dset.Fields("mteNroMatrExterno").Value & ")", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "RAIS")
                         GoTo FimExecucao
                     End If
