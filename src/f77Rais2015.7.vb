@@ -491,7 +491,7 @@ NovaEmp:
                             Exit For
                         End If
                     Next
-                    If z > NroFil Then
+                    If z > UBound6(tbEmp) Then
                         MsgBox6("Filial Inexistente! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value & " (Matr." & dset.Fields("mteNroMatrExterno").Value & ")", vbCritical, "RAIS")
                         GoTo Fim
 
