@@ -63,6 +63,7 @@ Public Class RaisTests
             "DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global'",
             "DELETE FROM PARAMETRO_EMPRESA WHERE parEmpCodEmpresa = '901'",
             "DELETE FROM PARAMETRO_FILIAL WHERE parFilCodEmpresa = '901'",
+            "DELETE FROM PARAMETRO_GRPS WHERE parGrpCodEmpresa = '901'",
             "DELETE FROM RGL_GRUPO_HORARIO WHERE CodGrupo = 'R9'",
             "DELETE FROM TIPOFOLHA WHERE tflCodFolha = 'R91'",
             "DELETE FROM FICHAFINANC_DETALHE WHERE finCodPessoa IN (90101, 90102)",
@@ -208,6 +209,34 @@ Public Class RaisTests
         Assert.Contains("|ANA LUCIA|05031990|00|0000|", Campos(r(2), Trab))
         Assert.Contains("|411005|10|31|2802|", Campos(r(5), Trab))
         Assert.Contains("|1|40|0502|2802|00|0000|0000|00|0000|0000|024|", Campos(r(3), Trab))
+    End Sub
+
+    ' Bruno's January and February under GPS 2, a CEI of its own whose parameters give the five-wage counts
+    ' (7 and 9) and PAT "S": its establishment record carries those counts.
+    <Fact>
+    Public Sub EstabelecimentoDoCEIComAsContagensDeCincoSalariosDoGrupo()
+        Sessao.Executa("INSERT INTO GPRS VALUES ('901', 2, 'OBRA', '2', 'OBRA', '1', '', '', '1', '123456789012', '155', 'RUA DA OBRA', '10', '', 'CENTRO', '01310100', '3550308', 'SAO PAULO', 'SP', '11-32145678')",
+                       "UPDATE FICHAFINANC_HEADER SET fihCodGRPS = 2 WHERE fihCodPessoa = 90102 AND fihDataCompet < 201803",
+                       "INSERT INTO PARAMETRO_GRPS VALUES ('901', 2, 29, 'S'), ('901', 2, 50, '7'), ('901', 2, 51, '9')")
+        Using d As New Dialogos With {.Arquivo = Arquivo}
+            Dim f = Abre(d, "2018", "52998224725")
+            f.opAgrupColab(1).Value = True
+            f.cmdGeraRAIS.PerformClick()
+            Assert.Empty(d.Vistas)
+        End Using
+        Dim r = File.ReadAllLines(Arquivo)
+        Assert.Equal(7, r.Length)
+        Assert.Contains("|2018|3|2|1|000007|000009|", Campos(r(4), "6 14 2 1 52 40 6 21 19 8 7 30 2 2 9 45 7 4 4 2 1 1 2 12 4 1 1 1 6 6 3 3 3 3 3 3 1 8 14 9 14 9 14 9 14 9 1 1 14 1 2 85 44 1"))
+    End Sub
+
+    ' The branch has no phone: the run stops at its establishment record with the phone message.
+    <Fact>
+    Public Sub FilialSemTelefoneParaComAMensagemDoTelefone()
+        Sessao.Executa("UPDATE FILIAL SET filTelefone = NULL WHERE filCodEmpresa = '901'")
+        Using d As New Dialogos With {.Arquivo = Arquivo}
+            Abre(d, "2018", "52998224725").cmdGeraRAIS.PerformClick()
+            Assert.Equal({"RAIS Filial: 1: O telefone deve estar no formato DDD-número."}, d.Vistas)
+        End Using
     End Sub
 
     <Theory>
