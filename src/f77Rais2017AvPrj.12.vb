@@ -278,7 +278,7 @@ Trata_Erro:
 
         VBLibrary.VB6Methods.DoEvents6()
         MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbDefault
-        f77Rais2015AvPrj = Nothing
+        My.Forms.f77Rais2017AvPrj = Nothing
         ' Matches the increment made at the end of Form_Load.
         If bProcAtivoContado Then
             I_ProcGeracaoAtivo = I_ProcGeracaoAtivo - 1
