@@ -598,10 +598,10 @@ Partial Class f77Rais2015
                 Reg1.Rais01Atividade.Value = "2"
             End If
         Else
-            ' For groups a non-blank grpIndEncer also decides this activity flag. Column 33 is
+            ' For groups a non-blank gprAtividade decides this activity flag. Column 33 is
             ' used only when it is blank.
-            If Trim(grpIndEncer) <> "" Then
-                If UCase(Trim(grpIndEncer)) = "S" Then
+            If Trim(gprAtividade) <> "" Then
+                If UCase(Trim(gprAtividade)) = "S" Then
                     Reg1.Rais01Atividade.Value = "1"
                 Else
                     Reg1.Rais01Atividade.Value = "2"
