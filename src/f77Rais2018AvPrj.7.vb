@@ -594,13 +594,13 @@ Partial Class f77Rais2018AvPrj
                 End If
             End If
         End If
-        ' Branch rows read column 33. For groups, the same grpIndEncer that sets the closing flag
-        ' also sets this field when it is non-blank.
+        ' Branch rows read column 33. For groups, the group's activity setting (gprAtividade, group
+        ' parameter 68) sets this field when it is non-blank.
         If dsetrai.Fields("raiCodGRPS").Value = 0 Then
             If UCase(vtPrFil(i, 33)) = "S" Then Reg1.Rais01Atividade.Value = "1" Else Reg1.Rais01Atividade.Value = "2"
         Else
-            If Trim(grpIndEncer) <> "" Then
-                If UCase(Trim(grpIndEncer)) = "S" Then
+            If Trim(gprAtividade) <> "" Then
+                If UCase(Trim(gprAtividade)) = "S" Then
                     Reg1.Rais01Atividade.Value = "1"
                 Else
                     Reg1.Rais01Atividade.Value = "2"
