@@ -574,8 +574,8 @@ Partial Friend Class f77Rais2015AvPrj
                 Reg1.Rais01Atividade.Value = "2"
             End If
         Else
-            If Trim(grpIndEncer) <> "" Then
-                If UCase(Trim(grpIndEncer)) = "S" Then
+            If Trim(gprAtividade) <> "" Then
+                If UCase(Trim(gprAtividade)) = "S" Then
                     Reg1.Rais01Atividade.Value = "1"
                 Else
                     Reg1.Rais01Atividade.Value = "2"
