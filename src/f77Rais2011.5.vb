@@ -498,7 +498,7 @@ Verifica:
 						For xFil = 1 To VB6ArrayMethods.UBound6(tbEmp, 1)
 							If dset.Fields("MteCodEmpresa").Value = tbEmp(xFil) And dset.Fields("mteNroFilial").Value = tbFil(xFil) Then Exit For
 						Next xFil
-						If xFil > NroFil Then
+						If xFil > VB6ArrayMethods.UBound6(tbEmp, 1) Then
 							VB6Methods.MsgBox6("Filial Inexistente! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value & " (Matr." & dset.Fields("mteNroMatrExterno").Value & ")", MsgBoxStyle.Critical, "RAIS")
 							GoTo GeraRAIS2011_SaiErro
 						End If
