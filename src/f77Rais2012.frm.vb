@@ -485,7 +485,7 @@ LabUmaEmp: ' Início da execução de 1 empresa
 11745:           Exit For
 11750:         End If
 11755:       Next iInd
-11760:       If iInd > NroFil Then
+11760:       If iInd > VBLibrary.VB6ArrayMethods.UBound6(tbEmp) Then
 11765:         VBLibrary.VB6Methods.MsgBox6("Filial Inexistente! " & dset.Fields.Item("MteCodEmpresa").Value & "-" & dset.Fields.Item("mteNroFilial").Value & " (Matr." & dset.Fields.Item("mteNroMatrExterno").Value & ")", vbCritical, "RAIS")
 11770:         GoTo LabSaida
 11775:       End If
