@@ -445,7 +445,7 @@ L30_2012:
 11790:                      Exit For
 11795:                  End If
 11800:              Next
-11805:              If vl_Indice > NroFil Then
+11805:              If vl_Indice > UBound6(tbEmp, 1) Then
 11810:                  MsgBox6("Filial Inexistente! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value & " (Matr." & dset.Fields("mteNroMatrExterno").Value & ")", MsgBoxStyle.Critical, "RAIS")
 11815:                  GoTo L65
 11820:              End If
