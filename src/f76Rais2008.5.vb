@@ -496,7 +496,7 @@ Fase1_Loop:
                     For Retorno = 1 To VB6ArrayMethods.UBound6(tbEmp, 1)
                         If (dset.Fields("MteCodEmpresa").Value = tbEmp(Retorno)) And (dset.Fields("mteNroFilial").Value = tbFil(Retorno)) Then Exit For
                     Next Retorno
-                    If Retorno > NroFil Then
+                    If Retorno > VB6ArrayMethods.UBound6(tbEmp, 1) Then
                         VB6Methods.MsgBox6("Filial Inexistente! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value & " (Matr." & dset.Fields("mteNroMatrExterno").Value & ")", MsgBoxStyle.Critical, "RAIS")
                         GoTo Fecha_Arquivo
                     End If
