@@ -468,7 +468,7 @@ L3:
 							Exit For
 						End If
 					Next P1
-					If P1 > NroFil Then
+					If P1 > VB6ArrayMethods.UBound6(tbEmp, 1) Then
 						VB6Methods.MsgBox6("Filial Inexistente! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value & " (Matr." & dset.Fields("mteNroMatrExterno").Value & ")", MsgBoxStyle.Critical, "RAIS")
 						GoTo L14
 					End If
