@@ -59,39 +59,39 @@ Partial Friend Class f77Rais2018AvPrj
         Do While Not rsParGrp.EOF
             Select Case rsParGrp.Fields("parGrpNroSequencial").Value
                 Case 20
-                    grpNatJurid = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpNatJurid = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 21
-                    grpAtivEcon = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpAtivEcon = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 22
-                    grpNroProp = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpNroProp = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 23
-                    grpMesDtBase = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpMesDtBase = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 24
                     ' This flag is upper-cased, as is the one at sequence 29, so later tests do
                     ' not depend on the case stored.
-                    grpPag13Sal = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value)))
+                    grpPag13Sal = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value)))
                 Case 29
-                    grpPartPAT = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value)))
+                    grpPartPAT = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value)))
                 Case 50
-                    grpVinc5SM = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpVinc5SM = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 51
-                    grpVincAc5SM = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpVincAc5SM = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 52
-                    grpPorcServProp = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpPorcServProp = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 53
-                    grpPorcAdmCozinha = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpPorcAdmCozinha = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 54
-                    grpPorcRefConv = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpPorcRefConv = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 55
-                    grpPorcRefTransp = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpPorcRefTransp = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 56
-                    grpPorcCestaAlim = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpPorcCestaAlim = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 57
-                    grpPorcAlimConv = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpPorcAlimConv = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 58
-                    grpIndEncer = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpIndEncer = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 59
-                    grpDtEncerr = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    grpDtEncerr = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                     ' A stored closing date that IsDate6 rejects is blanked, so callers only ever
                     ' see "" or a value IsDate6 accepts.
                     If Not grpDtEncerr = "" Then
@@ -102,23 +102,23 @@ Partial Friend Class f77Rais2018AvPrj
                 Case 60
                     ' CNPJ values are cut to their first 14 characters after trimming. Sequences
                     ' 62, 64 and 66 do the same.
-                    grpCNPJSindPatrContrAssoc = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
+                    grpCNPJSindPatrContrAssoc = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
                 Case 61
-                    gprValorSindPatrContrAssoc = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    gprValorSindPatrContrAssoc = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 62
-                    gprCNPJSindPatrContrSind = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
+                    gprCNPJSindPatrContrSind = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
                 Case 63
-                    gprValorSindPatrContrSind = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    gprValorSindPatrContrSind = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 64
-                    gprCNPJSindPatrContrAssist = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
+                    gprCNPJSindPatrContrAssist = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
                 Case 65
-                    gprValorSindPatrContrAssist = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    gprValorSindPatrContrAssist = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 66
-                    gprCNPJSindPatrContrConfed = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
+                    gprCNPJSindPatrContrConfed = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Strings.Left(Trim(rsParGrp.Fields("parGrpConteudoParametro").Value), 14))
                 Case 67
-                    gprValorSindPatrContrConfed = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    gprValorSindPatrContrConfed = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
                 Case 68
-                    gprAtividade = IIf(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
+                    gprAtividade = If(IsDBNull(rsParGrp.Fields("parGrpConteudoParametro").Value), "", Trim(rsParGrp.Fields("parGrpConteudoParametro").Value))
             End Select
 
             rsParGrp.MoveNext()
