@@ -229,6 +229,23 @@ Public Class RaisTests
         Assert.Contains("|2018|3|2|1|000007|000009|", Campos(r(4), "6 14 2 1 52 40 6 21 19 8 7 30 2 2 9 45 7 4 4 2 1 1 2 12 4 1 1 1 6 6 3 3 3 3 3 3 1 8 14 9 14 9 14 9 14 9 1 1 14 1 2 85 44 1"))
     End Sub
 
+    ' The CEI group is not closed (58 N) but active (68 S), and its parameter 60 is stored empty (NULL): the
+    ' parameters load, and the group's establishment record is active and not closed.
+    <Fact>
+    Public Sub GrupoAtivoNaoEncerradoComParametroNulo()
+        Sessao.Executa("INSERT INTO GPRS VALUES ('901', 2, 'OBRA', '2', 'OBRA', '1', '', '', '1', '123456789012', '155', 'RUA DA OBRA', '10', '', 'CENTRO', '01310100', '3550308', 'SAO PAULO', 'SP', '11-32145678')",
+                       "UPDATE FICHAFINANC_HEADER SET fihCodGRPS = 2 WHERE fihCodPessoa = 90102 AND fihDataCompet < 201803",
+                       "INSERT INTO PARAMETRO_GRPS VALUES ('901', 2, 58, 'N'), ('901', 2, 60, NULL), ('901', 2, 68, 'S')")
+        Using d As New Dialogos With {.Arquivo = Arquivo}
+            Dim f = Abre(d, "2018", "52998224725")
+            f.opAgrupColab(1).Value = True
+            f.cmdGeraRAIS.PerformClick()
+            Assert.Empty(d.Vistas)
+        End Using
+        Dim c = Campos(File.ReadAllLines(Arquivo)(4), "6 14 2 1 52 40 6 21 19 8 7 30 2 2 9 45 7 4 4 2 1 1 2 12 4 1 1 1 6 6 3 3 3 3 3 3 1 8 14 9 14 9 14 9 14 9 1 1 14 1 2 85 44 1").Split("|"c)
+        Assert.Equal({"2", "1"}, {c(36), c(46)})
+    End Sub
+
     ' The branch has no phone: the run stops at its establishment record with the phone message.
     <Fact>
     Public Sub FilialSemTelefoneParaComAMensagemDoTelefone()
