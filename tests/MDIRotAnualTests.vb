@@ -243,35 +243,17 @@ Public Class MDIRotAnualTests
         End Try
     End Sub
 
+    ' The note is saved; saved again after an edit, it stays as typed, with no blank line added at each save.
     <Fact>
     Public Sub SobreSalvaOTextoDeSuporte()
-        Dim arq = HSIS.DiretorioTemp & "Suporte.txt"
+        Dim arq = HSIS.DiretorioTemp & "Suporte.txt", primeira = ""
         File.Delete(arq)
         Using d As New Dialogos With {.OutraJanela = Function(f)
                                                           Dim i = TryCast(f, f77InfoSessao)
                                                           If i Is Nothing Then Return False
                                                           i.txDados.Text = "Ramal 123"
                                                           CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SALVA").PerformClick()
-                                                          CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SAI").PerformClick()
-                                                          Return True
-                                                      End Function}
-            FMDI.mnuAjuOpc_002.PerformClick()
-            Assert.Empty(d.Vistas)
-        End Using
-        Assert.Equal("Ramal 123", File.ReadAllText(arq).Trim())
-        File.Delete(arq)
-    End Sub
-
-    ' The note saved, reloaded and saved again after an edit stays as typed, with no blank line added at each save.
-    <Fact>
-    Public Sub SobreSalvaDeNovoSemAcrescentarLinhaEmBranco()
-        Dim arq = HSIS.DiretorioTemp & "Suporte.txt"
-        File.Delete(arq)
-        Using d As New Dialogos With {.OutraJanela = Function(f)
-                                                          Dim i = TryCast(f, f77InfoSessao)
-                                                          If i Is Nothing Then Return False
-                                                          i.txDados.Text = "Ramal 123"
-                                                          CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SALVA").PerformClick()
+                                                          primeira = File.ReadAllText(arq)
                                                           i.txDados.Text = i.txDados.Text.Replace("123", "456")
                                                           CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SALVA").PerformClick()
                                                           CType(i.CRTBAR1.Controls(0), ToolStrip).Items("SAI").PerformClick()
@@ -280,6 +262,7 @@ Public Class MDIRotAnualTests
             FMDI.mnuAjuOpc_002.PerformClick()
             Assert.Empty(d.Vistas)
         End Using
+        Assert.Equal("Ramal 123", primeira.Trim())
         Assert.Equal({"Ramal 456"}, File.ReadAllLines(arq))
         File.Delete(arq)
     End Sub

@@ -212,12 +212,13 @@ Public Class RaisTests
     End Sub
 
     ' Bruno's January and February under GPS 2, a CEI of its own whose parameters give the five-wage counts
-    ' (7 and 9) and PAT "S": its establishment record carries those counts.
+    ' (7 and 9), PAT "S", not closed but active, and one stored empty (NULL): the parameters load and its
+    ' establishment record carries those counts and flags.
     <Fact>
-    Public Sub EstabelecimentoDoCEIComAsContagensDeCincoSalariosDoGrupo()
+    Public Sub EstabelecimentoDoCEIComOsParametrosDoGrupo()
         Sessao.Executa("INSERT INTO GPRS VALUES ('901', 2, 'OBRA', '2', 'OBRA', '1', '', '', '1', '123456789012', '155', 'RUA DA OBRA', '10', '', 'CENTRO', '01310100', '3550308', 'SAO PAULO', 'SP', '11-32145678')",
                        "UPDATE FICHAFINANC_HEADER SET fihCodGRPS = 2 WHERE fihCodPessoa = 90102 AND fihDataCompet < 201803",
-                       "INSERT INTO PARAMETRO_GRPS VALUES ('901', 2, 29, 'S'), ('901', 2, 50, '7'), ('901', 2, 51, '9')")
+                       "INSERT INTO PARAMETRO_GRPS VALUES ('901', 2, 29, 'S'), ('901', 2, 50, '7'), ('901', 2, 51, '9'), ('901', 2, 58, 'N'), ('901', 2, 60, NULL), ('901', 2, 68, 'S')")
         Using d As New Dialogos With {.Arquivo = Arquivo}
             Dim f = Abre(d, "2018", "52998224725")
             f.opAgrupColab(1).Value = True
@@ -226,24 +227,10 @@ Public Class RaisTests
         End Using
         Dim r = File.ReadAllLines(Arquivo)
         Assert.Equal(7, r.Length)
-        Assert.Contains("|2018|3|2|1|000007|000009|", Campos(r(4), "6 14 2 1 52 40 6 21 19 8 7 30 2 2 9 45 7 4 4 2 1 1 2 12 4 1 1 1 6 6 3 3 3 3 3 3 1 8 14 9 14 9 14 9 14 9 1 1 14 1 2 85 44 1"))
-    End Sub
-
-    ' The CEI group is not closed (58 N) but active (68 S), and its parameter 60 is stored empty (NULL): the
-    ' parameters load, and the group's establishment record is active and not closed.
-    <Fact>
-    Public Sub GrupoAtivoNaoEncerradoComParametroNulo()
-        Sessao.Executa("INSERT INTO GPRS VALUES ('901', 2, 'OBRA', '2', 'OBRA', '1', '', '', '1', '123456789012', '155', 'RUA DA OBRA', '10', '', 'CENTRO', '01310100', '3550308', 'SAO PAULO', 'SP', '11-32145678')",
-                       "UPDATE FICHAFINANC_HEADER SET fihCodGRPS = 2 WHERE fihCodPessoa = 90102 AND fihDataCompet < 201803",
-                       "INSERT INTO PARAMETRO_GRPS VALUES ('901', 2, 58, 'N'), ('901', 2, 60, NULL), ('901', 2, 68, 'S')")
-        Using d As New Dialogos With {.Arquivo = Arquivo}
-            Dim f = Abre(d, "2018", "52998224725")
-            f.opAgrupColab(1).Value = True
-            f.cmdGeraRAIS.PerformClick()
-            Assert.Empty(d.Vistas)
-        End Using
-        Dim c = Campos(File.ReadAllLines(Arquivo)(4), "6 14 2 1 52 40 6 21 19 8 7 30 2 2 9 45 7 4 4 2 1 1 2 12 4 1 1 1 6 6 3 3 3 3 3 3 1 8 14 9 14 9 14 9 14 9 1 1 14 1 2 85 44 1").Split("|"c)
-        Assert.Equal({"2", "1"}, {c(36), c(46)})
+        Dim c = Campos(r(4), "6 14 2 1 52 40 6 21 19 8 7 30 2 2 9 45 7 4 4 2 1 1 2 12 4 1 1 1 6 6 3 3 3 3 3 3 1 8 14 9 14 9 14 9 14 9 1 1 14 1 2 85 44 1")
+        Assert.Contains("|2018|3|2|1|000007|000009|", c)
+        ' not closed (58 N) but active (68 S)
+        Assert.Equal({"2", "1"}, {c.Split("|"c)(36), c.Split("|"c)(46)})
     End Sub
 
     ' The branch has no phone: the run stops at its establishment record with the phone message.
