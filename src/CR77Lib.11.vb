@@ -93,6 +93,16 @@ TrataErro:
         Next
     End Sub
 
+    ''' <summary>
+    ''' Closes pRs when it is set and open; a recordset that is Nothing or already closed is left
+    ''' alone.
+    ''' </summary>
+    Public Sub CR_sFechaRecordset(ByVal pRs As ADODB.Recordset)
+        If Not pRs Is Nothing Then
+            If pRs.State <> ADODB.ObjectStateEnum.adStateClosed Then pRs.Close()
+        End If
+    End Sub
+
 End Module
 
 Friend Class CR77LibEntrada

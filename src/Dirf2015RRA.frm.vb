@@ -96,7 +96,7 @@ Partial Friend Class f76Dirf2015RRA
         ' Branches are scanned in company and branch order, so the first failure reported is the
         ' lowest one in that order.
         Sql = Sql & " ORDER BY filCodEmpresa, filNroFilial ASC"
-        Call pFechaRecordSet(vRecordSet)
+        Call CR_sFechaRecordset(vRecordSet)
         vRecordSet = CR77LibLogin.ZENTATRA.BDConexao.Execute(Sql)
 
         'Pesquisa do regime de recolhimento de contribuição PREVIDENCIÁRIA PATRONAL
@@ -110,7 +110,7 @@ Partial Friend Class f76Dirf2015RRA
             ' Sequence 14 holds the collection regime and 15 the special situation, as the Select
             ' Case below maps them.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
-            Call pFechaRecordSet(vrRecordSet2)
+            Call CR_sFechaRecordset(vrRecordSet2)
             vrRecordSet2 = CR77LibLogin.ZENTATRA.BDConexao.Execute(Sql)
             'Somente erro se não existirem os dois parâmetros de uma filial.
             If vrRecordSet2.EOF Then
@@ -193,7 +193,7 @@ SaidaFuncao:
 
         ' Both the normal path and the error path arrive here, so the recordsets are released
         ' either way.
-        Call pFechaRecordSet(vRecordSet) : Call pFechaRecordSet(vrRecordSet2)
+        Call CR_sFechaRecordset(vRecordSet) : Call CR_sFechaRecordset(vrRecordSet2)
         vRecordSet = Nothing : vrRecordSet2 = Nothing
 
         Exit Function
@@ -215,12 +215,6 @@ TrataErro:
 
         Resume SaidaFuncao
     End Function
-
-    Private Sub pFechaRecordSet(ByVal Rs As ADODB.Recordset)
-        If Not Rs Is Nothing Then
-            If Rs.State = ADODB.ObjectStateEnum.adStateOpen Then Rs.Close()
-        End If
-    End Sub
 
 
     Private Sub opSitDecl_Click(ByRef Index As Short)

@@ -134,7 +134,7 @@ Partial Friend Class f77Rais2011
 
 						Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
 
-						FecharRecordset(tRecDtAdmExt)
+						CR_sFechaRecordset(tRecDtAdmExt)
 						tRecDtAdmExt = CR77LibLogin.HSIS.BDConexao.Execute(Sql, , 0)
 
 						If tRecDtAdmExt.EOF = False Then
@@ -212,13 +212,13 @@ Partial Friend Class f77Rais2011
 		fGetDtEntr = 0
 Saida: 
 		'UPGRADE_NOTE: Object dRecDtAdmEnt may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
-		FecharRecordset(dRecDtAdmEnt)
+		CR_sFechaRecordset(dRecDtAdmEnt)
 		dRecDtAdmEnt = Nothing
 		'UPGRADE_NOTE: Object tRecDtAdmExt may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
-		FecharRecordset(tRecDtAdmExt)
+		CR_sFechaRecordset(tRecDtAdmExt)
 		tRecDtAdmExt = Nothing
 		'UPGRADE_NOTE: Object uRecDtAdmDEn may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
-		FecharRecordset(uRecDtAdmDEn)
+		CR_sFechaRecordset(uRecDtAdmDEn)
 		uRecDtAdmDEn = Nothing
 
 		Exit Function
@@ -237,10 +237,4 @@ Rotudentro:
 		Resume Saida
 		Resume
 	End Function
-
-	Private Sub FecharRecordset(ByRef rs As ADODB.Recordset)
-		If Not rs Is Nothing Then
-			If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
-		End If
-	End Sub
 End Class

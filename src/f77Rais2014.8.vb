@@ -126,7 +126,7 @@ Partial Friend Class f77Rais2014
                         Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
                         Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
                         Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
-                        pFechaRs(dsetEntrS)
+                        CR_sFechaRecordset(dsetEntrS)
                         dsetEntrS = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
                         ' An exit from the reported branch comes before this entry, so the
                         ' earliest entry at that branch between dtInicio and the latest such exit
@@ -233,9 +233,9 @@ Partial Friend Class f77Rais2014
 L0:
         ' Reached on success and, through Resume L0, after an error the handler does not resolve,
         ' so the recordsets are released on both paths.
-        pFechaRs(dsetEntr)
-        pFechaRs(dsetEntrS)
-        pFechaRs(dsetPrim)
+        CR_sFechaRecordset(dsetEntr)
+        CR_sFechaRecordset(dsetEntrS)
+        CR_sFechaRecordset(dsetPrim)
         dsetEntr = Nothing
         dsetEntrS = Nothing
         dsetPrim = Nothing
@@ -249,10 +249,4 @@ L1:
         End Select
         fGetDtEntr = -1 : Resume L0
     End Function
-
-    Private Sub pFechaRs(ByVal rs As ADODB.Recordset)
-        If Not rs Is Nothing Then
-            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
-        End If
-    End Sub
 End Class

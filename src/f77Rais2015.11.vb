@@ -152,7 +152,7 @@ Partial Friend Class f77Rais2015
                             Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
                             Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
 
-                            pCloseRs(rsTrans)
+                            CR_sFechaRecordset(rsTrans)
                             rsTrans = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
                             ' An exit from this branch exists on or before this entry. Use the
@@ -281,9 +281,12 @@ Partial Friend Class f77Rais2015
         fGetDtEntr = 0
 
 Saida:
-        pCloseRs(rsAdm)
-        pCloseRs(rsTrans)
-        pCloseRs(rsTrans2)
+        CR_sFechaRecordset(rsAdm)
+        CR_sFechaRecordset(rsTrans)
+        CR_sFechaRecordset(rsTrans2)
+        rsAdm = Nothing
+        rsTrans = Nothing
+        rsTrans2 = Nothing
 
         Exit Function
 
@@ -302,12 +305,5 @@ TrataErro:
         Resume Saida
 
     End Function
-
-    Private Sub pCloseRs(ByRef rs As ADODB.Recordset)
-        If Not rs Is Nothing Then
-            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
-        End If
-        rs = Nothing
-    End Sub
 
 End Class
