@@ -13,7 +13,7 @@ Partial Friend Class f77Rais2011
         On Error GoTo L4
 
         Dim sMes, wIndSub, wFlag, iCodSubGru As Short
-        Dim cuzao, cuzinho As Double
+        Dim vlr, ref As Double
         Dim iMesAc As Short
         Dim iResp As Short
         Dim vDtAviso As Object
@@ -113,8 +113,8 @@ Partial Friend Class f77Rais2011
             GoTo L3
         End If
 
-        Dim sconta As Short
-        Dim cod14, multi, classi As Short
+        Dim iNroMesesTrab As Short
+        Dim mDemi, dDemi, aDemi As Short
         Dim stipovinc As Short
         Dim idec As Short
 
@@ -146,14 +146,14 @@ Partial Friend Class f77Rais2011
             iMesAc = Month(rstfin.Fields("fihDtInicVigencia").Value)
             Do While Not rst2.EOF
                 If IsDBNull(rst2.Fields("VLR").Value) Then
-                    cuzao = 0
+                    vlr = 0
                 Else
-                    cuzao = CR77Lib.oLib.CR_fFormataValor(rst2.Fields("VLR").Value)
+                    vlr = CR77Lib.oLib.CR_fFormataValor(rst2.Fields("VLR").Value)
                 End If
                 If IsDBNull(rst2.Fields("REF").Value) Then
-                    cuzinho = 0
+                    ref = 0
                 Else
-                    cuzinho = CR77Lib.oLib.CR_fFormataValor(rst2.Fields("REF").Value)
+                    ref = CR77Lib.oLib.CR_fFormataValor(rst2.Fields("REF").Value)
                 End If
                 sMes = Month(rstfin.Fields("fihDtInicVigencia").Value)
 
@@ -164,15 +164,15 @@ Partial Friend Class f77Rais2011
                 If CR77LibLogin.HSIS.CustomID = "CST0027" And iCodSubGru = 16 Then
                     vDtAviso = "" & dsetrat.Fields("pffDtRescisao").Value
                     If VBLibrary.VB6Methods.IsDate6(vDtAviso) = True Then
-                        multi = Day(CDate(dsetrat.Fields("pffDtRescisao").Value))
-                        cod14 = Month(CDate(dsetrat.Fields("pffDtRescisao").Value))
-                        classi = Year(CDate(dsetrat.Fields("pffDtRescisao").Value))
+                        dDemi = Day(CDate(dsetrat.Fields("pffDtRescisao").Value))
+                        mDemi = Month(CDate(dsetrat.Fields("pffDtRescisao").Value))
+                        aDemi = Year(CDate(dsetrat.Fields("pffDtRescisao").Value))
                         ' This replaces the day read above with the last day of the month.
-                        multi = CR77Lib.oLib.CR_fUltimoDiaMes(cod14, classi)
-                        vDtAviso = VBLibrary.VB6Methods.Format6(CStr(multi) & "/" & VBLibrary.VB6Methods.Format6(cod14, "0#", 0, 0) & "/" & CStr(classi), "dd/mm/yyyy", 0, 0)
+                        dDemi = CR77Lib.oLib.CR_fUltimoDiaMes(mDemi, aDemi)
+                        vDtAviso = VBLibrary.VB6Methods.Format6(CStr(dDemi) & "/" & VBLibrary.VB6Methods.Format6(mDemi, "0#", 0, 0) & "/" & CStr(aDemi), "dd/mm/yyyy", 0, 0)
                         If VBLibrary.VB6VariantMethods.DateDiff6("d", vDtAviso, rstfin.Fields("fihDtInicVigencia").Value, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) > 0 Then
-                            cuzao = 0
-                            cuzinho = 0
+                            vlr = 0
+                            ref = 0
                         End If
                     End If
                 End If
@@ -181,9 +181,9 @@ Partial Friend Class f77Rais2011
                 ' instead of the money value.
                 If iCodSubGru < 17 Then
                     If iCodSubGru <> 16 And iCodSubGru <> 19 Then
-                        vtRais(sMes, iCodSubGru) = cuzao
+                        vtRais(sMes, iCodSubGru) = vlr
                     Else
-                        vtRais(sMes, iCodSubGru) = cuzinho
+                        vtRais(sMes, iCodSubGru) = ref
                     End If
                 End If
                 rst2.MoveNext()
@@ -295,18 +295,18 @@ Partial Friend Class f77Rais2011
         ' give 6, so 1200 of commissions averages 200.
         If Not IsDBNull(dsetrat.Fields("pffRAISNroMeses").Value) Then
             If dsetrat.Fields("pffRAISNroMeses").Value <> 0 Then
-                sconta = CShort(dsetrat.Fields("pffRAISNroMeses").Value)
+                iNroMesesTrab = CShort(dsetrat.Fields("pffRAISNroMeses").Value)
             Else
-                sconta = ultMes - primMes + 1
+                iNroMesesTrab = ultMes - primMes + 1
             End If
         Else
-            sconta = ultMes - primMes + 1
+            iNroMesesTrab = ultMes - primMes + 1
         End If
         ' Guards against division by zero.
-        If sconta = 0 Then
-            sconta = 1
+        If iNroMesesTrab = 0 Then
+            iNroMesesTrab = 1
         End If
-        totComis = totComis / sconta
+        totComis = totComis / iNroMesesTrab
         totComis = CR77Lib.oLib.CR_fTrunca(totComis, 2)
 
         fGetRemun = 0
