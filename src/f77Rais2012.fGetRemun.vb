@@ -12,7 +12,7 @@ Partial Class f77Rais2012
     ''' </summary>
     Private Function fGetRemun() As Short
         On Error GoTo L4
-        Dim vlrEarnFinref As Double
+        Dim vlrRef As Double
         Dim sGrpCodGrps As Short
         Dim vlrRais As Double 'Valor da rubrica no mes
         Dim x As Short 'Rotina de preenchimento do array por rubrica
@@ -22,7 +22,7 @@ Partial Class f77Rais2012
         Dim sVinc, sVincEmp As Short 'Controle de vínculos por pessoa
         Dim sVincDif As Boolean
         Dim siCount As Short
-        Dim vIncio As Object = Nothing
+        Dim vDtAviso As Object = Nothing
         Dim iDia, iMes, iAno As Short
         Dim dsetFic, dsetRais As Recordset
 
@@ -156,9 +156,9 @@ Partial Class f77Rais2012
                     vlrRais = oLib.CR_fFormataValor(dsetRais.Fields("VLR").Value)
                 End If
                 If IsDBNull(dsetRais.Fields("REF").Value) Then
-                    vlrEarnFinref = 0
+                    vlrRef = 0
                 Else
-                    vlrEarnFinref = oLib.CR_fFormataValor(dsetRais.Fields("REF").Value)
+                    vlrRef = oLib.CR_fFormataValor(dsetRais.Fields("REF").Value)
                 End If
                 mIndice = Month(dsetFic.Fields("fihDtInicVigencia").Value)
                 wCodSubGrupo = dsetRais.Fields("grrCodSubGrupo").Value
@@ -167,20 +167,20 @@ Partial Class f77Rais2012
                 ' termination month. Example: termination on 10/03 becomes 31/03, so a sheet
                 ' starting 01/04 gives a day difference of 1 and its values are zeroed.
                 If HSIS.CustomID = "CST0027" And wCodSubGrupo = 16 Then ' Rescisão de contrato de trabalho
-                    vIncio = "" & dsetrat.Fields("pffDtRescisao").Value
+                    vDtAviso = "" & dsetrat.Fields("pffDtRescisao").Value
 
-                    If VB6Methods.IsDate6(vIncio) Then
+                    If VB6Methods.IsDate6(vDtAviso) Then
                         iDia = Day(dsetrat.Fields("pffDtRescisao").Value)
                         iMes = Month(dsetrat.Fields("pffDtRescisao").Value)
                         iAno = Year(dsetrat.Fields("pffDtRescisao").Value)
 
                         iDia = oLib.CR_fUltimoDiaMes(iMes, iAno)
-                        vIncio = VB6Methods.Format6(iDia & "/" & VB6Methods.Format6(iMes, "0#") & "/" & iAno, "dd/mm/yyyy")
+                        vDtAviso = VB6Methods.Format6(iDia & "/" & VB6Methods.Format6(iMes, "0#") & "/" & iAno, "dd/mm/yyyy")
 
                         'Se a data de rescisão for menor que a data da Vigência, zera o valor
-                        If VB6VariantMethods.DateDiff6("d", vIncio, dsetFic.Fields("fihDtInicVigencia").Value) > 0 Then
+                        If VB6VariantMethods.DateDiff6("d", vDtAviso, dsetFic.Fields("fihDtInicVigencia").Value) > 0 Then
                             vlrRais = 0
-                            vlrEarnFinref = 0
+                            vlrRef = 0
                         End If
                     End If
                 End If
@@ -193,7 +193,7 @@ Partial Class f77Rais2012
                         vtRais(mIndice, wCodSubGrupo) = vlrRais
                     Else
                         'REF (tratamento da Rescis/Homolog)
-                        vtRais(mIndice, wCodSubGrupo) = vlrEarnFinref
+                        vtRais(mIndice, wCodSubGrupo) = vlrRef
                     End If
                 End If
                 dsetRais.MoveNext()
