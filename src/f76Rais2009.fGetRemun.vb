@@ -20,9 +20,9 @@ Partial Friend Class f76Rais2009
 		Dim i, j, cont As Short
 		Dim vlr As Double
 		Dim Ref As Double
-        Dim alterado As Boolean
+        Dim achou As Boolean
         Dim vlrData As Object = Nothing
-        Dim ultMesTrab As Short
+        Dim iNroMesesTrab As Short
 		Dim codGRPS, codGRPSAux As Short
 		Dim dDemi, mDemi, aDemi As Short
 		Dim ds, dsRubrica As ADODB.Recordset
@@ -244,11 +244,11 @@ Partial Friend Class f76Rais2009
 			vtVinc(cont) = iNroVincDif
 			'''============
 			' Pesquisa codigo do vinculo codsind dif qdo.p/outro
-			alterado = False
+			achou = False
 			' Stops at the slot already holding this link, or at the first free slot.
 			For j = 1 To VBLibrary.VB6ArrayMethods.UBound6(vtVincDifCod, 1)
 				If vtVincDifCod(j) = iNroVincDif Then
-					alterado = True
+					achou = True
 					Exit For
 				Else
 					If vtVincDifCod(j) = -1 Then
@@ -256,7 +256,7 @@ Partial Friend Class f76Rais2009
 					End If
 				End If
 			Next j
-			If Not alterado Then
+			If Not achou Then
 				vtVincDifCod(j) = iNroVincDif
 				If codGRPS = 0 Then
 					' An own link is recorded as 14 zeros. Otherwise the CEI is formatted to 12
@@ -306,20 +306,20 @@ Partial Friend Class f76Rais2009
 		'''Descobre quantidade de meses trabalhados
 		If Not IsDBNull(dsetrat.Fields("pffRAISNroMeses").Value) Then
 			If dsetrat.Fields("pffRAISNroMeses").Value <> 0 Then
-				ultMesTrab = dsetrat.Fields("pffRAISNroMeses").Value
+				iNroMesesTrab = dsetrat.Fields("pffRAISNroMeses").Value
 			Else
-				ultMesTrab = ultMes - primMes + 1
+				iNroMesesTrab = ultMes - primMes + 1
 			End If
 		Else
-			ultMesTrab = ultMes - primMes + 1
+			iNroMesesTrab = ultMes - primMes + 1
 		End If
 		' Avoids a division by zero when the month count is 0.
-		If ultMesTrab = 0 Then
-			ultMesTrab = 1
+		If iNroMesesTrab = 0 Then
+			iNroMesesTrab = 1
 		End If
         ' Monthly average. For example, with primMes 3 and ultMes 12 there are 10 months, so 5000
         ' in commissions gives 500.00, truncated to 2 decimals.
-        totComis = totComis / ultMesTrab
+        totComis = totComis / iNroMesesTrab
         totComis = oLib.CR_fTrunca(totComis, 2)
 		
 		fGetRemun = 0
