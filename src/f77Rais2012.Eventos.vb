@@ -63,8 +63,8 @@ TrataErro:
 
         Dim vSQL As String = ""
         Dim lCont As Short
-        Dim pR As ADODB.Recordset
-        Dim lQt As Short
+        Dim rsTpPess As ADODB.Recordset
+        Dim vResp As Short
         Const cCTL As String = "Carga Tipos de Pessoa - RAIS"
         On Error GoTo TrataErro
 
@@ -78,31 +78,31 @@ TrataErro:
                 vSQL = "SELECT * FROM TIPO_PESSOA WHERE tppTipoFisJur = 1 and tppPesFisCadastro = 1"
         End Select
 
-        pR = HSIS.BDConexao.Execute(vSQL, , 0)
+        rsTpPess = HSIS.BDConexao.Execute(vSQL, , 0)
         lCont = 0
 
 
-        Do While Not pR.EOF
+        Do While Not rsTpPess.EOF
 
-            pLstTpPess.AddItem(pR.Fields("tppCodTipoPessoa").Value & "-" & pR.Fields("tppDenominacao").Value, -1)
+            pLstTpPess.AddItem(rsTpPess.Fields("tppCodTipoPessoa").Value & "-" & rsTpPess.Fields("tppDenominacao").Value, -1)
 
             lCont = lCont + 1
             ReDim Preserve vtTpPess(lCont)
-            pR.MoveNext()
+            rsTpPess.MoveNext()
 
         Loop
 
 Saida:
-        If Not pR Is Nothing Then pR.Close()
-        pR = Nothing
+        If Not rsTpPess Is Nothing Then rsTpPess.Close()
+        rsTpPess = Nothing
         vSQL = ""
         Exit Sub
 
 TrataErro:
-        lQt = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, cCTL)
+        vResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, cCTL)
         ' A result of 4 retries the failing statement and 5 skips it. Any other result closes the
         ' recordset and leaves.
-        Select Case lQt
+        Select Case vResp
             Case 4
                 Resume
             Case 5
