@@ -34,7 +34,7 @@ Partial Friend Class f77Rais2014
 
     Dim w_chk_erro As Short
 
-    Dim w_point As Short
+    Dim grpCodGRPSAnt As Short
 
     Dim iAux, w_flag As Short
     Dim iCodGrps As Short
@@ -69,7 +69,7 @@ Partial Friend Class f77Rais2014
     Next
     ' -1 guarantees the first sheet counts as a break, so iNroVincDif starts at 1. Group codes are
     ' 0 or fihCodGrps.
-    w_point = -1 'iniciar como ponto que nenhum grps possa ter
+    grpCodGRPSAnt = -1 'iniciar como ponto que nenhum grps possa ter
     iNroVincDif = 0
 
     totAdt13 = 0
@@ -331,8 +331,8 @@ Partial Friend Class f77Rais2014
 
 
       'verificar se há quebra por cod grps
-      If iCodGrps <> w_point Then 'diferente então houve quebra
-        w_point = iCodGrps
+      If iCodGrps <> grpCodGRPSAnt Then 'diferente então houve quebra
+        grpCodGRPSAnt = iCodGrps
         iNroVincDif = iNroVincDif + 1 'quebra sequencia
       End If
 
