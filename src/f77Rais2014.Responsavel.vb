@@ -35,7 +35,7 @@ Partial Friend Class f77Rais2014
 	
 	Private Function fGeraReg0() As Short
 		
-		On Error GoTo Erroface
+		On Error GoTo TrataErro
 		
 		vrRegDisq = vrRegDisq + 1
 		
@@ -151,7 +151,7 @@ Partial Friend Class f77Rais2014
 		UltTipo = 0
 		
 		Exit Function
-Erroface: 
+TrataErro: 
 		' Handler result 4 retries the failing statement and 5 skips it. Any other result ends the
 		' function with -1. An invalid date typed in any of the date boxes reaches this handler
 		' through CDate.
