@@ -222,30 +222,30 @@ Erro_Funcao:
     '*
     Private Function fGetDtDeslg() As Short
         Dim rsSaida As ADODB.Recordset, rsMov As ADODB.Recordset
-        Dim pData As Object
+        Dim dtRescisao As Object
 
         'Rescisao Simulada
         On Error GoTo Erro_Funcao
         ' Concatenating with "" turns a null termination date into an empty string, so IsDate6
         ' fails and the code goes to the movement history.
-        pData = "" & dsetrat.Fields("pffDtRescisao").Value
+        dtRescisao = "" & dsetrat.Fields("pffDtRescisao").Value
         Sql = "SELECT * FROM SELECAO_RESCISAO WHERE rscCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
         rsSaida = HSIS.BDConexao.Execute(Sql)
         If Not rsSaida.EOF() Then
             ' When notice is indemnified, the exit moves to the last day of notice. For example,
             ' 10 Dec plus 30 days of notice gives 10 Dec + 29 = 8 Jan. If that falls after
             ' DtFinal, the date is discarded.
-            If rsSaida.Fields("rscAvisoIndenizado").Value = 1 And VB6Methods.IsDate6(pData) Then
-                pData = VB6VariantMethods.DateAdd6("d", rsSaida.Fields("rscNroDiasAviso").Value - 1, pData)
-                If VB6VariantMethods.DateDiff6("d", pData, DtFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
-                    pData = ""
+            If rsSaida.Fields("rscAvisoIndenizado").Value = 1 And VB6Methods.IsDate6(dtRescisao) Then
+                dtRescisao = VB6VariantMethods.DateAdd6("d", rsSaida.Fields("rscNroDiasAviso").Value - 1, dtRescisao)
+                If VB6VariantMethods.DateDiff6("d", dtRescisao, DtFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
+                    dtRescisao = ""
                 End If
             End If
         End If
-        If Not VB6Methods.IsDate6(pData) Then
+        If Not VB6Methods.IsDate6(dtRescisao) Then
             GoTo BuscaFicha
         End If
-        If VB6Methods.Format6(pData, "yyyy/mm/dd", 0, 0) > VB6Methods.Format6(DtFinal, "yyyy/mm/dd", 0, 0) Then
+        If VB6Methods.Format6(dtRescisao, "yyyy/mm/dd", 0, 0) > VB6Methods.Format6(DtFinal, "yyyy/mm/dd", 0, 0) Then
             '* A Data de Desligameno Maior que data final
             GoTo BuscaFicha
         End If
@@ -253,7 +253,7 @@ Erro_Funcao:
         If dsetrat.Fields("ratOrigem").Value = "H" Then
             GoTo BuscaFicha
         End If
-        ultMes = Month(pData)
+        ultMes = Month(dtRescisao)
         If Not IsDBNull(dsetrat.Fields("pffRAISCausaResc").Value) Then
             vrCodRAIS = fGetCodRAIS("RACAURES", CStr(dsetrat.Fields("pffRAISCausaResc").Value))
             If Trim(vrCodRAIS) = "" Then
@@ -265,9 +265,9 @@ Erro_Funcao:
             oRais.CausaDeslig = "00"
         End If
         ' The exit date is written as DDMM, with no year.
-        oRais.DtDeslig = VB6Methods.Format6(Day(pData), "00", 0, 0) & VB6Methods.Format6(Month(pData), "00", 0, 0)
+        oRais.DtDeslig = VB6Methods.Format6(Day(dtRescisao), "00", 0, 0) & VB6Methods.Format6(Month(dtRescisao), "00", 0, 0)
 
-        dtSaida = pData
+        dtSaida = dtRescisao
         fGetDtDeslg = 0
         GoTo Fim_Funcao
 BuscaFicha:
