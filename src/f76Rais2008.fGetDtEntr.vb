@@ -13,8 +13,8 @@ Partial Friend Class f76Rais2008
     ''' </summary>
     Private Function fGetDtEntr() As Short
 
-        Dim dsetdemiss As ADODB.Recordset
-        Dim dsetDadosRais As ADODB.Recordset
+        Dim dsetEntr As ADODB.Recordset
+        Dim dsetEntrS As ADODB.Recordset
         Dim PrimRegist As Boolean
         On Error GoTo Trata
         PrimRegist = False
@@ -59,24 +59,24 @@ Partial Friend Class f76Rais2008
         Sql = Sql & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
         Sql = Sql & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
         Sql = Sql & " ORDER BY hmvDataMovimentacao ASC"
-        dsetdemiss = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
+        dsetEntr = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
-        If Not dsetdemiss.EOF Then
+        If Not dsetEntr.EOF Then
 
-            While Not dsetdemiss.EOF
+            While Not dsetEntr.EOF
 
                 ' Rows come in ascending date order and nothing stops the loop here, so each
                 ' earlier entry into this branch overwrites the last. The latest one before
                 ' dtInicio wins.
-                If VB6Methods.Format6(dsetdemiss.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) < VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
-                    If dsetdemiss.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
+                If VB6Methods.Format6(dsetEntr.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) < VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
+                    If dsetEntr.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
                         'DATA ADMISSÃO DIFERENTE DE ENTRADA
-                        oRais.dtAdm = VB6Methods.Format6(Day(dsetdemiss.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(dsetdemiss.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(dsetdemiss.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
+                        oRais.dtAdm = VB6Methods.Format6(Day(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(dsetEntr.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
 
-                        dtEntrada = dsetdemiss.Fields("hmvDataMovimentacao").Value
+                        dtEntrada = dsetEntr.Fields("hmvDataMovimentacao").Value
 
-                        If Not IsDBNull(dsetdemiss.Fields("hmvCodMovimRAIS").Value) Then
-                            vrCodRAIS = fGetCodRAIS("MOVRAIS", dsetdemiss.Fields("hmvCodMovimRAIS").Value)
+                        If Not IsDBNull(dsetEntr.Fields("hmvCodMovimRAIS").Value) Then
+                            vrCodRAIS = fGetCodRAIS("MOVRAIS", dsetEntr.Fields("hmvCodMovimRAIS").Value)
 
                             If Trim(vrCodRAIS) = "" Then
                                 oRais.TpAdm = "0"
@@ -89,8 +89,8 @@ Partial Friend Class f76Rais2008
                             oRais.TpAdm = "0"
                         End If
 
-                        If VB6Methods.Format6(dsetdemiss.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
-                            primMes = CShort(Month(dsetdemiss.Fields("hmvDataMovimentacao").Value))
+                        If VB6Methods.Format6(dsetEntr.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
+                            primMes = CShort(Month(dsetEntr.Fields("hmvDataMovimentacao").Value))
                         Else
                             primMes = 1
                         End If
@@ -106,18 +106,18 @@ Partial Friend Class f76Rais2008
                         ' If this first entry is into another branch, the latest exit on or before
                         ' it is looked up. When that exit was from this branch, the employee left
                         ' it, so the values found so far are kept and the loop stops.
-                        If dsetdemiss.Fields("hmvNroFilial").Value <> dsetrat.Fields("ratNroFilial").Value Then
+                        If dsetEntr.Fields("hmvNroFilial").Value <> dsetrat.Fields("ratNroFilial").Value Then
 
                             Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
                             Sql = Sql & " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
-                            Sql = Sql & " AND hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(CStr(dsetdemiss.Fields("hmvDataMovimentacao").Value), CR77LibLogin.HSIS.BDClasse)
+                            Sql = Sql & " AND hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(CStr(dsetEntr.Fields("hmvDataMovimentacao").Value), CR77LibLogin.HSIS.BDClasse)
                             Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
                             Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
                             Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
-                            dsetDadosRais = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
+                            dsetEntrS = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
-                            If Not dsetDadosRais.EOF Then
-                                If dsetDadosRais.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
+                            If Not dsetEntrS.EOF Then
+                                If dsetEntrS.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
                                     Exit While
                                 End If
                             End If
@@ -127,15 +127,15 @@ Partial Friend Class f76Rais2008
 
                     ' The first entry into this branch on or after dtInicio wins and ends the
                     ' loop.
-                    If dsetdemiss.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
+                    If dsetEntr.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
 
                         'DATA ADMISSÃO DIFERENTE DE ENTRADA
-                        oRais.dtAdm = VB6Methods.Format6(Day(dsetdemiss.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(dsetdemiss.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(dsetdemiss.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
+                        oRais.dtAdm = VB6Methods.Format6(Day(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(dsetEntr.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
 
-                        dtEntrada = dsetdemiss.Fields("hmvDataMovimentacao").Value
+                        dtEntrada = dsetEntr.Fields("hmvDataMovimentacao").Value
 
-                        If Not IsDBNull(dsetdemiss.Fields("hmvCodMovimRAIS").Value) Then
-                            vrCodRAIS = fGetCodRAIS("MOVRAIS", dsetdemiss.Fields("hmvCodMovimRAIS").Value)
+                        If Not IsDBNull(dsetEntr.Fields("hmvCodMovimRAIS").Value) Then
+                            vrCodRAIS = fGetCodRAIS("MOVRAIS", dsetEntr.Fields("hmvCodMovimRAIS").Value)
 
                             If Trim(vrCodRAIS) = "" Then
                                 oRais.TpAdm = "0"
@@ -146,8 +146,8 @@ Partial Friend Class f76Rais2008
                             oRais.TpAdm = "0"
                         End If
 
-                        If VB6Methods.Format6(dsetdemiss.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
-                            primMes = CShort(Month(dsetdemiss.Fields("hmvDataMovimentacao").Value))
+                        If VB6Methods.Format6(dsetEntr.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
+                            primMes = CShort(Month(dsetEntr.Fields("hmvDataMovimentacao").Value))
                         Else
                             primMes = 1
                         End If
@@ -159,7 +159,7 @@ Partial Friend Class f76Rais2008
                     End If
                 End If
 
-                dsetdemiss.MoveNext()
+                dsetEntr.MoveNext()
                 ' Lets the form process events during long runs.
                 VB6Methods.DoEvents6()
             End While
@@ -169,14 +169,14 @@ Partial Friend Class f76Rais2008
         fGetDtEntr = 0
 
 Sair:
-        If dsetdemiss IsNot Nothing Then
-            If dsetdemiss.State = ADODB.ObjectStateEnum.adStateOpen Then dsetdemiss.Close()
+        If dsetEntr IsNot Nothing Then
+            If dsetEntr.State = ADODB.ObjectStateEnum.adStateOpen Then dsetEntr.Close()
         End If
-        If dsetDadosRais IsNot Nothing Then
-            If dsetDadosRais.State = ADODB.ObjectStateEnum.adStateOpen Then dsetDadosRais.Close()
+        If dsetEntrS IsNot Nothing Then
+            If dsetEntrS.State = ADODB.ObjectStateEnum.adStateOpen Then dsetEntrS.Close()
         End If
-        dsetdemiss = Nothing
-        dsetDadosRais = Nothing
+        dsetEntr = Nothing
+        dsetEntrS = Nothing
         Exit Function
 
 Trata:
