@@ -14,13 +14,13 @@ Partial Friend Class f77Rais2012
 	''' </summary>
 	Private Function fGetDtEntr() As Short
 		On Error GoTo SysErr
-		Dim ds3, dss, ds2 As ADODB.Recordset
-		Dim vb6StopCondi As Boolean
-		Dim ss As Short
+		Dim dsetEntr, dsetEntrS, ds2 As ADODB.Recordset
+		Dim PrimRegist As Boolean
+		Dim vResp As Short
 		
 		'INICIALIZA VARIAVEIS
 		
-		vb6StopCondi = False
+		PrimRegist = False
 		
 		With oRais
 			' dtAdm is ddmmyyyy text, so 5 March 2012 becomes "05032012".
@@ -58,18 +58,18 @@ Partial Friend Class f77Rais2012
 			Sql = Sql & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
 			Sql = Sql & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
 			Sql = Sql & " ORDER BY hmvDataMovimentacao ASC"
-			ds3 = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
-			If Not ds3.EOF Then
-				Do While Not ds3.EOF
+			dsetEntr = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
+			If Not dsetEntr.EOF Then
+				Do While Not dsetEntr.EOF
 					' Movements before the year only count when they enter this branch. Rows come
 					' in ascending date order, so the last pre-year entry wins and primMes stays
 					' 1.
-					If VB6Methods.Format6(ds3.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) < VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
-						If ds3.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
-							.dtAdm = VB6Methods.Format6(Day(ds3.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(ds3.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(ds3.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
-							dtEntrada = ds3.Fields("hmvDataMovimentacao").Value
-							If Not (IsDBNull(ds3.Fields("hmvCodMovimRAIS").Value)) Then
-								vrCodRAIS = fGetCodRAIS("MOVRAIS", ds3.Fields("hmvCodMovimRAIS").Value)
+					If VB6Methods.Format6(dsetEntr.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) < VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
+						If dsetEntr.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
+							.dtAdm = VB6Methods.Format6(Day(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(dsetEntr.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
+							dtEntrada = dsetEntr.Fields("hmvDataMovimentacao").Value
+							If Not (IsDBNull(dsetEntr.Fields("hmvCodMovimRAIS").Value)) Then
+								vrCodRAIS = fGetCodRAIS("MOVRAIS", dsetEntr.Fields("hmvCodMovimRAIS").Value)
 								If Trim(vrCodRAIS) = "" Then
 									.TpAdm = "00"
 								Else
@@ -78,8 +78,8 @@ Partial Friend Class f77Rais2012
 							Else
 								.TpAdm = "00"
 							End If
-							If VB6Methods.Format6(ds3.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
-								primMes = Month(ds3.Fields("hmvDataMovimentacao").Value)
+							If VB6Methods.Format6(dsetEntr.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
+								primMes = Month(dsetEntr.Fields("hmvDataMovimentacao").Value)
 							Else
 								primMes = 1
 							End If
@@ -90,19 +90,19 @@ Partial Friend Class f77Rais2012
 						' Only the first in-year movement is checked here. If it is an entry into
 						' another branch and the latest exit up to that date was from this branch,
 						' the loop stops and keeps the values set so far.
-						If Not vb6StopCondi Then
+						If Not PrimRegist Then
 
-							vb6StopCondi = True
-							If ds3.Fields("hmvNroFilial").Value <> dsetrat.Fields("ratNroFilial").Value Then
+							PrimRegist = True
+							If dsetEntr.Fields("hmvNroFilial").Value <> dsetrat.Fields("ratNroFilial").Value Then
 								Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
 								Sql = Sql & " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
-								Sql = Sql & " AND hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(ds3.Fields("hmvDataMovimentacao").Value, CR77LibLogin.HSIS.BDClasse)
+								Sql = Sql & " AND hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(dsetEntr.Fields("hmvDataMovimentacao").Value, CR77LibLogin.HSIS.BDClasse)
 								Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
 								Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
 								Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
-								dss = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
-								If Not dss.EOF Then
-									If dss.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
+								dsetEntrS = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
+								If Not dsetEntrS.EOF Then
+									If dsetEntrS.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
 										Exit Do
 									End If
 								End If
@@ -112,11 +112,11 @@ Partial Friend Class f77Rais2012
 						' had an exit on or before that entry, the earliest in-year entry into
 						' this branch up to that exit is used instead. Otherwise this entry is
 						' used.
-						If ds3.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
+						If dsetEntr.Fields("hmvNroFilial").Value = dsetrat.Fields("ratNroFilial").Value Then
 							Sql = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
 							Sql = Sql & " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
 							Sql = Sql & " AND hmvNroFilial =" & dsetrat.Fields("ratNroFilial").Value
-							Sql = Sql & " AND hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(ds3.Fields("hmvDataMovimentacao").Value, CR77LibLogin.HSIS.BDClasse)
+							Sql = Sql & " AND hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(dsetEntr.Fields("hmvDataMovimentacao").Value, CR77LibLogin.HSIS.BDClasse)
 							Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
 							Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
 							Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
@@ -157,10 +157,10 @@ Partial Friend Class f77Rais2012
 									Exit Do
 								Else
 
-									.dtAdm = VB6Methods.Format6(Day(ds3.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(ds3.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(ds3.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
-									dtEntrada = ds3.Fields("hmvDataMovimentacao").Value
-									If Not (IsDBNull(ds3.Fields("hmvCodMovimRAIS").Value)) Then
-										vrCodRAIS = fGetCodRAIS("MOVRAIS", ds3.Fields("hmvCodMovimRAIS").Value)
+									.dtAdm = VB6Methods.Format6(Day(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(dsetEntr.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
+									dtEntrada = dsetEntr.Fields("hmvDataMovimentacao").Value
+									If Not (IsDBNull(dsetEntr.Fields("hmvCodMovimRAIS").Value)) Then
+										vrCodRAIS = fGetCodRAIS("MOVRAIS", dsetEntr.Fields("hmvCodMovimRAIS").Value)
 										If Trim(vrCodRAIS) = "" Then
 											.TpAdm = "00"
 										Else
@@ -169,8 +169,8 @@ Partial Friend Class f77Rais2012
 									Else
 										.TpAdm = "00"
 									End If
-									If VB6Methods.Format6(ds3.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
-										primMes = Month(ds3.Fields("hmvDataMovimentacao").Value)
+									If VB6Methods.Format6(dsetEntr.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
+										primMes = Month(dsetEntr.Fields("hmvDataMovimentacao").Value)
 									Else
 										primMes = 1
 									End If
@@ -180,10 +180,10 @@ Partial Friend Class f77Rais2012
 								End If
 							Else
 
-								.dtAdm = VB6Methods.Format6(Day(ds3.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(ds3.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(ds3.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
-								dtEntrada = ds3.Fields("hmvDataMovimentacao").Value
-								If Not (IsDBNull(ds3.Fields("hmvCodMovimRAIS").Value)) Then
-									vrCodRAIS = fGetCodRAIS("MOVRAIS", ds3.Fields("hmvCodMovimRAIS").Value)
+								.dtAdm = VB6Methods.Format6(Day(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Month(dsetEntr.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & VB6Methods.Format6(Year(dsetEntr.Fields("hmvDataMovimentacao").Value), "0000", 0, 0)
+								dtEntrada = dsetEntr.Fields("hmvDataMovimentacao").Value
+								If Not (IsDBNull(dsetEntr.Fields("hmvCodMovimRAIS").Value)) Then
+									vrCodRAIS = fGetCodRAIS("MOVRAIS", dsetEntr.Fields("hmvCodMovimRAIS").Value)
 									If Trim(vrCodRAIS) = "" Then
 										.TpAdm = "00"
 									Else
@@ -192,8 +192,8 @@ Partial Friend Class f77Rais2012
 								Else
 									.TpAdm = "00"
 								End If
-								If VB6Methods.Format6(ds3.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
-									primMes = Month(ds3.Fields("hmvDataMovimentacao").Value)
+								If VB6Methods.Format6(dsetEntr.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd", 0, 0) >= VB6Methods.Format6(dtInicio, "yyyy/mm/dd", 0, 0) Then
+									primMes = Month(dsetEntr.Fields("hmvDataMovimentacao").Value)
 								Else
 									primMes = 1
 								End If
@@ -203,7 +203,7 @@ Partial Friend Class f77Rais2012
 							End If
 						End If
 					End If
-					ds3.MoveNext()
+					dsetEntr.MoveNext()
 					' Lets the form keep handling events while a long history is read.
 					VB6Methods.DoEvents6()
 				Loop
@@ -211,17 +211,17 @@ Partial Friend Class f77Rais2012
 		End With
 		fGetDtEntr = 0
 SysExit:
-		If Not ds3 Is Nothing AndAlso ds3.State = ADODB.ObjectStateEnum.adStateOpen Then ds3.Close()
+		If Not dsetEntr Is Nothing AndAlso dsetEntr.State = ADODB.ObjectStateEnum.adStateOpen Then dsetEntr.Close()
 		If Not ds2 Is Nothing AndAlso ds2.State = ADODB.ObjectStateEnum.adStateOpen Then ds2.Close()
-		If Not dss Is Nothing AndAlso dss.State = ADODB.ObjectStateEnum.adStateOpen Then dss.Close()
-		ds3 = Nothing
+		If Not dsetEntrS Is Nothing AndAlso dsetEntrS.State = ADODB.ObjectStateEnum.adStateOpen Then dsetEntrS.Close()
+		dsetEntr = Nothing
 		ds2 = Nothing
-		dss = Nothing
+		dsetEntrS = Nothing
 		Exit Function
 		
 SysErr:
-		ss = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Entrada " & " Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
-		Select Case ss
+		vResp = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Entrada " & " Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+		Select Case vResp
 			Case 4 'Reexecutar rotina
 				Resume
 			Case 5 'Sair da função
