@@ -12,20 +12,20 @@ Partial Friend Class f77Rais2014
 
         Dim tb As ADODB.Recordset
         Dim tb1 As ADODB.Recordset
-        Dim sIntTemp As Short
+        Dim iOk As Short
         Dim sErrNum As Short
         Dim i As Short
         Dim j As Short
         Dim k As Short
         Dim sNroFil As Short
         Dim sErro As Short
-        Dim iPonto As Short
+        Dim iNumParam As Short
 
 
         fPesqPrRaisFil = 0
         NroFil = 0
 
-        sIntTemp = 0
+        iOk = 0
         sErro = 0
 
         sNroFil = 0
@@ -104,7 +104,7 @@ Partial Friend Class f77Rais2014
             ' Every branch takes the next row, even with no parameter rows. Such a branch keeps
             ' empty cells and a 0 in vtFil.
             sNroFil = sNroFil + 1
-            iPonto = 0
+            iNumParam = 0
 
             Do While tb1.EOF = False
                 'As informações obtidas no SELECT, são adicionadas as colunas do vetor vtPrFil
@@ -120,28 +120,28 @@ Partial Friend Class f77Rais2014
                     Case 20 : vtPrFil(sNroFil, 1) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), Trim(tb1.Fields("parFilConteudoParam").Value), "")
                         If IsNumeric(vtPrFil(sNroFil, 1)) = False Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 21 : vtPrFil(sNroFil, 2) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), Trim(tb1.Fields("parFilConteudoParam").Value), "")
                         If IsNumeric(vtPrFil(sNroFil, 2)) = False Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 22 : vtPrFil(sNroFil, 3) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), Trim(tb1.Fields("parFilConteudoParam").Value), "")
                         If IsNumeric(vtPrFil(sNroFil, 3)) = False Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 23 : vtPrFil(sNroFil, 4) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), Trim(tb1.Fields("parFilConteudoParam").Value), "")
                         If IsNumeric(vtPrFil(sNroFil, 4)) = False Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     ' The value is upper-cased so that "s" and "n" match the S/N test.
                     Case 24 : vtPrFil(sNroFil, 5) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), UCase(Trim(tb1.Fields("parFilConteudoParam").Value)), "")
                         If vtPrFil(sNroFil, 5) <> "S" And vtPrFil(sNroFil, 5) <> "N" Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 25 : vtPrFil(sNroFil, 6) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), Trim(tb1.Fields("parFilConteudoParam").Value), "")
 
@@ -150,32 +150,32 @@ Partial Friend Class f77Rais2014
                     Case 27 : vtPrFil(sNroFil, 8) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), Trim(tb1.Fields("parFilConteudoParam").Value), "")
                         If vtPrFil(sNroFil, 8) <> "1" And vtPrFil(sNroFil, 8) <> "2" Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 28 : vtPrFil(sNroFil, 9) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), UCase(Trim(tb1.Fields("parFilConteudoParam").Value)), "")
                         If vtPrFil(sNroFil, 9) <> "S" And vtPrFil(sNroFil, 9) <> "N" Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 29 : vtPrFil(sNroFil, 11) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), UCase(Trim(tb1.Fields("parFilConteudoParam").Value)), "")
                         If vtPrFil(sNroFil, 11) <> "S" And vtPrFil(sNroFil, 11) <> "N" Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 30 : vtPrFil(sNroFil, 12) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), UCase(Trim(tb1.Fields("parFilConteudoParam").Value)), "")
                         If vtPrFil(sNroFil, 12) <> "S" And vtPrFil(sNroFil, 12) <> "N" Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 31 : vtPrFil(sNroFil, 13) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), UCase(Trim(tb1.Fields("parFilConteudoParam").Value)), "")
                         If vtPrFil(sNroFil, 13) <> "S" And vtPrFil(sNroFil, 13) <> "N" Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 32 : vtPrFil(sNroFil, 14) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), UCase(Trim(tb1.Fields("parFilConteudoParam").Value)), "")
                         If vtPrFil(sNroFil, 14) <> "S" And vtPrFil(sNroFil, 14) <> "N" Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
                     Case 33 : vtPrFil(sNroFil, 34) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), UCase(Trim(tb1.Fields("parFilConteudoParam").Value)), "")
                         If vtPrFil(sNroFil, 34) <> "S" And vtPrFil(sNroFil, 34) <> "N" Then
@@ -186,7 +186,7 @@ Partial Friend Class f77Rais2014
                         ' inside the range.
                         If vtPrFil(sNroFil, 35) < "00" Or vtPrFil(sNroFil, 35) > "06" Then
                         End If
-                        iPonto = iPonto + 1
+                        iNumParam = iNumParam + 1
 
 
                     Case 50 : vtPrFil(sNroFil, 15) = If(False = IsDBNull(tb1.Fields("parFilConteudoParam").Value), Trim(tb1.Fields("parFilConteudoParam").Value), "")
@@ -243,7 +243,7 @@ Partial Friend Class f77Rais2014
 
         Loop
 
-        If sIntTemp = 0 Then
+        If iOk = 0 Then
             ' This fires when the number of branches read differs from the earlier count.
             If sNroFil <> NroFil Then
                 sErrNum = CR77Lib.oErr.CR_Msg(297, 64, "Rais")
