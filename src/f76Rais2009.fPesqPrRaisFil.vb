@@ -16,9 +16,9 @@ Partial Friend Class f76Rais2009
 	Private Function fPesqPrRaisFil() As Short
 		On Error GoTo L1
 		
-		' iFl starts at 0 and grows by one per branch row, so branches are stored from index 1. A
+		' iFl starts at 0 and grows by one per branch row, so branches are stored from index 1. iNumParam
 		' counts the required parameter rows found for the current branch.
-		Dim iFl, A As Short
+		Dim iFl, iNumParam As Short
 		Dim rsEmp, rsPrF As Recordset
 		' Set to -1 by any invalid value and not reset between branches. The loop stops at the
 		' first failing branch, so the flag never reaches another branch's check.
@@ -91,15 +91,15 @@ Partial Friend Class f76Rais2009
 			Sql = Sql & " AND (parFilNroSequencial > 19 AND parFilNroSequencial < 69)"
 			rsPrF = HSIS.BDConexao.Execute(Sql)
 			iFl = iFl + 1
-			' A is reset for each branch; iFlg is not.
-			A = 0
-			' A branch with no parameter rows leaves A at 0 and vtFil(iFl) at 0. It fails the
+			' iNumParam is reset for each branch; iFlg is not.
+			iNumParam = 0
+			' A branch with no parameter rows leaves iNumParam at 0 and vtFil(iFl) at 0. It fails the
 			' check below, and the message shows branch 0.
 			Do While Not rsPrF.EOF
 				'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsEmp.Fields(FilNroFilial).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				vtFil(iFl) = rsEmp.Fields("FilNroFilial").Value
 				' Sequences 20-24 go to columns 1-5, 25-28 to 6-9, 29-32 to 11-14, 33 to 34, and
-				' 50-68 to 15-33. Only 20-24 and 27-32 increment A: eleven sequences, the required
+				' 50-68 to 15-33. Only 20-24 and 27-32 increment iNumParam: eleven sequences, the required
 				' ones.
 				Select Case rsPrF.Fields("parFilNroSequencial").Value
 					' ----------------------- Carrega parâmetros ------------------
@@ -111,28 +111,28 @@ Partial Friend Class f76Rais2009
 						If Not IsNumeric(vtPrFil(iFl, 1)) Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 21
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 2) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						If Not IsNumeric(vtPrFil(iFl, 2)) Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 22
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 3) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						If Not IsNumeric(vtPrFil(iFl, 3)) Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 23
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 4) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
 						If Not IsNumeric(vtPrFil(iFl, 4)) Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 24
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 5) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
@@ -141,7 +141,7 @@ Partial Friend Class f76Rais2009
 						If vtPrFil(iFl, 5) <> "S" And vtPrFil(iFl, 5) <> "N" Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 25
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 6) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", Trim(rsPrF.Fields("parFilConteudoParam").Value))
@@ -155,43 +155,43 @@ Partial Friend Class f76Rais2009
 						If vtPrFil(iFl, 8) <> "1" And vtPrFil(iFl, 8) <> "2" Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 28
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 9) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 9) <> "S" And vtPrFil(iFl, 9) <> "N" Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 29
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 11) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 11) <> "S" And vtPrFil(iFl, 11) <> "N" Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 30
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 12) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 12) <> "S" And vtPrFil(iFl, 12) <> "N" Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 31
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 13) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 13) <> "S" And vtPrFil(iFl, 13) <> "N" Then
 							iFlg = -1
 						End If
-						A = A + 1
+						iNumParam = iNumParam + 1
 					Case 32
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 						vtPrFil(iFl, 14) = If(IsDBNull(rsPrF.Fields("parFilConteudoParam").Value), "", UCase(Trim(rsPrF.Fields("parFilConteudoParam").Value)))
 						If vtPrFil(iFl, 14) <> "S" And vtPrFil(iFl, 14) <> "N" Then
 							iFlg = -1
 						End If
-						A = A + 1
-					' Validated when present but does not increment A, so a branch without this
+						iNumParam = iNumParam + 1
+					' Validated when present but does not increment iNumParam, so a branch without this
 					' row can still pass.
 					Case 33
 						'UPGRADE_WARNING: Não foi possível resolver a propriedade padrão do objeto rsPrF.Fields(parFilConteudoParam).Value. Clique aqui para obter mais informações: "ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -270,12 +270,12 @@ Partial Friend Class f76Rais2009
 			Loop 
 			rsPrF.Close()
 			rsPrF = Nothing
-			' Eleven is the number of required sequences counted in A. A counts rows, so a
+			' Eleven is the number of required sequences counted in iNumParam. iNumParam counts rows, so a
 			' sequence stored twice counts twice toward the eleven.
-			If A < 11 Or iFlg = -1 Then
+			If iNumParam < 11 Or iFlg = -1 Then
 				' The result of CR_Msg is overwritten on the next line. The call only shows
 				' message 297 with the branch number, its index, the rows counted and the flag.
-				fPesqPrRaisFil = oErr.CR_Msg(297, vbExclamation, "Rais Filial: " & vtFil(iFl) & " Nro.: " & iFl & " Nro. Par.: " & A & " Erro: " & iFlg)
+				fPesqPrRaisFil = oErr.CR_Msg(297, vbExclamation, "Rais Filial: " & vtFil(iFl) & " Nro.: " & iFl & " Nro. Par.: " & iNumParam & " Erro: " & iFlg)
 				fPesqPrRaisFil = -1
 				erro = -1
 				' Stops at the first failing branch, so later branches are not checked. erro = -1
