@@ -10,9 +10,9 @@ Partial Class f76Rais2009
     ''' </summary>
     Private Function fGeraReg1() As Short
 
-        Dim wcod_msg As Short, Li As Short, lData As Short
+        Dim wcod_msg As Short, Li As Short, RetPesq As Short
         Dim wTelefone As String = ""
-        Dim L01i As Short, wdata As Object, L01n As Boolean
+        Dim iPosVinc As Short, wdata As Object, lAchouVinc As Boolean
         Dim CpoAux0 As String = "", CpoAux1 As String = "", CpoAux2 As String = ""
 
         ' Any runtime error from here on jumps to erro_processo, where the shared handler chooses
@@ -27,8 +27,8 @@ Partial Class f76Rais2009
         ' A group code of zero selects branch data for every section below. A non-zero code is
         ' looked up first, and a -1 from that lookup ends the record with -1.
         If dsetrai.Fields("raiCodGRPS").Value <> 0 Then
-            lData = fPesqGrp(VB6SpecialMethods.ByVal6(dsetrai.Fields("raiCodGRPS").Value))
-            If lData = -1 Then
+            RetPesq = fPesqGrp(VB6SpecialMethods.ByVal6(dsetrai.Fields("raiCodGRPS").Value))
+            If RetPesq = -1 Then
                 Return -1
             End If
         End If
@@ -230,8 +230,8 @@ Partial Class f76Rais2009
         ' The group parameter lookup runs only after the address block is filled. A -1 from it
         ' ends the record before the parameter fields are set.
         If dsetrai.Fields("raiCodGRPS").Value <> 0 Then
-            lData = fPesqParGrp(VB6SpecialMethods.ByVal6(dsetrai.Fields("raiCodGRPS").Value))
-            If lData = -1 Then
+            RetPesq = fPesqParGrp(VB6SpecialMethods.ByVal6(dsetrai.Fields("raiCodGRPS").Value))
+            If RetPesq = -1 Then
                 Return -1
             End If
         End If
@@ -403,36 +403,36 @@ Partial Class f76Rais2009
             If IsNumeric6(CpoAux1) Then
                 Reg1.Rais01Vinc5SM.Value = Format6(Trim(CpoAux1), "000000", 0, 0)
             Else
-                L01n = False
-                ' L01n records whether the loop broke on a match. After a full pass with no match,
-                ' L01i points one past the last entry, so vtVincRais(L01i) is read only when L01n
+                lAchouVinc = False
+                ' lAchouVinc records whether the loop broke on a match. After a full pass with no match,
+                ' iPosVinc points one past the last entry, so vtVincRais(iPosVinc) is read only when lAchouVinc
                 ' is True.
-                For L01i = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
-                    If vtVincRais(L01i).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And vtVincRais(L01i).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
-                        L01n = True
+                For iPosVinc = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
+                    If vtVincRais(iPosVinc).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And vtVincRais(iPosVinc).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
+                        lAchouVinc = True
                         Exit For
                     End If
                 Next
-                If L01n = False Then
+                If lAchouVinc = False Then
                     Reg1.Rais01Vinc5SM.Value = String6(6, "0")
                 Else
-                    Reg1.Rais01Vinc5SM.Value = Format6(vtVincRais(L01i).Vinc5SM, "000000", 0, 0)
+                    Reg1.Rais01Vinc5SM.Value = Format6(vtVincRais(iPosVinc).Vinc5SM, "000000", 0, 0)
                 End If
             End If
             If IsNumeric6(CpoAux2) Then
                 Reg1.Rais01VincAc5SM.Value = Format6(Trim(CpoAux2), "000000", 0, 0)
             Else
-                L01n = False
-                For L01i = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
-                    If vtVincRais(L01i).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And vtVincRais(L01i).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
-                        L01n = True
+                lAchouVinc = False
+                For iPosVinc = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
+                    If vtVincRais(iPosVinc).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And vtVincRais(iPosVinc).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
+                        lAchouVinc = True
                         Exit For
                     End If
                 Next
-                If L01n = False Then
+                If lAchouVinc = False Then
                     Reg1.Rais01VincAc5SM.Value = String6(6, "0")
                 Else
-                    Reg1.Rais01VincAc5SM.Value = Format6(vtVincRais(L01i).VincAc5SM, "000000", 0, 0)
+                    Reg1.Rais01VincAc5SM.Value = Format6(vtVincRais(iPosVinc).VincAc5SM, "000000", 0, 0)
                 End If
             End If
         Else
