@@ -11,7 +11,7 @@ Partial Friend Class f77Rais2011
 	Private Function fGeraReg1() As Short
 		
 		'------------------------------------------------------------------------
-		Dim j, i, AuxSQL, Resp As Short
+		Dim j, i, RetPesq, Resp As Short
 		Dim vlTel As String
 		Dim DiaEnc As Object
 		Dim Ind As Boolean
@@ -30,8 +30,8 @@ Partial Friend Class f77Rais2011
 		' bairro, cep, cdmunic, cidade, estado and the group phone. This lookup comes before all
 		' of them, and -1 stops the record.
 		If dsetrai.Fields("raiCodGRPS").Value <> 0 Then
-			AuxSQL = fPesqGrp(VBLibrary.VB6SpecialMethods.ByVal6(dsetrai.Fields("raiCodGRPS").Value))
-			If AuxSQL = -1 Then
+			RetPesq = fPesqGrp(VBLibrary.VB6SpecialMethods.ByVal6(dsetrai.Fields("raiCodGRPS").Value))
+			If RetPesq = -1 Then
 				fGeraReg1 = -1
 				Exit Function
 			End If
@@ -243,8 +243,8 @@ Partial Friend Class f77Rais2011
 		' The grp* activity, legal-nature, meal-programme, union and closure values are read only
 		' after this second lookup succeeds.
 		If dsetrai.Fields("raiCodGRPS").Value <> 0 Then
-			AuxSQL = fPesqParGrp(VBLibrary.VB6SpecialMethods.ByVal6(dsetrai.Fields("raiCodGRPS").Value))
-			If AuxSQL = -1 Then
+			RetPesq = fPesqParGrp(VBLibrary.VB6SpecialMethods.ByVal6(dsetrai.Fields("raiCodGRPS").Value))
+			If RetPesq = -1 Then
 				fGeraReg1 = -1
 				Exit Function
 			End If
