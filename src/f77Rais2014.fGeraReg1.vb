@@ -12,8 +12,8 @@ Partial Class f77Rais2014
         '************************************************************************
         ' Gera o Reg 1 da Rais
         '************************************************************************
-        Dim btCodEmpr As Short
-        Dim iRaiz As Short
+        Dim iCodGrps As Short
+        Dim RetPesq As Short
         Dim iResp As Short
         Dim iPosFil As Short
         Dim icTelef As String
@@ -36,9 +36,9 @@ On Error GoTo ErrTrata
         ' A nonzero raiCodGRPS switches the address and several indicators below to the grp* and
         ' group variables; a -1 from the lookup aborts the record.
         If ((dsetrai.Fields("raiCodGRPS").Value) <> 0) Then
-            btCodEmpr = ByVal6(dsetrai.Fields("raiCodGRPS").Value)
-            iRaiz = fPesqGrp(btCodEmpr)
-            If iRaiz = -1 Then
+            iCodGrps = ByVal6(dsetrai.Fields("raiCodGRPS").Value)
+            RetPesq = fPesqGrp(iCodGrps)
+            If RetPesq = -1 Then
                 Return -1
             End If
         End If
@@ -219,8 +219,8 @@ On Error GoTo ErrTrata
         ' Only the -1 result of fPesqParGrp matters here, because the loop below overwrites
         ' iPosFil.
         If ((dsetrai.Fields("raiCodGRPS").Value) <> 0) Then
-            btCodEmpr = ByVal6(dsetrai.Fields("raiCodGRPS").Value)
-            iPosFil = fPesqParGrp(btCodEmpr)
+            iCodGrps = ByVal6(dsetrai.Fields("raiCodGRPS").Value)
+            iPosFil = fPesqParGrp(iCodGrps)
             If iPosFil = -1 Then
                 Return -1
             End If
