@@ -160,7 +160,7 @@ TrataErro:
         'VRS001
         Dim SQL As String
         SQL = ""
-        Dim Estor, Resp As Short
+        Dim iPos, Resp As Short
         Dim wTefCEI As String
         Dim Tabgrps As ADODB.Recordset
         wTefCEI = ""
@@ -202,28 +202,28 @@ TrataErro:
 
             ' The phone must look like area code, hyphen, number. For example, "11-34567890" gives
             ' DDD "11" and number "34567890". Only the first hyphen splits the text.
-            Estor = InStr(wTefCEI, "-")
-            If Estor = 0 Then
+            iPos = InStr(wTefCEI, "-")
+            If iPos = 0 Then
                 ' Message 374 covers every phone-format failure: no hyphen, or a non-numeric part
                 ' on either side.
                 Resp = CR77Lib.oErr.CR_Msg(374, 16, "RAIS Grp: " & pCodGRPS)
                 fPesqGrp = -1
                 GoTo Fim
             Else
-                If Not VB6Methods.IsNumeric6(Mid(wTefCEI, 1, Estor - 1)) Then
+                If Not VB6Methods.IsNumeric6(Mid(wTefCEI, 1, iPos - 1)) Then
                     Resp = CR77Lib.oErr.CR_Msg(374, 16, "RAIS Grp: " & pCodGRPS)
                     fPesqGrp = -1
                     GoTo Fim
                 Else
                     ' Len6 of the whole string is used as the length, so Mid takes everything
                     ' after the hyphen.
-                    If Not VB6Methods.IsNumeric6(Mid(wTefCEI, Estor + 1, VB6Methods.Len6(wTefCEI))) Then
+                    If Not VB6Methods.IsNumeric6(Mid(wTefCEI, iPos + 1, VB6Methods.Len6(wTefCEI))) Then
                         Resp = CR77Lib.oErr.CR_Msg(374, 16, "RAIS Grp: " & pCodGRPS)
                         fPesqGrp = -1
                         GoTo Fim
                     Else
-                        DDDTelefoneGrp = Mid(wTefCEI, 1, Estor - 1)
-                        NroTelefoneGrp = Mid(wTefCEI, Estor + 1, VB6Methods.Len6(wTefCEI))
+                        DDDTelefoneGrp = Mid(wTefCEI, 1, iPos - 1)
+                        NroTelefoneGrp = Mid(wTefCEI, iPos + 1, VB6Methods.Len6(wTefCEI))
                         fPesqGrp = 0
                     End If
                 End If
