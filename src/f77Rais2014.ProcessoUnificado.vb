@@ -15,7 +15,7 @@ Partial Friend Class f77Rais2014
         Dim k As Short
         'Variável local para o nome da filial
         Dim sNomeEmp As String = ""
-        Dim sNomeFill As String = ""
+        Dim sNomeFil As String = ""
 
         On Error GoTo TrataErro
 
@@ -99,8 +99,8 @@ Partial Friend Class f77Rais2014
                     If Trim(tb.Fields("parFilConteudoParam").Value) <> "" Then
                         ' The unified company, whose branch parameter 39 names.
                         oModObj.CR_CodEmpresa = sCodEmpUnif
-                        sNomeFill = oModObj.CR_fGetNomeFilial(tb.Fields("parFilConteudoParam").Value)
-                        If Trim(sNomeFill) = "" Then
+                        sNomeFil = oModObj.CR_fGetNomeFilial(tb.Fields("parFilConteudoParam").Value)
+                        If Trim(sNomeFil) = "" Then
                             VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, _
                                   "Crítica" & " ('" & tb.Fields("parFilCodEmpresa").Value & "'-" _
                                   & tb.Fields("parFilNroFilial").Value & ")")
