@@ -54,44 +54,44 @@ Partial Friend Class f76Rais2009
 		Sql = Sql & " AND (parGrpNroSequencial > 19" &  _
 		" AND parGrpNroSequencial < 69)"
 		
-		Dim Rr As ADODB.Recordset
-		Rr = HSIS.BDConexao.Execute(Sql)
+		Dim RecPGrp As ADODB.Recordset
+		RecPGrp = HSIS.BDConexao.Execute(Sql)
 		
-		Do While Not Rr.EOF
-			Select Case Rr.Fields("parGrpNroSequencial").Value
+		Do While Not RecPGrp.EOF
+			Select Case RecPGrp.Fields("parGrpNroSequencial").Value
 				Case 20
-					grpNatJurid = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpNatJurid = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 21
-					grpAtivEcon = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpAtivEcon = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 22
-					grpNroProp = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpNroProp = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 23
-					grpMesDtBase = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpMesDtBase = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 24
 					' Stored in upper case; 29 is treated the same way.
-					grpPag13Sal = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(Rr.Fields("parGrpConteudoParametro").Value)))
+					grpPag13Sal = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(RecPGrp.Fields("parGrpConteudoParametro").Value)))
 				Case 29
-					grpPartPAT = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(Rr.Fields("parGrpConteudoParametro").Value)))
+					grpPartPAT = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", UCase(Trim(RecPGrp.Fields("parGrpConteudoParametro").Value)))
 				Case 50
-					grpVinc5SM = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpVinc5SM = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 51
-					grpVincAc5SM = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpVincAc5SM = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 52
-					grpPorcServProp = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpPorcServProp = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 53
-					grpPorcAdmCozinha = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpPorcAdmCozinha = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 54
-					grpPorcRefConv = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpPorcRefConv = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 55
-					grpPorcRefTransp = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpPorcRefTransp = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 56
-					grpPorcCestaAlim = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpPorcCestaAlim = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 57
-					grpPorcAlimConv = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpPorcAlimConv = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 58
-					grpIndEncer = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpIndEncer = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 59
-					grpDtEncerr = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					grpDtEncerr = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 					' An unparseable closing date is discarded and stored as "" rather than kept
 					' as text.
 					If grpDtEncerr <> "" Then
@@ -102,34 +102,34 @@ Partial Friend Class f76Rais2009
 				Case 60
 					' Trimmed, then at most the first 14 characters are kept; the same applies to
 					' 62, 64 and 66.
-					grpCNPJSindPatrContrAssoc = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(Rr.Fields("parGrpConteudoParametro").Value), 14))
+					grpCNPJSindPatrContrAssoc = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(RecPGrp.Fields("parGrpConteudoParametro").Value), 14))
 				Case 61
-					gprValorSindPatrContrAssoc = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					gprValorSindPatrContrAssoc = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 62
-					gprCNPJSindPatrContrSind = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(Rr.Fields("parGrpConteudoParametro").Value), 14))
+					gprCNPJSindPatrContrSind = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(RecPGrp.Fields("parGrpConteudoParametro").Value), 14))
 				Case 63
-					gprValorSindPatrContrSind = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					gprValorSindPatrContrSind = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 64
-					gprCNPJSindPatrContrAssist = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(Rr.Fields("parGrpConteudoParametro").Value), 14))
+					gprCNPJSindPatrContrAssist = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(RecPGrp.Fields("parGrpConteudoParametro").Value), 14))
 				Case 65
-					gprValorSindPatrContrAssist = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					gprValorSindPatrContrAssist = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 66
-					gprCNPJSindPatrContrConfed = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(Rr.Fields("parGrpConteudoParametro").Value), 14))
+					gprCNPJSindPatrContrConfed = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", VB.Left(Trim(RecPGrp.Fields("parGrpConteudoParametro").Value), 14))
 				Case 67
-					gprValorSindPatrContrConfed = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					gprValorSindPatrContrConfed = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 				Case 68
-					gprAtividade = If(IsDBNull(Rr.Fields("parGrpConteudoParametro").Value), "", Trim(Rr.Fields("parGrpConteudoParametro").Value))
+					gprAtividade = If(IsDBNull(RecPGrp.Fields("parGrpConteudoParametro").Value), "", Trim(RecPGrp.Fields("parGrpConteudoParametro").Value))
 			End Select
-			Rr.MoveNext()
+			RecPGrp.MoveNext()
 		Loop 
 		
-' Both a normal finish and the error path close the recordset here; Rr is Nothing if the error
+' Both a normal finish and the error path close the recordset here; RecPGrp is Nothing if the error
 ' came before Execute returned.
 NaoAchou: 
-		If Not Rr Is Nothing Then
-			Rr.Close()
+		If Not RecPGrp Is Nothing Then
+			RecPGrp.Close()
 		End If
-		Rr = Nothing
+		RecPGrp = Nothing
 		
 		Exit Function
 		
