@@ -17,7 +17,7 @@ Partial Friend Class f76Rais2009
 		
 		Dim I, P1, P2, iPos, iProcIns, ip1, ip2, dddftel As Short
 		Dim iRetorno, iRetFunc As Short
-		Dim c As New Stack(Of Integer)
+		Dim vrNivelPilha As New Stack(Of Integer)
 		Dim j As String = ""
 		Dim j1 As String = ""
 		Dim j2 As String = ""
@@ -1862,7 +1862,7 @@ L6:
 						End If
 						' The push must stay right before the jump, so that L20 knows to come back
 						' to L8.
-						c.Push(1)
+						vrNivelPilha.Push(1)
 						GoTo L19
 L8:
 						' A cancelled diskette swap comes back here with the previous file already
@@ -2008,14 +2008,14 @@ L19:
 L20:
         ' Reaching L20 with nothing pushed raises error 3, which is the VB error for Return
         ' without GoSub. A stray jump into this block therefore fails instead of falling through.
-        If c.Count = 0 Then
+        If vrNivelPilha.Count = 0 Then
             Err.Raise(3)
         End If
 
-        ' L19 works as a subroutine. The caller pushes a return code on c and jumps here, and
+        ' L19 works as a subroutine. The caller pushes a return code on vrNivelPilha and jumps here, and
         ' popping 1 resumes at L8. Any new caller of L19 needs its own code and a matching Case
         ' here.
-        Select Case c.Pop()
+        Select Case vrNivelPilha.Pop()
             Case 1
                 GoTo L8
         End Select

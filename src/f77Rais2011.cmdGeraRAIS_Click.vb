@@ -16,7 +16,7 @@ Partial Friend Class f77Rais2011
 		
 		Dim iPorc As Single
 		Dim vtPorc As Integer
-		Dim taLinha As New System.Collections.Generic.Stack(Of Integer)
+		Dim vrNivelPilha As New System.Collections.Generic.Stack(Of Integer)
 		Dim retCRRep As Short
 		Dim retorno As Short
 		Dim iInd As Short
@@ -2034,7 +2034,7 @@ TrataFilEx:
 							' Push return point 1 so that, after the disk change, control comes
 							' back to TestaIni. That repeats the headers in the new file and then
 							' writes the current record.
-							taLinha.Push(1)
+							vrNivelPilha.Push(1)
 							GoTo GeraRAIS2011_TrocaDiskette
 						Else
 							GoTo TestaReg2
@@ -2212,8 +2212,8 @@ GeraRAIS2011_TrocaDiskette:
 ' it is popped here. Return point 1 resumes at TestaIni. An empty stack means the disk change was
 ' reached with no return point pending, so error 3 is raised.
 GeraRAIS2011_RetTroca: 
-		If taLinha.Count = 0 Then Err.Raise(3)
-		Select Case taLinha.Pop()
+		If vrNivelPilha.Count = 0 Then Err.Raise(3)
+		Select Case vrNivelPilha.Pop()
 			Case 1
 				GoTo TestaIni
 		End Select

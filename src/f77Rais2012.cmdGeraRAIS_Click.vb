@@ -12,7 +12,7 @@ Partial Class f77Rais2012
        ' Holds return codes for the disk swap block at LabTrocaDisquete, which is entered by GoTo
        ' and left through LabRetornoTroca. Push exactly one code per jump, so the stack is empty
        ' again after the return.
-       Dim ErrorState As New Stack(Of Integer)
+       Dim vrNivelPilha As New Stack(Of Integer)
 10000: Dim est, iRet, iInd, iInd2, iIndTp As Short
        ' Holds the code before the first "-" of each selected lstTpPes entry, so every entry needs
        ' a "-". It later holds the first character of the chosen path, compared with drive letters
@@ -1757,7 +1757,7 @@ LabProx4: ' Próx. registro
 17760:       If vrRegDisq > 4500 Then
 17765:         iRet = fGeraReg9()
 17770:         If iRet = -1 Then GoTo LabSaida
-17775:         ErrorState.Push(1) : GoTo LabTrocaDisquete
+17775:         vrNivelPilha.Push(1) : GoTo LabTrocaDisquete
 ' Return point after a volume change in phase 4. The full volume was already closed with its
 ' type-9 record, so the new one must start with a fresh type-0 header and the type-1 record of the
 ' current branch before any type-2 row. The check runs before the current row's type-2 record, so
@@ -1850,7 +1850,7 @@ LabErro:
 18065: Resume LabSaida
 18070: Resume
 18075:
-' This block works like a subroutine. A caller pushes its return code on ErrorState and jumps
+' This block works like a subroutine. A caller pushes its return code on vrNivelPilha and jumps
 ' here, and LabRetornoTroca pops the code to jump back. The current file is closed first, so every
 ' record of the full volume is written out before the user swaps the disk. For opMgDest(2) the
 ' user is asked for another disk. Cancel sets iMultEmp to -1 and skips the reopen, and PriVez
@@ -1879,12 +1879,12 @@ LabTrocaDisquete:
 18180: PriVez = -1
 18185: vrRegDisq = 0
 18190:
-' Return point of the disk swap block. Each value pushed on ErrorState needs a matching Case here.
+' Return point of the disk swap block. Each value pushed on vrNivelPilha needs a matching Case here.
 ' Arriving with an empty stack raises error 3, which LabErro then treats like any other error.
 ' Return code 1, back into the phase 4 writing loop, is the only code in use.
 LabRetornoTroca:
-       If ErrorState.Count = 0 Then Err.Raise(3)
-       Select Case ErrorState.Pop()
+       If vrNivelPilha.Count = 0 Then Err.Raise(3)
+       Select Case vrNivelPilha.Pop()
          Case 1
            GoTo LabRetTroca1
        End Select
