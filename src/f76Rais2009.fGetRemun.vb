@@ -17,7 +17,7 @@ Partial Friend Class f76Rais2009
 		
 		Dim resp As Short
 		
-		Dim i, j, cont As Short
+		Dim i, j, iMesAc As Short
 		Dim vlr As Double
 		Dim Ref As Double
         Dim achou As Boolean
@@ -141,7 +141,7 @@ Partial Friend Class f76Rais2009
 			Next i
 			
 			' '''===============Preenche valores=====
-			cont = Month(ds.Fields("fihDtInicVigencia").Value)
+			iMesAc = Month(ds.Fields("fihDtInicVigencia").Value)
 			While Not dsRubrica.EOF
 				If IsDBNull(dsRubrica.Fields("VLR").Value) Then
 					vlr = 0
@@ -241,7 +241,7 @@ Partial Friend Class f76Rais2009
 			End If
 			' A later header in the same month overwrites this month's link, union, schedule and
 			' salary type.
-			vtVinc(cont) = iNroVincDif
+			vtVinc(iMesAc) = iNroVincDif
 			'''============
 			' Pesquisa codigo do vinculo codsind dif qdo.p/outro
 			achou = False
@@ -268,10 +268,10 @@ Partial Friend Class f76Rais2009
 			End If
 			' Written on every header, so the last code seen for the link wins.
 			vtVincCodGRPS(j) = codGRPS
-			vtVincSind(cont) = ds.Fields("fihCodSindicato").Value
-			vtVincHor(cont) = ds.Fields("fihCodHorario").Value
-            vtVincHorDia(cont) = oLib.CR_fFormataValor(ds.Fields("fihHorasDia").Value)
-            vtVincTpSal(cont) = ds.Fields("fihTipoSalario").Value
+			vtVincSind(iMesAc) = ds.Fields("fihCodSindicato").Value
+			vtVincHor(iMesAc) = ds.Fields("fihCodHorario").Value
+            vtVincHorDia(iMesAc) = oLib.CR_fFormataValor(ds.Fields("fihHorasDia").Value)
+            vtVincTpSal(iMesAc) = ds.Fields("fihTipoSalario").Value
             '''=================================
             ds.MoveNext()
 		End While

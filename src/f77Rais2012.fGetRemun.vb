@@ -19,7 +19,7 @@ Partial Class f77Rais2012
         Dim wCodSubGrupo As Short 'Subgrupo a totalizar
         Dim mIndice As Short 'Indice do mes trabalhado
         Dim wvezEmp As Short 'Controla visita a pessoa por empresa
-        Dim sVinc, sVincEmp As Short 'Controle de vínculos por pessoa
+        Dim iMesAc, sVincEmp As Short 'Controle de vínculos por pessoa
         Dim sVincDif As Boolean
         Dim siCount As Short
         Dim vDtAviso As Object = Nothing
@@ -147,7 +147,7 @@ Partial Class f77Rais2012
             'Selecionar mes para inserir valor no array anual para fazer a 
             'media anual, porque pode fazer media anual e por filial ao 
             'mesmo tempo na Rais 2013 e 2014
-            sVinc = Month(dsetFic.Fields("fihDtInicVigencia").Value)
+            iMesAc = Month(dsetFic.Fields("fihDtInicVigencia").Value)
 
             Do Until dsetRais.EOF
                 If IsDBNull(dsetRais.Fields("VLR").Value) Then
@@ -249,7 +249,7 @@ Partial Class f77Rais2012
 
             ' Indexed by the month of the sheet, so a later sheet in the same month overwrites the
             ' earlier vinculo.
-            vtVinc(sVinc) = iNroVincDif
+            vtVinc(iMesAc) = iNroVincDif
 
             'Inserir vinculo no array de controle para Rais_Principal_Detalhe2
             sVincDif = False
@@ -275,10 +275,10 @@ Partial Class f77Rais2012
             End If
             'Guarda os dados de cada vinculo para impressão no Rais_Principal_Detalhe3
             vtVincCodGRPS(mIndice) = sGrpCodGrps
-            vtVincSind(sVinc) = dsetFic.Fields("fihCodSindicato").Value
-            vtVincHor(sVinc) = dsetFic.Fields("fihCodHorario").Value
-            vtVincHorDia(sVinc) = oLib.CR_fFormataValor(dsetFic.Fields("fihHorasDia").Value)
-            vtVincTpSal(sVinc) = dsetFic.Fields("fihTipoSalario").Value
+            vtVincSind(iMesAc) = dsetFic.Fields("fihCodSindicato").Value
+            vtVincHor(iMesAc) = dsetFic.Fields("fihCodHorario").Value
+            vtVincHorDia(iMesAc) = oLib.CR_fFormataValor(dsetFic.Fields("fihHorasDia").Value)
+            vtVincTpSal(iMesAc) = dsetFic.Fields("fihTipoSalario").Value
             dsetFic.MoveNext()
         Loop
 
