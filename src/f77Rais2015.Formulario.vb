@@ -14,7 +14,7 @@ Partial Friend Class f77Rais2015
 	''' and then pffValorSalario when that is still zero.
 	''' </summary>
 	Private Function fGetSalContr(ByRef pdtFimPesq As Object) As Short
-		Dim b, rCte, rUErr As Short
+		Dim iRetorno, iRet, iResp As Short
 		Dim iCodCargo As Object
         Dim sEmp As String
         On Error GoTo vbalSQLError
@@ -32,25 +32,25 @@ Partial Friend Class f77Rais2015
                 ' The leading 0 keeps an empty value convertible, e.g. "1500.5" becomes "01500.5".
                 salContr = CR77Lib.oLib.CR_fFormataValor(0 & rdset.Fields("ValorSalario").Value)
 304:            If salContr = 0 Then
-                    rCte = fGetSalFichaFinanc(pdtFimPesq)
-306:                If rCte = -1 Then
-                        b = -1
+                    iRet = fGetSalFichaFinanc(pdtFimPesq)
+306:                If iRet = -1 Then
+                        iRetorno = -1
                         GoTo Sai
                     End If
                     salContr = salContrFF
                 End If
 310:        Else
-                rCte = fGetSalFichaFinanc(pdtFimPesq)
-312:            If rCte = -1 Then
-                    b = -1
+                iRet = fGetSalFichaFinanc(pdtFimPesq)
+312:            If iRet = -1 Then
+                    iRetorno = -1
                     GoTo Sai
                 End If
                 salContr = salContrFF
             End If
 316:    Else
-            rCte = fGetSalFichaFinanc(pdtFimPesq)
-318:        If rCte = -1 Then
-                b = -1
+            iRet = fGetSalFichaFinanc(pdtFimPesq)
+318:        If iRet = -1 Then
+                iRetorno = -1
                 GoTo Sai
             End If
             salContr = salContrFF
@@ -107,7 +107,7 @@ Partial Friend Class f77Rais2015
 334:    Else
             cboColab = "0"
         End If
-        b = 0
+        iRetorno = 0
 Sai:
         ' rdset now holds the CES_CARGO result, so only that recordset is closed here.
         If Not rdset Is Nothing Then
@@ -115,17 +115,17 @@ Sai:
         End If
         rdset = Nothing
         Sql = ""
-        fGetSalContr = b
+        fGetSalContr = iRetorno
         Exit Function
 vbalSQLError:
         ' A handler result of 4 retries the failing statement and 5 skips it. Any other result
         ' returns -1.
-        rUErr = CR77Lib.oErr.CR_TrataErros(VB.Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
-        Select Case rUErr
+        iResp = CR77Lib.oErr.CR_TrataErros(VB.Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        Select Case iResp
             Case 4 : Resume
             Case 5 : Resume Next
         End Select
-        b = CShort(-1)
+        iRetorno = CShort(-1)
         Resume Sai
     End Function
     ''' <summary>
@@ -133,7 +133,7 @@ vbalSQLError:
     ''' yet still returns 0.
     ''' </summary>
     Private Function fGravaRAIS(ByRef pTpReg As Short) As Short
-        Dim b, rUErr As Short
+        Dim iRetorno, iResp As Short
         Dim lRegTx As VBLibrary.VB6FixedString
         ' Every record is fixed at 551 characters, padded or cut to fit.
         lRegTx = New VBLibrary.VB6FixedString(551)
@@ -155,17 +155,17 @@ vbalSQLError:
                 lRegTx.Value = Reg9Tx
                 VBLibrary.VB6FileMethods.FilePrintLine6(ArqMagto, lRegTx.Value)
         End Select
-        b = 0
+        iRetorno = 0
 Sai:
-        fGravaRAIS = b
+        fGravaRAIS = iRetorno
         Exit Function
 vbalSQLError:
-        rUErr = CR77Lib.oErr.CR_TrataErros(VB.Err.Number, ErrorToString(), 0, "Gravação RAIS")
-        Select Case rUErr
+        iResp = CR77Lib.oErr.CR_TrataErros(VB.Err.Number, ErrorToString(), 0, "Gravação RAIS")
+        Select Case iResp
             Case 4 : Resume
             Case 5 : Resume Next
         End Select
-        b = CShort(-1)
+        iRetorno = CShort(-1)
         Resume Sai
     End Function
 	
@@ -188,9 +188,9 @@ vbalSQLError:
         End Select
         Exit Sub
 vbalSQLError:
-        Dim rUErr As Short
+        Dim iResp As Short
 
-        rUErr = CR77Lib.oErr.CR_ExibeErros(VB.Err.Number, VB.Err.Description, MsgBoxStyle.Critical, "Operação", 0)
+        iResp = CR77Lib.oErr.CR_ExibeErros(VB.Err.Number, VB.Err.Description, MsgBoxStyle.Critical, "Operação", 0)
     End Sub
 	
 	Private Sub Form_Load() Handles MyBase.Load
@@ -298,7 +298,7 @@ vbalSQLError:
 	End Sub
 	
     Private Function fPesqFil(ByRef PNroFilial As Short) As Short
-        Dim b, rCte, rUErr As Short
+        Dim iRetorno, iRet, iResp As Short
         Dim dsetFil As ADODB.Recordset
         Dim SqlFil As String = ""
 		Dim iI, J As Short
@@ -333,8 +333,8 @@ vbalSQLError:
 306:        If dsetFil.EOF Then
                 ' Without unified processing, a missing branch fails at once with no retry.
                 If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
-308:                rCte = CR77Lib.oErr.CR_Msg(378, MsgBoxStyle.Critical, "Crítica")
-                    b = CShort(-1)
+308:                iRet = CR77Lib.oErr.CR_Msg(378, MsgBoxStyle.Critical, "Crítica")
+                    iRetorno = CShort(-1)
                     GoTo Sai
 312:            Else
                     ' Resumes from the index after the last company tried, because GoTo leaves the
@@ -345,7 +345,7 @@ vbalSQLError:
 316:                    GoTo Fim_J0
                     Next J
 318:                VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! RAIS - PesquisaFilial " & sEmp & "-" & CStr(PNroFilial), MsgBoxStyle.Critical, "Crítica")
-                    b = CShort(-1)
+                    iRetorno = CShort(-1)
                     GoTo Sai
                 End If
 320:        Else
@@ -362,25 +362,25 @@ vbalSQLError:
 426:            iI = InStr(sTel, "-")
 428:            If iI = 0 Then
 430:                sMSG = "RAIS Filial: " & CStr(PNroFilial)
-431:                rCte = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
-                    b = CShort(-1)
+431:                iRet = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
+                    iRetorno = CShort(-1)
                     GoTo Sai
 432:            ElseIf VBLibrary.VB6Methods.IsNumeric6(Mid(sTel, 1, iI - 1)) = False Then
 433:                sMSG = "RAIS Filial: " & CStr(PNroFilial)
-434:                rCte = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
-                    b = CShort(-1)
+434:                iRet = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
+                    iRetorno = CShort(-1)
                     GoTo Sai
 435:            ElseIf VBLibrary.VB6Methods.IsNumeric6(Mid(sTel, iI + 1)) = False Then
 436:                sMSG = "RAIS Filial: " & CStr(PNroFilial)
-437:                rCte = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
-                    b = CShort(-1)
+437:                iRet = CR77Lib.oErr.CR_Msg(374, MsgBoxStyle.Critical, sMSG)
+                    iRetorno = CShort(-1)
                     GoTo Sai
 440:            Else
 442:                DDDTelefone = Mid(sTel, 1, iI - 1)
 444:                NroTelefone = Mid(sTel, iI + 1)
                     ' Reached only when filTelefone is "DDD-number" with both sides numeric. For
                     ' example "11-32345678" gives DDDTelefone "11" and NroTelefone "32345678".
-                    b = 0
+                    iRetorno = 0
                     GoTo Sai
                 End If
             End If
@@ -395,15 +395,15 @@ Fim_J0:
 		End If
 		dsetFil = Nothing
 		SqlFil = ""
-		fPesqFil = b
+		fPesqFil = iRetorno
 		Exit Function
 vbalSQLError: 
-        rUErr = CR77Lib.oErr.CR_TrataErros(VB.Err.Number, ErrorToString(), 0, "RAIS Filial: " & PNroFilial)
-        Select Case rUErr
+        iResp = CR77Lib.oErr.CR_TrataErros(VB.Err.Number, ErrorToString(), 0, "RAIS Filial: " & PNroFilial)
+        Select Case iResp
             Case 4 : Resume
             Case 5 : Resume Next
         End Select
-        b = CShort(-1)
+        iRetorno = CShort(-1)
 		Resume Sai
 	End Function
 End Class

@@ -13,9 +13,9 @@ Partial Friend Class f77Rais2015
     ''' error is not retried or ignored.
     ''' </summary>
     Private Function fGetRemun() As Short
-        On Error GoTo Erro_Renamed
+        On Error GoTo iResp
         Dim vlr, ref As Double
-        Dim erro_Renamed As Short
+        Dim iResp As Short
         Dim i, k, cont, j, z As Short
         Dim ok As Boolean
         Dim vMatr As Short
@@ -292,9 +292,9 @@ Sair_Renamed:
         dset3 = Nothing
         Sql = ""
         Exit Function
-Erro_Renamed:
-        erro_Renamed = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Remuneração Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
-        Select Case erro_Renamed
+iResp:
+        iResp = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Remuneração Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        Select Case iResp
             ' Retry runs the failing statement again, and Ignore goes on with the next statement.
             ' Any other answer returns -1 through the cleanup.
             Case MsgBoxResult.Retry

@@ -53,7 +53,7 @@ Partial Friend Class f77Rais2015
     ''' </summary>
     Private Function fGetSalFichaFinanc(ByRef pdtFimPesq) As Short
         On Error GoTo TrataErro
-        Dim x, i, k As Short
+        Dim iResp, i, iFil As Short
         ' Reset first so a person with no matching header never keeps the previous person's
         ' salary or job code.
         salContrFF = 0
@@ -68,14 +68,14 @@ Partial Friend Class f77Rais2015
             Sql = Sql & " AND fihCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
             Sql = Sql & " AND fihNroFilial = " & dsetrat.Fields("ratNroFilial").Value
         Else
-            k = 0
+            iFil = 0
             ' tbEmp, tbFil and tbFilUni are parallel arrays read from index 1. Each company
             ' and branch pair whose unifying branch equals this record's branch becomes one OR
             ' term.
             For i = 1 To VBLibrary.VB6ArrayMethods.UBound6(tbEmp, 1)
                 If tbFilUni(i) = dsetrat.Fields("ratNroFilial").Value Then
-                    k = k + 1
-                    If k = 1 Then
+                    iFil = iFil + 1
+                    If iFil = 1 Then
                         ' With two matches the filter reads " AND ((fihCodEmpresa='A' AND
                         ' fihNroFilial=1) OR (fihCodEmpresa='B' AND fihNroFilial=2))".
                         Sql = Sql & " AND ((fihCodEmpresa='" & Replace(tbEmp(i), "'", "''") & "'"
@@ -86,7 +86,7 @@ Partial Friend Class f77Rais2015
                     End If
                 End If
             Next i
-            If k = 0 Then
+            If iFil = 0 Then
                 If Trim(dsetrat.Fields("ratOrigem").Value) = "H" Then
                     VBLibrary.VB6Methods.MsgBox6("Filial não consta como unificadora. Revise os Históricos de Movimentação! Filial: " & dsetrat.Fields("ratNroFilial").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value, vbOKOnly + vbCritical, "RAIS")
                 Else
@@ -124,8 +124,8 @@ Sai:
 TrataErro:
         ' A result of 4 retries the failing statement and 5 skips it. Any other result returns
         ' True and cleans up at Sai.
-        x = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratNroFilial").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
-        Select Case x
+        iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Sal. Contratual Ficha Financ. - Filial: " & dsetrat.Fields("ratNroFilial").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        Select Case iResp
             Case 4
                 Resume
             Case 5
