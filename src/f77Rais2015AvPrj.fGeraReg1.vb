@@ -31,7 +31,7 @@ Partial Friend Class f77Rais2015AvPrj
     ''' </summary>
     Private Function fGeraReg1() As Short
 
-        Dim er As Short, erg As Short, lin As Short, lin1 As Short
+        Dim iResp As Short, erg As Short, iVinc As Short, iPosHifen As Short
         Dim sTexto As String = ""
         Dim vExiste As Object = Nothing
         Dim vVinc As Boolean
@@ -143,18 +143,18 @@ Partial Friend Class f77Rais2015AvPrj
             ' The phone must be written as "area-number" with both parts numeric. A missing hyphen
             ' or a non-numeric part shows message 374 and aborts the record.
             sTexto = Trim("" & dsetrai.Fields("filTelefone").Value)
-            lin1 = InStr(sTexto, "-")
-            If lin1 = 0 Then
-                er = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value) : fGeraReg1 = -1 : Exit Function
-            ElseIf Not VB6.IsNumeric6(Mid(sTexto, 1, lin1 - 1)) Then
-                er = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value) : fGeraReg1 = -1 : Exit Function
-            ElseIf Not VB6.IsNumeric6(Mid(sTexto, lin1 + 1, VB6.Len6(sTexto))) Then
-                er = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value) : fGeraReg1 = -1 : Exit Function
+            iPosHifen = InStr(sTexto, "-")
+            If iPosHifen = 0 Then
+                iResp = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value) : fGeraReg1 = -1 : Exit Function
+            ElseIf Not VB6.IsNumeric6(Mid(sTexto, 1, iPosHifen - 1)) Then
+                iResp = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value) : fGeraReg1 = -1 : Exit Function
+            ElseIf Not VB6.IsNumeric6(Mid(sTexto, iPosHifen + 1, VB6.Len6(sTexto))) Then
+                iResp = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value) : fGeraReg1 = -1 : Exit Function
             End If
             ' Mid with length Len6 takes everything after the hyphen. For example, "011-12345678"
             ' splits into "011" and "12345678".
-            DDDTelefone = Mid(sTexto, 1, lin1 - 1)
-            NroTelefone = Mid(sTexto, lin1 + 1, VB6.Len6(sTexto))
+            DDDTelefone = Mid(sTexto, 1, iPosHifen - 1)
+            NroTelefone = Mid(sTexto, iPosHifen + 1, VB6.Len6(sTexto))
             ' Only the last two area-code digits are kept, so "011" becomes "11". The number is
             ' left-padded to nine digits, so "12345678" becomes "012345678".
             If VB6.Len6(DDDTelefone) > 2 Then
@@ -374,10 +374,10 @@ Partial Friend Class f77Rais2015AvPrj
                 Reg1.Rais01Vinc5SM.Value = VB6.Format6(Trim(sTexto), "000000", 0, 0)
             Else
                 vVinc = False
-                For lin = 0 To VBLibrary.VB6ArrayMethods.UBound6(vtVincRais, 1)
-                    If vtVincRais(lin).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And _
-                       vtVincRais(lin).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
-                        ' Exit For leaves lin on the matching entry, which the Else branch below
+                For iVinc = 0 To VBLibrary.VB6ArrayMethods.UBound6(vtVincRais, 1)
+                    If vtVincRais(iVinc).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And _
+                       vtVincRais(iVinc).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
+                        ' Exit For leaves iVinc on the matching entry, which the Else branch below
                         ' reads.
                         vVinc = True
                         Exit For
@@ -386,16 +386,16 @@ Partial Friend Class f77Rais2015AvPrj
                 If Not vVinc Then
                     Reg1.Rais01Vinc5SM.Value = VB6.String6(6, "0")
                 Else
-                    Reg1.Rais01Vinc5SM.Value = VB6.Format6(vtVincRais(lin).Vinc5SM, "000000", 0, 0)
+                    Reg1.Rais01Vinc5SM.Value = VB6.Format6(vtVincRais(iVinc).Vinc5SM, "000000", 0, 0)
                 End If
             End If
             If VB6.IsNumeric6(dVincAc5SM) Then
                 Reg1.Rais01VincAc5SM.Value = VB6.Format6(Trim(dVincAc5SM), "000000", 0, 0)
             Else
                 vVinc = False
-                For lin = 0 To VBLibrary.VB6ArrayMethods.UBound6(vtVincRais, 1)
-                    If vtVincRais(lin).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And _
-                       vtVincRais(lin).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
+                For iVinc = 0 To VBLibrary.VB6ArrayMethods.UBound6(vtVincRais, 1)
+                    If vtVincRais(iVinc).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And _
+                       vtVincRais(iVinc).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
                         vVinc = True
                         Exit For
                     End If
@@ -403,7 +403,7 @@ Partial Friend Class f77Rais2015AvPrj
                 If Not vVinc Then
                     Reg1.Rais01VincAc5SM.Value = VB6.String6(6, "0")
                 Else
-                    Reg1.Rais01VincAc5SM.Value = VB6.Format6(vtVincRais(lin).VincAc5SM, "000000", 0, 0)
+                    Reg1.Rais01VincAc5SM.Value = VB6.Format6(vtVincRais(iVinc).VincAc5SM, "000000", 0, 0)
                 End If
             End If
         Else
@@ -660,8 +660,8 @@ Partial Friend Class f77Rais2015AvPrj
 L0:
         ' CR_TrataErros decides what happens next: 4 retries the failing statement, 5 continues
         ' after it, and any other result returns -1.
-        er = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-1 Filial: " & dsetrai.Fields("FilNroFilial").Value)
-        Select Case er
+        iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-1 Filial: " & dsetrai.Fields("FilNroFilial").Value)
+        Select Case iResp
             Case 4 : Resume
             Case 5 : Resume Next
         End Select

@@ -75,28 +75,28 @@ Partial Friend Class f77Rais2015AvPrj
             Sql = Sql & " AND fihCodEmpresa = '" & sCodEmp & "'"
             Sql = Sql & " AND fihNroFilial = " & dsetrat!ratNroFilial
         Else
-            Dim p1 As Short = 0
-            Dim p As Short
+            Dim iFil As Short = 0
+            Dim i As Short
 
             ' Index 0 of the parallel arrays tbEmp, tbFil and tbFilUni is skipped. Every
             ' company/branch whose unifying branch equals the record's branch is ORed in, e.g. two
             ' matches give "AND ((fihCodEmpresa='A' AND fihNroFilial=1) OR (fihCodEmpresa='B' AND
             ' fihNroFilial=2))".
-            For p = 1 To UBound(tbEmp)
-                If tbFilUni(p) = dsetrat!ratNroFilial Then
-                    p1 = p1 + 1
-                    If p1 = 1 Then
-                        Sql = Sql & " AND ((fihCodEmpresa='" & tbEmp(p) & "'"
-                        Sql = Sql & " AND fihNroFilial=" & tbFil(p) & ")"
+            For i = 1 To UBound(tbEmp)
+                If tbFilUni(i) = dsetrat!ratNroFilial Then
+                    iFil = iFil + 1
+                    If iFil = 1 Then
+                        Sql = Sql & " AND ((fihCodEmpresa='" & tbEmp(i) & "'"
+                        Sql = Sql & " AND fihNroFilial=" & tbFil(i) & ")"
                     Else
-                        Sql = Sql & " OR (fihCodEmpresa='" & tbEmp(p) & "'"
-                        Sql = Sql & " AND fihNroFilial=" & tbFil(p) & ")"
+                        Sql = Sql & " OR (fihCodEmpresa='" & tbEmp(i) & "'"
+                        Sql = Sql & " AND fihNroFilial=" & tbFil(i) & ")"
                     End If
                 End If
-            Next p
+            Next i
             ' No pair maps to this branch, so no query is run. The message differs when ratOrigem
             ' is "H", pointing to the movement histories.
-            If p1 = 0 Then
+            If iFil = 0 Then
                 If Trim(dsetrat!ratOrigem) = "H" Then
                     VBLibrary.VB6Methods.MsgBox6("Filial não consta como unificadora. Revise os Históricos de Movimentação! Filial: " & dsetrat!ratNroFilial & " Matr.: " & dsetrat!pesMatrExterna, MsgBoxStyle.Critical, "RAIS")
                 Else
