@@ -356,7 +356,6 @@ cl_err_Barra:
         Dim Sql As String
         Dim dset As ADODB.Recordset
         Dim vl_filTelefone As String
-        Dim vl_TrabLeme As String
         Dim lRet As Short
         Dim x As Short
         Dim strCodUnif As String
@@ -413,24 +412,24 @@ cl_err_Barra:
 
             ' The phone must be "DDD-number" with both sides numeric. For example, "11-32145678"
             ' gives DDD "11" and number "32145678".
-            vl_TrabLeme = Trim(dset.Fields("filTelefone").Value)
+            vl_filTelefone = Trim(dset.Fields("filTelefone").Value)
             ' x is reused here for the dash position. The company loop above is finished by this
             ' point.
-            x = InStr(vl_TrabLeme, "-")
+            x = InStr(vl_filTelefone, "-")
             ' A phone without a dash or with non-numeric parts returns -1, but the address fields
             ' read above stay filled.
             If x = 0 Then
                 lRet = oErr.CR_Msg(374, vbCritical, "RAIS Filial: " & PNroFilial)
                 fPesqFil = -1
-            ElseIf Not VB6Methods.IsNumeric6(Mid(vl_TrabLeme, 1, x - 1)) Then
+            ElseIf Not VB6Methods.IsNumeric6(Mid(vl_filTelefone, 1, x - 1)) Then
                 lRet = oErr.CR_Msg(374, vbCritical, "RAIS Filial: " & PNroFilial)
                 fPesqFil = -1
-            ElseIf Not VB6Methods.IsNumeric6(Mid(vl_TrabLeme, x + 1, VB6Methods.Len6(vl_TrabLeme))) Then
+            ElseIf Not VB6Methods.IsNumeric6(Mid(vl_filTelefone, x + 1, VB6Methods.Len6(vl_filTelefone))) Then
                 lRet = oErr.CR_Msg(374, vbCritical, "RAIS Filial: " & PNroFilial)
                 fPesqFil = -1
             Else
-                DDDTelefone = Mid(vl_TrabLeme, 1, x - 1)
-                NroTelefone = Mid(vl_TrabLeme, x + 1, VB6Methods.Len6(vl_TrabLeme))
+                DDDTelefone = Mid(vl_filTelefone, 1, x - 1)
+                NroTelefone = Mid(vl_filTelefone, x + 1, VB6Methods.Len6(vl_filTelefone))
                 fPesqFil = 0
             End If
         End If

@@ -10,18 +10,18 @@ Partial Friend Class f77Rais2018AvPrj
     ''' </summary>
     Private Function fMontaProcUnif() As Short
 
-        Dim sParamGrade As String = ""
+        Dim sSql As String = ""
         Dim i As Short
-        Dim scont As Short
+        Dim iCont As Short
         Dim sNomeEmp As String = ""
         Dim sNomeFil As String = ""
 
         On Error GoTo TrataErro
 
-        sParamGrade = "SELECT * FROM PARAMETRO_EMPRESA" & " WHERE parEmpCodEmpresa = '" & Replace(CR77LibLogin.HSIS.CodEmpresa, "'", "''") & "'"
-        sParamGrade = sParamGrade & " AND parEmpNroSequencial = 30"
-        sParamGrade = sParamGrade & " ORDER BY parEmpCodEmpresa ASC"
-        Dim Rst As ADODB.Recordset = CR77LibLogin.HSIS.BDConexao.Execute(sParamGrade, , 0)
+        sSql = "SELECT * FROM PARAMETRO_EMPRESA" & " WHERE parEmpCodEmpresa = '" & Replace(CR77LibLogin.HSIS.CodEmpresa, "'", "''") & "'"
+        sSql = sSql & " AND parEmpNroSequencial = 30"
+        sSql = sSql & " ORDER BY parEmpCodEmpresa ASC"
+        Dim Rst As ADODB.Recordset = CR77LibLogin.HSIS.BDConexao.Execute(sSql, , 0)
 
         ' A missing row, a null value or a blank value is reported the same way and stops the run.
         If Not Rst.EOF Then
@@ -52,47 +52,47 @@ Partial Friend Class f77Rais2018AvPrj
 
         ' This collects every company whose parameter 30 names the same unified company. The
         ' current company's own row matches too, so at least one row is expected.
-        sParamGrade = "SELECT * FROM PARAMETRO_EMPRESA" & " WHERE parEmpNroSequencial = 30"
-        sParamGrade = sParamGrade & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+        sSql = "SELECT * FROM PARAMETRO_EMPRESA" & " WHERE parEmpNroSequencial = 30"
+        sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
         Rst.Close()
         Rst = Nothing
-        Rst = CR77LibLogin.HSIS.BDConexao.Execute(sParamGrade, , 0)
+        Rst = CR77LibLogin.HSIS.BDConexao.Execute(sSql, , 0)
 
-        scont = 0
+        iCont = 0
         While Not Rst.EOF
-            scont = scont + 1
-            ReDim Preserve tbEmpUnif(scont)
-            tbEmpUnif(scont) = Rst.Fields("parEmpCodEmpresa").Value
+            iCont = iCont + 1
+            ReDim Preserve tbEmpUnif(iCont)
+            tbEmpUnif(iCont) = Rst.Fields("parEmpCodEmpresa").Value
             Rst.MoveNext()
         End While
 
         ' Because this guard ensures at least one company, the first loop pass below always opens
         ' the parenthesis that is closed after the loop.
-        If scont = 0 Then
+        If iCont = 0 Then
             VB6Methods.MsgBox6("Parâmentro de Empresa " & "30" & " inexistente!", MsgBoxStyle.Critical, "Crítica")
             fMontaProcUnif = -1
             GoTo SaiFuncao
         End If
 
-        sParamGrade = "SELECT * FROM PARAMETRO_FILIAL" & " WHERE"
+        sSql = "SELECT * FROM PARAMETRO_FILIAL" & " WHERE"
         For i = 1 To VB6ArrayMethods.UBound6(tbEmpUnif, 1)
             If i = 1 Then
-                sParamGrade = sParamGrade & " (parFilCodEmpresa = '" & Replace(tbEmpUnif(i), "'", "''") & "'"
+                sSql = sSql & " (parFilCodEmpresa = '" & Replace(tbEmpUnif(i), "'", "''") & "'"
             Else
-                sParamGrade = sParamGrade & " OR parFilCodEmpresa = '" & Replace(tbEmpUnif(i), "'", "''") & "'"
+                sSql = sSql & " OR parFilCodEmpresa = '" & Replace(tbEmpUnif(i), "'", "''") & "'"
             End If
         Next
-        sParamGrade = sParamGrade & ")"
-        sParamGrade = sParamGrade & " AND parFilNroSequencial = 39"
-        sParamGrade = sParamGrade & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+        sSql = sSql & ")"
+        sSql = sSql & " AND parFilNroSequencial = 39"
+        sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
         Rst.Close()
         Rst = Nothing
-        Rst = CR77LibLogin.HSIS.BDConexao.Execute(sParamGrade, , 0)
+        Rst = CR77LibLogin.HSIS.BDConexao.Execute(sSql, , 0)
 
         ' Any branch row with a null or blank parameter 39 aborts the whole run. That branch is
         ' not just skipped.
         If Not Rst.EOF Then
-            scont = 0
+            iCont = 0
             While Not Rst.EOF
                 If Not IsDBNull(Rst.Fields("parFilConteudoParam").Value) Then
                     If Trim(Rst.Fields("parFilConteudoParam").Value) <> "" Then
@@ -110,13 +110,13 @@ Partial Friend Class f77Rais2018AvPrj
                         ' The three arrays stay parallel: entry n of each one describes the same
                         ' branch. The parameter value is stored as Short, so it has to convert to
                         ' a number in Short's range, otherwise the error handler takes over.
-                        scont = scont + 1
-                        ReDim Preserve tbEmp(scont)
-                        ReDim Preserve tbFil(scont)
-                        ReDim Preserve tbFilUni(scont)
-                        tbEmp(scont) = Rst.Fields("parFilCodEmpresa").Value
-                        tbFil(scont) = Rst.Fields("parFilNroFilial").Value
-                        tbFilUni(scont) = Rst.Fields("parFilConteudoParam").Value
+                        iCont = iCont + 1
+                        ReDim Preserve tbEmp(iCont)
+                        ReDim Preserve tbFil(iCont)
+                        ReDim Preserve tbFilUni(iCont)
+                        tbEmp(iCont) = Rst.Fields("parFilCodEmpresa").Value
+                        tbFil(iCont) = Rst.Fields("parFilNroFilial").Value
+                        tbFilUni(iCont) = Rst.Fields("parFilConteudoParam").Value
                     Else
                         VB6Methods.MsgBox6("Parâmentro de Filial " & "39" & " inexistente!", MsgBoxStyle.Critical, "Crítica ('" & Rst.Fields("parFilCodEmpresa").Value & "'-" & Rst.Fields("parFilNroFilial").Value & ")")
                         fMontaProcUnif = -1
@@ -143,7 +143,7 @@ SaiFuncao:
             Rst.Close()
         End If
         Rst = Nothing
-        sParamGrade = ""
+        sSql = ""
         Exit Function
 
 ' When CR_TrataErros returns 4, the failing statement is retried. When it returns 5, execution

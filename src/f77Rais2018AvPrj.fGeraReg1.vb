@@ -10,8 +10,8 @@ Partial Class f77Rais2018AvPrj
     Private Function fGeraReg1() As Short
 
         '/// Função que monta o Registro 1
-        Dim Ac As Short
-        Dim Ai As Short
+        Dim iVinc As Short
+        Dim iResp As Short
         Dim i As Short
         Dim Mens As String
         Dim ind As Short
@@ -206,17 +206,17 @@ Partial Class f77Rais2018AvPrj
             Mens = Trim("" & dsetrai.Fields("filTelefone").Value)
             ind = InStr(Mens, "-")
             If ind = 0 Then
-                Ai = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
+                iResp = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
                 fGeraReg1 = -1
                 Exit Function
             End If
             If VB6Methods.IsNumeric6(Mid(Mens, 1, ind - 1)) = False Then
-                Ai = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
+                iResp = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
                 fGeraReg1 = -1
                 Exit Function
             End If
             If VB6Methods.IsNumeric6(Mid(Mens, ind + 1, VB6Methods.Len6(Mens))) = False Then
-                Ai = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
+                iResp = oErr.CR_Msg(374, 16, "RAIS Filial: " & dsetrai.Fields("FilNroFilial").Value)
                 fGeraReg1 = -1
                 Exit Function
             End If
@@ -409,18 +409,18 @@ Partial Class f77Rais2018AvPrj
                 '///Pesquisa o vinculo da filial  
                 Resp = False
                 ' The search looks for the entry whose FilialPrinc and InscrVinc match this row.
-                ' After Exit For, Ac still holds that entry's index. With no match, the count is
+                ' After Exit For, iVinc still holds that entry's index. With no match, the count is
                 ' six zeros.
-                For Ac = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
-                    If vtVincRais(Ac).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And vtVincRais(Ac).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
+                For iVinc = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
+                    If vtVincRais(iVinc).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And vtVincRais(iVinc).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
                         Resp = True
                         Exit For
                     End If
-                Next Ac
+                Next iVinc
                 If Resp = False Then
                     Reg1.Rais01Vinc5SM.Value = VB6Methods.String6(6, "0")
                 Else
-                    Reg1.Rais01Vinc5SM.Value = VB6Methods.Format6(vtVincRais(Ac).Vinc5SM, "000000", 0, 0)
+                    Reg1.Rais01Vinc5SM.Value = VB6Methods.Format6(vtVincRais(iVinc).Vinc5SM, "000000", 0, 0)
                 End If
             End If
             If VB6Methods.IsNumeric6(GrpVincAc5SM) Then
@@ -430,16 +430,16 @@ Partial Class f77Rais2018AvPrj
                 Resp = False
                 ' This repeats the same search for the accumulated count, so both counts read the
                 ' same vtVincRais entry.
-                For Ac = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
-                    If vtVincRais(Ac).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And vtVincRais(Ac).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
+                For iVinc = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
+                    If vtVincRais(iVinc).FilialPrinc = dsetrai.Fields("raiNroFilial").Value And vtVincRais(iVinc).InscrVinc = dsetrai.Fields("raiInscrVinc").Value Then
                         Resp = True
                         Exit For
                     End If
-                Next Ac
+                Next iVinc
                 If Resp = False Then
                     Reg1.Rais01VincAc5SM.Value = VB6Methods.String6(6, "0")
                 Else
-                    Reg1.Rais01VincAc5SM.Value = VB6Methods.Format6(vtVincRais(Ac).VincAc5SM, "000000", 0, 0)
+                    Reg1.Rais01VincAc5SM.Value = VB6Methods.Format6(vtVincRais(iVinc).VincAc5SM, "000000", 0, 0)
                 End If
             End If
         Else

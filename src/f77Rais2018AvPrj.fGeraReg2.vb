@@ -10,7 +10,7 @@ Partial Friend Class f77Rais2018AvPrj
 	''' success and -1 when the write fails or the error handler does not resume.
 	''' </summary>
 	Private Function fGeraReg2() As Short
-		Dim g_iTrat As Short
+		Dim iResp As Short
 		On Error GoTo TrataErro
 		
 		' Both counters go up before any field is built. A record that later fails or is abandoned
@@ -345,8 +345,8 @@ Partial Friend Class f77Rais2018AvPrj
 TrataErro: 
 		' The handler's message names the branch and employee, so a failing record can be traced.
 		' The central handler's return value picks how to continue.
-		g_iTrat = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-2 Filial: " & dsetrai.Fields("FilNroFilial").Value & " Matr.: " & dsetrai.Fields("raiMatric").Value)
-		Select Case g_iTrat
+		iResp = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-2 Filial: " & dsetrai.Fields("FilNroFilial").Value & " Matr.: " & dsetrai.Fields("raiMatric").Value)
+		Select Case iResp
 			Case 4
 				' Retries the failing statement. If the error persists, control comes back through
 				' this handler again.

@@ -13,7 +13,7 @@ Partial Friend Class f77Rais2018AvPrj
 
 10000:  On Error GoTo lbErro
 
-        Dim r77rais As ADODB.Recordset
+        Dim r77Rescisao As ADODB.Recordset
         ' iSubGrupo indexes columns 1 to 20. After a sheet, type 4 moves column 1 into 3, and type
         ' 5 or secondary type 0701 moves column 1 into 2. Negatives are then set to 0 per sheet
         ' before adding into vtRaisGlo.
@@ -46,7 +46,7 @@ Partial Friend Class f77Rais2018AvPrj
         ' wTMP counts the unification entries for this branch. The first one opens "AND ((", later
         ' ones add "OR (", and the closing ")" follows the loop. With no entry the function
         ' returns -1 without reading sheets.
-        Dim wTMP As Short, dtTwip As Object = Nothing
+        Dim wTMP As Short, dtRescisao As Object = Nothing
         ' These are used only for one custom ID with subgroup 16. They build the last day of the
         ' termination month, so a termination on the 10th of February in a non-leap year gives the
         ' 28th. Subgroup 16 sheets starting after that day are zeroed.
@@ -106,25 +106,25 @@ Partial Friend Class f77Rais2018AvPrj
             'lê pessoa
 
 10215:      Sql = "SELECT * FROM SELECAO_RESCISAO WHERE rscCodPessoa=" & dsetrat.Fields("ratCodPessoa").Value
-10220:      r77rais = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
+10220:      r77Rescisao = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
 
 10225:      outroVinc = ""
 
 10230:      If CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2015 And opProjAvP(0).Value Or CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) > 2015 Then
 
                 'tem rescisão no ano
-10235:          If Not r77rais.EOF Then
+10235:          If Not r77Rescisao.EOF Then
 
                     'verifica o tipo de caso de avaliação de rescisão
-10240:              If Not IsDBNull(r77rais.Fields("rscDataRescisao").Value) Then
+10240:              If Not IsDBNull(r77Rescisao.Fields("rscDataRescisao").Value) Then
 
-10245:                  If r77rais.Fields("rscAvisoIndenizado").Value = 1 Then
+10245:                  If r77Rescisao.Fields("rscAvisoIndenizado").Value = 1 Then
 
                             'é aviso prévio indenizado
-10250:                      wDtAvisoPrevio = "" & r77rais.Fields("rscDataRescisao").Value
+10250:                      wDtAvisoPrevio = "" & r77Rescisao.Fields("rscDataRescisao").Value
 10255:                      If VB6VariantMethods.DateDiff6("d", wDtAvisoPrevio, dtInicio, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) > 0 Then
                                 'a rescisão gera verbas no ano - move com o aviso prévio
-10260:                          dataFimAviso = VB6VariantMethods.DateAdd6("d", r77rais.Fields("rscNroDiasAviso").Value - 1, wDtAvisoPrevio)
+10260:                          dataFimAviso = VB6VariantMethods.DateAdd6("d", r77Rescisao.Fields("rscNroDiasAviso").Value - 1, wDtAvisoPrevio)
 10265:                          If VB6VariantMethods.DateDiff6("d", dataFimAviso, dtInicio, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
 10270:                              outroVinc = VB6Methods.Format6("01/" & VB6Methods.Format6(Month(wDtAvisoPrevio), "0#", 0, 0) & "/" & Year(wDtAvisoPrevio), "dd/mm/yyyy", 0, 0)
 10275:                          End If
@@ -256,15 +256,15 @@ Partial Friend Class f77Rais2018AvPrj
                 ' Termination sheets with indemnified notice move iMesRef to the month the notice
                 ' ends. The end is pffDtRescisao plus rscNroDiasAviso minus 1, so 30 days from the
                 ' 10th of March end on the 8th of April. If the end falls after DtFinal, iMesRef
-                ' becomes 0 and that sheet's subgroups 3 and 6 to 11 are dropped. r77rais is only
+                ' becomes 0 and that sheet's subgroups 3 and 6 to 11 are dropped. r77Rescisao is only
                 ' read under the same pffDtRescisao test that opened it.
                 If Not IsDBNull(dsetrat.Fields("pffDtRescisao").Value) Then
                     'verifica se a rescisão está no ano de refrencia
-10675:              If Not r77rais.EOF Then
-10680:                  If r77rais.Fields("rscAvisoIndenizado").Value = 1 Then
+10675:              If Not r77Rescisao.EOF Then
+10680:                  If r77Rescisao.Fields("rscAvisoIndenizado").Value = 1 Then
 10685:                      wDtAvisoPrevio = "" & dsetrat.Fields("pffDtRescisao").Value
 
-10690:                      dataFimAviso = VB6VariantMethods.DateAdd6("d", r77rais.Fields("rscNroDiasAviso").Value - 1, wDtAvisoPrevio)
+10690:                      dataFimAviso = VB6VariantMethods.DateAdd6("d", r77Rescisao.Fields("rscNroDiasAviso").Value - 1, wDtAvisoPrevio)
 
 10695:                      If VB6VariantMethods.DateDiff6("d", dataFimAviso, DtFinal, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
 10700:                          iMesRef = 0
@@ -300,9 +300,9 @@ Partial Friend Class f77Rais2018AvPrj
 
 10805:          If CR77LibLogin.HSIS.CustomID = "CST0027" And iSubGrupo = 16 Then
 
-10810:              dtTwip = "" & dsetrat.Fields("pffDtRescisao").Value
+10810:              dtRescisao = "" & dsetrat.Fields("pffDtRescisao").Value
 
-10815:              If VB6Methods.IsDate6(dtTwip) Then
+10815:              If VB6Methods.IsDate6(dtRescisao) Then
 
 10820:                  wUltDiaRatMes = Day(dsetrat.Fields("pffDtRescisao").Value)
 10825:                  wUltMesRatMes = Month(dsetrat.Fields("pffDtRescisao").Value)
@@ -310,9 +310,9 @@ Partial Friend Class f77Rais2018AvPrj
 
 10835:                  wUltDiaRatMes = CR77Lib.oLib.CR_fUltimoDiaMes(wUltMesRatMes, wUltAnoRatMes)
 
-10840:                  dtTwip = VB6Methods.Format6(wUltDiaRatMes & "/" & VB6Methods.Format6(wUltMesRatMes, "0#", 0, 0) & "/" & wUltAnoRatMes, "dd/mm/yyyy", 0, 0)
+10840:                  dtRescisao = VB6Methods.Format6(wUltDiaRatMes & "/" & VB6Methods.Format6(wUltMesRatMes, "0#", 0, 0) & "/" & wUltAnoRatMes, "dd/mm/yyyy", 0, 0)
 
-10845:                  If VB6VariantMethods.DateDiff6("d", dtTwip, r77fihFin.Fields("fihDtInicVigencia").Value, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) > 0 Then
+10845:                  If VB6VariantMethods.DateDiff6("d", dtRescisao, r77fihFin.Fields("fihDtInicVigencia").Value, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) > 0 Then
 10850:                      vrValMon1 = 0
 10855:                      vrValRef1 = 0
 10860:                  End If
@@ -527,10 +527,10 @@ Partial Friend Class f77Rais2018AvPrj
 11510:  fGetRemun = 0
 
 lbFim:
-        If r77rais IsNot Nothing AndAlso r77rais.State = ADODB.ObjectStateEnum.adStateOpen Then
-            r77rais.Close()
+        If r77Rescisao IsNot Nothing AndAlso r77Rescisao.State = ADODB.ObjectStateEnum.adStateOpen Then
+            r77Rescisao.Close()
         End If
-        r77rais = Nothing
+        r77Rescisao = Nothing
         If r77fihRat IsNot Nothing AndAlso r77fihRat.State = ADODB.ObjectStateEnum.adStateOpen Then
             r77fihRat.Close()
         End If
