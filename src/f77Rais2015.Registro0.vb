@@ -45,7 +45,7 @@ Partial Class f77Rais2015
 	End Sub
 	
 	Private Function fGeraReg0() As Short
-		Dim Mdia As Short
+		Dim iResp As Short
 		
 		On Error GoTo TrataErro
 		
@@ -175,10 +175,10 @@ Partial Class f77Rais2015
 		Exit Function
         
 TrataErro: 
-		Mdia = oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Reg-0")
+		iResp = oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração RAIS: Reg-0")
 		
 		' Result 4 retries the failing statement and 5 skips it. Any other result returns -1.
-		Select Case Mdia
+		Select Case iResp
 			Case 4
 				Resume 
 			Case 5

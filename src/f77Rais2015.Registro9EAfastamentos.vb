@@ -85,7 +85,7 @@ Erro:
 
     Private Function fGetCodRAIS(ByRef pAssunto As String, ByVal pCodAssunto As String) As String
 
-        Dim RsFun As ADODB.Recordset
+        Dim rsCodRAIS As ADODB.Recordset
         Dim Sql As String = ""
         Dim sCodRAIS As String
 
@@ -93,18 +93,18 @@ Erro:
 
         ' Quotes in the code are doubled. No matching row, or any error, gives an empty code.
         Sql = "SELECT * FROM " & pAssunto & " WHERE cadCodDetAssunto='" & Replace(pCodAssunto, "'", "''") & "'"
-        RsFun = HSIS.BDConexao.Execute(Sql)
-        If RsFun.EOF Then
+        rsCodRAIS = HSIS.BDConexao.Execute(Sql)
+        If rsCodRAIS.EOF Then
             sCodRAIS = ""
         Else
-            sCodRAIS = Trim(RsFun.Fields("cadCodRAIS").Value)
+            sCodRAIS = Trim(rsCodRAIS.Fields("cadCodRAIS").Value)
         End If
 
 terminar:
-        If Not RsFun Is Nothing Then
-            RsFun.Close()
+        If Not rsCodRAIS Is Nothing Then
+            rsCodRAIS.Close()
         End If
-        RsFun = Nothing
+        rsCodRAIS = Nothing
         Sql = ""
         fGetCodRAIS = sCodRAIS
         Exit Function
@@ -232,7 +232,7 @@ Erro:
 
     Private Function fGetDtDeslg() As Short
 
-        Dim RsFun As ADODB.Recordset
+        Dim rsMov As ADODB.Recordset
         Dim sTabela As String
         Dim vResp As Short
         On Error GoTo Erro
@@ -285,15 +285,15 @@ Sit_Norm:
         Sql = Sql & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
         Sql = Sql & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')"
         Sql = Sql & " ORDER BY hmvDataMovimentacao DESC"
-        RsFun = HSIS.BDConexao.Execute(Sql)
+        rsMov = HSIS.BDConexao.Execute(Sql)
 
         ' An empty result, or a "C" origin, means no exit. The record then gets cause "00", date
         ' "0000", last month 12, and the report end date as the exit date.
-        If Not RsFun.EOF And dsetrat.Fields("ratOrigem").Value <> "C" Then
+        If Not rsMov.EOF And dsetrat.Fields("ratOrigem").Value <> "C" Then
 
-            If Not IsDBNull(RsFun.Fields("hmvCodMovimRAIS").Value) Then
+            If Not IsDBNull(rsMov.Fields("hmvCodMovimRAIS").Value) Then
                 sTabela = "MOVRAIS"
-                vrCodRAIS = fGetCodRAIS(sTabela, RsFun.Fields("hmvCodMovimRAIS").Value)
+                vrCodRAIS = fGetCodRAIS(sTabela, rsMov.Fields("hmvCodMovimRAIS").Value)
 
                 If Trim(vrCodRAIS) = "" Then
                     oRais.CausaDeslig = "00"
@@ -304,9 +304,9 @@ Sit_Norm:
                 oRais.CausaDeslig = "00"
             End If
 
-            oRais.DtDeslig = Format6(DatePart("d", RsFun.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & Format6(DatePart("m", RsFun.Fields("hmvDataMovimentacao").Value), "00", 0, 0)
-            ultMes = DatePart("m", RsFun.Fields("hmvDataMovimentacao").Value)
-            dtSaida = RsFun.Fields("hmvDataMovimentacao").Value
+            oRais.DtDeslig = Format6(DatePart("d", rsMov.Fields("hmvDataMovimentacao").Value), "00", 0, 0) & Format6(DatePart("m", rsMov.Fields("hmvDataMovimentacao").Value), "00", 0, 0)
+            ultMes = DatePart("m", rsMov.Fields("hmvDataMovimentacao").Value)
+            dtSaida = rsMov.Fields("hmvDataMovimentacao").Value
         Else
             oRais.CausaDeslig = "00"
             oRais.DtDeslig = "0000"
@@ -317,11 +317,11 @@ Sit_Norm:
         fGetDtDeslg = 0
 
 terminar:
-        If Not RsFun Is Nothing Then
-            RsFun.Close()
+        If Not rsMov Is Nothing Then
+            rsMov.Close()
         End If
 
-        RsFun = Nothing
+        rsMov = Nothing
         Sql = ""
 
         Exit Function

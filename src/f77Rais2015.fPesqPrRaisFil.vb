@@ -21,7 +21,7 @@ Partial Friend Class f77Rais2015
 
         Dim i As Short, j As Short, k As Short
 
-        Dim Qtp As Short
+        Dim iResp As Short
 
         i = 0
         NroFil = 0
@@ -313,8 +313,8 @@ L1:
 
         ' The handler's answer picks the next step: 4 retries the failing statement, 5 skips it,
         ' and anything else fails the function.
-        Qtp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração Rais: Parâm. Filial")
-        Select Case Qtp
+        iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração Rais: Parâm. Filial")
+        Select Case iResp
 
             Case 4
                 ' This re-runs the same statement, so it loops for as long as the handler keeps
