@@ -54,9 +54,9 @@ Trata_Erro:
         fGeraReg9 = 0
         Exit Function
 Trata_Erro:
-        Dim iFuncao As Short
-        iFuncao = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-9")
-        Select Case iFuncao
+        Dim iResp As Short
+        iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-9")
+        Select Case iResp
             ' 4 re-runs the failing line, 5 skips it, and any other answer returns -1.
             Case 4 : Resume
             Case 5 : Resume Next
@@ -66,12 +66,12 @@ Trata_Erro:
     End Function
 
     Private Function fGetCodRAIS(ByRef pAssunto As String, ByVal pCodAssunto As String) As String
-        Dim str As String = ""
+        Dim sSql As String = ""
         Dim sCod As String
         Dim recCod As ADODB.Recordset
         On Error GoTo Trata_Erro
-        str = "SELECT * FROM " & pAssunto & " WHERE cadCodDetAssunto='" & Replace(pCodAssunto, "'", "''") & "'"
-        recCod = CR77LibLogin.HSIS.BDConexao.Execute(str, , 0)
+        sSql = "SELECT * FROM " & pAssunto & " WHERE cadCodDetAssunto='" & Replace(pCodAssunto, "'", "''") & "'"
+        recCod = CR77LibLogin.HSIS.BDConexao.Execute(sSql, , 0)
         ' An empty result, whether from no row or an error, is written by callers as cause "00".
         If recCod.EOF Then
             sCod = ""
@@ -81,7 +81,7 @@ Trata_Erro:
 Retorno:
         If Not recCod Is Nothing Then recCod.Close()
         recCod = Nothing
-        str = ""
+        sSql = ""
         fGetCodRAIS = sCod
         Exit Function
 Trata_Erro:
@@ -90,7 +90,7 @@ Trata_Erro:
     End Function
 
     Private Function fGetAfast(ByVal PCodPessoa As Integer, ByVal pDtIniAfa As Object, ByVal pDtFimAfa As Object) As Boolean
-        Dim Str As String = ""
+        Dim sSql As String = ""
         Dim recAfast As ADODB.Recordset
         Dim iFl As Short
         Dim dtAux As Object = Nothing
@@ -99,14 +99,14 @@ Trata_Erro:
         iTotDiasAfast = 0
         ' Selects leaves that overlap the period: they start on or before its end and either have
         ' no return date or return on or after its start.
-        Str = "SELECT * FROM HIST_AFASTAMENTO,TIPO_AFASTAMENTO"
-        Str = Str & " WHERE hafTipoAfastamento=tafTipoAfastamento"
-        Str = Str & " AND tafAfetaRais=1"
-        Str = Str & " AND hafCodPessoa=" & PCodPessoa
-        Str = Str & " AND hafDataInicioAfast <= " & oLib.CR_FormatData(pDtFimAfa, CR77LibLogin.HSIS.BDClasse)
-        Str = Str & " AND (hafDataRetorno is Null or hafDataRetorno >=" & oLib.CR_FormatData(pDtIniAfa, CR77LibLogin.HSIS.BDClasse) & ")"
-        Str = Str & " ORDER BY hafDataInicioAfast ASC"
-        recAfast = CR77LibLogin.HSIS.BDConexao.Execute(Str, , 0)
+        sSql = "SELECT * FROM HIST_AFASTAMENTO,TIPO_AFASTAMENTO"
+        sSql = sSql & " WHERE hafTipoAfastamento=tafTipoAfastamento"
+        sSql = sSql & " AND tafAfetaRais=1"
+        sSql = sSql & " AND hafCodPessoa=" & PCodPessoa
+        sSql = sSql & " AND hafDataInicioAfast <= " & oLib.CR_FormatData(pDtFimAfa, CR77LibLogin.HSIS.BDClasse)
+        sSql = sSql & " AND (hafDataRetorno is Null or hafDataRetorno >=" & oLib.CR_FormatData(pDtIniAfa, CR77LibLogin.HSIS.BDClasse) & ")"
+        sSql = sSql & " ORDER BY hafDataInicioAfast ASC"
+        recAfast = CR77LibLogin.HSIS.BDConexao.Execute(sSql, , 0)
         If recAfast.EOF Then
             fGetAfast = False
         Else
@@ -169,7 +169,7 @@ Prox:
 Retorno:
         If Not recAfast Is Nothing Then recAfast.Close()
         recAfast = Nothing
-        Str = ""
+        sSql = ""
         Exit Function
 Trata_Erro:
         fGetAfast = False
@@ -252,9 +252,9 @@ Prox1:
         fGetDtDeslg = 0
         GoTo CheckError
 Trata_Erro:
-        Dim iFuncao As Short
-        iFuncao = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Saída Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
-        Select Case iFuncao
+        Dim iResp As Short
+        iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Saída Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        Select Case iResp
             Case 4 : Resume
             Case 5 : Resume Next
         End Select

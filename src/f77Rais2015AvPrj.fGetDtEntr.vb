@@ -246,11 +246,11 @@ CloseRecordset:
 
         Exit Function
 Erros:
-        Dim A As Short
+        Dim iResp As Short
         ' This message reads dsetrat fields, so dsetrat must still be on a current row when an
         ' error occurs.
-        A = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Entrada  Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
-        Select Case A
+        iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Entrada  Filial: " & dsetrat.Fields("ratCodPessoa").Value & " Matr.: " & dsetrat.Fields("pesMatrExterna").Value)
+        Select Case iResp
             ' Code 4 retries the failing statement, code 5 skips it, and any other code falls
             ' through to return -1.
             Case 4 ' Handle
