@@ -66,7 +66,7 @@ Erro_Perform:
         Dim vSQL As String
         Dim vIndice As Short
         Dim vErr As Short
-        Dim rdAbertura As ADODB.Recordset
+        Dim rsTpPess As ADODB.Recordset
 
         vSQL = ""
 
@@ -81,25 +81,25 @@ Erro_Perform:
                 vSQL = "SELECT * FROM TIPO_PESSOA WHERE tppTipoFisJur = 1 and tppPesFisCadastro = 1"
         End Select
 
-        rdAbertura = HSIS.BDConexao.Execute(vSQL)
+        rsTpPess = HSIS.BDConexao.Execute(vSQL)
 
         vIndice = 0
 
-        While Not rdAbertura.EOF
-            Call pLstTpPess.AddItem(rdAbertura.Fields("tppCodTipoPessoa").Value & "-" & rdAbertura.Fields("tppDenominacao").Value, -1)
+        While Not rsTpPess.EOF
+            Call pLstTpPess.AddItem(rsTpPess.Fields("tppCodTipoPessoa").Value & "-" & rsTpPess.Fields("tppDenominacao").Value, -1)
             vIndice = vIndice + 1
             ' vtTpPess ends with one slot per row loaded plus index 0, and its slots stay empty.
             ReDim Preserve vtTpPess(vIndice)
-            rdAbertura.MoveNext()
+            rsTpPess.MoveNext()
         End While
 
 ' Both the normal path and the error path reach this point, so the recordset is always closed.
 Erro_Perform:
 
-        If Not rdAbertura Is Nothing Then
-            rdAbertura.Close()
+        If Not rsTpPess Is Nothing Then
+            rsTpPess.Close()
         End If
-        rdAbertura = Nothing
+        rsTpPess = Nothing
 
         vSQL = ""
 

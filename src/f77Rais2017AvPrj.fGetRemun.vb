@@ -26,8 +26,8 @@ Partial Friend Class f77Rais2017AvPrj
 		' vk is the month of the header's start date. Link, union and schedule data is always
 		' recorded in that month, and also in vMes when vMes is not 0.
 		Dim vk As Short
-		Dim vll As Short
-		Dim vm As Short
+		Dim wMes As Short
+		Dim wGuia As Short
 		
 10020:	Dim vMes As Short
 		' Subgroup code, used as the second index of vtRais. Codes 17 and above are dropped, and
@@ -42,7 +42,7 @@ Partial Friend Class f77Rais2017AvPrj
 		
 10040:	Dim i As Short
 10045:	Dim j As Short
-10050:	Dim q As Short
+10050:	Dim wVinc As Short
 10055:	Dim vtiFolha() As Short
 10060:	Dim dDataRescisao As Object
 10065:	Dim iDiaRsc As Short
@@ -75,7 +75,7 @@ Partial Friend Class f77Rais2017AvPrj
 		Next vi
 		
 		'Ajusta variável para controlar vínculos Diferentes
-10165:	q = -1
+10165:	wVinc = -1
 10170:	iNroVincDif = 0
 		
 10175:	totAdt13 = 0
@@ -286,7 +286,7 @@ Partial Friend Class f77Rais2017AvPrj
 10790:
 				End If
 				
-10795:			vll = Month(dset.Fields("fihDtInicVigencia").Value)
+10795:			wMes = Month(dset.Fields("fihDtInicVigencia").Value)
 10800:			vCodSuGru = CShort(dsetGlo.Fields("grrCodSubGrupo").Value)
 10805:			If (HSIS.CustomID = "CST0027") And (vCodSuGru = 16) Then
 10810:				dDataRescisao = dsetrat.Fields("pffDtRescisao").Value & ""
@@ -319,24 +319,24 @@ Partial Friend Class f77Rais2017AvPrj
 10915:						If dset.Fields("tflTipoFolha").Value = 2 Then
 10920:							If VBLibrary.VB6Methods.IsDate6(dDataIniAviso) Then
 10925:								If VBLibrary.VB6VariantMethods.DateDiff6("d", dDataIniAviso, dtInicio, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) <= 0 Then
-10930:									vtRais(vll, vCodSuGru) = vVlr
+10930:									vtRais(wMes, vCodSuGru) = vVlr
 10935:
 									End If
 10940:
 								Else
-10945:								vtRais(vll, vCodSuGru) = vVlr
+10945:								vtRais(wMes, vCodSuGru) = vVlr
 10950:
 								End If
 10955:
 							Else
-10960:							vtRais(vll, vCodSuGru) = vVlr
+10960:							vtRais(wMes, vCodSuGru) = vVlr
 10965:
 							End If
 10970:
 						End If
 10975:
 					Else
-10980:					vtRais(vll, vCodSuGru) = vRef
+10980:					vtRais(wMes, vCodSuGru) = vRef
 10985:
 					End If
 10990:
@@ -378,30 +378,30 @@ Partial Friend Class f77Rais2017AvPrj
 			Next vi
 			
 11105:		If opAgrupColab(0).Value Then
-11110:			vm = 0
+11110:			wGuia = 0
 11115:
 			Else
-				' vm is the link key. It is 0 when grouping by employee is chosen, when the
+				' wGuia is the link key. It is 0 when grouping by employee is chosen, when the
 				' collection type is not 2, or when the collection CEI matches the branch's full
-				' CGC. Otherwise it is fihCodGrps. Because q starts at -1, the first header always
+				' CGC. Otherwise it is fihCodGrps. Because wVinc starts at -1, the first header always
 				' opens link 1. After that, every change of key opens a new link, so keys 0, 0,
 				' 57, 0 give links 1, 1, 2, 3.
 				If dset.Fields("grpTipoRecolhimento").Value <> 2 Then
-11120:				vm = 0
+11120:				wGuia = 0
 11125:
 				Else
 					If dsetrat.Fields("filCGCCompleto").Value = dset.Fields("grpCodCeiRecolhCei").Value Then
-11130:					vm = 0
+11130:					wGuia = 0
 11135:
 					Else
-11140:					vm = dset.Fields("fihCodGrps").Value
+11140:					wGuia = dset.Fields("fihCodGrps").Value
 11145:
 					End If
 				End If
 			End If
 			
-11150:		If vm <> q Then
-11155:			q = vm
+11150:		If wGuia <> wVinc Then
+11155:			wVinc = wGuia
 11160:			iNroVincDif = iNroVincDif + 1
 11165:
 			End If
@@ -415,13 +415,13 @@ Partial Friend Class f77Rais2017AvPrj
 			' The search stops at the first slot holding this link number or at the first free
 			' slot (-1). vi is left pointing at that slot. The GRPS code is written there even
 			' when the slot already existed.
-			Dim n As Boolean
+			Dim bAchou As Boolean
 			
-11190:		n = False
+11190:		bAchou = False
 			
 11195:		For vi = 1 To UBound(vtVincDifCod)
 11200:			If vtVincDifCod(vi) = iNroVincDif Then
-11205:				n = True
+11205:				bAchou = True
 11210:				Exit For
 11215:
 				Else
@@ -434,10 +434,10 @@ Partial Friend Class f77Rais2017AvPrj
 11240:
 			Next vi
 			
-11245:		If n = False Then
+11245:		If bAchou = False Then
 11250:			vtVincDifCod(vi) = iNroVincDif
 				
-11255:			If vm = 0 Then
+11255:			If wGuia = 0 Then
 11260:				vtVincDifInscr(vi) = VBLibrary.VB6Methods.String6(14, "0")
 11265:
 				Else
@@ -447,7 +447,7 @@ Partial Friend Class f77Rais2017AvPrj
 11280:
 			End If
 			
-11285:		vtVincCodGRPS(vi) = vm
+11285:		vtVincCodGRPS(vi) = wGuia
 11290:		vtVincSind(vk) = dset.Fields("fihCodSindicato").Value
 11295:		vtVincHor(vk) = dset.Fields("fihCodHorario").Value
 11300:		vtVincHorDia(vk) = CR77Lib.oLib.CR_fFormataValor(dset.Fields("fihHorasDia").Value)
