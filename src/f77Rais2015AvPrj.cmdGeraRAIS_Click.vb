@@ -17,58 +17,58 @@ Partial Friend Class f77Rais2015AvPrj
     Private Sub cmdGeraRAIS_Click() Handles cmdGeraRAIS.Click
 
         Dim iResp As Short
-        Dim vetorRetorno As Short
+        Dim iRetFunc As Short
         Dim iInd As Short
         Dim iInd2 As Short
         Dim iQtdTpPess As Short
 
         Dim sAux As String
-        Dim vetorIniArq_F As String
+        Dim sNomeArq As String
         Dim iFlgIni As Short
         Dim vlrSalario As Double
-        Dim vetorPis As String
-        Dim vetorConta As String
+        Dim sNumCart As String
+        Dim sSql As String
 
         Dim ArqSeq As Short
         Dim iUltTipo As Short
         Dim iNroSeqArq As Short
         Dim CountConta As Integer
         Dim fatorProgresso As Single
-        Dim vetorInd1 As Integer
+        Dim lContReg As Integer
 
-        Dim vetorstIndFil As String
+        Dim sFrom As String
         Dim flg As Boolean
-        Dim ulcpfTrab As String
-        Dim vetorImp As String
+        Dim sCPF As String
+        Dim sParGlobal As String
 
-        Dim vetorInd As Short
-        Dim xNroFilial As Short
-        Dim vetorProRat As Object
+        Dim iVinc As Short
+        Dim iMesVinc As Short
+        Dim vDtRef As Object
 
         Dim lgAchou As Boolean
-        Dim SalAuxi As String
-        Dim Auxil2 As String
-        Dim vetorif As Object
-        Dim vetorRS As String
+        Dim sLotacao As String
+        Dim sLotacao2 As String
+        Dim vDtLotacao As Object
+        Dim sParFil As String
 
-        Dim vetorNro13 As Short
-        Dim vrNro12 As Short
+        Dim iMesFim As Short
+        Dim iMesIni As Short
         Dim dtIniVinc As Object
 
         Dim lgAfast As Boolean
-        Dim vetorlinha2 As Short
-        Dim vetorlinha3 As Short
-        Dim vetorDevidoAcum As Double
-        Dim vetorCNPJSind As String
-        Dim vetorProjSind As Double
-        Dim vetorCNPJSind2 As String
+        Dim iMaxDias As Short
+        Dim iIndMax As Short
+        Dim dblValor As Double
+        Dim sSind1 As String
+        Dim dblValor2 As Double
+        Dim sSind2 As String
 
-        Dim vReferencia As New VBLibrary.VB6FixedString(52)
-        Dim vetorAuxCPF As String
+        Dim fsNome As New VBLibrary.VB6FixedString(52)
+        Dim sNomeSemAcento As String
         Dim rsResc As ADODB.Recordset
         Dim dtRescisao As Object
-        Dim vetorProj As Object
-        Dim vetorDtAtu As Object
+        Dim vDtFimAviso As Object
+        Dim vDtCorte As Object
 
         Dim sCodEmpAnt As String
         Dim iNroFilAnt As Short
@@ -188,11 +188,11 @@ Partial Friend Class f77Rais2015AvPrj
                 txeCPF.SetFocus()
                 Exit Sub
             Else
-                ulcpfTrab = CRBiblioteca.GetTextBoxValue(txeCPF)
+                sCPF = CRBiblioteca.GetTextBoxValue(txeCPF)
                 ' An 11-digit CPF with a wrong check digit, or a CPF of any other length, needs
                 ' the user's confirmation; answering Yes keeps it.
-                If Len6(ulcpfTrab) = 11 Then
-                    If Not CR77Lib.oLib.CR_fCalcDgCPF(ulcpfTrab) Then
+                If Len6(sCPF) = 11 Then
+                    If Not CR77Lib.oLib.CR_fCalcDgCPF(sCPF) Then
                         If CR77Lib.oErr.CR_Msg(276, 292, "Confirmação de Parâmetros") <> MsgBoxResult.Yes Then
                             SSTab1.Tab = 2
                             txeCPF.SetFocus()
@@ -268,9 +268,9 @@ Partial Friend Class f77Rais2015AvPrj
             Exit Sub
 
         Else
-            ulcpfTrab = CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega)
-            If Len6(ulcpfTrab) = 11 Then
-                If Not CR77Lib.oLib.CR_fCalcDgCPF(ulcpfTrab) Then
+            sCPF = CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega)
+            If Len6(sCPF) = 11 Then
+                If Not CR77Lib.oLib.CR_fCalcDgCPF(sCPF) Then
                     If CR77Lib.oErr.CR_Msg(276, 292, "Confirmação de Parâmetros") <> MsgBoxResult.Yes Then
                         SSTab1.Tab = 2
                         txeCpfRespEntrega.SetFocus()
@@ -325,9 +325,9 @@ L24:
         DoEvents6()
         Me.Refresh()
 
-        vetorIniArq_F = oCmDialog.FileName
+        sNomeArq = oCmDialog.FileName
 
-        sAux = VB.Left(vetorIniArq_F, 1)
+        sAux = VB.Left(sNomeArq, 1)
 
         ' Options 0 and 1 refuse a path starting with A or B, and option 2 requires one. Only the
         ' first character of the chosen path is checked.
@@ -347,16 +347,16 @@ L24:
 
         ' With CancelError True, Cancel jumps to the handler, so this catches only an empty name
         ' returned without an error.
-        If vetorIniArq_F = "" Then Exit Sub
+        If sNomeArq = "" Then Exit Sub
 
         ' Option 1 writes numbered parts, starting with ".001" appended to the chosen name.
         If opMgDest(1).Value Then
-            vetorIniArq_F = vetorIniArq_F & ".001"
+            sNomeArq = sNomeArq & ".001"
         End If
 
         iNroSeqArq = 1
         ArqMagto = FreeFile6(0)
-        FileOpen6(ArqMagto, vetorIniArq_F, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 551)
+        FileOpen6(ArqMagto, sNomeArq, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 551)
 
         ' ArqSeq -1 marks an open file for FimExecucao and Final1.
         ArqSeq = -1
@@ -366,8 +366,8 @@ L24:
         ReDim vtVincRais(0)
 
         If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbChecked Then
-            vetorRetorno = fMontaProcUnif()
-            If vetorRetorno = -1 Then
+            iRetFunc = fMontaProcUnif()
+            If iRetFunc = -1 Then
                 GoTo FimExecucao
             End If
         End If
@@ -430,8 +430,8 @@ ProxEmp:
             End With
         End If
 
-        vetorRetorno = fPesqPrRaisFil()
-        If vetorRetorno = -1 Then GoTo FimExecucao
+        iRetFunc = fPesqPrRaisFil()
+        If iRetFunc = -1 Then GoTo FimExecucao
 
         ' The termination cut-off for the register query moves six months back whenever the notice
         ' projection applies. This lets workers terminated late in the previous year reach the
@@ -439,65 +439,65 @@ ProxEmp:
         ' before reading SELECAO_RESCISAO. Example: dtInicio 01/01/2015 gives 01/07/2014.
         If CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2015 Then
             If opProjAvP(0).Value = True Then
-                vetorDtAtu = DateAdd6("m", -6, dtInicio)
+                vDtCorte = DateAdd6("m", -6, dtInicio)
             Else
-                vetorDtAtu = dtInicio
+                vDtCorte = dtInicio
             End If
         ElseIf CRBiblioteca.GetTextBoxValue(txeAnoRef) > 2015 Then
-            vetorDtAtu = DateAdd6("m", -6, dtInicio)
+            vDtCorte = DateAdd6("m", -6, dtInicio)
         Else
-            vetorDtAtu = dtInicio
+            vDtCorte = dtInicio
         End If
 
-        vetorstIndFil = " FROM MATRICULA_EXTERNA, PESSOA_FUNC, PESSOA_FIS_FUNC, PESSOA_PESS"
+        sFrom = " FROM MATRICULA_EXTERNA, PESSOA_FUNC, PESSOA_FIS_FUNC, PESSOA_PESS"
 
         If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
-            vetorstIndFil = vetorstIndFil & " WHERE mteCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
+            sFrom = sFrom & " WHERE mteCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
         Else
             For iInd = 1 To UBound6(tbEmpUnif, 1)
                 If iInd = 1 Then
-                    vetorstIndFil = vetorstIndFil & " WHERE (mteCodEmpresa = '" & Replace(tbEmpUnif(iInd), "'", "''") & "'"
+                    sFrom = sFrom & " WHERE (mteCodEmpresa = '" & Replace(tbEmpUnif(iInd), "'", "''") & "'"
                 Else
-                    vetorstIndFil = vetorstIndFil & " OR mteCodEmpresa = '" & Replace(tbEmpUnif(iInd), "'", "''") & "'"
+                    sFrom = sFrom & " OR mteCodEmpresa = '" & Replace(tbEmpUnif(iInd), "'", "''") & "'"
                 End If
             Next
-            vetorstIndFil = vetorstIndFil & ")"
+            sFrom = sFrom & ")"
         End If
 
-        vetorstIndFil = vetorstIndFil & " AND mteCodPessoa = pesCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pesCodPessoa = pfuCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pfuCodPessoa = pffCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pffRAISPartcipa = 1"
-        vetorstIndFil = vetorstIndFil & " AND pfuDtInicioContrato <= " & CR77Lib.oLib.CR_FormatData(CStr(DtFinal), CR77LibLogin.HSIS.BDClasse)
-        vetorstIndFil = vetorstIndFil & " AND (pffDtRescisao >= " & CR77Lib.oLib.CR_FormatData(CStr(vetorDtAtu), CR77LibLogin.HSIS.BDClasse)
-        vetorstIndFil = vetorstIndFil & " OR  pffDtRescisao is Null)"
+        sFrom = sFrom & " AND mteCodPessoa = pesCodPessoa"
+        sFrom = sFrom & " AND pesCodPessoa = pfuCodPessoa"
+        sFrom = sFrom & " AND pfuCodPessoa = pffCodPessoa"
+        sFrom = sFrom & " AND pffRAISPartcipa = 1"
+        sFrom = sFrom & " AND pfuDtInicioContrato <= " & CR77Lib.oLib.CR_FormatData(CStr(DtFinal), CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " AND (pffDtRescisao >= " & CR77Lib.oLib.CR_FormatData(CStr(vDtCorte), CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " OR  pffDtRescisao is Null)"
 
         For iInd = 1 To iQtdTpPess
             If iInd = 1 Then
-                vetorstIndFil = vetorstIndFil & " AND (pesTipoPessoa = '" & Replace(vtTpPess(iInd), "'", "''") & "'"
+                sFrom = sFrom & " AND (pesTipoPessoa = '" & Replace(vtTpPess(iInd), "'", "''") & "'"
             Else
-                vetorstIndFil = vetorstIndFil & " OR pesTipoPessoa = '" & Replace(vtTpPess(iInd), "'", "''") & "'"
+                sFrom = sFrom & " OR pesTipoPessoa = '" & Replace(vtTpPess(iInd), "'", "''") & "'"
             End If
         Next
 
-        vetorstIndFil = vetorstIndFil & ")"
+        sFrom = sFrom & ")"
 
         CountConta = 0
         ' The count only scales the progress bar (100 / count per row). With no rows the loop
         ' below does nothing.
-        vetorConta = "SELECT Count(*) AS C" & vetorstIndFil
-        dset = CR77LibLogin.HSIS.BDConexao.Execute(vetorConta)
+        sSql = "SELECT Count(*) AS C" & sFrom
+        dset = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
         CountConta = dset.Fields("c").Value
 
         If CountConta > 0 Then
             fatorProgresso = 100 / CountConta
-            vetorInd1 = 0
+            lContReg = 0
         End If
 
-        vetorConta = "SELECT  mteCodEmpresa, mteNroFilial, mteCodPessoa, mteNroMatrExterno, pffDtRescisao" & vetorstIndFil
-        vetorConta = vetorConta & " ORDER BY mteNroFilial, mteCodPessoa ASC"
+        sSql = "SELECT  mteCodEmpresa, mteNroFilial, mteCodPessoa, mteNroMatrExterno, pffDtRescisao" & sFrom
+        sSql = sSql & " ORDER BY mteNroFilial, mteCodPessoa ASC"
 
-        dset = CR77LibLogin.HSIS.BDConexao.Execute(vetorConta)
+        dset = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
 
         iResp = CR77LibView.CR_fSetProgresso("Geração RAIS...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
 
@@ -510,8 +510,8 @@ ProxEmp:
                 ' the notice projection.
                 If CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2015 And opProjAvP(0).Value Or CRBiblioteca.GetTextBoxValue(txeAnoRef) > 2015 Then
 
-                    vetorstIndFil = "SELECT * FROM SELECAO_RESCISAO WHERE rscCodPessoa=" & dset.Fields("mteCodPessoa").Value
-                    rsResc = CR77LibLogin.HSIS.BDConexao.Execute(vetorstIndFil)
+                    sFrom = "SELECT * FROM SELECAO_RESCISAO WHERE rscCodPessoa=" & dset.Fields("mteCodPessoa").Value
+                    rsResc = CR77LibLogin.HSIS.BDConexao.Execute(sFrom)
 
                     If Not rsResc.EOF Then
 
@@ -523,9 +523,9 @@ ProxEmp:
                             ' with 30 days projects to 09/12/2014.
                             If rsResc.Fields("rscAvisoIndenizado").Value = 1 Then
                                 dtRescisao = "" & rsResc.Fields("rscDataRescisao").Value
-                                vetorProj = DateAdd6("d", rsResc.Fields("rscNroDiasAviso").Value - 1, dtRescisao)
+                                vDtFimAviso = DateAdd6("d", rsResc.Fields("rscNroDiasAviso").Value - 1, dtRescisao)
                             Else
-                                vetorProj = "" & rsResc.Fields("rscDataRescisao").Value
+                                vDtFimAviso = "" & rsResc.Fields("rscDataRescisao").Value
                             End If
 
                             ' DateDiff gives dtInicio minus the projected date in days, so a
@@ -533,7 +533,7 @@ ProxEmp:
                             ' dtInicio 01/01/2015, a projection to 09/12/2014 is dropped. A
                             ' projection to 13/01/2015 (termination 15/12/2014 with 30 days)
                             ' stays.
-                            If DateDiff6("d", vetorProj, dtInicio, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) >= 0 Then
+                            If DateDiff6("d", vDtFimAviso, dtInicio, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) >= 0 Then
                                 GoTo ProxRegra
                             End If
 
@@ -584,19 +584,19 @@ ProxEmp:
 
             End If
 
-            vetorstIndFil = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dset.Fields("mteCodPessoa").Value
+            sFrom = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dset.Fields("mteCodPessoa").Value
 
             If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
-                vetorstIndFil = vetorstIndFil & " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "' and hmvNroFilial = " & dset.Fields("mteNroFilial").Value
+                sFrom = sFrom & " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "' and hmvNroFilial = " & dset.Fields("mteNroFilial").Value
             Else
-                vetorstIndFil = vetorstIndFil & " AND hmvCodEmpresa = '" & Replace(sCodEmpUnif, "'", "''") & "'"
+                sFrom = sFrom & " AND hmvCodEmpresa = '" & Replace(sCodEmpUnif, "'", "''") & "'"
                 flg = False
                 ' In unified mode each pair of company and branch must map to a unified branch in
                 ' tbFilUni. History is then searched under sCodEmpUnif and that branch, and a
                 ' missing mapping stops the run.
                 For iInd = 1 To UBound6(tbEmp, 1)
                     If dset.Fields("MteCodEmpresa").Value = tbEmp(iInd) And dset.Fields("mteNroFilial").Value = tbFil(iInd) Then
-                        vetorstIndFil = vetorstIndFil & " AND hmvNroFilial = " & CStr(tbFilUni(iInd))
+                        sFrom = sFrom & " AND hmvNroFilial = " & CStr(tbFilUni(iInd))
                         flg = True
                     End If
                 Next
@@ -611,11 +611,11 @@ ProxEmp:
             ' A worker still in the register but with a CE/FE/IE/TE movement in this company and
             ' branch after DtFinal is not added from the register. The DESC order has no effect on
             ' the EOF test.
-            vetorstIndFil = vetorstIndFil & " AND hmvDataMovimentacao > " & CR77Lib.oLib.CR_FormatData(CStr(DtFinal), CR77LibLogin.HSIS.BDClasse)
-            vetorstIndFil = vetorstIndFil & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
-            vetorstIndFil = vetorstIndFil & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
-            vetorstIndFil = vetorstIndFil & " ORDER BY hmvDataMovimentacao DESC"
-            dsetvt = CR77LibLogin.HSIS.BDConexao.Execute(vetorstIndFil)
+            sFrom = sFrom & " AND hmvDataMovimentacao > " & CR77Lib.oLib.CR_FormatData(CStr(DtFinal), CR77LibLogin.HSIS.BDClasse)
+            sFrom = sFrom & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
+            sFrom = sFrom & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
+            sFrom = sFrom & " ORDER BY hmvDataMovimentacao DESC"
+            dsetvt = CR77LibLogin.HSIS.BDConexao.Execute(sFrom)
 
             If Not dsetvt.EOF Then GoTo ProxRegra
 
@@ -650,12 +650,12 @@ ProxEmp:
 
 ProxRegra:
 
-            vetorInd1 = vetorInd1 + 1
+            lContReg = lContReg + 1
             iResp = CR77LibView.CR_fSetProgresso("Geração RAIS...", _
                                        1, _
                                        "Processando...Empresa " & sCodEmp, _
                                        "Fase 1/4", _
-                                        CShort(vetorInd1 * fatorProgresso))
+                                        CShort(lContReg * fatorProgresso))
             dset.MoveNext()
             DoEvents6()
 
@@ -665,56 +665,56 @@ ProxRegra:
         ' DtFinal, or CS/FS/IS/TS movements from dtInicio on, for workers not terminated before
         ' dtInicio. Unlike the first pass, the termination cut-off here is dtInicio itself, with
         ' no six-month widening.
-        vetorstIndFil = " FROM HIST_MOVIMENTACAO, PESSOA_FUNC, PESSOA_FIS_FUNC,"
-        vetorstIndFil = vetorstIndFil & " PESSOA_PESS"
+        sFrom = " FROM HIST_MOVIMENTACAO, PESSOA_FUNC, PESSOA_FIS_FUNC,"
+        sFrom = sFrom & " PESSOA_PESS"
 
         If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
-            vetorstIndFil = vetorstIndFil & " WHERE hmvCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
+            sFrom = sFrom & " WHERE hmvCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
         Else
-            vetorstIndFil = vetorstIndFil & " WHERE hmvCodEmpresa = '" & Replace(sCodEmpUnif, "'", "''") & "'"
+            sFrom = sFrom & " WHERE hmvCodEmpresa = '" & Replace(sCodEmpUnif, "'", "''") & "'"
         End If
 
-        vetorstIndFil = vetorstIndFil & " AND hmvCodPessoa = pesCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pesCodPessoa = pfuCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pfuCodPessoa = pffCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pffRAISPartcipa = 1"
-        vetorstIndFil = vetorstIndFil & " AND pfuDtInicioContrato <= " & CR77Lib.oLib.CR_FormatData(CStr(DtFinal), CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " AND hmvCodPessoa = pesCodPessoa"
+        sFrom = sFrom & " AND pesCodPessoa = pfuCodPessoa"
+        sFrom = sFrom & " AND pfuCodPessoa = pffCodPessoa"
+        sFrom = sFrom & " AND pffRAISPartcipa = 1"
+        sFrom = sFrom & " AND pfuDtInicioContrato <= " & CR77Lib.oLib.CR_FormatData(CStr(DtFinal), CR77LibLogin.HSIS.BDClasse)
 
-        vetorstIndFil = vetorstIndFil & " AND (pffDtRescisao >= " & CR77Lib.oLib.CR_FormatData(CStr(dtInicio), CR77LibLogin.HSIS.BDClasse)
-        vetorstIndFil = vetorstIndFil & " OR  pffDtRescisao is Null)"
+        sFrom = sFrom & " AND (pffDtRescisao >= " & CR77Lib.oLib.CR_FormatData(CStr(dtInicio), CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " OR  pffDtRescisao is Null)"
 
-        vetorstIndFil = vetorstIndFil & " AND ((hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(CStr(DtFinal), CR77LibLogin.HSIS.BDClasse)
-        vetorstIndFil = vetorstIndFil & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
-        vetorstIndFil = vetorstIndFil & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE'))"
+        sFrom = sFrom & " AND ((hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(CStr(DtFinal), CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
+        sFrom = sFrom & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE'))"
 
-        vetorstIndFil = vetorstIndFil & " OR (hmvDataMovimentacao >=" & CR77Lib.oLib.CR_FormatData(CStr(dtInicio), CR77LibLogin.HSIS.BDClasse)
-        vetorstIndFil = vetorstIndFil & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
-        vetorstIndFil = vetorstIndFil & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')))"
+        sFrom = sFrom & " OR (hmvDataMovimentacao >=" & CR77Lib.oLib.CR_FormatData(CStr(dtInicio), CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
+        sFrom = sFrom & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')))"
 
         For iInd = 1 To iQtdTpPess
             If iInd = 1 Then
-                vetorstIndFil = vetorstIndFil & " AND (pesTipoPessoa = '" & Replace(vtTpPess(iInd), "'", "''") & "'"
+                sFrom = sFrom & " AND (pesTipoPessoa = '" & Replace(vtTpPess(iInd), "'", "''") & "'"
             Else
-                vetorstIndFil = vetorstIndFil & " OR pesTipoPessoa = '" & Replace(vtTpPess(iInd), "'", "''") & "'"
+                sFrom = sFrom & " OR pesTipoPessoa = '" & Replace(vtTpPess(iInd), "'", "''") & "'"
             End If
         Next
 
-        vetorstIndFil = vetorstIndFil & ")"
+        sFrom = sFrom & ")"
 
         CountConta = 0
-        vetorConta = "SELECT Count(*) AS C" & vetorstIndFil
-        dset = CR77LibLogin.HSIS.BDConexao.Execute(vetorConta)
+        sSql = "SELECT Count(*) AS C" & sFrom
+        dset = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
         CountConta = dset.Fields("c").Value
 
         If CountConta > 0 Then
             fatorProgresso = 100 / CountConta
-            vetorInd1 = 0
+            lContReg = 0
         End If
 
-        vetorConta = "SELECT  hmvNroFilial, hmvCodPessoa, hmvDataMovimentacao, pesMatrExterna" & vetorstIndFil
-        vetorConta = vetorConta & " ORDER BY hmvNroFilial, hmvCodPessoa ASC"
+        sSql = "SELECT  hmvNroFilial, hmvCodPessoa, hmvDataMovimentacao, pesMatrExterna" & sFrom
+        sSql = sSql & " ORDER BY hmvNroFilial, hmvCodPessoa ASC"
 
-        dset = CR77LibLogin.HSIS.BDConexao.Execute(vetorConta)
+        dset = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
 
         iResp = CR77LibView.CR_fSetProgresso("Geração RAIS...", _
                            2, _
@@ -749,19 +749,19 @@ ProxRegra:
             ' later movement into any branch of the company discards the row.
             If Format6(dset.Fields("hmvDataMovimentacao").Value, "yyyy/mm/dd") < Format6(dtInicio, "yyyy/mm/dd") Then
 
-                vetorstIndFil = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dset.Fields("hmvCodPessoa").Value
+                sFrom = "SELECT * FROM HIST_MOVIMENTACAO WHERE hmvCodPessoa=" & dset.Fields("hmvCodPessoa").Value
 
                 If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
-                    vetorstIndFil = vetorstIndFil & " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
+                    sFrom = sFrom & " AND hmvCodEmpresa ='" & Replace(sCodEmp, "'", "''") & "'"
                 Else
-                    vetorstIndFil = vetorstIndFil & " AND hmvCodEmpresa = '" & Replace(sCodEmpUnif, "'", "''") & "'"
+                    sFrom = sFrom & " AND hmvCodEmpresa = '" & Replace(sCodEmpUnif, "'", "''") & "'"
                 End If
 
-                vetorstIndFil = vetorstIndFil & " AND hmvDataMovimentacao > " & CR77Lib.oLib.CR_FormatData(dset.Fields("hmvDataMovimentacao").Value, CR77LibLogin.HSIS.BDClasse)
-                vetorstIndFil = vetorstIndFil & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
-                vetorstIndFil = vetorstIndFil & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
-                vetorstIndFil = vetorstIndFil & " ORDER BY hmvDataMovimentacao DESC"
-                dsetvt = CR77LibLogin.HSIS.BDConexao.Execute(vetorstIndFil)
+                sFrom = sFrom & " AND hmvDataMovimentacao > " & CR77Lib.oLib.CR_FormatData(dset.Fields("hmvDataMovimentacao").Value, CR77LibLogin.HSIS.BDClasse)
+                sFrom = sFrom & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
+                sFrom = sFrom & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE')"
+                sFrom = sFrom & " ORDER BY hmvDataMovimentacao DESC"
+                dsetvt = CR77LibLogin.HSIS.BDConexao.Execute(sFrom)
 
                 If Not dsetvt.EOF Then GoTo ProVinc
 
@@ -788,12 +788,12 @@ ProxRegra:
 
 ProVinc:
 
-            vetorInd1 = vetorInd1 + 1
+            lContReg = lContReg + 1
             iResp = CR77LibView.CR_fSetProgresso("Geração RAIS...", _
                                        1, _
                                        "Processando...Empresa " & sCodEmp, _
                                        "Fase 2/4", _
-                                        CShort(vetorInd1 * fatorProgresso))
+                                        CShort(lContReg * fatorProgresso))
             dset.MoveNext()
 
         Loop
@@ -801,47 +801,47 @@ ProVinc:
         ' Phase 3 reads what the two passes stored. These are inner joins: a worker whose
         ' pffCodHorario has no schedule of company '000' with a matching group row, or whose
         ' branch is missing from FILIAL, is not read and gets no record.
-        vetorstIndFil = " FROM RAIS_TRAB, PESSOA_PESS, PESSOA_FUNC, EMPRESA, FILIAL,"
-        vetorstIndFil = vetorstIndFil & " PESSOA_FIS_FUNC,  PESSOA_FISICA, RGL_HORARIO H, RGL_GRUPO_HORARIO GH"
+        sFrom = " FROM RAIS_TRAB, PESSOA_PESS, PESSOA_FUNC, EMPRESA, FILIAL,"
+        sFrom = sFrom & " PESSOA_FIS_FUNC,  PESSOA_FISICA, RGL_HORARIO H, RGL_GRUPO_HORARIO GH"
         ' RAIS_TRAB rows were saved under sCodEmp even in unified mode, so sCodEmp (not
         ' sCodEmpUnif) is the filter here. ratNroFilial already holds the unified branch.
-        vetorstIndFil = vetorstIndFil & " WHERE  ratCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
-        vetorstIndFil = vetorstIndFil & " AND ratCodPessoa = pesCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pesCodPessoa = pfuCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pfuCodPessoa = pffCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pffCodPessoa = pfiCodPessoa"
-        vetorstIndFil = vetorstIndFil & " AND pffCodHorario = H.CodHorario"
-        vetorstIndFil = vetorstIndFil & " AND H.CodEmpresa = '000'"
-        vetorstIndFil = vetorstIndFil & " AND H.CodEmpresa = GH.CodEmpresa"
-        vetorstIndFil = vetorstIndFil & " AND H.CodGrupo = GH.CodGrupo"
-        vetorstIndFil = vetorstIndFil & " AND ratCodEmpresa = empCodEmpresa"
-        vetorstIndFil = vetorstIndFil & " AND ratCodEmpresa = filCodEmpresa"
-        vetorstIndFil = vetorstIndFil & " AND ratNroFilial = filNroFilial"
+        sFrom = sFrom & " WHERE  ratCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
+        sFrom = sFrom & " AND ratCodPessoa = pesCodPessoa"
+        sFrom = sFrom & " AND pesCodPessoa = pfuCodPessoa"
+        sFrom = sFrom & " AND pfuCodPessoa = pffCodPessoa"
+        sFrom = sFrom & " AND pffCodPessoa = pfiCodPessoa"
+        sFrom = sFrom & " AND pffCodHorario = H.CodHorario"
+        sFrom = sFrom & " AND H.CodEmpresa = '000'"
+        sFrom = sFrom & " AND H.CodEmpresa = GH.CodEmpresa"
+        sFrom = sFrom & " AND H.CodGrupo = GH.CodGrupo"
+        sFrom = sFrom & " AND ratCodEmpresa = empCodEmpresa"
+        sFrom = sFrom & " AND ratCodEmpresa = filCodEmpresa"
+        sFrom = sFrom & " AND ratNroFilial = filNroFilial"
 
         CountConta = 0
-        vetorConta = "SELECT Count(*) AS C" & vetorstIndFil
-        dsetrat = CR77LibLogin.HSIS.BDConexao.Execute(vetorConta)
+        sSql = "SELECT Count(*) AS C" & sFrom
+        dsetrat = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
         CountConta = dsetrat.Fields("c").Value
 
         If CountConta > 0 Then
             fatorProgresso = 100 / CountConta
-            vetorInd1 = 0
+            lContReg = 0
         End If
 
-        vetorConta = "SELECT RAIS_TRAB.*, pesTipoPessoa, pesMatrExterna, pesNomeExtenso,"
-        vetorConta = vetorConta & " pfiPISNumeroDigito, pfiDataNascim, pfiGrauInstrucao,"
-        vetorConta = vetorConta & " pfiCTPSNumero, pfiCTPSSerie, pfiCTPSEstado, pfiNaturalizado,"
-        vetorConta = vetorConta & " pfiDtChegada, pfiNacionalidade, pfiCPFNumeroDigito,"
-        vetorConta = vetorConta & " pfiDeficFisico, pfiTipoDeficiencia, pfiSexo,"
-        vetorConta = vetorConta & " pffRAISTpSalario, pffRAISTpVinculo, pffFGTSDtOpcao, pffRAISComissao,"
-        vetorConta = vetorConta & " pffRAISMesAdt13Sal, pffRAISMes13Sal, pffRAISNroMeses, pffValorSalario,"
-        vetorConta = vetorConta & " pffRAISTpAdmissao, pffRAISCausaResc, pffDtRescisao, pffCodCargo,"
-        vetorConta = vetorConta & " pffRacaCor,"
-        vetorConta = vetorConta & " pfuDtInicioContrato, GH.CHSemanal, EMPRESA.*, FILIAL.*"
-        vetorConta = vetorConta & vetorstIndFil
-        vetorConta = vetorConta & " ORDER BY ratNroFilial, ratCodPessoa ASC"
+        sSql = "SELECT RAIS_TRAB.*, pesTipoPessoa, pesMatrExterna, pesNomeExtenso,"
+        sSql = sSql & " pfiPISNumeroDigito, pfiDataNascim, pfiGrauInstrucao,"
+        sSql = sSql & " pfiCTPSNumero, pfiCTPSSerie, pfiCTPSEstado, pfiNaturalizado,"
+        sSql = sSql & " pfiDtChegada, pfiNacionalidade, pfiCPFNumeroDigito,"
+        sSql = sSql & " pfiDeficFisico, pfiTipoDeficiencia, pfiSexo,"
+        sSql = sSql & " pffRAISTpSalario, pffRAISTpVinculo, pffFGTSDtOpcao, pffRAISComissao,"
+        sSql = sSql & " pffRAISMesAdt13Sal, pffRAISMes13Sal, pffRAISNroMeses, pffValorSalario,"
+        sSql = sSql & " pffRAISTpAdmissao, pffRAISCausaResc, pffDtRescisao, pffCodCargo,"
+        sSql = sSql & " pffRacaCor,"
+        sSql = sSql & " pfuDtInicioContrato, GH.CHSemanal, EMPRESA.*, FILIAL.*"
+        sSql = sSql & sFrom
+        sSql = sSql & " ORDER BY ratNroFilial, ratCodPessoa ASC"
 
-        dsetrat = CR77LibLogin.HSIS.BDConexao.Execute(vetorConta)
+        dsetrat = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
 
         ' PREENCHE OS FIL ATIVOS COM ZERO
         For iInd = 1 To 9999
@@ -856,22 +856,22 @@ ProVinc:
 
         Do While Not dsetrat.EOF
 
-            vetorRetorno = fGetRemun()
-            If vetorRetorno = -1 Then GoTo FimExecucao
+            iRetFunc = fGetRemun()
+            If iRetFunc = -1 Then GoTo FimExecucao
 
             ' vtFilEx is indexed by branch number, so branch numbers must lie between 1 and 9999.
             ' It marks branches that produced at least one worker, and is cleared for each company
             ' just above.
             vtFilEx(dsetrat.Fields("ratNroFilial").Value) = 1
 
-            vetorInd = 0
+            iVinc = 0
 
 ' This is a GoTo loop that writes one oRais record per bond, from 1 to iNroVincDif, for this
 ' worker. ProxTbs moves on to the next worker.
 ProxVinc:
 
-            vetorInd = vetorInd + 1
-            If vetorInd > iNroVincDif Then GoTo ProxTbs
+            iVinc = iVinc + 1
+            If iVinc > iNroVincDif Then GoTo ProxTbs
 
             With oRais
 
@@ -881,10 +881,10 @@ ProxVinc:
                 .Negativa = 0
                 ' A null PIS becomes 11 zeros, as does a null CPF further down.
                 .PisPasep = If(IsDBNull(dsetrat.Fields("pfiPISNumeroDigito").Value), "00000000000", Format6(dsetrat.Fields("pfiPISNumeroDigito").Value, "00000000000"))
-                vReferencia.Value = Trim(dsetrat.Fields("pesNomeExtenso").Value)
-                vetorAuxCPF = CR77Lib.oLib.CR_fEliminaAcentos(vReferencia.Value, False)
+                fsNome.Value = Trim(dsetrat.Fields("pesNomeExtenso").Value)
+                sNomeSemAcento = CR77Lib.oLib.CR_fEliminaAcentos(fsNome.Value, False)
                 ' The name is stripped of accents and cut to 52 characters.
-                .Nome = VB.Mid(VB.Trim(vetorAuxCPF), 1, 52)
+                .Nome = VB.Mid(VB.Trim(sNomeSemAcento), 1, 52)
                 ' The birth date is written as DDMMYYYY.
                 .DtNasc = Format6(VB.Day(dsetrat.Fields("pfiDataNascim").Value), "00") & Format6(VB.Month(dsetrat.Fields("pfiDataNascim").Value), "00") & Format6(VB.Year(dsetrat.Fields("pfiDataNascim").Value), "0000")
                 .Nacion = If(IsDBNull(dsetrat.Fields("pfiNacionalidade").Value), "00", dsetrat.Fields("pfiNacionalidade").Value)
@@ -919,24 +919,24 @@ ProxVinc:
                     ' than 8 digits keeps the first 8. Examples: "001234" gives "00001234" and
                     ' "123456789" gives "12345678". The series follows the same rule with 5
                     ' digits.
-                    vetorPis = Val(dsetrat.Fields("pfiCTPSNumero").Value)
-                    iResp = Len6(vetorPis)
+                    sNumCart = Val(dsetrat.Fields("pfiCTPSNumero").Value)
+                    iResp = Len6(sNumCart)
                     If iResp > 8 Then
-                        .NumCart = VB.Left(vetorPis, 8)
+                        .NumCart = VB.Left(sNumCart, 8)
                     Else
-                        .NumCart = VB.Right("00000000" & vetorPis, 8)
+                        .NumCart = VB.Right("00000000" & sNumCart, 8)
                     End If
                 Else
                     .NumCart = "00000000"
                 End If
 
                 If Not IsDBNull(dsetrat.Fields("pfiCTPSSerie").Value) Then
-                    vetorPis = Val(dsetrat.Fields("pfiCTPSSerie").Value)
-                    iResp = Len6(vetorPis)
+                    sNumCart = Val(dsetrat.Fields("pfiCTPSSerie").Value)
+                    iResp = Len6(sNumCart)
                     If iResp > 5 Then
-                        .SerieCart = VB.Left(vetorPis, 5)
+                        .SerieCart = VB.Left(sNumCart, 5)
                     Else
-                        .SerieCart = VB.Right("00000" & vetorPis, 5)
+                        .SerieCart = VB.Right("00000" & sNumCart, 5)
                     End If
                 Else
                     .SerieCart = "00000"
@@ -945,64 +945,64 @@ ProxVinc:
                 ' The first bond, and any bond whose registration equals String6(14, "0"), take
                 ' the admission from fGetDtEntr. A later bond with its own registration derives
                 ' its admission from the months assigned to it.
-                If vtVincDifInscr(vetorInd) = String6(14, "0") Then
-                    vetorRetorno = fGetDtEntr()
+                If vtVincDifInscr(iVinc) = String6(14, "0") Then
+                    iRetFunc = fGetDtEntr()
                 Else
-                    If vetorInd = 1 Then
-                        vetorRetorno = fGetDtEntr()
+                    If iVinc = 1 Then
+                        iRetFunc = fGetDtEntr()
                     Else
 
-                        xNroFilial = 0
+                        iMesVinc = 0
 
                         ' A later bond starts in the first month whose vtVinc matches its code
                         ' (Exit For). The dismissal and salary steps below scan without Exit For,
                         ' so they use the last matching month.
                         For iInd = 1 To 12
-                            If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                                xNroFilial = iInd
+                            If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                                iMesVinc = iInd
                                 Exit For
                             End If
                         Next
 
-                        If xNroFilial <> 0 Then
+                        If iMesVinc <> 0 Then
 
-                            ' vetorProRat is the last day of that month; for example, month 3 of
+                            ' vDtRef is the last day of that month; for example, month 3 of
                             ' 2015 gives 31/03/2015.
-                            vetorProRat = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(xNroFilial, CShort(txeAnoRef.Text)) & "/" & Format6(xNroFilial, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                            lgAchou = CR77Lib.oModObj.CR_fGetLotHistPessoa(dsetrat.Fields("ratCodPessoa").Value, vetorProRat, SalAuxi, Auxil2, vetorif)
+                            vDtRef = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, CShort(txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                            lgAchou = CR77Lib.oModObj.CR_fGetLotHistPessoa(dsetrat.Fields("ratCodPessoa").Value, vDtRef, sLotacao, sLotacao2, vDtLotacao)
 
-                            If lgAchou And vetorif <> "" Then
-                                ' vetorif becomes the admission date when it falls on or after the
+                            If lgAchou And vDtLotacao <> "" Then
+                                ' vDtLotacao becomes the admission date when it falls on or after the
                                 ' first of the start month; otherwise the first of the month is
-                                ' used. For March 2015: vetorif 12/03/2015 gives "12032015", and
-                                ' vetorif 20/01/2015 gives "01032015". Every path here sets TpAdm
+                                ' used. For March 2015: vDtLotacao 12/03/2015 gives "12032015", and
+                                ' vDtLotacao 20/01/2015 gives "01032015". Every path here sets TpAdm
                                 ' "04" and points the previous company and branch at the current
                                 ' ones.
-                                vetorProRat = Format6("01/" & Format6(xNroFilial, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                                If Format6(vetorif, "yyyy/mm/dd") >= Format6(vetorProRat, "yyyy/mm/dd") Then
-                                    .dtAdm = Format6(VB.Day(vetorif), "00") & Format6(VB.Month(vetorif), "00") & Format6(VB.Year(vetorif), "0000")
+                                vDtRef = Format6("01/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                                If Format6(vDtLotacao, "yyyy/mm/dd") >= Format6(vDtRef, "yyyy/mm/dd") Then
+                                    .dtAdm = Format6(VB.Day(vDtLotacao), "00") & Format6(VB.Month(vDtLotacao), "00") & Format6(VB.Year(vDtLotacao), "0000")
                                     .TpAdm = "04"
                                     .CodEmpresaAnt = sCodEmp
                                     .NroFilialAnt = CShort(dsetrat.Fields("ratNroFilial").Value)
                                 Else
-                                    .dtAdm = "01" & Format6(VB.Month(vetorProRat), "00") & Format6(VB.Year(vetorProRat), "0000")
+                                    .dtAdm = "01" & Format6(VB.Month(vDtRef), "00") & Format6(VB.Year(vDtRef), "0000")
                                     .TpAdm = "04"
                                     .CodEmpresaAnt = sCodEmp
                                     .NroFilialAnt = CShort(dsetrat.Fields("ratNroFilial").Value)
                                 End If
                             Else
-                                .dtAdm = "01" & Format6(VB.Month(vetorProRat), "00") & Format6(VB.Year(vetorProRat), "0000")
+                                .dtAdm = "01" & Format6(VB.Month(vDtRef), "00") & Format6(VB.Year(vDtRef), "0000")
                                 .TpAdm = "04"
                                 .CodEmpresaAnt = sCodEmp
                                 .NroFilialAnt = CShort(dsetrat.Fields("ratNroFilial").Value)
                             End If
                         Else
-                            vetorRetorno = fGetDtEntr()
+                            iRetFunc = fGetDtEntr()
                         End If
                     End If
                 End If
 
-                If vetorRetorno = -1 Then GoTo FimExecucao
+                If iRetFunc = -1 Then GoTo FimExecucao
 
                 If Not IsDBNull(dsetrat.Fields("pffRAISTpSalario").Value) Then
                     vrCodRAIS = fGetCodRAIS("TPSLRAIS", dsetrat.Fields("pffRAISTpSalario").Value)
@@ -1046,86 +1046,86 @@ ProxVinc:
                     .AnoOpcao = "0000"
                 End If
 
-                If vtVincDifInscr(vetorInd) = String6(14, "0") Then
-                    vetorRetorno = fGetDtDeslg()
+                If vtVincDifInscr(iVinc) = String6(14, "0") Then
+                    iRetFunc = fGetDtDeslg()
                 Else
                     ' The last bond of the year takes its end from fGetDtDeslg. Earlier bonds with
                     ' their own registration end inside their last assigned month.
-                    If vetorInd = iNroVincDif Then
-                        vetorRetorno = fGetDtDeslg()
+                    If iVinc = iNroVincDif Then
+                        iRetFunc = fGetDtDeslg()
                     Else
-                        xNroFilial = 0
-                        ' There is no Exit For, so xNroFilial ends on the last month of this bond.
+                        iMesVinc = 0
+                        ' There is no Exit For, so iMesVinc ends on the last month of this bond.
                         For iInd = 1 To 12
-                            If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                                xNroFilial = iInd
+                            If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                                iMesVinc = iInd
                             End If
                         Next
 
-                        If xNroFilial <> 0 Then
-                            vetorProRat = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(xNroFilial, CShort(txeAnoRef.Text)) & "/" & Format6(xNroFilial, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                        If iMesVinc <> 0 Then
+                            vDtRef = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, CShort(txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
                             ' The day after the month end is passed to CR_fGetLotHistPessoa.
-                            ' vetorProRat is then reset to the first of that same month for the
+                            ' vDtRef is then reset to the first of that same month for the
                             ' comparison below.
-                            vetorProRat = DateAdd6("d", 1, vetorProRat)
+                            vDtRef = DateAdd6("d", 1, vDtRef)
 
-                            lgAchou = CR77Lib.oModObj.CR_fGetLotHistPessoa(dsetrat.Fields("ratCodPessoa").Value, vetorProRat, SalAuxi, Auxil2, vetorif)
+                            lgAchou = CR77Lib.oModObj.CR_fGetLotHistPessoa(dsetrat.Fields("ratCodPessoa").Value, vDtRef, sLotacao, sLotacao2, vDtLotacao)
 
-                            If lgAchou And vetorif <> "" Then
-                                vetorProRat = Format6("01/" & Format6(xNroFilial, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                            If lgAchou And vDtLotacao <> "" Then
+                                vDtRef = Format6("01/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
                                 ' A found date after the first of the last month gives a dismissal
                                 ' one day before it; otherwise the month's last day is used. For
-                                ' June 2015: vetorif 01/07/2015 gives "3006", vetorif 15/06/2015
+                                ' June 2015: vDtLotacao 01/07/2015 gives "3006", vDtLotacao 15/06/2015
                                 ' gives "1406", and a date on or before 01/06/2015 gives "3006".
                                 ' DtDeslig holds day and month only, and the cause on this path is
                                 ' always "31".
-                                If Format6(vetorif, "yyyy/mm/dd") > Format6(vetorProRat, "yyyy/mm/dd") Then
-                                    vetorif = DateAdd6("d", -1, vetorif)
-                                    .DtDeslig = Format6(VB.Day(vetorif), "00") & Format6(VB.Month(vetorif), "00")
+                                If Format6(vDtLotacao, "yyyy/mm/dd") > Format6(vDtRef, "yyyy/mm/dd") Then
+                                    vDtLotacao = DateAdd6("d", -1, vDtLotacao)
+                                    .DtDeslig = Format6(VB.Day(vDtLotacao), "00") & Format6(VB.Month(vDtLotacao), "00")
                                     .CausaDeslig = "31"
                                 Else
-                                    .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(xNroFilial, CShort(txeAnoRef.Text)), "00") & Format6(VB.Month(vetorProRat), "00")
+                                    .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, CShort(txeAnoRef.Text)), "00") & Format6(VB.Month(vDtRef), "00")
                                     .CausaDeslig = "31"
                                 End If
                             Else
-                                .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(xNroFilial, CShort(txeAnoRef.Text)), "00") & Format6(xNroFilial, "00")
+                                .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, CShort(txeAnoRef.Text)), "00") & Format6(iMesVinc, "00")
                                 .CausaDeslig = "31"
                             End If
                         Else
-                            vetorRetorno = fGetDtDeslg()
+                            iRetFunc = fGetDtDeslg()
                         End If
                     End If
                 End If
 
-                If vetorRetorno = -1 Then GoTo FimExecucao
+                If iRetFunc = -1 Then GoTo FimExecucao
 
-                If vtVincDifInscr(vetorInd) = String6(14, "0") Then
-                    vetorRetorno = fGetSalContr(dtSaida)
+                If vtVincDifInscr(iVinc) = String6(14, "0") Then
+                    iRetFunc = fGetSalContr(dtSaida)
                 Else
-                    If vetorInd = iNroVincDif Then
-                        vetorRetorno = fGetSalContr(dtSaida)
+                    If iVinc = iNroVincDif Then
+                        iRetFunc = fGetSalContr(dtSaida)
                     Else
-                        xNroFilial = 0
+                        iMesVinc = 0
                         For iInd = 1 To 12
-                            If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                                xNroFilial = iInd
+                            If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                                iMesVinc = iInd
                             End If
                         Next
 
-                        If xNroFilial <> 0 Then
+                        If iMesVinc <> 0 Then
                             ' Salary for a non-final bond is read at the last day of its last
                             ' month instead of at dtSaida.
-                            vetorProRat = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(xNroFilial, CShort(txeAnoRef.Text)) & "/" & Format6(xNroFilial, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                            vetorRetorno = fGetSalContr(vetorProRat)
+                            vDtRef = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, CShort(txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                            iRetFunc = fGetSalContr(vDtRef)
                         Else
-                            vetorRetorno = fGetSalContr(dtSaida)
+                            iRetFunc = fGetSalContr(dtSaida)
                         End If
                     End If
                 End If
 
-                If vetorRetorno = -1 Then GoTo FimExecucao
+                If iRetFunc = -1 Then GoTo FimExecucao
 
-                If vtVincDifInscr(vetorInd) = String6(14, "0") Then
+                If vtVincDifInscr(iVinc) = String6(14, "0") Then
                     ' Dates formatted as yyyy/mm/dd strings compare in date order. An admission
                     ' before dtInicio clips the absence window to the period start.
                     If Format6(dtEntrada, "yyyy/mm/dd") < Format6(dtInicio, "yyyy/mm/dd") Then
@@ -1134,25 +1134,25 @@ ProxVinc:
                         lgAfast = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtEntrada, dtSaida)
                     End If
                 Else
-                    vrNro12 = 0
-                    vetorNro13 = 0
+                    iMesIni = 0
+                    iMesFim = 0
 
                     ' Absences for a later bond are searched from the first day of its first month
                     ' to the last day of its last month; for example, months 3 to 7 of 2015 give
                     ' 01/03/2015 to 31/07/2015. With no matching month the whole period is used.
                     For iInd = 1 To 12
-                        If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                            If vrNro12 = 0 Then
-                                vrNro12 = iInd
+                        If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                            If iMesIni = 0 Then
+                                iMesIni = iInd
                             End If
-                            vetorNro13 = iInd
+                            iMesFim = iInd
                         End If
                     Next
 
-                    If vrNro12 <> 0 And vetorNro13 <> 0 Then
-                        dtIniVinc = Format6("01/" & Format6(vrNro12, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                        vetorProRat = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(vetorNro13, CShort(txeAnoRef.Text)) & "/" & Format6(vetorNro13, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                        lgAfast = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtIniVinc, vetorProRat)
+                    If iMesIni <> 0 And iMesFim <> 0 Then
+                        dtIniVinc = Format6("01/" & Format6(iMesIni, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                        vDtRef = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesFim, CShort(txeAnoRef.Text)) & "/" & Format6(iMesFim, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                        lgAfast = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtIniVinc, vDtRef)
                     Else
                         lgAfast = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtInicio, DtFinal)
                     End If
@@ -1193,13 +1193,13 @@ ProxVinc:
                         Next
                     Else
                         For iInd = 1 To 3
-                            vetorlinha2 = 0
-                            vetorlinha3 = 0
+                            iMaxDias = 0
+                            iIndMax = 0
                             For iInd2 = 1 To UBound6(vt_RaisAfast, 1)
                                 If vt_RaisAfast(iInd2).SituaAfa = "" Then
-                                    If vt_RaisAfast(iInd2).QtDiaAfa > vetorlinha2 Then
-                                        vetorlinha2 = vt_RaisAfast(iInd2).QtDiaAfa
-                                        vetorlinha3 = iInd2
+                                    If vt_RaisAfast(iInd2).QtDiaAfa > iMaxDias Then
+                                        iMaxDias = vt_RaisAfast(iInd2).QtDiaAfa
+                                        iIndMax = iInd2
                                     End If
                                 End If
                             Next
@@ -1208,7 +1208,7 @@ ProxVinc:
                             ' still empty and marks it "1". On a tie the earlier entry wins,
                             ' because the test is strictly greater. Example with 10, 40, 5 and 25
                             ' days: the passes mark the second, fourth and first entries.
-                            vt_RaisAfast(vetorlinha3).SituaAfa = "1"
+                            vt_RaisAfast(iIndMax).SituaAfa = "1"
                         Next
 
                         iInd = 0
@@ -1261,73 +1261,73 @@ ProxVinc:
                 ' Each month's pay goes only to the record of the bond whose code vtVinc holds for
                 ' that month; other bonds get 0 for it. A year split across two bonds therefore
                 ' splits its twelve months between two records.
-                If vtVinc(1) = vtVincDifCod(vetorInd) Then
+                If vtVinc(1) = vtVincDifCod(iVinc) Then
                     .RemJan = vtRaisGlo(1, 1)
                 Else
                     .RemJan = 0
                 End If
 
-                If vtVinc(2) = vtVincDifCod(vetorInd) Then
+                If vtVinc(2) = vtVincDifCod(iVinc) Then
                     .RemFev = vtRaisGlo(2, 1)
                 Else
                     .RemFev = 0
                 End If
 
-                If vtVinc(3) = vtVincDifCod(vetorInd) Then
+                If vtVinc(3) = vtVincDifCod(iVinc) Then
                     .RemMar = vtRaisGlo(3, 1)
                 Else
                     .RemMar = 0
                 End If
 
-                If vtVinc(4) = vtVincDifCod(vetorInd) Then
+                If vtVinc(4) = vtVincDifCod(iVinc) Then
                     .RemAbr = vtRaisGlo(4, 1)
                 Else
                     .RemAbr = 0
                 End If
 
-                If vtVinc(5) = vtVincDifCod(vetorInd) Then
+                If vtVinc(5) = vtVincDifCod(iVinc) Then
                     .RemMai = vtRaisGlo(5, 1)
                 Else
                     .RemMai = 0
                 End If
 
-                If vtVinc(6) = vtVincDifCod(vetorInd) Then
+                If vtVinc(6) = vtVincDifCod(iVinc) Then
                     .RemJun = vtRaisGlo(6, 1)
                 Else
                     .RemJun = 0
                 End If
 
-                If vtVinc(7) = vtVincDifCod(vetorInd) Then
+                If vtVinc(7) = vtVincDifCod(iVinc) Then
                     .RemJul = vtRaisGlo(7, 1)
                 Else
                     .RemJul = 0
                 End If
 
-                If vtVinc(8) = vtVincDifCod(vetorInd) Then
+                If vtVinc(8) = vtVincDifCod(iVinc) Then
                     .RemAgo = vtRaisGlo(8, 1)
                 Else
                     .RemAgo = 0
                 End If
 
-                If vtVinc(9) = vtVincDifCod(vetorInd) Then
+                If vtVinc(9) = vtVincDifCod(iVinc) Then
                     .RemSet = vtRaisGlo(9, 1)
                 Else
                     .RemSet = 0
                 End If
 
-                If vtVinc(10) = vtVincDifCod(vetorInd) Then
+                If vtVinc(10) = vtVincDifCod(iVinc) Then
                     .RemOut = vtRaisGlo(10, 1)
                 Else
                     .RemOut = 0
                 End If
 
-                If vtVinc(11) = vtVincDifCod(vetorInd) Then
+                If vtVinc(11) = vtVincDifCod(iVinc) Then
                     .RemNov = vtRaisGlo(11, 1)
                 Else
                     .RemNov = 0
                 End If
 
-                If vtVinc(12) = vtVincDifCod(vetorInd) Then
+                If vtVinc(12) = vtVincDifCod(iVinc) Then
                     .RemDez = vtRaisGlo(12, 1)
                 Else
                     .RemDez = 0
@@ -1339,7 +1339,7 @@ ProxVinc:
                 totAdt13 = 0
                 tot13Sal = 0
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
                         totAdt13 = totAdt13 + vtRaisGlo(iInd, 2)
                         tot13Sal = tot13Sal + vtRaisGlo(iInd, 3)
                     End If
@@ -1364,16 +1364,16 @@ ProxVinc:
                     .MesAd13 = String6(2, "0")
                 End If
 
-                If vtVincDifInscr(vetorInd) = String6(14, "0") Then
+                If vtVincDifInscr(iVinc) = String6(14, "0") Then
                     CR77Lib.oModObj.CR_CodEmpresa = sCodEmp
                     ' Parameter 24 comes from the bond's group when the bond has its own
                     ' registration, falling back to the branch when the group has no value.
-                    vetorRS = CR77Lib.oModObj.CR_fPesqPrFil(CInt(dsetrat.Fields("ratNroFilial").Value), 24)
+                    sParFil = CR77Lib.oModObj.CR_fPesqPrFil(CInt(dsetrat.Fields("ratNroFilial").Value), 24)
                 Else
                     CR77Lib.oModObj.CR_CodEmpresa = sCodEmp
-                    vetorRS = CR77Lib.oModObj.CR_fPesqPrGrp(vtVincCodGRPS(vetorInd), 24)
-                    If Trim(vetorRS) = "" Then
-                        vetorRS = CR77Lib.oModObj.CR_fPesqPrFil(CInt(dsetrat.Fields("ratNroFilial").Value), 24)
+                    sParFil = CR77Lib.oModObj.CR_fPesqPrGrp(vtVincCodGRPS(iVinc), 24)
+                    If Trim(sParFil) = "" Then
+                        sParFil = CR77Lib.oModObj.CR_fPesqPrFil(CInt(dsetrat.Fields("ratNroFilial").Value), 24)
                     End If
                 End If
 
@@ -1384,7 +1384,7 @@ ProxVinc:
                         Else
                             ' When the worker has no 13th month of their own and parameter 24 is
                             ' "S", the month is "99".
-                            If UCase(vetorRS) = "S" Then
+                            If UCase(sParFil) = "S" Then
                                 .mes13Sal = "99"
                             Else
                                 .mes13Sal = Format6(mes13Sal, "00")
@@ -1404,7 +1404,7 @@ ProxVinc:
                             End If
                         End If
                     Else
-                        If UCase(vetorRS) = "S" Then
+                        If UCase(sParFil) = "S" Then
                             .mes13Sal = "99"
                         Else
                             .mes13Sal = Format6(mes13Sal, "00")
@@ -1468,11 +1468,11 @@ ProxVinc:
 
                 ' IndAlvara is "1" only when the user field named by global parameter 9 is "S".
                 ' Every other case, including a non-numeric parameter, gives "2".
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(9)
-                If Not IsNumeric6(Trim(vetorImp)) Then
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(9)
+                If Not IsNumeric6(Trim(sParGlobal)) Then
                     .IndAlvara = "2"
                 Else
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
                         If UCase(oEstCUs.VcuString) = "S" Then
                             .IndAlvara = "1"
                         Else
@@ -1492,18 +1492,18 @@ ProxVinc:
 
                 AvisoPrevio = 0
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
                         AvisoPrevio = AvisoPrevio + vtRaisGlo(iInd, 6)
                     End If
                 Next
 
                 .AvPrevioInd = AvisoPrevio
 
-                vetorDevidoAcum = 0
+                dblValor = 0
 
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                        vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 7)
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                        dblValor = dblValor + vtRaisGlo(iInd, 7)
                     End If
                 Next
 
@@ -1511,140 +1511,140 @@ ProxVinc:
                 ' parameter holds a user-field number and that field exists for the person, the
                 ' field's value replaces the sum entirely rather than being added to it. A
                 ' non-numeric parameter leaves the sum in place.
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(20)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
-                        vetorDevidoAcum = oEstCUs.VcuValorDbl
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(20)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
+                        dblValor = oEstCUs.VcuValorDbl
                     End If
                 End If
 
-                .ResFerias = vetorDevidoAcum
+                .ResFerias = dblValor
 
-                vetorDevidoAcum = 0
+                dblValor = 0
 
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                        vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 8)
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                        dblValor = dblValor + vtRaisGlo(iInd, 8)
                     End If
                 Next
 
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(21)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
-                        vetorDevidoAcum = oEstCUs.VcuValorDbl
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(21)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
+                        dblValor = oEstCUs.VcuValorDbl
                     End If
                 End If
 
-                .ResHorExtras = vetorDevidoAcum
+                .ResHorExtras = dblValor
 
-                vetorDevidoAcum = 0
+                dblValor = 0
 
                 ' The "M" quantities have no vtRaisGlo column. They are 0 unless the user field
                 ' named by the parameter exists, in which case they come from VcuValorInt.
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(22)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
-                        vetorDevidoAcum = oEstCUs.VcuValorInt
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(22)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
+                        dblValor = oEstCUs.VcuValorInt
                     End If
                 End If
 
-                .ResHorExtrasM = vetorDevidoAcum
+                .ResHorExtrasM = dblValor
 
-                vetorDevidoAcum = 0
+                dblValor = 0
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                        vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 9)
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                        dblValor = dblValor + vtRaisGlo(iInd, 9)
                     End If
                 Next
 
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(23)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
-                        vetorDevidoAcum = oEstCUs.VcuValorDbl
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(23)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
+                        dblValor = oEstCUs.VcuValorDbl
                     End If
                 End If
 
-                .ResAcrSalar = vetorDevidoAcum
+                .ResAcrSalar = dblValor
 
-                vetorDevidoAcum = 0
+                dblValor = 0
 
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(24)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
-                        vetorDevidoAcum = oEstCUs.VcuValorInt
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(24)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
+                        dblValor = oEstCUs.VcuValorInt
                     End If
                 End If
 
-                .ResAcrSalarM = vetorDevidoAcum
+                .ResAcrSalarM = dblValor
 
-                vetorDevidoAcum = 0
+                dblValor = 0
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                        vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 10)
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                        dblValor = dblValor + vtRaisGlo(iInd, 10)
                     End If
                 Next
 
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(25)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
-                        vetorDevidoAcum = oEstCUs.VcuValorDbl
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(25)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
+                        dblValor = oEstCUs.VcuValorDbl
                     End If
                 End If
 
-                .ResOutrAcrSalar = vetorDevidoAcum
+                .ResOutrAcrSalar = dblValor
 
-                vetorDevidoAcum = 0
+                dblValor = 0
 
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(26)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
-                        vetorDevidoAcum = oEstCUs.VcuValorInt
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(26)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
+                        dblValor = oEstCUs.VcuValorInt
                     End If
                 End If
 
-                .ResOutrAcrSalarM = vetorDevidoAcum
+                .ResOutrAcrSalarM = dblValor
 
-                vetorDevidoAcum = 0
+                dblValor = 0
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                        vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 11)
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                        dblValor = dblValor + vtRaisGlo(iInd, 11)
                     End If
                 Next
 
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(27)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
-                        vetorDevidoAcum = oEstCUs.VcuValorDbl
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(27)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
+                        dblValor = oEstCUs.VcuValorDbl
                     End If
                 End If
 
-                .ResMultaFGTS = vetorDevidoAcum
+                .ResMultaFGTS = dblValor
 
-                vetorDevidoAcum = 0
-                vetorProjSind = 0
-                vetorCNPJSind = ""
-                vetorCNPJSind2 = ""
+                dblValor = 0
+                dblValor2 = 0
+                sSind1 = ""
+                sSind2 = ""
 
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
                         ' Only two associative-contribution slots exist. The union of the first
                         ' month with a non-zero value fills slot 1 and collects every month paid
                         ' to that same union. The first different union fills slot 2. Example:
                         ' January union A 10, February union B 12, March union A 5 gives slot 1 =
                         ' A with 15 and slot 2 = B with 12.
                         If vtRaisGlo(iInd, 12) <> 0 Then
-                            If vetorCNPJSind = "" Then
-                                vetorCNPJSind = vtVincSind(iInd)
-                                vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 12)
+                            If sSind1 = "" Then
+                                sSind1 = vtVincSind(iInd)
+                                dblValor = dblValor + vtRaisGlo(iInd, 12)
                             Else
-                                If vetorCNPJSind = vtVincSind(iInd) Then
-                                    vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 12)
+                                If sSind1 = vtVincSind(iInd) Then
+                                    dblValor = dblValor + vtRaisGlo(iInd, 12)
                                 Else
-                                    If vetorCNPJSind2 = "" Then
-                                        vetorCNPJSind2 = vtVincSind(iInd)
-                                        vetorProjSind = vetorProjSind + vtRaisGlo(iInd, 12)
+                                    If sSind2 = "" Then
+                                        sSind2 = vtVincSind(iInd)
+                                        dblValor2 = dblValor2 + vtRaisGlo(iInd, 12)
                                     Else
-                                        vetorProjSind = vetorProjSind + vtRaisGlo(iInd, 12)
+                                        dblValor2 = dblValor2 + vtRaisGlo(iInd, 12)
                                     End If
                                 End If
                             End If
@@ -1652,100 +1652,100 @@ ProxVinc:
                     End If
                 Next
 
-                .ValorContrAssociativa1 = vetorDevidoAcum
+                .ValorContrAssociativa1 = dblValor
 
-                If vetorCNPJSind <> "" Then
-                    .CNPJContrAssociativa1 = CR77Lib.oModObj.CR_fGetCNPJSind(vetorCNPJSind)
+                If sSind1 <> "" Then
+                    .CNPJContrAssociativa1 = CR77Lib.oModObj.CR_fGetCNPJSind(sSind1)
                 Else
                     .CNPJContrAssociativa1 = String6(14, "0")
                 End If
 
-                .ValorContrAssociativa2 = vetorProjSind
+                .ValorContrAssociativa2 = dblValor2
 
-                If vetorCNPJSind2 <> "" Then
-                    .CNPJContrAssociativa2 = CR77Lib.oModObj.CR_fGetCNPJSind(vetorCNPJSind2)
+                If sSind2 <> "" Then
+                    .CNPJContrAssociativa2 = CR77Lib.oModObj.CR_fGetCNPJSind(sSind2)
                 Else
                     .CNPJContrAssociativa2 = String6(14, "0")
                 End If
 
-                vetorDevidoAcum = 0
-                vetorCNPJSind = ""
+                dblValor = 0
+                sSind1 = ""
                 ' Union, assistance and confederative contributions add up every month of the
                 ' bond. The CNPJ reported is that of the first month with a non-zero amount, or 14
                 ' zeros when nothing was paid.
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                        vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 13)
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                        dblValor = dblValor + vtRaisGlo(iInd, 13)
                         If vtRaisGlo(iInd, 13) <> 0 Then
-                            If vetorCNPJSind = "" Then
-                                vetorCNPJSind = vtVincSind(iInd)
+                            If sSind1 = "" Then
+                                sSind1 = vtVincSind(iInd)
                             End If
                         End If
                     End If
                 Next
 
-                .ValorContrSindical = vetorDevidoAcum
+                .ValorContrSindical = dblValor
 
-                If vetorCNPJSind <> "" Then
-                    .CNPJContrSindical = CR77Lib.oModObj.CR_fGetCNPJSind(vetorCNPJSind)
+                If sSind1 <> "" Then
+                    .CNPJContrSindical = CR77Lib.oModObj.CR_fGetCNPJSind(sSind1)
                 Else
                     .CNPJContrSindical = String6(14, "0")
                 End If
 
-                vetorDevidoAcum = 0
-                vetorCNPJSind = ""
+                dblValor = 0
+                sSind1 = ""
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                        vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 14)
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                        dblValor = dblValor + vtRaisGlo(iInd, 14)
                         If vtRaisGlo(iInd, 14) <> 0 Then
-                            If vetorCNPJSind = "" Then
-                                vetorCNPJSind = vtVincSind(iInd)
+                            If sSind1 = "" Then
+                                sSind1 = vtVincSind(iInd)
                             End If
                         End If
                     End If
                 Next
 
-                .ValorContrAssistencial = vetorDevidoAcum
+                .ValorContrAssistencial = dblValor
 
-                If vetorCNPJSind <> "" Then
-                    .CNPJContrAssistencial = CR77Lib.oModObj.CR_fGetCNPJSind(vetorCNPJSind)
+                If sSind1 <> "" Then
+                    .CNPJContrAssistencial = CR77Lib.oModObj.CR_fGetCNPJSind(sSind1)
                 Else
                     .CNPJContrAssistencial = String6(14, "0")
                 End If
 
-                vetorDevidoAcum = 0
-                vetorCNPJSind = ""
+                dblValor = 0
+                sSind1 = ""
                 For iInd = 1 To 12
-                    If vtVinc(iInd) = vtVincDifCod(vetorInd) Then
-                        vetorDevidoAcum = vetorDevidoAcum + vtRaisGlo(iInd, 15)
+                    If vtVinc(iInd) = vtVincDifCod(iVinc) Then
+                        dblValor = dblValor + vtRaisGlo(iInd, 15)
                         If vtRaisGlo(iInd, 15) <> 0 Then
-                            If vetorCNPJSind = "" Then
-                                vetorCNPJSind = vtVincSind(iInd)
+                            If sSind1 = "" Then
+                                sSind1 = vtVincSind(iInd)
                             End If
                         End If
                     End If
                 Next
 
-                .ValorContrConfederativa = vetorDevidoAcum
+                .ValorContrConfederativa = dblValor
 
-                If vetorCNPJSind <> "" Then
-                    .CNPJContrConfederativa = CR77Lib.oModObj.CR_fGetCNPJSind(vetorCNPJSind)
+                If sSind1 <> "" Then
+                    .CNPJContrConfederativa = CR77Lib.oModObj.CR_fGetCNPJSind(sSind1)
                 Else
                     .CNPJContrConfederativa = String6(14, "0")
                 End If
 
                 .CodMunicipioTrabalho = String6(7, "0")
 
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(28)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(28)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
                         If oEstCUs.VcuString <> "" Then
                             .CodMunicipioTrabalho = oEstCUs.VcuString
                         End If
                     End If
                 End If
 
-                If vtVinc(1) = vtVincDifCod(vetorInd) Then
+                If vtVinc(1) = vtVincDifCod(iVinc) Then
                     ' Hours round half-down. The fraction is formatted to two decimals and only a
                     ' value above 0.50 rounds up. Examples: 160.75 gives 161, 160.50 gives 160,
                     ' 160.499 shows as 0.50 and gives 160, and 160.506 shows as 0.51 and gives
@@ -1759,7 +1759,7 @@ ProxVinc:
                     .HorasTrabJan = 0
                 End If
 
-                If vtVinc(2) = vtVincDifCod(vetorInd) Then
+                If vtVinc(2) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(2, 16) - VB.Int(vtRaisGlo(2, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabFev = VB.Int(vtRaisGlo(2, 16)) + 1
                     Else
@@ -1769,7 +1769,7 @@ ProxVinc:
                     .HorasTrabFev = 0
                 End If
 
-                If vtVinc(3) = vtVincDifCod(vetorInd) Then
+                If vtVinc(3) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(3, 16) - VB.Int(vtRaisGlo(3, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabMar = VB.Int(vtRaisGlo(3, 16)) + 1
                     Else
@@ -1779,7 +1779,7 @@ ProxVinc:
                     .HorasTrabMar = 0
                 End If
 
-                If vtVinc(4) = vtVincDifCod(vetorInd) Then
+                If vtVinc(4) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(4, 16) - VB.Int(vtRaisGlo(4, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabAbr = VB.Int(vtRaisGlo(4, 16)) + 1
                     Else
@@ -1789,7 +1789,7 @@ ProxVinc:
                     .HorasTrabAbr = 0
                 End If
 
-                If vtVinc(5) = vtVincDifCod(vetorInd) Then
+                If vtVinc(5) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(5, 16) - VB.Int(vtRaisGlo(5, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabMai = VB.Int(vtRaisGlo(5, 16)) + 1
                     Else
@@ -1799,7 +1799,7 @@ ProxVinc:
                     .HorasTrabMai = 0
                 End If
 
-                If vtVinc(6) = vtVincDifCod(vetorInd) Then
+                If vtVinc(6) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(6, 16) - VB.Int(vtRaisGlo(6, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabJun = VB.Int(vtRaisGlo(6, 16)) + 1
                     Else
@@ -1809,7 +1809,7 @@ ProxVinc:
                     .HorasTrabJun = 0
                 End If
 
-                If vtVinc(7) = vtVincDifCod(vetorInd) Then
+                If vtVinc(7) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(7, 16) - VB.Int(vtRaisGlo(7, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabJul = VB.Int(vtRaisGlo(7, 16)) + 1
                     Else
@@ -1819,7 +1819,7 @@ ProxVinc:
                     .HorasTrabJul = 0
                 End If
 
-                If vtVinc(8) = vtVincDifCod(vetorInd) Then
+                If vtVinc(8) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(8, 16) - VB.Int(vtRaisGlo(8, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabAgo = VB.Int(vtRaisGlo(8, 16)) + 1
                     Else
@@ -1829,7 +1829,7 @@ ProxVinc:
                     .HorasTrabAgo = 0
                 End If
 
-                If vtVinc(9) = vtVincDifCod(vetorInd) Then
+                If vtVinc(9) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(9, 16) - VB.Int(vtRaisGlo(9, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabSet = VB.Int(vtRaisGlo(9, 16)) + 1
                     Else
@@ -1839,7 +1839,7 @@ ProxVinc:
                     .HorasTrabSet = 0
                 End If
 
-                If vtVinc(10) = vtVincDifCod(vetorInd) Then
+                If vtVinc(10) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(10, 16) - VB.Int(vtRaisGlo(10, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabOut = VB.Int(vtRaisGlo(10, 16)) + 1
                     Else
@@ -1849,7 +1849,7 @@ ProxVinc:
                     .HorasTrabOut = 0
                 End If
 
-                If vtVinc(11) = vtVincDifCod(vetorInd) Then
+                If vtVinc(11) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(11, 16) - VB.Int(vtRaisGlo(11, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabNov = VB.Int(vtRaisGlo(11, 16)) + 1
                     Else
@@ -1859,7 +1859,7 @@ ProxVinc:
                     .HorasTrabNov = 0
                 End If
 
-                If vtVinc(12) = vtVincDifCod(vetorInd) Then
+                If vtVinc(12) = vtVincDifCod(iVinc) Then
                     If CDbl(Format6(vtRaisGlo(12, 16) - VB.Int(vtRaisGlo(12, 16)), "#,##0.00")) > 0.5 Then
                         .HorasTrabDez = VB.Int(vtRaisGlo(12, 16)) + 1
                     Else
@@ -1877,9 +1877,9 @@ ProxVinc:
                     .IndSindicalizado = "2"
                 End If
 
-                vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(47)
-                If IsNumeric6(Trim(vetorImp)) Then
-                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
+                sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(47)
+                If IsNumeric6(Trim(sParGlobal)) Then
+                    If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
                         If UCase(oEstCUs.VcuString) = "S" Then
                             .IndSindicalizado = "1"
                         Else
@@ -1889,7 +1889,7 @@ ProxVinc:
                 End If
 
                 .MATRIC = dsetrat.Fields("pesMatrExterna").Value
-                .CodVinc = vtVincDifCod(vetorInd)
+                .CodVinc = vtVincDifCod(iVinc)
 
                 ' The main registration is the branch CNPJ for company type "1" and the CEI
                 ' otherwise, padded to 14 digits.
@@ -1899,8 +1899,8 @@ ProxVinc:
                     .InscrPrinc = Format6(dsetrat.Fields("filCEINumero").Value, "00000000000000")
                 End If
 
-                .InscrVinc = vtVincDifInscr(vetorInd)
-                .CodGRPS = vtVincCodGRPS(vetorInd)
+                .InscrVinc = vtVincDifInscr(iVinc)
+                .CodGRPS = vtVincCodGRPS(iVinc)
 
                 ' With PAT option 0 every bond is counted. Otherwise only people whose user field,
                 ' named by global parameter 8, is "S" are counted.
@@ -1910,7 +1910,7 @@ ProxVinc:
                     ' the loop leaves iInd at UBound + 1, which ReDim Preserve turns into a new
                     ' slot.
                     For iInd = 0 To UBound6(vtVincRais, 1)
-                        If vtVincRais(iInd).FilialPrinc = dsetrat.Fields("ratNroFilial").Value And vtVincRais(iInd).InscrVinc = vtVincDifInscr(vetorInd) Then
+                        If vtVincRais(iInd).FilialPrinc = dsetrat.Fields("ratNroFilial").Value And vtVincRais(iInd).InscrVinc = vtVincDifInscr(iVinc) Then
                             lgAchou = True
                             Exit For
                         End If
@@ -1918,7 +1918,7 @@ ProxVinc:
                     If Not lgAchou Then
                         ReDim Preserve vtVincRais(iInd)
                         vtVincRais(iInd).FilialPrinc = dsetrat.Fields("ratNroFilial").Value
-                        vtVincRais(iInd).InscrVinc = vtVincDifInscr(vetorInd)
+                        vtVincRais(iInd).InscrVinc = vtVincDifInscr(iVinc)
                     End If
 
                     ' vlrSalario already includes the director and commission additions, so they
@@ -1933,13 +1933,13 @@ ProxVinc:
                         .IdVinc5SM = 1
                     End If
                 Else
-                    vetorImp = CR77Lib.oModObj.CR_fGetParamGlobal(8)
-                    If IsNumeric6(Trim(vetorImp)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vetorImp))) Then
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(8)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) Then
                             If UCase(oEstCUs.VcuString) = "S" Then
                                 lgAchou = False
                                 For iInd = 0 To UBound6(vtVincRais, 1)
-                                    If vtVincRais(iInd).FilialPrinc = dsetrat.Fields("ratNroFilial").Value And vtVincRais(iInd).InscrVinc = vtVincDifInscr(vetorInd) Then
+                                    If vtVincRais(iInd).FilialPrinc = dsetrat.Fields("ratNroFilial").Value And vtVincRais(iInd).InscrVinc = vtVincDifInscr(iVinc) Then
                                         lgAchou = True
                                         Exit For
                                     End If
@@ -1947,7 +1947,7 @@ ProxVinc:
                                 If Not lgAchou Then
                                     ReDim Preserve vtVincRais(iInd)
                                     vtVincRais(iInd).FilialPrinc = dsetrat.Fields("ratNroFilial").Value
-                                    vtVincRais(iInd).InscrVinc = vtVincDifInscr(vetorInd)
+                                    vtVincRais(iInd).InscrVinc = vtVincDifInscr(iVinc)
                                 End If
 
                                 If vlrSalario > Lim5SM Then
@@ -1978,12 +1978,12 @@ ProxVinc:
 
 ProxTbs:
 
-            vetorInd1 = vetorInd1 + 1
+            lContReg = lContReg + 1
             iResp = CR77LibView.CR_fSetProgresso("Geração RAIS...", _
                            1, _
                            "Processando...Empresa " & sCodEmp, _
                            "Fase 3/4", _
-                            CShort(vetorInd1 * fatorProgresso))
+                            CShort(lContReg * fatorProgresso))
 
             dsetrat.MoveNext()
 
@@ -2069,15 +2069,15 @@ ProxTbs:
             iUltTipo = 0
         End If
 
-        vetorstIndFil = " FROM EMPRESA, FILIAL, RAIS"
-        vetorstIndFil = vetorstIndFil & " WHERE empCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "' AND"
-        vetorstIndFil = vetorstIndFil & " empCodEmpresa = filCodEmpresa"
-        vetorstIndFil = vetorstIndFil & " AND filCodEmpresa = raiCodEmpresa"
-        vetorstIndFil = vetorstIndFil & " AND filNroFilial = raiNroFilial"
+        sFrom = " FROM EMPRESA, FILIAL, RAIS"
+        sFrom = sFrom & " WHERE empCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "' AND"
+        sFrom = sFrom & " empCodEmpresa = filCodEmpresa"
+        sFrom = sFrom & " AND filCodEmpresa = raiCodEmpresa"
+        sFrom = sFrom & " AND filNroFilial = raiNroFilial"
 
         CountConta = 0
-        vetorConta = "SELECT Count(raiCodPessoa) AS C" & vetorstIndFil
-        dsetrai = CR77LibLogin.HSIS.BDConexao.Execute(vetorConta)
+        sSql = "SELECT Count(raiCodPessoa) AS C" & sFrom
+        dsetrai = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
         CountConta = dsetrai.Fields("c").Value
 
         ' A company with no RAIS rows gets a message and no records. In global mode the run
@@ -2089,16 +2089,16 @@ ProxTbs:
 
         If CountConta > 0 Then
             fatorProgresso = 100 / CountConta
-            vetorInd1 = 0
+            lContReg = 0
         End If
 
-        vetorConta = "SELECT * " & vetorstIndFil
+        sSql = "SELECT * " & sFrom
         ' The header logic below relies on this order. A new record 1 is written whenever the
         ' branch or raiInscrVinc changes from the previous row, so rows of one group must be
         ' contiguous.
-        vetorConta = vetorConta & " ORDER BY raiCodEmpresa, raiNroFilial, "
-        vetorConta = vetorConta & " raiInscrVinc, raiPisPasep ASC"
-        dsetrai = CR77LibLogin.HSIS.BDConexao.Execute(vetorConta)
+        sSql = sSql & " ORDER BY raiCodEmpresa, raiNroFilial, "
+        sSql = sSql & " raiInscrVinc, raiPisPasep ASC"
+        dsetrai = CR77LibLogin.HSIS.BDConexao.Execute(sSql)
 
         iResp = CR77LibView.CR_fSetProgresso("Geração RAIS...", 2, "Inicializando...Empresa " & dsetrai.Fields("raiCodEmpresa").Value, "", 0)
 
@@ -2117,17 +2117,17 @@ ProxTbs:
                 iFlgIni = 1
                 If chkGlobal.Value = VBLibrary.VBRUN.CheckBoxConstants.vbChecked Then
                     If IdReg0 = 0 Then
-                        vetorRetorno = fGeraReg0()
-                        If vetorRetorno = -1 Then GoTo FimExecucao
+                        iRetFunc = fGeraReg0()
+                        If iRetFunc = -1 Then GoTo FimExecucao
                         IdReg0 = 1
                     End If
                 Else
-                    vetorRetorno = fGeraReg0()
-                    If vetorRetorno = -1 Then GoTo FimExecucao
+                    iRetFunc = fGeraReg0()
+                    If iRetFunc = -1 Then GoTo FimExecucao
                 End If
 
-                vetorRetorno = fGeraReg1()
-                If vetorRetorno = -1 Then GoTo FimExecucao
+                iRetFunc = fGeraReg1()
+                If iRetFunc = -1 Then GoTo FimExecucao
 
                 filial_ant = dsetrai.Fields("raiNroFilial").Value
                 sCodEmpAnt = dsetrai.Fields("raiCodEmpresaAnt").Value
@@ -2138,16 +2138,16 @@ ProxTbs:
                 ' within the same branch.
                 If dsetrai.Fields("raiNroFilial").Value <> filial_ant Then
                     iNroPrefixo = -1
-                    vetorRetorno = fGeraReg1()
-                    If vetorRetorno = -1 Then GoTo FimExecucao
+                    iRetFunc = fGeraReg1()
+                    If iRetFunc = -1 Then GoTo FimExecucao
                     filial_ant = dsetrai.Fields("raiNroFilial").Value
                     sCodEmpAnt = dsetrai.Fields("raiCodEmpresaAnt").Value
                     iNroFilAnt = dsetrai.Fields("raiNroFilialAnt").Value
                     sVincAnt = dsetrai.Fields("raiInscrVinc").Value
                 Else
                     If dsetrai.Fields("raiInscrVinc").Value <> sVincAnt Then
-                        vetorRetorno = fGeraReg1()
-                        If vetorRetorno = -1 Then GoTo FimExecucao
+                        iRetFunc = fGeraReg1()
+                        If iRetFunc = -1 Then GoTo FimExecucao
                         sCodEmpAnt = dsetrai.Fields("raiCodEmpresaAnt").Value
                         iNroFilAnt = dsetrai.Fields("raiNroFilialAnt").Value
                         sVincAnt = dsetrai.Fields("raiInscrVinc").Value
@@ -2162,8 +2162,8 @@ ProxTbs:
             If UltTipo = 2 Then
                 If Not opMgDest(0).Value Then
                     If vrRegDisq > 4500 Then
-                        vetorRetorno = fGeraReg9()
-                        If vetorRetorno = -1 Then
+                        iRetFunc = fGeraReg9()
+                        If iRetFunc = -1 Then
                             GoTo FimExecucao
                         End If
                         ' Final1 acts as a subroutine. It closes the part, asks for another disk
@@ -2175,11 +2175,11 @@ RetFinal1:
                         If iUltTipo = -1 Then
                             GoTo FimExecucao
                         End If
-                        vetorRetorno = fGeraReg0()
-                        If vetorRetorno = -1 Then GoTo FimExecucao
+                        iRetFunc = fGeraReg0()
+                        If iRetFunc = -1 Then GoTo FimExecucao
 
-                        vetorRetorno = fGeraReg1()
-                        If vetorRetorno = -1 Then GoTo FimExecucao
+                        iRetFunc = fGeraReg1()
+                        If iRetFunc = -1 Then GoTo FimExecucao
                     End If
                 End If
             End If
@@ -2188,20 +2188,20 @@ RetFinal1:
             ' workers.
             If dsetrai.Fields("raiNegativa").Value = 0 Then
 
-                vetorRetorno = fGeraReg2()
-                If vetorRetorno = -1 Then
+                iRetFunc = fGeraReg2()
+                If iRetFunc = -1 Then
                     GoTo FimExecucao
                 End If
 
             End If
 
-            vetorInd1 = vetorInd1 + 1
+            lContReg = lContReg + 1
 
             iResp = CR77LibView.CR_fSetProgresso("Geração RAIS...", _
                            1, _
                            "Processando...Empresa " & dsetrai.Fields("raiCodEmpresa").Value, _
                            "Fase 4/4", _
-                            CShort(vetorInd1 * fatorProgresso))
+                            CShort(lContReg * fatorProgresso))
 
             dsetrai.MoveNext()
             DoEvents6()
@@ -2216,8 +2216,8 @@ TrailRais:
         End If
 
 Final:
-        vetorRetorno = fGeraReg9()
-        If vetorRetorno = -1 Then
+        iRetFunc = fGeraReg9()
+        If iRetFunc = -1 Then
             GoTo FimExecucao
         End If
 
@@ -2299,12 +2299,12 @@ Final1:
         ' part number, so "RAIS2015.txt.001" becomes "RAIS2015.txt.002". Option 2 reuses the same
         ' name on the new disk.
         If opMgDest(1).Value Then
-            vetorIniArq_F = VB.Mid(vetorIniArq_F, 1, Len6(vetorIniArq_F) - 3)
-            vetorIniArq_F = vetorIniArq_F & Format6(iNroSeqArq, "000")
+            sNomeArq = VB.Mid(sNomeArq, 1, Len6(sNomeArq) - 3)
+            sNomeArq = sNomeArq & Format6(iNroSeqArq, "000")
         End If
 
         ArqMagto = FreeFile6(0)
-        FileOpen6(ArqMagto, vetorIniArq_F, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 551)
+        FileOpen6(ArqMagto, sNomeArq, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 551)
 
         ArqSeq = -1
 
