@@ -18,49 +18,49 @@ Partial Friend Class f77Rais2015
     ''' </summary>
     Private Sub cmdGeraRAIS_Click() Handles cmdGeraRAIS.Click
 
-        Dim MxTotal As Single
-        Dim MxStep As Integer
+        Dim sngFator As Single
+        Dim lContReg As Integer
         ' Stack of return codes for the GoTo-based subroutine at NovoDisco1. The caller pushes a
         ' code before jumping, and RetornoDisco pops it to decide where to resume. Code 1 resumes
         ' at NovoReg9. An empty stack raises error 3 (Return without GoSub), so every jump to
         ' NovoDisco1 must push first.
-        Dim tranca As Stack(Of Integer) = New Stack(Of Integer)
-        Dim CodERRO As Short
+        Dim stkRetorno As Stack(Of Integer) = New Stack(Of Integer)
+        Dim iRet As Short
         Dim z As Short
         Dim w As Short
         Dim I1 As Short
-        Dim c As Short
-        Dim Letra As String = ""
-        Dim DirName As String = ""
-        Dim InicioArq As Short
+        Dim iQtdTpPess As Short
+        Dim sAux As String = ""
+        Dim sNomeArq As String = ""
+        Dim iPrimReg As Short
         Dim vrSalario As Double
         Dim sNroDoc As String = ""
         Dim SQL As String = ""
-        Dim disp As Short
-        Dim etap As Short
-        Dim z2 As Short
+        Dim iArqAberto As Short
+        Dim iCancelado As Short
+        Dim iNroDisq As Short
         Dim lTotReg As Integer
-        Dim SQL1 As String = ""
-        Dim Passou As Boolean
-        Dim CGCCPFRESP As String = ""
-        Dim vrParam As String = ""
-        Dim z1 As Short
+        Dim sFrom As String = ""
+        Dim bAchou As Boolean
+        Dim sCPF As String = ""
+        Dim sParGlobal As String = ""
+        Dim iVinc As Short
         Dim iMesVinc As Short
-        Dim DataEntrada As Object = Nothing
-        Dim bAco As Boolean
-        Dim sCodEmpHist As String = ""
-        Dim LogFile As String = ""
-        Dim DataUltVinc As Object = Nothing
-        Dim strParc As String = ""
-        Dim Aux1 As Short
-        Dim Aux2 As Short
+        Dim vDtRef As Object = Nothing
+        Dim bRet As Boolean
+        Dim sLotacao As String = ""
+        Dim sLotacao2 As String = ""
+        Dim vDtLotacao As Object = Nothing
+        Dim sParFil As String = ""
+        Dim iMesIni As Short
+        Dim iMesFim As Short
         Dim Aux As Object = Nothing
-        Dim aProvComp As Double
-        Dim lSindic1 As String = ""
+        Dim dblValor As Double
+        Dim sSind1 As String = ""
         Dim vlrContribAssoc As Double
-        Dim lSindic2 As String = ""
-        Dim vlNomePes As New VBLibrary.VB6FixedString(52)
-        Dim strNome As String = ""
+        Dim sSind2 As String = ""
+        Dim fsNome As New VBLibrary.VB6FixedString(52)
+        Dim sNomeSemAcento As String = ""
         Dim cont As Short
         Dim Codfil As Short
         Dim CodigoEmpr As String
@@ -73,7 +73,7 @@ Partial Friend Class f77Rais2015
         If CR77LibLogin.HSIS.CustomID = "CST0090" Then
             If Val(txeAnoRef.Text) < 2011 Or
                 Val(txeAnoRef.Text) > 9999 Then
-                CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+                iRet = oErr.CR_Msg(24, 64, "Crítica")
                 SSTab1.Tab = 0
                 txeAnoRef.SetFocus()
                 Exit Sub
@@ -81,7 +81,7 @@ Partial Friend Class f77Rais2015
         Else
             If Val(txeAnoRef.Text) < 2012 Or
                 Val(txeAnoRef.Text) > 9999 Then
-                CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+                iRet = oErr.CR_Msg(24, 64, "Crítica")
                 SSTab1.Tab = 0
                 txeAnoRef.SetFocus()
                 Exit Sub
@@ -90,7 +90,7 @@ Partial Friend Class f77Rais2015
 
         If opRaisRetif(1).Value = True Then
             If IsDate6(txeDtRetif.Text) = False Then
-                CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+                iRet = oErr.CR_Msg(24, 64, "Crítica")
                 SSTab1.Tab = 0
                 txeDtRetif.SetFocus()
                 Exit Sub
@@ -104,7 +104,7 @@ Partial Friend Class f77Rais2015
         End If
 
         If IsNumeric6(txVal.Text) = False Or Val(txVal.Text) = 0 Then
-            CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+            iRet = oErr.CR_Msg(24, 64, "Crítica")
             SSTab1.Tab = 0
             txVal.SetFocus()
             Exit Sub
@@ -117,7 +117,7 @@ Partial Friend Class f77Rais2015
 
         If opGrupo(1).Value = True Then
             If Trim(txDenomGrupo.Text) = "" Then
-                CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+                iRet = oErr.CR_Msg(24, 64, "Crítica")
                 SSTab1.Tab = 0
                 cmdPLst(4).SetFocus()
                 Exit Sub
@@ -130,27 +130,27 @@ Partial Friend Class f77Rais2015
 
         ' Collects the codes of the selected person types, which are the text before the first "-"
         ' of each list entry. For example, "F-Funcionário" gives "F". Every entry must contain a
-        ' "-". vtTpPess is filled from index 1, and c is its count.
-        c = 0
+        ' "-". vtTpPess is filled from index 1, and iQtdTpPess is its count.
+        iQtdTpPess = 0
         For w = 0 To lstTpPes.ListCount - 1
             If lstTpPes.Selected(w) = True Then
-                Letra = lstTpPes.List(w)
-                z = InStr(Letra, "-")
-                Letra = Strings.Left(Letra, z - 1)
-                c = c + 1
-                vtTpPess(c) = Letra
+                sAux = lstTpPes.List(w)
+                z = InStr(sAux, "-")
+                sAux = Strings.Left(sAux, z - 1)
+                iQtdTpPess = iQtdTpPess + 1
+                vtTpPess(iQtdTpPess) = sAux
             End If
         Next
-        ' c is at least 1 from here on, which keeps the "(" opened by the person-type filters in
+        ' iQtdTpPess is at least 1 from here on, which keeps the "(" opened by the person-type filters in
         ' both phase queries balanced.
-        If c = 0 Then
-            CodERRO = oErr.CR_Msg(264, 64, "Crítica")
+        If iQtdTpPess = 0 Then
+            iRet = oErr.CR_Msg(264, 64, "Crítica")
             SSTab1.Tab = 1
             Exit Sub
         End If
 
         If IsDate6(Trim(txeDtGeracao.Text)) = False Then
-            CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+            iRet = oErr.CR_Msg(24, 64, "Crítica")
             SSTab1.Tab = 1
             txeDtGeracao.SetFocus()
             Exit Sub
@@ -164,40 +164,40 @@ Partial Friend Class f77Rais2015
 
         If opTpPess(0).Value = True Then
             If GetTextBoxValue(txeCGC) = "" Then
-                CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+                iRet = oErr.CR_Msg(24, 64, "Crítica")
                 SSTab1.Tab = 2
                 txeCGC.SetFocus()
                 Exit Sub
             End If
         ElseIf opTpPess(1).Value = True Then
             If GetTextBoxValue(txeCEI) = "" Then
-                CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+                iRet = oErr.CR_Msg(24, 64, "Crítica")
                 SSTab1.Tab = 2
                 txeCEI.SetFocus()
                 Exit Sub
             End If
         Else
             If GetTextBoxValue(txeCPF) = "" Then
-                CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+                iRet = oErr.CR_Msg(24, 64, "Crítica")
                 SSTab1.Tab = 2
                 txeCPF.SetFocus()
                 Exit Sub
             End If
-            CGCCPFRESP = GetTextBoxValue(txeCPF)
+            sCPF = GetTextBoxValue(txeCPF)
             ' Only an 11-digit CPF is checked for its check digits. A bad digit or any other
             ' length asks for confirmation, and only a Yes answer carries on.
-            If Len6(CGCCPFRESP) = 11 Then
-                If oLib.CR_fCalcDgCPF(CGCCPFRESP) = False Then
-                    CodERRO = oErr.CR_Msg(276, 292, "Confirmação de Parâmetros")
-                    If CodERRO <> vbYes Then
+            If Len6(sCPF) = 11 Then
+                If oLib.CR_fCalcDgCPF(sCPF) = False Then
+                    iRet = oErr.CR_Msg(276, 292, "Confirmação de Parâmetros")
+                    If iRet <> vbYes Then
                         SSTab1.Tab = 2
                         txeCPF.SetFocus()
                         Exit Sub
                     End If
                 End If
             Else
-                CodERRO = oErr.CR_Msg(276, 292, "Confirmação de Parâmetros")
-                If CodERRO <> vbYes Then
+                iRet = oErr.CR_Msg(276, 292, "Confirmação de Parâmetros")
+                If iRet <> vbYes Then
                     SSTab1.Tab = 2
                     txeCPF.SetFocus()
                     Exit Sub
@@ -206,14 +206,14 @@ Partial Friend Class f77Rais2015
         End If
 
         If Trim(txNomeResp.Text) = "" Then
-            CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+            iRet = oErr.CR_Msg(24, 64, "Crítica")
             SSTab1.Tab = 2
             txNomeResp.SetFocus()
             Exit Sub
         End If
 
         If Trim(txEndRua.Text) = "" Then
-            CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+            iRet = oErr.CR_Msg(24, 64, "Crítica")
             SSTab1.Tab = 2
             txEndRua.SetFocus()
             Exit Sub
@@ -222,7 +222,7 @@ Partial Friend Class f77Rais2015
         If Trim(txEndEstado.Text) <> "" Then
             txEndEstado.Text = UCase(txEndEstado.Text)
             If oModObj.CR_fGetDescrCarac("ESTADO", txEndEstado.Text) = "" Then
-                CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+                iRet = oErr.CR_Msg(24, 64, "Crítica")
                 SSTab1.Tab = 2
                 txEndEstado.SetFocus()
                 Exit Sub
@@ -234,19 +234,19 @@ Partial Friend Class f77Rais2015
         ' gives DDDTelefone "11" and NroTelefone "55551234".
         w = InStr(txTelefone.Text, "-")
         If w = 0 Then
-            CodERRO = oErr.CR_Msg(374, 64, "Crítica")
+            iRet = oErr.CR_Msg(374, 64, "Crítica")
             SSTab1.Tab = 2
             txTelefone.SetFocus()
             Exit Sub
         Else
             If Not IsNumeric6(Mid(txTelefone.Text, 1, w - 1)) Then
-                CodERRO = oErr.CR_Msg(374, 64, "Crítica")
+                iRet = oErr.CR_Msg(374, 64, "Crítica")
                 SSTab1.Tab = 2
                 txTelefone.SetFocus()
                 Exit Sub
             End If
             If Not IsNumeric6(Mid(txTelefone.Text, w + 1, Len6(txTelefone.Text))) Then
-                CodERRO = oErr.CR_Msg(374, 64, "Crítica")
+                iRet = oErr.CR_Msg(374, 64, "Crítica")
                 SSTab1.Tab = 2
                 txTelefone.SetFocus()
                 Exit Sub
@@ -256,25 +256,25 @@ Partial Friend Class f77Rais2015
         End If
 
         If GetTextBoxValue(txeCpfRespEntrega) = "" Then
-            CodERRO = oErr.CR_Msg(24, 64, "Crítica")
+            iRet = oErr.CR_Msg(24, 64, "Crítica")
             SSTab1.Tab = 2
             txeCpfRespEntrega.SetFocus()
             Exit Sub
         End If
 
-        CGCCPFRESP = GetTextBoxValue(txeCpfRespEntrega)
-        If Len6(CGCCPFRESP) = 11 Then
-            If oLib.CR_fCalcDgCPF(CGCCPFRESP) = False Then
-                CodERRO = oErr.CR_Msg(276, 292, "Confirmação de Parâmetros")
-                If CodERRO <> vbYes Then
+        sCPF = GetTextBoxValue(txeCpfRespEntrega)
+        If Len6(sCPF) = 11 Then
+            If oLib.CR_fCalcDgCPF(sCPF) = False Then
+                iRet = oErr.CR_Msg(276, 292, "Confirmação de Parâmetros")
+                If iRet <> vbYes Then
                     SSTab1.Tab = 2
                     txeCpfRespEntrega.SetFocus()
                     Exit Sub
                 End If
             End If
         Else
-            CodERRO = oErr.CR_Msg(276, 292, "Confirmação de Parâmetros")
-            If CodERRO <> vbYes Then
+            iRet = oErr.CR_Msg(276, 292, "Confirmação de Parâmetros")
+            If iRet <> vbYes Then
                 SSTab1.Tab = 2
                 txeCpfRespEntrega.SetFocus()
                 Exit Sub
@@ -282,7 +282,7 @@ Partial Friend Class f77Rais2015
         End If
 
         If IsDate6(txeDtNascResp.FormattedText) = False Then
-            CodERRO = oErr.CR_Msg(22, 64, "Crítica")
+            iRet = oErr.CR_Msg(22, 64, "Crítica")
             SSTab1.Tab = 2
             txeDtNascResp.SetFocus()
             Exit Sub
@@ -296,9 +296,9 @@ Partial Friend Class f77Rais2015
             sListaEmp = sListaEmp & ","
         End If
 ' Error handling resumes here when the first open fails with error 71 or 76, so the save dialog is
-' shown again. disp is cleared so that Fim will not close a file that was never opened.
+' shown again. iArqAberto is cleared so that Fim will not close a file that was never opened.
 Inicio:
-        disp = 0
+        iArqAberto = 0
         oCmDialog.DialogTitle = "Salva arquivo RAIS como"
         oCmDialog.Filter = "RAIS" & GetTextBoxValue(txeAnoRef) & ".txt"
         oCmDialog.FileName = "RAIS" & GetTextBoxValue(txeAnoRef) & ".txt"
@@ -308,38 +308,38 @@ Inicio:
         oCmDialog.Action = 2
         DoEvents6()
         Refresh()
-        DirName = oCmDialog.FileName
-        Letra = Strings.Left(DirName, 1)
+        sNomeArq = oCmDialog.FileName
+        sAux = Strings.Left(sNomeArq, 1)
         ' Hard-disk destinations refuse drives A and B, and the diskette destination requires one
         ' of them. Only an uppercase letter is recognised.
         If opMgDest(0).Value = True Or opMgDest(1).Value = True Then
-            If Letra = "A" Or Letra = "B" Then
-                CodERRO = oErr.CR_Msg(279, 64, "Crítica")
+            If sAux = "A" Or sAux = "B" Then
+                iRet = oErr.CR_Msg(279, 64, "Crítica")
                 Exit Sub
             End If
         End If
         If opMgDest(2).Value = True Then
-            If Letra <> "A" And Letra <> "B" Then
-                CodERRO = oErr.CR_Msg(279, 64, "Crítica")
+            If sAux <> "A" And sAux <> "B" Then
+                iRet = oErr.CR_Msg(279, 64, "Crítica")
                 Exit Sub
             End If
         End If
-        If DirName = "" Then
+        If sNomeArq = "" Then
             Exit Sub
         End If
         ' Split output starts at suffix ".001", and NovoDisco1 replaces the last three characters
         ' with each new volume number.
         If opMgDest(1).Value = True Then
-            DirName = DirName & ".001"
+            sNomeArq = sNomeArq & ".001"
         End If
 
-        ' z2 counts volumes. TrataErro retries the dialog only while it is still 1.
-        z2 = 1
+        ' iNroDisq counts volumes. TrataErro retries the dialog only while it is still 1.
+        iNroDisq = 1
         ArqMagto = FreeFile6(0)
         ' Every record is written with a fixed line length of 551.
-        FileOpen6(ArqMagto, DirName, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 551)
-        ' disp = -1 marks an open file, and Fim and NovoDisco1 close only when it is set.
-        disp = -1
+        FileOpen6(ArqMagto, sNomeArq, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 551)
+        ' iArqAberto = -1 marks an open file, and Fim and NovoDisco1 close only when it is set.
+        iArqAberto = -1
         MousePointer = vbHourglass
 
         ' Cleared once per run, not per company, so in global mode the PAT counts keep
@@ -369,7 +369,7 @@ Inicio:
         vr_Tp2_Tot = 0
         vrNrSeq = 0
         vrRegDisq = 0
-        etap = 0
+        iCancelado = 0
         IdReg0 = 0
         IdReg9 = 0
 
@@ -419,49 +419,49 @@ NovaEmp:
         ' Phase 1 selects people registered in the company, or in any unified company, who are
         ' flagged to take part in RAIS. Their contract must have started by DtFinal and must not
         ' have ended before dtInicio.
-        SQL1 = " FROM MATRICULA_EXTERNA, PESSOA_FUNC, PESSOA_FIS_FUNC, PESSOA_PESS"
+        sFrom = " FROM MATRICULA_EXTERNA, PESSOA_FUNC, PESSOA_FIS_FUNC, PESSOA_PESS"
         If chkProcUnif.Value = vbUnchecked Then
-            SQL1 = SQL1 & " WHERE mteCodEmpresa = '" & sCodEmp & "'"
+            sFrom = sFrom & " WHERE mteCodEmpresa = '" & sCodEmp & "'"
         Else
 
             For z = 1 To UBound6(tbEmpUnif)
                 If z = 1 Then
-                    SQL1 = SQL1 & " WHERE (mteCodEmpresa = '" & tbEmpUnif(z) & "'"
+                    sFrom = sFrom & " WHERE (mteCodEmpresa = '" & tbEmpUnif(z) & "'"
                 Else
-                    SQL1 = SQL1 & " OR mteCodEmpresa = '" & tbEmpUnif(z) & "'"
+                    sFrom = sFrom & " OR mteCodEmpresa = '" & tbEmpUnif(z) & "'"
                 End If
             Next
-            SQL1 = SQL1 & ")"
+            sFrom = sFrom & ")"
 
         End If
-        SQL1 = SQL1 & " AND mteCodPessoa = pesCodPessoa"
+        sFrom = sFrom & " AND mteCodPessoa = pesCodPessoa"
 
-        SQL1 = SQL1 & " AND pesCodPessoa = pfuCodPessoa"
-        SQL1 = SQL1 & " AND pfuCodPessoa = pffCodPessoa"
-        SQL1 = SQL1 & " AND pffRAISPartcipa = 1"
-        SQL1 = SQL1 & " AND pfuDtInicioContrato <= " & CR77Lib.oLib.CR_FormatData(DtFinal, CR77LibLogin.HSIS.BDClasse)
-        SQL1 = SQL1 & " AND (pffDtRescisao >= " & CR77Lib.oLib.CR_FormatData(dtInicio, CR77LibLogin.HSIS.BDClasse)
-        SQL1 = SQL1 & " OR  pffDtRescisao is Null)"
-        For z = 1 To c
+        sFrom = sFrom & " AND pesCodPessoa = pfuCodPessoa"
+        sFrom = sFrom & " AND pfuCodPessoa = pffCodPessoa"
+        sFrom = sFrom & " AND pffRAISPartcipa = 1"
+        sFrom = sFrom & " AND pfuDtInicioContrato <= " & CR77Lib.oLib.CR_FormatData(DtFinal, CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " AND (pffDtRescisao >= " & CR77Lib.oLib.CR_FormatData(dtInicio, CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " OR  pffDtRescisao is Null)"
+        For z = 1 To iQtdTpPess
             If z = 1 Then
-                SQL1 = SQL1 & " AND (pesTipoPessoa = '" & vtTpPess(z) & "'"
+                sFrom = sFrom & " AND (pesTipoPessoa = '" & vtTpPess(z) & "'"
             Else
-                SQL1 = SQL1 & " OR pesTipoPessoa = '" & vtTpPess(z) & "'"
+                sFrom = sFrom & " OR pesTipoPessoa = '" & vtTpPess(z) & "'"
             End If
         Next
-        SQL1 = SQL1 & ")"
+        sFrom = sFrom & ")"
         lTotReg = 0
-        SQL = "SELECT Count(*) AS C" & SQL1
+        SQL = "SELECT Count(*) AS C" & sFrom
         dset = CR77LibLogin.HSIS.BDConexao.Execute(SQL)
         lTotReg = dset.Fields("c").Value
-        ' MxTotal is the percentage per row; for example, 200 rows give 0.5. With no rows the loop
+        ' sngFator is the percentage per row; for example, 200 rows give 0.5. With no rows the loop
         ' below does not run.
         If lTotReg > 0 Then
-            MxTotal = 100 / lTotReg
-            MxStep = 0
+            sngFator = 100 / lTotReg
+            lContReg = 0
         End If
 
-        SQL = "SELECT  mteCodEmpresa, mteNroFilial, mteCodPessoa, mteNroMatrExterno" & SQL1
+        SQL = "SELECT  mteCodEmpresa, mteNroFilial, mteCodPessoa, mteNroMatrExterno" & sFrom
         SQL = SQL & " ORDER BY mteNroFilial, mteCodPessoa ASC"
         dset = CR77LibLogin.HSIS.BDConexao.Execute(SQL)
 
@@ -510,15 +510,15 @@ NovaEmp:
                 ' Unified history is stored under sCodEmpUnif with the unified branch number. Each
                 ' (company, branch) pair must have a row in tbEmp/tbFil, or the run aborts.
                 SQL = SQL & " AND hmvCodEmpresa = '" & sCodEmpUnif & "'"
-                Passou = False
+                bAchou = False
                 For z = 1 To UBound6(tbEmp)
                     If (dset.Fields("MteCodEmpresa").Value = tbEmp(z)) And
                         (dset.Fields("mteNroFilial").Value = tbFil(z)) Then
                         SQL = SQL & " AND hmvNroFilial = " & CStr(tbFilUni(z))
-                        Passou = True
+                        bAchou = True
                     End If
                 Next
-                If Passou = False Then
+                If bAchou = False Then
                     MsgBox6("Empresa/Filial(H1) sem parâmetro unificador! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value, vbCritical, "RAIS")
                     GoTo Fim
                 End If
@@ -541,15 +541,15 @@ NovaEmp:
                 If chkProcUnif.Value = vbUnchecked Then
                     .NroFilial = dset.Fields("mteNroFilial").Value
                 Else
-                    Passou = False
+                    bAchou = False
                     For z = 1 To UBound6(tbEmp)
                         If (dset.Fields("MteCodEmpresa").Value = tbEmp(z)) And
                             (dset.Fields("mteNroFilial").Value = tbFil(z)) Then
                             .NroFilial = tbFilUni(z)
-                            Passou = True
+                            bAchou = True
                         End If
                     Next
-                    If Passou = False Then
+                    If bAchou = False Then
                         MsgBox6("Empresa/Filial(H2) sem parâmetro unificador! " & dset.Fields("MteCodEmpresa").Value & "-" & dset.Fields("mteNroFilial").Value, vbCritical, "RAIS")
                         GoTo Fim
                     End If
@@ -563,57 +563,57 @@ NovaEmp:
 
 ' Skipped rows still advance the progress bar, so it reaches 100%.
 ProxMeses:
-            MxStep = MxStep + 1
-            cont = CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/4", MxStep * MxTotal)
+            lContReg = lContReg + 1
+            cont = CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/4", lContReg * sngFator)
             dset.MoveNext()
             DoEvents6()
         Loop
 
         ' Phase 2 takes history entries up to DtFinal and exits from dtInicio on, for the same
         ' RAIS participants.
-        SQL1 = " FROM HIST_MOVIMENTACAO, PESSOA_FUNC, PESSOA_FIS_FUNC,"
-        SQL1 = SQL1 & " PESSOA_PESS"
+        sFrom = " FROM HIST_MOVIMENTACAO, PESSOA_FUNC, PESSOA_FIS_FUNC,"
+        sFrom = sFrom & " PESSOA_PESS"
         If chkProcUnif.Value = vbUnchecked Then
-            SQL1 = SQL1 & " WHERE hmvCodEmpresa = '" & sCodEmp & "'"
+            sFrom = sFrom & " WHERE hmvCodEmpresa = '" & sCodEmp & "'"
         Else
-            SQL1 = SQL1 & " WHERE hmvCodEmpresa = '" & sCodEmpUnif & "'"
+            sFrom = sFrom & " WHERE hmvCodEmpresa = '" & sCodEmpUnif & "'"
         End If
-        SQL1 = SQL1 & " AND hmvCodPessoa = pesCodPessoa"
+        sFrom = sFrom & " AND hmvCodPessoa = pesCodPessoa"
 
-        SQL1 = SQL1 & " AND pesCodPessoa = pfuCodPessoa"
-        SQL1 = SQL1 & " AND pfuCodPessoa = pffCodPessoa"
-        SQL1 = SQL1 & " AND pffRAISPartcipa = 1"
-        SQL1 = SQL1 & " AND pfuDtInicioContrato <= " & CR77Lib.oLib.CR_FormatData(DtFinal, CR77LibLogin.HSIS.BDClasse)
-        SQL1 = SQL1 & " AND (pffDtRescisao >= " & CR77Lib.oLib.CR_FormatData(dtInicio, CR77LibLogin.HSIS.BDClasse)
-        SQL1 = SQL1 & " OR  pffDtRescisao is Null)"
+        sFrom = sFrom & " AND pesCodPessoa = pfuCodPessoa"
+        sFrom = sFrom & " AND pfuCodPessoa = pffCodPessoa"
+        sFrom = sFrom & " AND pffRAISPartcipa = 1"
+        sFrom = sFrom & " AND pfuDtInicioContrato <= " & CR77Lib.oLib.CR_FormatData(DtFinal, CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " AND (pffDtRescisao >= " & CR77Lib.oLib.CR_FormatData(dtInicio, CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " OR  pffDtRescisao is Null)"
 
-        SQL1 = SQL1 & " AND ((hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(DtFinal, CR77LibLogin.HSIS.BDClasse)
-        SQL1 = SQL1 & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
-        SQL1 = SQL1 & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE'))"
+        sFrom = sFrom & " AND ((hmvDataMovimentacao <= " & CR77Lib.oLib.CR_FormatData(DtFinal, CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " AND (hmvTipoMovimentacao ='CE' OR hmvTipoMovimentacao ='FE'"
+        sFrom = sFrom & " Or hmvTipoMovimentacao ='IE' OR hmvTipoMovimentacao ='TE'))"
 
-        SQL1 = SQL1 & " OR (hmvDataMovimentacao >=" & CR77Lib.oLib.CR_FormatData(dtInicio, CR77LibLogin.HSIS.BDClasse)
-        SQL1 = SQL1 & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
-        SQL1 = SQL1 & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')))"
+        sFrom = sFrom & " OR (hmvDataMovimentacao >=" & CR77Lib.oLib.CR_FormatData(dtInicio, CR77LibLogin.HSIS.BDClasse)
+        sFrom = sFrom & " AND (hmvTipoMovimentacao ='CS' OR hmvTipoMovimentacao ='FS'"
+        sFrom = sFrom & " Or hmvTipoMovimentacao ='IS' OR hmvTipoMovimentacao ='TS')))"
 
-        For z = 1 To c
+        For z = 1 To iQtdTpPess
             If z = 1 Then
-                SQL1 = SQL1 & " AND (pesTipoPessoa = '" & vtTpPess(z) & "'"
+                sFrom = sFrom & " AND (pesTipoPessoa = '" & vtTpPess(z) & "'"
             Else
-                SQL1 = SQL1 & " OR pesTipoPessoa = '" & vtTpPess(z) & "'"
+                sFrom = sFrom & " OR pesTipoPessoa = '" & vtTpPess(z) & "'"
             End If
         Next
-        SQL1 = SQL1 & ")"
+        sFrom = sFrom & ")"
         lTotReg = 0
 
-        SQL = "SELECT Count(*) AS C" & SQL1
+        SQL = "SELECT Count(*) AS C" & sFrom
         dset = CR77LibLogin.HSIS.BDConexao.Execute(SQL)
         lTotReg = dset.Fields("c").Value
         If lTotReg > 0 Then
-            MxTotal = 100 / lTotReg
-            MxStep = 0
+            sngFator = 100 / lTotReg
+            lContReg = 0
         End If
 
-        SQL = "SELECT  hmvNroFilial, hmvCodPessoa, hmvDataMovimentacao, pesMatrExterna" & SQL1
+        SQL = "SELECT  hmvNroFilial, hmvCodPessoa, hmvDataMovimentacao, pesMatrExterna" & sFrom
         SQL = SQL & " ORDER BY hmvNroFilial, hmvCodPessoa ASC"
         dset = CR77LibLogin.HSIS.BDConexao.Execute(SQL)
 
@@ -674,34 +674,34 @@ ProxMeses:
             End With
 
 ProxMeses1:
-            MxStep = MxStep + 1
-            cont = CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 2/4", MxStep * MxTotal)
+            lContReg = lContReg + 1
+            cont = CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 2/4", lContReg * sngFator)
             dset.MoveNext()
         Loop
 
         ' Phase 3 joins the work rows to person, company and branch data. The inner join on
         ' RGL_HORARIO with CodEmpresa '000' drops any person whose schedule has no row there.
-        SQL1 = " FROM RAIS_TRAB, PESSOA_PESS, PESSOA_FUNC, EMPRESA, FILIAL,"
-        SQL1 = SQL1 & " PESSOA_FIS_FUNC,  PESSOA_FISICA, RGL_HORARIO H, RGL_GRUPO_HORARIO GH"
-        SQL1 = SQL1 & " WHERE  ratCodEmpresa = '" & sCodEmp & "'"
-        SQL1 = SQL1 & " AND ratCodPessoa = pesCodPessoa"
-        SQL1 = SQL1 & " AND pesCodPessoa = pfuCodPessoa"
-        SQL1 = SQL1 & " AND pfuCodPessoa = pffCodPessoa"
-        SQL1 = SQL1 & " AND pffCodPessoa = pfiCodPessoa"
-        SQL1 = SQL1 & " AND pffCodHorario = H.CodHorario"
-        SQL1 = SQL1 & " AND H.CodEmpresa = '000'"
-        SQL1 = SQL1 & " AND H.CodEmpresa = GH.CodEmpresa"
-        SQL1 = SQL1 & " AND H.CodGrupo = GH.CodGrupo"
-        SQL1 = SQL1 & " AND ratCodEmpresa = empCodEmpresa"
-        SQL1 = SQL1 & " AND ratCodEmpresa = filCodEmpresa"
-        SQL1 = SQL1 & " AND ratNroFilial = filNroFilial"
+        sFrom = " FROM RAIS_TRAB, PESSOA_PESS, PESSOA_FUNC, EMPRESA, FILIAL,"
+        sFrom = sFrom & " PESSOA_FIS_FUNC,  PESSOA_FISICA, RGL_HORARIO H, RGL_GRUPO_HORARIO GH"
+        sFrom = sFrom & " WHERE  ratCodEmpresa = '" & sCodEmp & "'"
+        sFrom = sFrom & " AND ratCodPessoa = pesCodPessoa"
+        sFrom = sFrom & " AND pesCodPessoa = pfuCodPessoa"
+        sFrom = sFrom & " AND pfuCodPessoa = pffCodPessoa"
+        sFrom = sFrom & " AND pffCodPessoa = pfiCodPessoa"
+        sFrom = sFrom & " AND pffCodHorario = H.CodHorario"
+        sFrom = sFrom & " AND H.CodEmpresa = '000'"
+        sFrom = sFrom & " AND H.CodEmpresa = GH.CodEmpresa"
+        sFrom = sFrom & " AND H.CodGrupo = GH.CodGrupo"
+        sFrom = sFrom & " AND ratCodEmpresa = empCodEmpresa"
+        sFrom = sFrom & " AND ratCodEmpresa = filCodEmpresa"
+        sFrom = sFrom & " AND ratNroFilial = filNroFilial"
         lTotReg = 0
-        SQL = "SELECT Count(*) AS C" & SQL1
+        SQL = "SELECT Count(*) AS C" & sFrom
         dsetrat = CR77LibLogin.HSIS.BDConexao.Execute(SQL)
         lTotReg = dsetrat.Fields("c").Value
         If lTotReg > 0 Then
-            MxTotal = 100 / lTotReg
-            MxStep = 0
+            sngFator = 100 / lTotReg
+            lContReg = 0
         End If
 
 
@@ -715,7 +715,7 @@ ProxMeses1:
         SQL = SQL & " pffRAISTpAdmissao, pffRAISCausaResc, pffDtRescisao, pffCodCargo,"
         SQL = SQL & " pffRacaCor,"
         SQL = SQL & " pfuDtInicioContrato, GH.CHSemanal, EMPRESA.*, FILIAL.*"
-        SQL = SQL & SQL1
+        SQL = SQL & sFrom
         ' Rows come grouped by branch, which vtFilEx relies on to flag every branch that has at
         ' least one worker.
         SQL = SQL & " ORDER BY ratNroFilial, ratCodPessoa ASC"
@@ -733,9 +733,9 @@ ProxMeses1:
             z = fGetRemun()
             If z = -1 Then GoTo Fim
             vtFilEx(dsetrat.Fields("ratNroFilial").Value) = 1
-            ' One RAIS row is built for each distinct link z1 in 1..iNroVincDif. A month z belongs
-            ' to link z1 when vtVinc(z) equals vtVincDifCod(z1).
-            For z1 = 1 To iNroVincDif
+            ' One RAIS row is built for each distinct link iVinc in 1..iNroVincDif. A month z belongs
+            ' to link iVinc when vtVinc(z) equals vtVincDifCod(iVinc).
+            For iVinc = 1 To iNroVincDif
                 With oRais
 
                     'Seleciona Empresa e filial ativa
@@ -746,13 +746,13 @@ ProxMeses1:
                     ' PIS and CPF are padded to 11 digits, and a null value becomes all zeros.
                     .PisPasep = If(IsDBNull(dsetrat.Fields("pfiPISNumeroDigito").Value), "00000000000", Format6(dsetrat.Fields("pfiPISNumeroDigito").Value, "00000000000"))
 
-                    vlNomePes.Value = Trim(dsetrat.Fields("pesNomeExtenso").Value)
+                    fsNome.Value = Trim(dsetrat.Fields("pesNomeExtenso").Value)
 
                     ' The name goes through a 52-character fixed string, and accents are removed
                     ' before the value is cut to 52 characters.
-                    strNome = oLib.CR_fEliminaAcentos(vlNomePes.Value, False) '-- Tratamento Conforme NT 18
+                    sNomeSemAcento = oLib.CR_fEliminaAcentos(fsNome.Value, False) '-- Tratamento Conforme NT 18
 
-                    .Nome = Mid(Trim(strNome), 1, 52)
+                    .Nome = Mid(Trim(sNomeSemAcento), 1, 52)
                     ' The date is in ddmmyyyy form; for example, 5 March 1980 gives "05031980".
                     .DtNasc = Format6(Microsoft.VisualBasic.Day(CDate(dsetrat.Fields("pfiDataNascim").Value)), "00") & Format6(Microsoft.VisualBasic.Month(CDate(dsetrat.Fields("pfiDataNascim").Value)), "00") & Format6(Microsoft.VisualBasic.Year(CDate(dsetrat.Fields("pfiDataNascim").Value)), "0000")
                     .Nacion = If(IsDBNull(dsetrat.Fields("pfiNacionalidade").Value), "00", dsetrat.Fields("pfiNacionalidade").Value)
@@ -808,17 +808,17 @@ ProxMeses1:
                     End If
                     'verificar se o empregado está entrando pela primeira vez na empresa
 
-                    If vtVincDifInscr(z1) = String6(14, "0") Then
+                    If vtVincDifInscr(iVinc) = String6(14, "0") Then
                         'retornar a data da primeira admissão
                         z = fGetDtEntr()
 
                     Else
-                        If z1 = 1 Then
+                        If iVinc = 1 Then
                             z = fGetDtEntr()
                         Else
                             iMesVinc = 0
                             For z = 1 To 12
-                                If vtVinc(z) = vtVincDifCod(z1) Then
+                                If vtVinc(z) = vtVincDifCod(iVinc) Then
                                     iMesVinc = z
                                     Exit For
                                 End If
@@ -830,24 +830,24 @@ ProxMeses1:
                                 ' example, a link first seen in month 3 of 2015 with a history
                                 ' date of 15/03/2015 gets dtAdm "15032015". Without a history date
                                 ' it gets "01032015".
-                                DataEntrada = Format6(CStr(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                                bAco = CR77Lib.oModObj.CR_fGetLotHistPessoa(dsetrat.Fields("ratCodPessoa").Value, DataEntrada, sCodEmpHist, LogFile, DataUltVinc)
-                                If bAco = True And DataUltVinc <> "" Then
-                                    DataEntrada = Format6("01/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                                vDtRef = Format6(CStr(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                                bRet = CR77Lib.oModObj.CR_fGetLotHistPessoa(dsetrat.Fields("ratCodPessoa").Value, vDtRef, sLotacao, sLotacao2, vDtLotacao)
+                                If bRet = True And vDtLotacao <> "" Then
+                                    vDtRef = Format6("01/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
                                     ' primeiro dia do mes do inicio do 2 vinculo
-                                    If Format6(DataUltVinc, "yyyy/mm/dd") >= Format6(DataEntrada, "yyyy/mm/dd") Then
-                                        .dtAdm = Format6(Microsoft.VisualBasic.Day(CDate(DataUltVinc)), "00") & Format6(Microsoft.VisualBasic.Month(CDate(DataUltVinc)), "00") & Format6(Microsoft.VisualBasic.Year(CDate(DataUltVinc)), "0000")
+                                    If Format6(vDtLotacao, "yyyy/mm/dd") >= Format6(vDtRef, "yyyy/mm/dd") Then
+                                        .dtAdm = Format6(Microsoft.VisualBasic.Day(CDate(vDtLotacao)), "00") & Format6(Microsoft.VisualBasic.Month(CDate(vDtLotacao)), "00") & Format6(Microsoft.VisualBasic.Year(CDate(vDtLotacao)), "0000")
                                         .TpAdm = "04" 'Admissão por Transferência
                                         .CodEmpresaAnt = sCodEmp
                                         .NroFilialAnt = dsetrat.Fields("ratNroFilial").Value
                                     Else
-                                        .dtAdm = "01" & Format6(Microsoft.VisualBasic.Month(CDate(DataEntrada)), "00") & Format6(Microsoft.VisualBasic.Year(CDate(DataEntrada)), "0000")
+                                        .dtAdm = "01" & Format6(Microsoft.VisualBasic.Month(CDate(vDtRef)), "00") & Format6(Microsoft.VisualBasic.Year(CDate(vDtRef)), "0000")
                                         .TpAdm = "04" 'Admissão por Transferência
                                         .CodEmpresaAnt = sCodEmp
                                         .NroFilialAnt = dsetrat.Fields("ratNroFilial").Value
                                     End If
                                 Else
-                                    .dtAdm = "01" & Format6(Microsoft.VisualBasic.Month(CDate(DataEntrada)), "00") & Format6(Microsoft.VisualBasic.Year(CDate(DataEntrada)), "0000")
+                                    .dtAdm = "01" & Format6(Microsoft.VisualBasic.Month(CDate(vDtRef)), "00") & Format6(Microsoft.VisualBasic.Year(CDate(vDtRef)), "0000")
                                     .TpAdm = "04" 'Admissão por Transferência
                                     .CodEmpresaAnt = sCodEmp
                                     .NroFilialAnt = dsetrat.Fields("ratNroFilial").Value
@@ -902,15 +902,15 @@ ProxMeses1:
 
 
                     ' Retornar a ultima data de Demissao do histórico, caso haja mudança de vínculo
-                    If vtVincDifInscr(z1) = String6(14, "0") Then
+                    If vtVincDifInscr(iVinc) = String6(14, "0") Then
                         z = fGetDtDeslg()
                     Else
-                        If z1 = iNroVincDif Then
+                        If iVinc = iNroVincDif Then
                             z = fGetDtDeslg()
                         Else
                             iMesVinc = 0
                             For z = 1 To 12
-                                If vtVinc(z) = vtVincDifCod(z1) Then
+                                If vtVinc(z) = vtVincDifCod(iVinc) Then
                                     iMesVinc = z
 
                                 End If
@@ -918,27 +918,27 @@ ProxMeses1:
                             If iMesVinc <> 0 Then
 
                                 ' The lookup uses the day after the month-end date, and
-                                ' DataEntrada is then reset to day 01 of the month. A later
+                                ' vDtRef is then reset to day 01 of the month. A later
                                 ' history date makes the termination the day before it. For
                                 ' example, a history date of 20/06/2015 in month 6 gives DtDeslig
                                 ' "1906". Otherwise the CR_fUltimoDiaMes day with month 06 is
                                 ' used.
-                                DataEntrada = Format6(CStr(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                                DataEntrada = DateAdd6("d", 1, DataEntrada)
+                                vDtRef = Format6(CStr(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                                vDtRef = DateAdd6("d", 1, vDtRef)
 
 
-                                bAco = CR77Lib.oModObj.CR_fGetLotHistPessoa(dsetrat.Fields("ratCodPessoa").Value, DataEntrada, sCodEmpHist, LogFile, DataUltVinc)
+                                bRet = CR77Lib.oModObj.CR_fGetLotHistPessoa(dsetrat.Fields("ratCodPessoa").Value, vDtRef, sLotacao, sLotacao2, vDtLotacao)
 
-                                If bAco = True And DataUltVinc <> "" Then
-                                    DataEntrada = Format6("01/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                                If bRet = True And vDtLotacao <> "" Then
+                                    vDtRef = Format6("01/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
                                     ' primeiro dia do mes do inicio do 2 vinculo
-                                    If Format6(DataUltVinc, "yyyy/mm/dd") > Format6(DataEntrada, "yyyy/mm/dd") Then
-                                        DataUltVinc = DateAdd6("d", -1, DataUltVinc)
+                                    If Format6(vDtLotacao, "yyyy/mm/dd") > Format6(vDtRef, "yyyy/mm/dd") Then
+                                        vDtLotacao = DateAdd6("d", -1, vDtLotacao)
 
-                                        .DtDeslig = Format6(Microsoft.VisualBasic.Day(CDate(DataUltVinc)), "00") & Format6(Microsoft.VisualBasic.Month(CDate(DataUltVinc)), "00")
+                                        .DtDeslig = Format6(Microsoft.VisualBasic.Day(CDate(vDtLotacao)), "00") & Format6(Microsoft.VisualBasic.Month(CDate(vDtLotacao)), "00")
                                         .CausaDeslig = "31"
                                     Else
-                                        .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text), "00") & Format6(Microsoft.VisualBasic.Month(CDate(DataEntrada)), "00")
+                                        .DtDeslig = Format6(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text), "00") & Format6(Microsoft.VisualBasic.Month(CDate(vDtRef)), "00")
                                         .CausaDeslig = "31"
                                     End If
 
@@ -960,22 +960,22 @@ ProxMeses1:
                     ' The salary reference date is dtSaida for the zero-inscription and last
                     ' links. For other links it is the month-end date of the link's last month, or
                     ' dtSaida when no month matches.
-                    If vtVincDifInscr(z1) = String6(14, "0") Then
+                    If vtVincDifInscr(iVinc) = String6(14, "0") Then
                         z = fGetSalContr(dtSaida)
                     Else
-                        If z1 = iNroVincDif Then
+                        If iVinc = iNroVincDif Then
                             z = fGetSalContr(dtSaida)
                         Else
                             iMesVinc = 0
                             For z = 1 To 12
-                                If vtVinc(z) = vtVincDifCod(z1) Then
+                                If vtVinc(z) = vtVincDifCod(iVinc) Then
                                     iMesVinc = z
 
                                 End If
                             Next
                             If iMesVinc <> 0 Then
-                                DataEntrada = Format6(CStr(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                                z = fGetSalContr(DataEntrada)
+                                vDtRef = Format6(CStr(CR77Lib.oLib.CR_fUltimoDiaMes(iMesVinc, txeAnoRef.Text)) & "/" & Format6(iMesVinc, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                                z = fGetSalContr(vDtRef)
                             Else
                                 z = fGetSalContr(dtSaida)
                             End If
@@ -988,30 +988,30 @@ ProxMeses1:
                     ' dtEntrada and dtInicio up to dtSaida. Other links use day 01 of their first
                     ' month up to the month-end date of their last month. A link with no matching
                     ' month is searched over the whole year.
-                    If vtVincDifInscr(z1) = String6(14, "0") Then
+                    If vtVincDifInscr(iVinc) = String6(14, "0") Then
                         'verificar afastamentos
                         If Format6(dtEntrada, "yyyy/mm/dd") < Format6(dtInicio, "yyyy/mm/dd") Then
-                            bAco = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtInicio, dtSaida)
+                            bRet = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtInicio, dtSaida)
                         Else
-                            bAco = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtEntrada, dtSaida)
+                            bRet = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtEntrada, dtSaida)
                         End If
                     Else
-                        Aux1 = 0
-                        Aux2 = 0
+                        iMesIni = 0
+                        iMesFim = 0
                         For z = 1 To 12
-                            If vtVinc(z) = vtVincDifCod(z1) Then
-                                If Aux1 = 0 Then
-                                    Aux1 = z
+                            If vtVinc(z) = vtVincDifCod(iVinc) Then
+                                If iMesIni = 0 Then
+                                    iMesIni = z
                                 End If
-                                Aux2 = z
+                                iMesFim = z
                             End If
                         Next
-                        If Aux1 <> 0 And Aux2 <> 0 Then
-                            Aux = Format6("01/" & Format6(Aux1, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                            DataEntrada = Format6(CStr(CR77Lib.oLib.CR_fUltimoDiaMes(Aux2, txeAnoRef.Text)) & "/" & Format6(Aux2, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
-                            bAco = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, Aux, DataEntrada)
+                        If iMesIni <> 0 And iMesFim <> 0 Then
+                            Aux = Format6("01/" & Format6(iMesIni, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                            vDtRef = Format6(CStr(CR77Lib.oLib.CR_fUltimoDiaMes(iMesFim, txeAnoRef.Text)) & "/" & Format6(iMesFim, "0#") & "/" & txeAnoRef.Text, "dd/mm/yyyy")
+                            bRet = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, Aux, vDtRef)
                         Else
-                            bAco = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtInicio, DtFinal)
+                            bRet = fGetAfast(dsetrat.Fields("ratCodPessoa").Value, dtInicio, DtFinal)
                         End If
                     End If
 
@@ -1028,7 +1028,7 @@ ProxMeses1:
                     .DtFimAf3 = "0000"
                     .QtdeDiasAf = 0
 
-                    If bAco = True Then
+                    If bRet = True Then
                         ' With three or fewer absences, they are copied into slots 1 to 3 in array
                         ' order.
                         If UBound6(vt_RaisAfast) < 4 Then
@@ -1052,16 +1052,16 @@ ProxMeses1:
                             For z = 1 To 3
                                 Aux = 0
 
-                                Aux1 = 0
+                                iMesIni = 0
                                 For I1 = 1 To UBound6(vt_RaisAfast)
                                     If vt_RaisAfast(I1).SituaAfa = "" Then
                                         If vt_RaisAfast(I1).QtDiaAfa > Aux Then
                                             Aux = vt_RaisAfast(I1).QtDiaAfa
-                                            Aux1 = I1
+                                            iMesIni = I1
                                         End If
                                     End If
                                 Next
-                                vt_RaisAfast(Aux1).SituaAfa = "1"
+                                vt_RaisAfast(iMesIni).SituaAfa = "1"
                             Next
                             ' The marked entries are written in array order, not in order of size.
                             ' The largest absence may therefore land in slot 2 or 3.
@@ -1115,62 +1115,62 @@ ProxMeses1:
 
                     ' Each monthly amount is written only for months that belong to this link;
                     ' other months go out as 0. Summing all links' rows gives the person's year.
-                    If vtVinc(1) = vtVincDifCod(z1) Then
+                    If vtVinc(1) = vtVincDifCod(iVinc) Then
                         .RemJan = vtRaisGlo(1, 1)
                     Else
                         .RemJan = 0
                     End If
-                    If vtVinc(2) = vtVincDifCod(z1) Then
+                    If vtVinc(2) = vtVincDifCod(iVinc) Then
                         .RemFev = vtRaisGlo(2, 1)
                     Else
                         .RemFev = 0
                     End If
-                    If vtVinc(3) = vtVincDifCod(z1) Then
+                    If vtVinc(3) = vtVincDifCod(iVinc) Then
                         .RemMar = vtRaisGlo(3, 1)
                     Else
                         .RemMar = 0
                     End If
-                    If vtVinc(4) = vtVincDifCod(z1) Then
+                    If vtVinc(4) = vtVincDifCod(iVinc) Then
                         .RemAbr = vtRaisGlo(4, 1)
                     Else
                         .RemAbr = 0
                     End If
-                    If vtVinc(5) = vtVincDifCod(z1) Then
+                    If vtVinc(5) = vtVincDifCod(iVinc) Then
                         .RemMai = vtRaisGlo(5, 1)
                     Else
                         .RemMai = 0
                     End If
-                    If vtVinc(6) = vtVincDifCod(z1) Then
+                    If vtVinc(6) = vtVincDifCod(iVinc) Then
                         .RemJun = vtRaisGlo(6, 1)
                     Else
                         .RemJun = 0
                     End If
-                    If vtVinc(7) = vtVincDifCod(z1) Then
+                    If vtVinc(7) = vtVincDifCod(iVinc) Then
                         .RemJul = vtRaisGlo(7, 1)
                     Else
                         .RemJul = 0
                     End If
-                    If vtVinc(8) = vtVincDifCod(z1) Then
+                    If vtVinc(8) = vtVincDifCod(iVinc) Then
                         .RemAgo = vtRaisGlo(8, 1)
                     Else
                         .RemAgo = 0
                     End If
-                    If vtVinc(9) = vtVincDifCod(z1) Then
+                    If vtVinc(9) = vtVincDifCod(iVinc) Then
                         .RemSet = vtRaisGlo(9, 1)
                     Else
                         .RemSet = 0
                     End If
-                    If vtVinc(10) = vtVincDifCod(z1) Then
+                    If vtVinc(10) = vtVincDifCod(iVinc) Then
                         .RemOut = vtRaisGlo(10, 1)
                     Else
                         .RemOut = 0
                     End If
-                    If vtVinc(11) = vtVincDifCod(z1) Then
+                    If vtVinc(11) = vtVincDifCod(iVinc) Then
                         .RemNov = vtRaisGlo(11, 1)
                     Else
                         .RemNov = 0
                     End If
-                    If vtVinc(12) = vtVincDifCod(z1) Then
+                    If vtVinc(12) = vtVincDifCod(iVinc) Then
                         .RemDez = vtRaisGlo(12, 1)
                     Else
                         .RemDez = 0
@@ -1181,7 +1181,7 @@ ProxMeses1:
                     totAdt13 = 0
                     tot13Sal = 0
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
                             totAdt13 = totAdt13 + vtRaisGlo(z, 2)
                             tot13Sal = tot13Sal + vtRaisGlo(z, 3)
                         End If
@@ -1207,15 +1207,15 @@ ProxMeses1:
                     ' Parameter 24 of the branch, or of the link's CODGRPS group with a fallback
                     ' to the branch, is read for this link. A value of "S" reports the 13th-salary
                     ' month as "99" whenever the person has no month of their own.
-                    If vtVincDifInscr(z1) = String6(14, "0") Then
+                    If vtVincDifInscr(iVinc) = String6(14, "0") Then
                         CR77Lib.oModObj.CR_CodEmpresa = sCodEmp
-                        strParc = CR77Lib.oModObj.CR_fPesqPrFil(dsetrat.Fields("ratNroFilial").Value, 24)
+                        sParFil = CR77Lib.oModObj.CR_fPesqPrFil(dsetrat.Fields("ratNroFilial").Value, 24)
                     Else
                         CR77Lib.oModObj.CR_CodEmpresa = sCodEmp
-                        strParc = CR77Lib.oModObj.CR_fPesqPrGrp(vtVincCodGRPS(z1), 24)
-                        If Trim(strParc) = "" Then
+                        sParFil = CR77Lib.oModObj.CR_fPesqPrGrp(vtVincCodGRPS(iVinc), 24)
+                        If Trim(sParFil) = "" Then
                             ' Sem parametro no CODGRPS, usa o parametro da filial
-                            strParc = CR77Lib.oModObj.CR_fPesqPrFil(dsetrat.Fields("ratNroFilial").Value, 24)
+                            sParFil = CR77Lib.oModObj.CR_fPesqPrFil(dsetrat.Fields("ratNroFilial").Value, 24)
                         End If
 
                     End If
@@ -1225,7 +1225,7 @@ ProxMeses1:
                             If dsetrat.Fields("pffRAISMes13Sal").Value <> 0 Then
                                 .mes13Sal = Format6(Trim(dsetrat.Fields("pffRAISMes13Sal").Value), "00")
                             Else
-                                If UCase(strParc) = "S" Then
+                                If UCase(sParFil) = "S" Then
                                     .mes13Sal = "99"
                                 Else
                                     .mes13Sal = Format6(mes13Sal, "00")
@@ -1242,7 +1242,7 @@ ProxMeses1:
                                 End If
                             End If
                         Else
-                            If UCase(strParc) = "S" Then
+                            If UCase(sParFil) = "S" Then
                                 .mes13Sal = "99"
                             Else
                                 .mes13Sal = Format6(mes13Sal, "00")
@@ -1303,11 +1303,11 @@ ProxMeses1:
                     End If
 
                     'IndAlvara
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(9)
-                    If IsNumeric6(Trim(vrParam)) = False Then
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(9)
+                    If IsNumeric6(Trim(sParGlobal)) = False Then
                         .IndAlvara = "2"
                     Else
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
                             If UCase(oEstCUs.VcuString) = "S" Then
                                 .IndAlvara = "1"
                             Else
@@ -1326,116 +1326,116 @@ ProxMeses1:
                     End If
                     AvisoPrevio = 0
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
                             AvisoPrevio = AvisoPrevio + vtRaisGlo(z, 6)
                         End If
                     Next
                     .AvPrevioInd = AvisoPrevio
-                    aProvComp = 0
+                    dblValor = 0
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
-                            aProvComp = aProvComp + vtRaisGlo(z, 7)
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
+                            dblValor = dblValor + vtRaisGlo(z, 7)
                         End If
                     Next
                     ' When parameter 20 names a user field found for the person, that field
                     ' replaces the summed amount instead of adding to it. Parameters 21, 23, 25
                     ' and 27 below follow the same rule.
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(20)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
-                            aProvComp = oEstCUs.VcuValorDbl
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(20)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
+                            dblValor = oEstCUs.VcuValorDbl
                         End If
                     End If
-                    .ResFerias = aProvComp
+                    .ResFerias = dblValor
 
-                    aProvComp = 0
+                    dblValor = 0
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
-                            aProvComp = aProvComp + vtRaisGlo(z, 8)
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
+                            dblValor = dblValor + vtRaisGlo(z, 8)
                         End If
                     Next
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(21)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
-                            aProvComp = oEstCUs.VcuValorDbl
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(21)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
+                            dblValor = oEstCUs.VcuValorDbl
                         End If
                     End If
-                    .ResHorExtras = aProvComp
+                    .ResHorExtras = dblValor
 
-                    aProvComp = 0
+                    dblValor = 0
                     ' The month fields (parameters 22, 24 and 26) have no payroll sum. They are 0
                     ' unless the user field supplies an integer.
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(22)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
-                            aProvComp = oEstCUs.VcuValorInt
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(22)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
+                            dblValor = oEstCUs.VcuValorInt
                         End If
                     End If
-                    .ResHorExtrasM = aProvComp
+                    .ResHorExtrasM = dblValor
 
-                    aProvComp = 0
+                    dblValor = 0
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
-                            aProvComp = aProvComp + vtRaisGlo(z, 9)
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
+                            dblValor = dblValor + vtRaisGlo(z, 9)
                         End If
                     Next
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(23)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
-                            aProvComp = oEstCUs.VcuValorDbl
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(23)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
+                            dblValor = oEstCUs.VcuValorDbl
                         End If
                     End If
-                    .ResAcrSalar = aProvComp
+                    .ResAcrSalar = dblValor
 
-                    aProvComp = 0
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(24)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
-                            aProvComp = oEstCUs.VcuValorInt
+                    dblValor = 0
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(24)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
+                            dblValor = oEstCUs.VcuValorInt
                         End If
                     End If
-                    .ResAcrSalarM = aProvComp
+                    .ResAcrSalarM = dblValor
 
-                    aProvComp = 0
+                    dblValor = 0
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
-                            aProvComp = aProvComp + vtRaisGlo(z, 10)
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
+                            dblValor = dblValor + vtRaisGlo(z, 10)
                         End If
                     Next
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(25)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
-                            aProvComp = oEstCUs.VcuValorDbl
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(25)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
+                            dblValor = oEstCUs.VcuValorDbl
                         End If
                     End If
-                    .ResOutrAcrSalar = aProvComp
+                    .ResOutrAcrSalar = dblValor
 
-                    aProvComp = 0
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(26)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
-                            aProvComp = oEstCUs.VcuValorInt
+                    dblValor = 0
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(26)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
+                            dblValor = oEstCUs.VcuValorInt
                         End If
                     End If
-                    .ResOutrAcrSalarM = aProvComp
+                    .ResOutrAcrSalarM = dblValor
 
-                    aProvComp = 0
+                    dblValor = 0
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
-                            aProvComp = aProvComp + vtRaisGlo(z, 11)
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
+                            dblValor = dblValor + vtRaisGlo(z, 11)
                         End If
                     Next
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(27)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
-                            aProvComp = oEstCUs.VcuValorDbl
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(27)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
+                            dblValor = oEstCUs.VcuValorDbl
                         End If
                     End If
-                    .ResMultaFGTS = aProvComp
+                    .ResMultaFGTS = dblValor
 
                     'ValorContrAssociativa1, CNPJContrAssociativa1
                     'ValorContrAssociativa2, CNPJContrAssociativa2
-                    aProvComp = 0
+                    dblValor = 0
                     ' Associative contributions are split into two slots. The first union with a
                     ' non-zero amount takes slot 1, and every later month of that same union adds
                     ' to it. Amounts from any other union, including a third or fourth, all add to
@@ -1443,20 +1443,20 @@ ProxMeses1:
                     ' in January, B 15 in February, C 5 in March and A 10 in April give slot 1 =
                     ' 20 under A and slot 2 = 20 under B.
                     vlrContribAssoc = 0
-                    lSindic1 = ""
-                    lSindic2 = ""
+                    sSind1 = ""
+                    sSind2 = ""
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
                             If vtRaisGlo(z, 12) <> 0 Then
-                                If lSindic1 = "" Then
-                                    lSindic1 = vtVincSind(z)
-                                    aProvComp = aProvComp + vtRaisGlo(z, 12)
+                                If sSind1 = "" Then
+                                    sSind1 = vtVincSind(z)
+                                    dblValor = dblValor + vtRaisGlo(z, 12)
                                 Else
-                                    If lSindic1 = vtVincSind(z) Then
-                                        aProvComp = aProvComp + vtRaisGlo(z, 12)
+                                    If sSind1 = vtVincSind(z) Then
+                                        dblValor = dblValor + vtRaisGlo(z, 12)
                                     Else
-                                        If lSindic2 = "" Then
-                                            lSindic2 = vtVincSind(z)
+                                        If sSind2 = "" Then
+                                            sSind2 = vtVincSind(z)
                                             vlrContribAssoc = vlrContribAssoc + vtRaisGlo(z, 12)
                                         Else
                                             vlrContribAssoc = vlrContribAssoc + vtRaisGlo(z, 12)
@@ -1466,74 +1466,74 @@ ProxMeses1:
                             End If
                         End If
                     Next
-                    .ValorContrAssociativa1 = aProvComp
-                    If lSindic1 <> "" Then
-                        .CNPJContrAssociativa1 = CR77Lib.oModObj.CR_fGetCNPJSind(lSindic1)
+                    .ValorContrAssociativa1 = dblValor
+                    If sSind1 <> "" Then
+                        .CNPJContrAssociativa1 = CR77Lib.oModObj.CR_fGetCNPJSind(sSind1)
                     Else
                         .CNPJContrAssociativa1 = String6(14, "0")
                     End If
                     .ValorContrAssociativa2 = vlrContribAssoc
-                    If lSindic2 <> "" Then
-                        .CNPJContrAssociativa2 = CR77Lib.oModObj.CR_fGetCNPJSind(lSindic2)
+                    If sSind2 <> "" Then
+                        .CNPJContrAssociativa2 = CR77Lib.oModObj.CR_fGetCNPJSind(sSind2)
                     Else
                         .CNPJContrAssociativa2 = String6(14, "0")
                     End If
 
-                    aProvComp = 0
-                    lSindic1 = ""
+                    dblValor = 0
+                    sSind1 = ""
                     ' The total covers every month of the link. The CNPJ is taken from the first
                     ' union with a non-zero amount, even if later months belong to another union.
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
-                            aProvComp = aProvComp + vtRaisGlo(z, 13)
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
+                            dblValor = dblValor + vtRaisGlo(z, 13)
                             If vtRaisGlo(z, 13) <> 0 Then
-                                If lSindic1 = "" Then
-                                    lSindic1 = vtVincSind(z)
+                                If sSind1 = "" Then
+                                    sSind1 = vtVincSind(z)
                                 End If
                             End If
                         End If
                     Next
-                    .ValorContrSindical = aProvComp
-                    If lSindic1 <> "" Then
-                        .CNPJContrSindical = CR77Lib.oModObj.CR_fGetCNPJSind(lSindic1)
+                    .ValorContrSindical = dblValor
+                    If sSind1 <> "" Then
+                        .CNPJContrSindical = CR77Lib.oModObj.CR_fGetCNPJSind(sSind1)
                     Else
                         .CNPJContrSindical = String6(14, "0")
                     End If
 
-                    aProvComp = 0
-                    lSindic1 = ""
+                    dblValor = 0
+                    sSind1 = ""
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
-                            aProvComp = aProvComp + vtRaisGlo(z, 14)
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
+                            dblValor = dblValor + vtRaisGlo(z, 14)
                             If vtRaisGlo(z, 14) <> 0 Then
-                                If lSindic1 = "" Then
-                                    lSindic1 = vtVincSind(z)
+                                If sSind1 = "" Then
+                                    sSind1 = vtVincSind(z)
                                 End If
                             End If
                         End If
                     Next
-                    .ValorContrAssistencial = aProvComp
-                    If lSindic1 <> "" Then
-                        .CNPJContrAssistencial = CR77Lib.oModObj.CR_fGetCNPJSind(lSindic1)
+                    .ValorContrAssistencial = dblValor
+                    If sSind1 <> "" Then
+                        .CNPJContrAssistencial = CR77Lib.oModObj.CR_fGetCNPJSind(sSind1)
                     Else
                         .CNPJContrAssistencial = String6(14, "0")
                     End If
 
-                    aProvComp = 0
-                    lSindic1 = ""
+                    dblValor = 0
+                    sSind1 = ""
                     For z = 1 To 12
-                        If vtVinc(z) = vtVincDifCod(z1) Then
-                            aProvComp = aProvComp + vtRaisGlo(z, 15)
+                        If vtVinc(z) = vtVincDifCod(iVinc) Then
+                            dblValor = dblValor + vtRaisGlo(z, 15)
                             If vtRaisGlo(z, 15) <> 0 Then
-                                If lSindic1 = "" Then
-                                    lSindic1 = vtVincSind(z)
+                                If sSind1 = "" Then
+                                    sSind1 = vtVincSind(z)
                                 End If
                             End If
                         End If
                     Next
-                    .ValorContrConfederativa = aProvComp
-                    If lSindic1 <> "" Then
-                        .CNPJContrConfederativa = CR77Lib.oModObj.CR_fGetCNPJSind(lSindic1)
+                    .ValorContrConfederativa = dblValor
+                    If sSind1 <> "" Then
+                        .CNPJContrConfederativa = CR77Lib.oModObj.CR_fGetCNPJSind(sSind1)
                     Else
                         .CNPJContrConfederativa = String6(14, "0")
                     End If
@@ -1541,9 +1541,9 @@ ProxMeses1:
                     ' The municipality defaults to seven zeros, and a non-empty user field named
                     ' by parameter 28 replaces it.
                     .CodMunicipioTrabalho = String6(7, "0")
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(28)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(28)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
                             If oEstCUs.VcuString <> "" Then
                                 .CodMunicipioTrabalho = oEstCUs.VcuString
                             End If
@@ -1551,7 +1551,7 @@ ProxMeses1:
                     End If
 
                     'HorasTrabJan..
-                    If vtVinc(1) = vtVincDifCod(z1) Then
+                    If vtVinc(1) = vtVincDifCod(iVinc) Then
                         ' The fraction is rounded to two decimals by Format before the comparison,
                         ' and only a value strictly above 0.5 rounds up. For example, 175.6 gives
                         ' 176, 175.5 gives 175, and 175.499 becomes "0.50" and gives 175. The same
@@ -1564,7 +1564,7 @@ ProxMeses1:
                     Else
                         .HorasTrabJan = 0
                     End If
-                    If vtVinc(2) = vtVincDifCod(z1) Then
+                    If vtVinc(2) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(2, 16) - Int(vtRaisGlo(2, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabFev = Int(vtRaisGlo(2, 16)) + 1
                         Else
@@ -1573,7 +1573,7 @@ ProxMeses1:
                     Else
                         .HorasTrabFev = 0
                     End If
-                    If vtVinc(3) = vtVincDifCod(z1) Then
+                    If vtVinc(3) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(3, 16) - Int(vtRaisGlo(3, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabMar = Int(vtRaisGlo(3, 16)) + 1
                         Else
@@ -1582,7 +1582,7 @@ ProxMeses1:
                     Else
                         .HorasTrabMar = 0
                     End If
-                    If vtVinc(4) = vtVincDifCod(z1) Then
+                    If vtVinc(4) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(4, 16) - Int(vtRaisGlo(4, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabAbr = Int(vtRaisGlo(4, 16)) + 1
                         Else
@@ -1591,7 +1591,7 @@ ProxMeses1:
                     Else
                         .HorasTrabAbr = 0
                     End If
-                    If vtVinc(5) = vtVincDifCod(z1) Then
+                    If vtVinc(5) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(5, 16) - Int(vtRaisGlo(5, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabMai = Int(vtRaisGlo(5, 16)) + 1
                         Else
@@ -1600,7 +1600,7 @@ ProxMeses1:
                     Else
                         .HorasTrabMai = 0
                     End If
-                    If vtVinc(6) = vtVincDifCod(z1) Then
+                    If vtVinc(6) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(6, 16) - Int(vtRaisGlo(6, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabJun = Int(vtRaisGlo(6, 16)) + 1
                         Else
@@ -1609,7 +1609,7 @@ ProxMeses1:
                     Else
                         .HorasTrabJun = 0
                     End If
-                    If vtVinc(7) = vtVincDifCod(z1) Then
+                    If vtVinc(7) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(7, 16) - Int(vtRaisGlo(7, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabJul = Int(vtRaisGlo(7, 16)) + 1
                         Else
@@ -1618,7 +1618,7 @@ ProxMeses1:
                     Else
                         .HorasTrabJul = 0
                     End If
-                    If vtVinc(8) = vtVincDifCod(z1) Then
+                    If vtVinc(8) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(8, 16) - Int(vtRaisGlo(8, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabAgo = Int(vtRaisGlo(8, 16)) + 1
                         Else
@@ -1627,7 +1627,7 @@ ProxMeses1:
                     Else
                         .HorasTrabAgo = 0
                     End If
-                    If vtVinc(9) = vtVincDifCod(z1) Then
+                    If vtVinc(9) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(9, 16) - Int(vtRaisGlo(9, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabSet = Int(vtRaisGlo(9, 16)) + 1
                         Else
@@ -1636,7 +1636,7 @@ ProxMeses1:
                     Else
                         .HorasTrabSet = 0
                     End If
-                    If vtVinc(10) = vtVincDifCod(z1) Then
+                    If vtVinc(10) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(10, 16) - Int(vtRaisGlo(10, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabOut = Int(vtRaisGlo(10, 16)) + 1
                         Else
@@ -1645,7 +1645,7 @@ ProxMeses1:
                     Else
                         .HorasTrabOut = 0
                     End If
-                    If vtVinc(11) = vtVincDifCod(z1) Then
+                    If vtVinc(11) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(11, 16) - Int(vtRaisGlo(11, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabNov = Int(vtRaisGlo(11, 16)) + 1
                         Else
@@ -1654,7 +1654,7 @@ ProxMeses1:
                     Else
                         .HorasTrabNov = 0
                     End If
-                    If vtVinc(12) = vtVincDifCod(z1) Then
+                    If vtVinc(12) = vtVincDifCod(iVinc) Then
                         If Format6(vtRaisGlo(12, 16) - Int(vtRaisGlo(12, 16)), "#,##0.00") > (1 / 2) Then
                             .HorasTrabDez = Int(vtRaisGlo(12, 16)) + 1
                         Else
@@ -1671,9 +1671,9 @@ ProxMeses1:
                     Else
                         .IndSindicalizado = "2"
                     End If
-                    vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(47)
-                    If IsNumeric6(Trim(vrParam)) Then
-                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
+                    sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(47)
+                    If IsNumeric6(Trim(sParGlobal)) Then
+                        If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
                             If UCase(oEstCUs.VcuString) = "S" Then
                                 .IndSindicalizado = "1"
                             Else
@@ -1684,7 +1684,7 @@ ProxMeses1:
 
 
                     .MATRIC = dsetrat.Fields("pesMatrExterna").Value
-                    .CodVinc = vtVincDifCod(z1)
+                    .CodVinc = vtVincDifCod(iVinc)
 
                     ' When empTipoEmpresa is "1" the branch CNPJ is used; otherwise its CEI is
                     ' used. Both are padded to 14 digits.
@@ -1693,30 +1693,30 @@ ProxMeses1:
                     Else
                         .InscrPrinc = Format6(dsetrat.Fields("filCEINumero").Value, "00000000000000")
                     End If
-                    .InscrVinc = vtVincDifInscr(z1)
-                    .CodGRPS = vtVincCodGRPS(z1)
+                    .InscrVinc = vtVincDifInscr(iVinc)
+                    .CodGRPS = vtVincCodGRPS(iVinc)
 
                     ' PAT counts are kept per (branch, link inscription). Each link is counted as
                     ' above Lim5SM or at or below it, using vrSalario including director pay and
                     ' commissions. With opPartPAT(0) every link is counted. Otherwise only persons
                     ' whose user field named by global parameter 8 is "S" are counted.
                     If opPartPAT(0).Value = True Then
-                        bAco = False
+                        bRet = False
                         ' When no (branch, inscription) pair matches, the For leaves z one past
                         ' the upper bound. ReDim Preserve then grows the array by one slot, and z
                         ' indexes the new entry. When a pair matches, Exit For keeps z on it.
                         ' Either way z is the counter to increment.
                         For z = 0 To UBound6(vtVincRais)
                             If vtVincRais(z).FilialPrinc = dsetrat.Fields("ratNroFilial").Value And
-                                vtVincRais(z).InscrVinc = vtVincDifInscr(z1) Then
-                                bAco = True
+                                vtVincRais(z).InscrVinc = vtVincDifInscr(iVinc) Then
+                                bRet = True
                                 Exit For
                             End If
                         Next
-                        If bAco = False Then
+                        If bRet = False Then
                             ReDim Preserve vtVincRais(z)
                             vtVincRais(z).FilialPrinc = dsetrat.Fields("ratNroFilial").Value
-                            vtVincRais(z).InscrVinc = vtVincDifInscr(z1)
+                            vtVincRais(z).InscrVinc = vtVincDifInscr(iVinc)
                         End If
                         If vrSalario > Lim5SM Then
                             vtVincRais(z).VincAc5SM = vtVincRais(z).VincAc5SM + 1
@@ -1729,22 +1729,22 @@ ProxMeses1:
                         End If
 
                     Else
-                        vrParam = CR77Lib.oModObj.CR_fGetParamGlobal(8)
-                        If IsNumeric6(Trim(vrParam)) Then
-                            If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(vrParam))) = True Then
+                        sParGlobal = CR77Lib.oModObj.CR_fGetParamGlobal(8)
+                        If IsNumeric6(Trim(sParGlobal)) Then
+                            If oEstCUs.BuscaValorCmpUsr(dsetrat.Fields("ratCodPessoa").Value, Val(Trim(sParGlobal))) = True Then
                                 If UCase(oEstCUs.VcuString) = "S" Then
-                                    bAco = False
+                                    bRet = False
                                     For z = 0 To UBound6(vtVincRais)
                                         If vtVincRais(z).FilialPrinc = dsetrat.Fields("ratNroFilial").Value And
-                                            vtVincRais(z).InscrVinc = vtVincDifInscr(z1) Then
-                                            bAco = True
+                                            vtVincRais(z).InscrVinc = vtVincDifInscr(iVinc) Then
+                                            bRet = True
                                             Exit For
                                         End If
                                     Next
-                                    If bAco = False Then
+                                    If bRet = False Then
                                         ReDim Preserve vtVincRais(z)
                                         vtVincRais(z).FilialPrinc = dsetrat.Fields("ratNroFilial").Value
-                                        vtVincRais(z).InscrVinc = vtVincDifInscr(z1)
+                                        vtVincRais(z).InscrVinc = vtVincDifInscr(iVinc)
                                     End If
                                     If vrSalario > Lim5SM Then
 
@@ -1762,7 +1762,7 @@ ProxMeses1:
 
                     End If
 
-                    CodERRO = .BuscaChave()
+                    iRet = .BuscaChave()
 
                     .Salva(1)
                     If .Retorno Then
@@ -1774,8 +1774,8 @@ ProxMeses1:
                 DoEvents6()
             Next
 BuscaProx:
-            MxStep = MxStep + 1
-            cont = CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 3/4", MxStep * MxTotal)
+            lContReg = lContReg + 1
+            cont = CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 3/4", lContReg * sngFator)
             dsetrat.MoveNext()
         Loop
 
@@ -1863,34 +1863,34 @@ BuscaProx:
             vr_Tp2_Tot = 0
             vrNrSeq = 0
             vrRegDisq = 0
-            etap = 0
+            iCancelado = 0
         End If
 
-        SQL1 = " FROM EMPRESA, FILIAL, RAIS"
-        SQL1 = SQL1 & " WHERE empCodEmpresa = '" & sCodEmp & "' AND"
+        sFrom = " FROM EMPRESA, FILIAL, RAIS"
+        sFrom = sFrom & " WHERE empCodEmpresa = '" & sCodEmp & "' AND"
 
-        SQL1 = SQL1 & " empCodEmpresa = filCodEmpresa"
-        SQL1 = SQL1 & " AND filCodEmpresa = raiCodEmpresa"
-        SQL1 = SQL1 & " AND filNroFilial = raiNroFilial"
+        sFrom = sFrom & " empCodEmpresa = filCodEmpresa"
+        sFrom = sFrom & " AND filCodEmpresa = raiCodEmpresa"
+        sFrom = sFrom & " AND filNroFilial = raiNroFilial"
 
         lTotReg = 0
-        SQL = "SELECT Count(raiCodPessoa) AS C" & SQL1
+        SQL = "SELECT Count(raiCodPessoa) AS C" & sFrom
         dsetrai = CR77LibLogin.HSIS.BDConexao.Execute(SQL)
         lTotReg = dsetrai.Fields("c").Value
 
         ' A company with no RAIS rows skips writing. In global mode the next company follows, and
         ' in single mode the flow falls through to the closing record 9.
         If lTotReg = 0 Then
-            CodERRO = oErr.CR_Msg(289, 64, "Crítica")
+            iRet = oErr.CR_Msg(289, 64, "Crítica")
             GoTo Fim1
         End If
 
         If lTotReg > 0 Then
-            MxTotal = 100 / lTotReg
-            MxStep = 0
+            sngFator = 100 / lTotReg
+            lContReg = 0
         End If
 
-        SQL = "SELECT * " & SQL1
+        SQL = "SELECT * " & sFrom
         ' The order by branch, then inscription, then PIS is what the header breaks at LoopGeracao
         ' rely on.
         SQL = SQL & " ORDER BY raiCodEmpresa, raiNroFilial, "
@@ -1899,7 +1899,7 @@ BuscaProx:
 
 
         cont = CR_fSetProgresso("Geração RAIS...", 2, "Inicializando...Empresa " & dsetrai.Fields("raiCodEmpresa").Value, "", 0)
-        InicioArq = 0
+        iPrimReg = 0
         iNroPrefixo = -1
         sVincAnt = ""
         filial_ant = 0
@@ -1921,7 +1921,7 @@ NovoTipo:
                         Case -1
                             GoTo Fim
                         Case Else
-                            tranca.Push(1)
+                            stkRetorno.Push(1)
                             GoTo NovoDisco1
                     End Select
                 Else
@@ -1935,7 +1935,7 @@ NovoTipo:
         End If
 NovoReg9:
 
-        If etap = -1 Then
+        If iCancelado = -1 Then
             GoTo Fim
         End If
 
@@ -1965,8 +1965,8 @@ GeraFilial:
 
 ProxRegRais:
 
-        MxStep = MxStep + 1
-        cont = CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & dsetrai.Fields("raiCodEmpresa").Value, "Fase 4/4", MxStep * MxTotal)
+        lContReg = lContReg + 1
+        cont = CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & dsetrai.Fields("raiCodEmpresa").Value, "Fase 4/4", lContReg * sngFator)
         dsetrai.MoveNext()
         DoEvents6()
 LoopGeracao:
@@ -1975,8 +1975,8 @@ LoopGeracao:
         If dsetrai.EOF = False Then
             ' The first row of a company opens with record 0, written only once in global mode
             ' through IdReg0, followed by record 1.
-            If InicioArq = 0 Then
-                InicioArq = 1
+            If iPrimReg = 0 Then
+                iPrimReg = 1
                 If Me.chkGlobal.Value = vbChecked Then
                     If IdReg0 = 0 Then
                         z = fGeraReg0()
@@ -2052,7 +2052,7 @@ Fim2:
 Fim:
         CR77Lib.CR_sResetProgresso()
         Refresh()
-        If disp = -1 Then
+        If iArqAberto = -1 Then
             FileClose6(ArqMagto)
         End If
         MousePointer = vbDefault
@@ -2066,7 +2066,7 @@ TrataErro:
         End If
         ' A "disk not ready" (71) or "path not found" (76) error on a later volume ends the run.
         ' On the first volume it reopens the dialog.
-        If z2 > 1 Then
+        If iNroDisq > 1 Then
             If Err.Number = 71 Then
                 MsgBox6("Unidade não preparada!", vbCritical, "Geração RAIS: Rotina Principal  Ln.: " & Erl)
                 GoTo Fim
@@ -2087,8 +2087,8 @@ TrataErro:
         End If
         ' Retry repeats the failing statement, and Ignore carries on after it. Any other answer
         ' ends through Fim.
-        CodERRO = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Rotina Principal  Ln.: " & Erl)
-        Select Case CodERRO
+        iRet = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Rotina Principal  Ln.: " & Erl)
+        Select Case iRet
             Case vbRetry
                 Resume
             Case vbIgnore
@@ -2097,46 +2097,46 @@ TrataErro:
         CR77Lib.CR_sResetProgresso()
         Resume Fim
         Resume
-' Only reached by GoTo with a code already pushed on tranca. It closes the current volume before
+' Only reached by GoTo with a code already pushed on stkRetorno. It closes the current volume before
 ' opening the next one. For diskettes, the user either confirms a disk change or cancels.
-' Cancelling sets etap to -1 so NovoReg9 goes to Fim instead of writing headers.
+' Cancelling sets iCancelado to -1 so NovoReg9 goes to Fim instead of writing headers.
 NovoDisco1:
-        If disp = -1 Then
+        If iArqAberto = -1 Then
             FileClose6(ArqMagto)
         End If
-        disp = 0
+        iArqAberto = 0
         If opMgDest(2).Value = True Then
-            CodERRO = MsgBox6("Coloque outro disquete na unidade!", vbOKCancel, "Troca de Disquete")
+            iRet = MsgBox6("Coloque outro disquete na unidade!", vbOKCancel, "Troca de Disquete")
 
-            If CodERRO = vbCancel Then
-                etap = -1
+            If iRet = vbCancel Then
+                iCancelado = -1
                 GoTo RetornoDisco
             Else
-                etap = 0
+                iCancelado = 0
             End If
         Else
-            etap = 0
+            iCancelado = 0
         End If
-        z2 = z2 + 1
+        iNroDisq = iNroDisq + 1
         If opMgDest(1).Value = True Then
             ' Only split files carry the numeric suffix added at the first open. The last three
             ' characters are replaced by the volume number, so "RAIS2015.txt.001" becomes
             ' "RAIS2015.txt.002". Diskette volumes reopen the same name on the new disk.
-            DirName = Mid(DirName, 1, Len6(DirName) - 3)
-            DirName = DirName & Format6(z2, "000")
+            sNomeArq = Mid(sNomeArq, 1, Len6(sNomeArq) - 3)
+            sNomeArq = sNomeArq & Format6(iNroDisq, "000")
         End If
 
         ArqMagto = FreeFile6(0)
-        FileOpen6(ArqMagto, DirName, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 551)
-        disp = -1
+        FileOpen6(ArqMagto, sNomeArq, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 551)
+        iArqAberto = -1
         ' The record count per volume restarts at zero, so the 4500 limit applies to each volume
         ' separately.
         vrRegDisq = 0
-' The cancel path skips the open and arrives here with disp = 0, so Fim does not close a file
+' The cancel path skips the open and arrives here with iArqAberto = 0, so Fim does not close a file
 ' twice.
 RetornoDisco:
-        If tranca.Count = 0 Then Err.Raise(3)
-        iRetorno = tranca.Pop()
+        If stkRetorno.Count = 0 Then Err.Raise(3)
+        iRetorno = stkRetorno.Pop()
         If iRetorno = 1 Then GoTo NovoReg9
     End Sub
 End Class
