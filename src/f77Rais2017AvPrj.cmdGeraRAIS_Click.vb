@@ -22,7 +22,7 @@ Partial Class f77Rais2017AvPrj
         ' and L87 pops it and jumps back; code 1 resumes at L62. Any new jump into L85 must push
         ' its own code and have a matching Case at L87. With an empty stack L87 raises error 3,
         ' and a code with no Case falls out of the Select to the end of the method.
-        Dim tabelaDoDesvioEmPilha As New Stack(Of Integer)
+        Dim stkRetorno As New Stack(Of Integer)
 
         Dim iRetorno As Short
         Dim iRetPsq As Short
@@ -160,14 +160,14 @@ Partial Class f77Rais2017AvPrj
         ' numeric labels before statements are what Erl reports there.
         On Error GoTo L75
 
-        Dim iRetado, iMode, iNumber As Short
+        Dim iResp, iMode, iNumber As Short
         Dim sTitle As String
 
         ' The reference year must be 2011 to 9999 for CustomID CST0090 and 2012 to 9999 otherwise.
         ' Val gives 0 for text that is not numeric, so a blank year fails.
         If CR77LibLogin.HSIS.CustomID = "CST0090" Then
 10210:      If Val(txeAnoRef.Text) < 2011 Or Val(txeAnoRef.Text) > 9999 Then
-10215:          iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10215:          iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10220:          SSTab1.Tab = 0
 10225:          txeAnoRef.SetFocus()
 10230:          Exit Sub
@@ -175,7 +175,7 @@ Partial Class f77Rais2017AvPrj
 
         Else
 10245:      If Val(txeAnoRef.Text) < 2012 Or Val(txeAnoRef.Text) > 9999 Then
-10250:          iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10250:          iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10255:          SSTab1.Tab = 0
 10260:          txeAnoRef.SetFocus()
 10265:          Exit Sub
@@ -185,7 +185,7 @@ Partial Class f77Rais2017AvPrj
 
 10280:  If opRaisRetif(1).Value Then
 10285:      If Not IsDate6(txeDtRetif.Text) Then
-10290:          iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10290:          iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10295:          SSTab1.Tab = 0
 10300:          txeDtRetif.SetFocus()
 10305:          Exit Sub
@@ -199,7 +199,7 @@ Partial Class f77Rais2017AvPrj
         End If
 
 10345:  If Not IsNumeric6(txVal.Text) Or Val(txVal.Text) = 0 Then
-10350:      iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10350:      iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10355:      SSTab1.Tab = 0
 10360:      txVal.SetFocus()
 10365:      Exit Sub
@@ -209,7 +209,7 @@ Partial Class f77Rais2017AvPrj
 
 10380:  If opGrupo(1).Value Then
 10385:      If Trim(txDenomGrupo.Text) = "" Then
-10390:          iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10390:          iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10395:          SSTab1.Tab = 0
 10400:          cmdPLst(4).SetFocus()
 10405:          Exit Sub
@@ -232,13 +232,13 @@ Partial Class f77Rais2017AvPrj
         Next
 
 10485:  If iQtdTpPes = 0 Then
-10490:      iRetado = CR77Lib.oErr.CR_Msg(264, 64, "Crítica")
+10490:      iResp = CR77Lib.oErr.CR_Msg(264, 64, "Crítica")
 10495:      SSTab1.Tab = 1
 10500:      Exit Sub
         End If
 
 10510:  If Not IsDate6(Trim(txeDtGeracao.Text)) Then
-10515:      iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10515:      iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10520:      SSTab1.Tab = 1
 10525:      txeDtGeracao.SetFocus()
 10530:      Exit Sub
@@ -252,21 +252,21 @@ Partial Class f77Rais2017AvPrj
 
 10565:  If opTpPess(0).Value Then
 10570:      If CRBiblioteca.GetTextBoxValue(txeCGC) = "" Then
-10575:          iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10575:          iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10580:          SSTab1.Tab = 2
 10585:          txeCGC.SetFocus()
 10590:          Exit Sub
             End If
         ElseIf opTpPess(1).Value Then
 10605:      If CRBiblioteca.GetTextBoxValue(txeCEI) = "" Then
-10610:          iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10610:          iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10615:          SSTab1.Tab = 2
 10620:          txeCEI.SetFocus()
 10625:          Exit Sub
             End If
         Else
 10640:      If CRBiblioteca.GetTextBoxValue(txeCPF) = "" Then
-10645:          iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10645:          iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10650:          SSTab1.Tab = 2
 10655:          txeCPF.SetFocus()
 10660:          Exit Sub
@@ -290,13 +290,13 @@ Partial Class f77Rais2017AvPrj
         End If
 
 10755:  If Trim(txNomeResp.Text) = "" Then
-10760:      iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10760:      iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10765:      SSTab1.Tab = 2
 10770:      txNomeResp.SetFocus()
 10775:      Exit Sub
         End If
 10785:  If Trim(txEndRua.Text) = "" Then
-10790:      iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10790:      iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10795:      SSTab1.Tab = 2
 10800:      txEndRua.SetFocus()
 10805:      Exit Sub
@@ -304,7 +304,7 @@ Partial Class f77Rais2017AvPrj
 10815:  If Trim(txEndEstado.Text) <> "" Then
 10820:      txEndEstado.Text = UCase(txEndEstado.Text)
 10825:      If CR77Lib.oModObj.CR_fGetDescrCarac("ESTADO", txEndEstado.Text) = "" Then
-10830:          iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10830:          iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10835:          SSTab1.Tab = 2
 10840:          txEndEstado.SetFocus()
 10845:          Exit Sub
@@ -313,19 +313,19 @@ Partial Class f77Rais2017AvPrj
 
 10860:  iRet = InStr(txTelefone.Text, "-")
 10865:  If iRet = 0 Then
-10870:      iRetado = CR77Lib.oErr.CR_Msg(374, 64, "Crítica")
+10870:      iResp = CR77Lib.oErr.CR_Msg(374, 64, "Crítica")
 10875:      SSTab1.Tab = 2
 10880:      txTelefone.SetFocus()
 10885:      Exit Sub
         End If
 10895:  If Not IsNumeric6(Mid(txTelefone.Text, 1, iRet - 1)) Then
-10900:      iRetado = CR77Lib.oErr.CR_Msg(374, 64, "Crítica")
+10900:      iResp = CR77Lib.oErr.CR_Msg(374, 64, "Crítica")
 10905:      SSTab1.Tab = 2
 10910:      txTelefone.SetFocus()
 10915:      Exit Sub
         End If
 10925:  If Not IsNumeric6(Mid(txTelefone.Text, iRet + 1, Len6(txTelefone.Text))) Then
-10930:      iRetado = CR77Lib.oErr.CR_Msg(374, 64, "Crítica")
+10930:      iResp = CR77Lib.oErr.CR_Msg(374, 64, "Crítica")
 10935:      SSTab1.Tab = 2
 10940:      txTelefone.SetFocus()
 10945:      Exit Sub
@@ -334,7 +334,7 @@ Partial Class f77Rais2017AvPrj
 10960:  NroTelefone = Mid(txTelefone.Text, iRet + 1, Len6(txTelefone.Text))
 
 10965:  If CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega) = "" Then
-10970:      iRetado = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
+10970:      iResp = CR77Lib.oErr.CR_Msg(24, 64, "Crítica")
 10975:      SSTab1.Tab = 2
 10980:      txeCpfRespEntrega.SetFocus()
 10985:      Exit Sub
@@ -357,7 +357,7 @@ Partial Class f77Rais2017AvPrj
         End If
 
 11075:  If Not IsDate6(txeDtNascResp.FormattedText) Then
-11080:      iRetado = CR77Lib.oErr.CR_Msg(22, 64, "Crítica")
+11080:      iResp = CR77Lib.oErr.CR_Msg(22, 64, "Crítica")
 11085:      SSTab1.Tab = 2
 11090:      txeDtNascResp.SetFocus()
 11095:      Exit Sub
@@ -394,13 +394,13 @@ L25:
 11210:  sTpPess = Strings.Left(sArquivo, 1)
 11215:  If opMgDest(0).Value Or opMgDest(1).Value Then
 11220:      If sTpPess = "A" Or sTpPess = "B" Then
-11225:          iRetado = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
+11225:          iResp = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
 11230:          Exit Sub
             End If
         End If
 11245:  If opMgDest(2).Value Then
 11250:      If sTpPess <> "A" And sTpPess <> "B" Then
-11255:          iRetado = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
+11255:          iResp = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
 11260:          Exit Sub
             End If
         End If
@@ -542,14 +542,14 @@ L29:
         ' Percent per row, 100 divided by the count: 400 rows give 0.25, so row 200 shows 50. It
         ' is only recomputed when the count is above zero; with no rows the loop below does not
         ' run.
-        Dim dClassificador As Single
-        ' Rows done in the current phase; together with dClassificador it drives the progress bar
+        Dim sngFator As Single
+        ' Rows done in the current phase; together with sngFator it drives the progress bar
         ' in all four phases.
-        Dim dClassificador_Atual As Integer
+        Dim lContReg As Integer
 
 11780:  If iQtdTrab > 0 Then
-11785:      dClassificador = (100 / iQtdTrab)
-11790:      dClassificador_Atual = 0
+11785:      sngFator = (100 / iQtdTrab)
+11790:      lContReg = 0
         End If
 
 11800:  sQuery = "SELECT  mteCodEmpresa, mteNroFilial, mteCodPessoa, mteNroMatrExterno, pffDtRescisao" & sInstrucaoSQL
@@ -672,8 +672,8 @@ L29:
 ' Every Phase 1 row, saved or skipped, passes here. The jumps to L42 rely on this to reach
 ' MoveNext, or the loop would never end.
 L42:
-12315:      dClassificador_Atual = dClassificador_Atual + 1
-12320:      iRetCR = CR77LibView.CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/4", dClassificador_Atual * dClassificador)
+12315:      lContReg = lContReg + 1
+12320:      iRetCR = CR77LibView.CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/4", lContReg * sngFator)
 12325:      dset.MoveNext()
 12330:      DoEvents6()
         End While
@@ -715,8 +715,8 @@ L42:
 12495:  iQtdTrab = dset.Fields("c").Value
 
 12500:  If iQtdTrab > 0 Then
-12505:      dClassificador = (100 / iQtdTrab)
-12510:      dClassificador_Atual = 0
+12505:      sngFator = (100 / iQtdTrab)
+12510:      lContReg = 0
         End If
 
 12520:  sQuery = "SELECT  hmvNroFilial, hmvCodPessoa, hmvDataMovimentacao, pesMatrExterna" & sInstrucaoSQL
@@ -777,8 +777,8 @@ L42:
 ' no six-month margin here.
 L48:
 
-12760:      dClassificador_Atual = dClassificador_Atual + 1
-12765:      iRetCR = CR77LibView.CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 2/4", dClassificador_Atual * dClassificador)
+12760:      lContReg = lContReg + 1
+12765:      iRetCR = CR77LibView.CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 2/4", lContReg * sngFator)
 12770:      dset.MoveNext()
         End While
 
@@ -809,8 +809,8 @@ L48:
 12865:  iQtdTrab = dsetrat.Fields("c").Value
 
 12870:  If iQtdTrab > 0 Then
-12875:      dClassificador = (100 / iQtdTrab)
-12880:      dClassificador_Atual = 0
+12875:      sngFator = (100 / iQtdTrab)
+12880:      lContReg = 0
         End If
 
 12890:  sQuery = "SELECT RAIS_TRAB.*, pesTipoPessoa, pesMatrExterna, pesNomeExtenso,"
@@ -1906,8 +1906,8 @@ L48:
 ' Reached once per RAIS_TRAB row after all its vinculos are saved, so the progress bar advances
 ' per worker, not per vinculo.
 L55:
-17590:      dClassificador_Atual = dClassificador_Atual + 1
-17595:      iRetCR = CR77LibView.CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 3/4", dClassificador_Atual * dClassificador)
+17590:      lContReg = lContReg + 1
+17595:      iRetCR = CR77LibView.CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & sCodEmp, "Fase 3/4", lContReg * sngFator)
 17600:      dsetrat.MoveNext()
         End While
 
@@ -1997,13 +1997,13 @@ L55:
 18010:  dsetrai = CR77LibLogin.HSIS.BDConexao.Execute(sQuery)
 18015:  iQtdTrab = dsetrai.Fields("c").Value
 18020:  If iQtdTrab = 0 Then
-18025:      iRetado = CR77Lib.oErr.CR_Msg(289, 64, "Crítica")
+18025:      iResp = CR77Lib.oErr.CR_Msg(289, 64, "Crítica")
 18030:      GoTo L68
         End If
 
 18040:  If iQtdTrab > 0 Then
-18045:      dClassificador = (100 / iQtdTrab)
-18050:      dClassificador_Atual = 0
+18045:      sngFator = (100 / iQtdTrab)
+18050:      lContReg = 0
         End If
 
 18060:  sQuery = "SELECT * " & sInstrucaoSQL
@@ -2067,7 +2067,7 @@ L55:
 18320:                  iRetPsq = fGeraReg9()
 18325:                  If iRetPsq = -1 Then GoTo L72
 
-18330:                  tabelaDoDesvioEmPilha.Push(1)
+18330:                  stkRetorno.Push(1)
                         ' The pushed 1 brings control back to L62 once L85 has opened the next
                         ' volume.
                         GoTo L85
@@ -2092,8 +2092,8 @@ L62:
 18390:          iRetPsq = fGeraReg2()
 18395:          If iRetPsq = -1 Then GoTo L72
             End If
-18405:      dClassificador_Atual = dClassificador_Atual + 1
-18410:      iRetCR = CR77LibView.CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & dsetrai.Fields("raiCodEmpresa").Value, "Fase 4/4", dClassificador_Atual * dClassificador)
+18405:      lContReg = lContReg + 1
+18410:      iRetCR = CR77LibView.CR_fSetProgresso("Geração RAIS...", 1, "Processando...Empresa " & dsetrai.Fields("raiCodEmpresa").Value, "Fase 4/4", lContReg * sngFator)
 
 18415:      dsetrai.MoveNext()
 18420:      DoEvents6()
@@ -2158,8 +2158,8 @@ L75:
 18585:              Resume L25
             End Select
         End If
-18600:  iRetado = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Rotina Principal  Ln.: " & CStr(Erl))
-18605:  Select Case iRetado
+18600:  iResp = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Rotina Principal  Ln.: " & CStr(Erl))
+18605:  Select Case iResp
             ' CR_TrataErros decides what happens: 4 retries the failing statement, and 5 continues
             ' after it. Any other result resets the progress bar and leaves through L72.
             Case 4 ' Fica no mesmo erro
@@ -2208,11 +2208,11 @@ L85:
 L87:
         ' An empty stack means L85 was entered without a pushed return code. Error 3 is raised and
         ' handled at L75 like any other error.
-        If tabelaDoDesvioEmPilha.Count = 0 Then
+        If stkRetorno.Count = 0 Then
             Err.Raise(3)
         End If
         ' Pop removes the code, so each push is matched by exactly one return.
-        Select Case tabelaDoDesvioEmPilha.Pop()
+        Select Case stkRetorno.Pop()
             Case 1
                 ' Back into the Phase 4 loop, right after the volume change.
                 GoTo L62
