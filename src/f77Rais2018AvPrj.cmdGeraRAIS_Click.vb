@@ -293,7 +293,7 @@ Partial Friend Class f77Rais2018AvPrj
 10665:
 			End If
 10670:
-			sCPF = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF))
+			sCPF = CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF)
 10675:
 			' A CPF that does not have 11 digits, or whose check digits fail, is not rejected
 			' outright. The user may confirm with Yes and go on.
@@ -434,7 +434,7 @@ Partial Friend Class f77Rais2018AvPrj
 10990:
 		End If
 10995:
-		sCPF = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega))
+		sCPF = CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEntrega)
 11000:
 		If Len6(sCPF) = 11 Then
 11005:

@@ -68,7 +68,7 @@ Partial Friend Class f77Rais2018AvPrj
 			Reg2.Rais02Nome.Value = Space(52)
 		Else
 			' Accents are stripped before the cut to 52 characters.
-			Reg2.Rais02Nome.Value = VB.Left(CR77Lib.oLib.CR_fEliminaAcentos(CStr("" & dsetrai.Fields("raiNome").Value), True), 52)
+			Reg2.Rais02Nome.Value = VB.Left(CR77Lib.oLib.CR_fEliminaAcentos("" & dsetrai.Fields("raiNome").Value, True), 52)
 		End If
 		If IsDBNull(dsetrai.Fields("raiDtNasc").Value) Then
 			Reg2.Rais02DtNasc.Value = VBLibrary.VB6Methods.String6(8, "0")
