@@ -2268,9 +2268,9 @@ L73:
         ' progress and ends through FimExecucao, which closes the file when ArqSeq is -1.
         Select Case iResp
 
-            Case 4
+            Case vbRetry
                 Resume
-            Case 5
+            Case vbIgnore
                 Resume Next
         End Select
 

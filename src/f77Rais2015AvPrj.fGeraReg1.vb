@@ -662,8 +662,8 @@ L0:
         ' after it, and any other result returns -1.
         iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-1 Filial: " & dsetrai.Fields("FilNroFilial").Value)
         Select Case iResp
-            Case 4 : Resume
-            Case 5 : Resume Next
+            Case vbRetry : Resume
+            Case vbIgnore : Resume Next
         End Select
         fGeraReg1 = -1 : Exit Function
         Resume

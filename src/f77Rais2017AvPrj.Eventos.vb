@@ -111,9 +111,9 @@ Erro_Perform_L:
         ' A result of 4 retries the failing statement and 5 skips it. Any other result goes to
         ' cleanup.
         Select Case vErr
-            Case 4
+            Case vbRetry
                 Resume
-            Case 5
+            Case vbIgnore
                 Resume Next
         End Select
         Resume Erro_Perform

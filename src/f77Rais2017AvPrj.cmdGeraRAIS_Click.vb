@@ -2162,9 +2162,9 @@ L75:
 18605:  Select Case iResp
             ' CR_TrataErros decides what happens: 4 retries the failing statement, and 5 continues
             ' after it. Any other result resets the progress bar and leaves through L72.
-            Case 4 ' Fica no mesmo erro
+            Case vbRetry ' Fica no mesmo erro
                 Resume
-            Case 5 'Desvia para próximo comando
+            Case vbIgnore 'Desvia para próximo comando
                 Resume Next
         End Select
 18615:  CR77Lib.CR_sResetProgresso()

@@ -342,9 +342,9 @@ fGeraReg2_Err:
 		' The commented-out resumes leave both cases empty. Whatever code CR_TrataErros returns,
 		' execution reaches the -1 below, so any runtime error in this function returns -1.
 		Select Case fGeraReg2_Err
-			Case 4
+			Case vbRetry
 				'Resume
-			Case 5
+			Case vbIgnore
 				'Resume Next
 		End Select
 		

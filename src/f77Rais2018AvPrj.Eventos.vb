@@ -158,11 +158,11 @@ TrataErro:
         ' code goes through exit_ so the recordset is still closed.
         Select Case i
 
-            Case &H4
+            Case vbRetry
 
                 Resume
 
-            Case &H5
+            Case vbIgnore
 
                 Resume Next
 

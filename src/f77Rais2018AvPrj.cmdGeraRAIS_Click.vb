@@ -3663,8 +3663,8 @@ TRATA_ERRO:
 		iRet = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Rotina Principal " & " Ln.: " & CStr(Erl))
 18605:
 		Select Case iRet
-			Case 4 : Resume ' Repete a instrução que causou erro.
-			Case 5 : Resume Next ' Volta a execução para a instrução seguinte à instrução que causou erro
+			Case vbRetry : Resume ' Repete a instrução que causou erro.
+			Case vbIgnore : Resume Next ' Volta a execução para a instrução seguinte à instrução que causou erro
 		End Select
 18610:
 18615:

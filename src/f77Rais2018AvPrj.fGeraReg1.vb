@@ -675,9 +675,9 @@ RotErro:
         ' CR_TrataErros decides the outcome: 4 retries the failing statement, 5 skips it and goes
         ' on, and anything else returns -1.
         Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-1 Filial: " & dsetrai.Fields("FilNroFilial").Value)
-            Case 4
+            Case vbRetry
                 Resume
-            Case 5
+            Case vbIgnore
                 Resume Next
             Case Else
                 fGeraReg1 = -1

@@ -347,11 +347,11 @@ TrataErro:
 		' The central handler's return value picks how to continue.
 		iResp = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração RAIS: Reg-2 Filial: " & dsetrai.Fields("FilNroFilial").Value & " Matr.: " & dsetrai.Fields("raiMatric").Value)
 		Select Case iResp
-			Case 4
+			Case vbRetry
 				' Retries the failing statement. If the error persists, control comes back through
 				' this handler again.
 				Resume 
-			Case 5
+			Case vbIgnore
 				' Skips the failing statement. The Reg2 field it was setting keeps whatever value
 				' it held before, because Reg2 is never cleared between records.
 				Resume Next
