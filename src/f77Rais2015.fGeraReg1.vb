@@ -13,11 +13,11 @@ Partial Class f77Rais2015
 
         Dim vl As String
         Dim i As Short
-        Dim wTrabInd As Short
+        Dim wVinc As Short
         Dim wFilRais As Short
         Dim wTelefone As String
         Dim traco As Short
-        Dim wFilia As Short
+        Dim wCodGRPS As Short
         Dim z As Object
         Dim wAchei As Boolean
         Dim wVinc5SM As String
@@ -36,8 +36,8 @@ Partial Class f77Rais2015
         ' group branch below reads rua, numero, cep and the group phone from module-level fields
         ' instead of from dsetrai.
         If dsetrai.Fields.Item("raiCodGRPS").Value <> 0 Then
-            wFilia = dsetrai.Fields.Item("raiCodGRPS").Value
-            wFilRais = fPesqGrp(wFilia)
+            wCodGRPS = dsetrai.Fields.Item("raiCodGRPS").Value
+            wFilRais = fPesqGrp(wCodGRPS)
             If wFilRais = -1 Then
                 fGeraReg1 = -1
                 Exit Function
@@ -211,8 +211,8 @@ Partial Class f77Rais2015
             Reg1.Rais01NroTelFax.Value = Microsoft.VisualBasic.Right("000000000" & NroTelefoneGrp, 9)
         End If
         If dsetrai.Fields.Item("raiCodGRPS").Value <> 0 Then
-            wFilia = dsetrai.Fields.Item("raiCodGRPS").Value
-            wFilRais = fPesqParGrp(wFilia)
+            wCodGRPS = dsetrai.Fields.Item("raiCodGRPS").Value
+            wFilRais = fPesqParGrp(wCodGRPS)
             If wFilRais = -1 Then
                 fGeraReg1 = -1
                 Exit Function
@@ -221,8 +221,8 @@ Partial Class f77Rais2015
         ' Linear search for the branch's row in vtFil. If nothing matches, the For loop leaves
         ' wFilRais at NroFil + 1, so every vtPrFil read below assumes each branch in dsetrai is
         ' present in vtFil.
-        wFilia = NroFil
-        For wFilRais = 1 To wFilia
+        wCodGRPS = NroFil
+        For wFilRais = 1 To wCodGRPS
             If vtFil(wFilRais) = dsetrai.Fields.Item("FilNroFilial").Value Then
                 Exit For
             End If
@@ -370,16 +370,16 @@ Partial Class f77Rais2015
                 Reg1.Rais01Vinc5SM.Value = VB6Methods.Format6(Trim(vl), "000000", 0, 0)
             Else
                 wAchei = False
-                For wTrabInd = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
-                    If vtVincRais(wTrabInd).FilialPrinc = dsetrai.Fields.Item("raiNroFilial").Value And vtVincRais(wTrabInd).InscrVinc = dsetrai.Fields.Item("raiInscrVinc").Value Then
+                For wVinc = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
+                    If vtVincRais(wVinc).FilialPrinc = dsetrai.Fields.Item("raiNroFilial").Value And vtVincRais(wVinc).InscrVinc = dsetrai.Fields.Item("raiInscrVinc").Value Then
                         wAchei = True
                         Exit For
                     End If
-                Next wTrabInd
+                Next wVinc
                 If Not wAchei Then
                     Reg1.Rais01Vinc5SM.Value = VB6Methods.String6(6, "0")
                 Else
-                    Reg1.Rais01Vinc5SM.Value = VB6Methods.Format6(vtVincRais(wTrabInd).Vinc5SM, "000000", 0, 0)
+                    Reg1.Rais01Vinc5SM.Value = VB6Methods.Format6(vtVincRais(wVinc).Vinc5SM, "000000", 0, 0)
                 End If
             End If
             ' This is an independent search of vtVincRais with the same key, so each of the two
@@ -388,16 +388,16 @@ Partial Class f77Rais2015
                 Reg1.Rais01VincAc5SM.Value = VB6Methods.Format6(Trim(wVincAc5SM), "000000", 0, 0)
             Else
                 wAchei = False
-                For wTrabInd = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
-                    If vtVincRais(wTrabInd).FilialPrinc = dsetrai.Fields.Item("raiNroFilial").Value And vtVincRais(wTrabInd).InscrVinc = dsetrai.Fields.Item("raiInscrVinc").Value Then
+                For wVinc = 0 To VB6ArrayMethods.UBound6(vtVincRais, 1)
+                    If vtVincRais(wVinc).FilialPrinc = dsetrai.Fields.Item("raiNroFilial").Value And vtVincRais(wVinc).InscrVinc = dsetrai.Fields.Item("raiInscrVinc").Value Then
                         wAchei = True
                         Exit For
                     End If
-                Next wTrabInd
+                Next wVinc
                 If Not wAchei Then
                     Reg1.Rais01VincAc5SM.Value = VB6Methods.String6(6, "0")
                 Else
-                    Reg1.Rais01VincAc5SM.Value = VB6Methods.Format6(vtVincRais(wTrabInd).VincAc5SM, "000000", 0, 0)
+                    Reg1.Rais01VincAc5SM.Value = VB6Methods.Format6(vtVincRais(wVinc).VincAc5SM, "000000", 0, 0)
                 End If
             End If
         Else
