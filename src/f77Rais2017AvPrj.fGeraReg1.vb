@@ -20,7 +20,7 @@ Partial Friend Class f77Rais2017AvPrj
 		Dim iFilial As Short
 		Dim lErro As Short
 		Dim vDataEncerr As Object
-		Dim iAchouVinc As Boolean
+		Dim bAchouVinc As Boolean
 		Dim i As Short
 		Dim wTelefone As String
 		Dim WPrtPAT As String
@@ -375,17 +375,17 @@ Partial Friend Class f77Rais2017AvPrj
 			If IsNumeric6(WQtdTra) Then
 				Reg1.Rais01Vinc5SM.Value = Format6(Trim(WQtdTra), "000000")
 			Else
-				iAchouVinc = False
+				bAchouVinc = False
 				' The match needs both the main branch number and the linked inscription. Exit For
 				' leaves i on the matching entry, which is read below.
 				For i = 0 To UBound6(vtVincRais)
 					If vtVincRais(i).FilialPrinc = dsetRAI.Fields("raiNroFilial").Value And vtVincRais(i).InscrVinc = dsetRAI.Fields("raiInscrVinc").Value Then
-						iAchouVinc = True
+						bAchouVinc = True
 						Exit For
 					End If
 				Next
 				' With no matching entry the count is six zeros.
-				If Not iAchouVinc Then
+				If Not bAchouVinc Then
 					Reg1.Rais01Vinc5SM.Value = String6(6, "0")
 				Else
 					Reg1.Rais01Vinc5SM.Value = Format6(vtVincRais(i).Vinc5SM, "000000")
@@ -394,14 +394,14 @@ Partial Friend Class f77Rais2017AvPrj
 			If IsNumeric6(WQtdTerc) Then
 				Reg1.Rais01VincAc5SM.Value = Format6(Trim(WQtdTerc), "000000")
 			Else
-				iAchouVinc = False
+				bAchouVinc = False
 				For i = 0 To UBound6(vtVincRais)
 					If vtVincRais(i).FilialPrinc = dsetRAI.Fields("raiNroFilial").Value And vtVincRais(i).InscrVinc = dsetRAI.Fields("raiInscrVinc").Value Then
-						iAchouVinc = True
+						bAchouVinc = True
 						Exit For
 					End If
 				Next
-				If Not iAchouVinc Then
+				If Not bAchouVinc Then
 					Reg1.Rais01VincAc5SM.Value = String6(6, "0")
 				Else
 					Reg1.Rais01VincAc5SM.Value = Format6(vtVincRais(i).VincAc5SM, "000000")
