@@ -16,12 +16,12 @@ Partial Friend Class f77ComprovRendimentos2013
         Dim lgPerc As Single
         Dim IncrFor As Short
         Dim iLs As Short
-        Dim c1, c2, c3, c4 As String
+        Dim CGCFormat, CGCMask, CPFFormat, CPFMask As String
         Dim vi, vj As Short
         Dim K As Integer
         Dim C As String
 
-        Dim vMaskEDERP As String
+        Dim vMaskCGC As String
 
         Dim vMaskCPF As String
 
@@ -94,14 +94,14 @@ Partial Friend Class f77ComprovRendimentos2013
             Exit Sub
         End If
 
-        ' c1 and c3 are the edit masks turned into report masks after printing. A result above 0
-        ' means a mask could not be read.
-        If CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", c2, c1) > 0 Then
+        ' CGCFormat and CPFFormat are the edit masks turned into report masks after printing. A result
+        ' above 0 means a mask could not be read.
+        If CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat) > 0 Then
             lRetorno = CR77Lib.oErr.CR_Msg(30, 64, "Crítica")
             Exit Sub
         End If
 
-        If CR77Lib.oModObj.CR_fGetMascEdicao(6, "global", c4, c3) > 0 Then
+        If CR77Lib.oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat) > 0 Then
             lRetorno = CR77Lib.oErr.CR_Msg(30, 64, "Crítica")
             Exit Sub
         End If
@@ -814,26 +814,26 @@ FimProc:
         ' and drops "\", so "\" is followed by a literal. For example, "@@@.@@@\-@@" becomes
         ' "XXX.XXX-XX".
         For vi = 1 To 30
-            Select Case Mid(c1, vi, 1)
+            Select Case Mid(CGCFormat, vi, 1)
                 Case " "
                     Exit For
                 Case "@"
-                    vMaskEDERP = vMaskEDERP & "X"
+                    vMaskCGC = vMaskCGC & "X"
                 Case "\"
                 Case Else
-                    vMaskEDERP = vMaskEDERP & Mid(c1, vi, 1)
+                    vMaskCGC = vMaskCGC & Mid(CGCFormat, vi, 1)
             End Select
         Next vi
 
         For vi = 1 To 30
-            Select Case Mid(c3, vi, 1)
+            Select Case Mid(CPFFormat, vi, 1)
                 Case " "
                     Exit For
                 Case "@"
                     vMaskCPF = vMaskCPF & "X"
                 Case "\"
                 Case Else
-                    vMaskCPF = vMaskCPF & Mid(c3, vi, 1)
+                    vMaskCPF = vMaskCPF & Mid(CPFFormat, vi, 1)
             End Select
         Next vi
 
@@ -862,7 +862,7 @@ FimProc:
 
         Report1.SetFormula("maskImpCPF= '" & vMaskCPF & "'", 1)
 
-        Report1.SetFormula("maskImpFilial= '" & vMaskEDERP & "'", 2)
+        Report1.SetFormula("maskImpFilial= '" & vMaskCGC & "'", 2)
 
         Report1.SetFormula("AnoBase= '" & CRBiblioteca.GetTextBoxValue(txeAnoRef) & "'", 3)
 
