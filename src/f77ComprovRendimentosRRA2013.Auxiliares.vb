@@ -53,7 +53,7 @@ TrataErro:
 
 Dim Retorno As Short
         Dim SQL As String
-        Dim vtD, vtD2 As Short
+        Dim iMes, iMesCarga As Short
         Dim rsDedDep As ADODB.Recordset
         SQL = ""
 
@@ -61,9 +61,9 @@ Dim Retorno As Short
 
         ' Index 0 stays unused so months index directly.
         ReDim vtDedDep(12)
-        For vtD = 1 To 12
+        For iMes = 1 To 12
 
-            vtDedDep(vtD) = 0
+            vtDedDep(iMes) = 0
 
         Next
         '
@@ -87,27 +87,27 @@ Dim Retorno As Short
         '
         If Not rsDedDep.EOF Then
 
-            Dim wMesVig As Short
+            Dim iMesIni As Short
             '
             While Not rsDedDep.EOF
                 '
                 If (VBLibrary.VB6Methods.Format6(rsDedDep.Fields("rfxDtInicioVigencia").Value, "yyyy/mm/dd") < VBLibrary.VB6Methods.Format6(dtInicio, "yyyy/mm/dd")) Then
 
-                    wMesVig = 1
+                    iMesIni = 1
 
                 Else
 
-                    wMesVig = Month(rsDedDep.Fields("rfxDtInicioVigencia").Value)
+                    iMesIni = Month(rsDedDep.Fields("rfxDtInicioVigencia").Value)
 
                 End If
                 '
-                For vtD2 = 12 To wMesVig Step -1
+                For iMesCarga = 12 To iMesIni Step -1
 
                     ' Zero marks an unfilled month, so newer values are kept. For example, an
                     ' April start fills months 4 to 12, then an older one fills 1 to 3.
-                    If vtDedDep(vtD2) = 0 Then
+                    If vtDedDep(iMesCarga) = 0 Then
 
-                        vtDedDep(vtD2) = CR77Lib.oLib.CR_fFormataValor(0 & rsDedDep.Fields("rfxValor").Value)
+                        vtDedDep(iMesCarga) = CR77Lib.oLib.CR_fFormataValor(0 & rsDedDep.Fields("rfxValor").Value)
 
                     End If
 
@@ -121,10 +121,10 @@ Dim Retorno As Short
         '
         fCargaDedDep = 0
         '
-        For vtD = 1 To 12
+        For iMes = 1 To 12
 
             ' Only the first empty month is reported.
-            If vtDedDep(vtD) = 0 Then
+            If vtDedDep(iMes) = 0 Then
 
                 Retorno = CR77Lib.oErr.CR_Msg(294, 64, "Crítica")
 

@@ -18,13 +18,13 @@ Partial Class f77ComprovRendimentosRRA2013
         Dim lin As Short, col As Short, nSubGrupo As Short, nctv As Short
         Dim sqlRead As String = ""
         Dim vlDedPen As Double, vlPensaoAlim As Double
-        Dim nroDepTxt As Short
+        Dim iNroDep As Short
         Dim sPesPrFil As String = ""
         Dim nIdDep As Short
         Dim sCNPJFornec As String = ""
         Dim sCPFAntRegBenef As String = ""
         Dim iNroBenRBen As Short, iAnos As Short
-        Dim vCPFDepImovel As String = ""
+        Dim sCPFBenef As String = ""
         Dim vDtNascDep As Object = Nothing
         Dim Fim As Boolean
         Dim vNomeDepExt As String = ""
@@ -531,13 +531,13 @@ Partial Class f77ComprovRendimentosRRA2013
                 nctv = 0
                 ' Court-ordered pension dependents are written only when (4,4) is non-zero.
                 If vtCprGlo(4, 4) <> 0 Then
-                    nroDepTxt = 0
+                    iNroDep = 0
                     sqlRead = "SELECT COUNT(*) AS C FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
                     sqlRead = sqlRead & " AND depBenefPenJudic = 1"
                     dsetdep = HSIS.BDConexao.Execute(sqlRead)
                     ' Prefixing "0" turns a null count into 0 instead of an error; "0" & 3 gives
                     ' "03", stored as 3.
-                    nroDepTxt = 0 & dsetdep("c").Value
+                    iNroDep = 0 & dsetdep("c").Value
 
                     sqlRead = "SELECT * FROM DEPENDENTE WHERE depCodPessoa =" & codPesAnt
                     sqlRead = sqlRead & " AND depBenefPenJudic = 1"
@@ -569,7 +569,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                 If nctv > 0 Then
                                     ' With exactly one dependent, the summary columns are reused
                                     ' under subgroup 1001 with that dependent's name and CPF.
-                                    If nroDepTxt = 1 Then
+                                    If iNroDep = 1 Then
                                         .VALOR = vtCprGlo(4, 19)
                                         .DedDep = vtCprGlo(4, 20)
                                         .CodSubGrupo = 1000 + nctv
@@ -780,13 +780,13 @@ Partial Class f77ComprovRendimentosRRA2013
                                         Else
                                             Fim = False
                                             For lin = 2 To VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1)
-                                                vCPFDepImovel = Trim("" & dsetpsa("finBenefCPF").Value) & ""
+                                                sCPFBenef = Trim("" & dsetpsa("finBenefCPF").Value) & ""
                                                 vDtNascDep = "" & dsetpsa("finBenefDataNascimento").Value
                                                 vNomeDepExt = CR77Lib.oModObj.CR_fGetNomeDependente(dsetpsa("finCodPessoa").Value, dsetpsa("finNroDependente").Value) 'Melhoria da Comparação da ordenação de dependentes
                                                 ' A row joins an existing slot only when CPF, birth
                                                 ' date text and name all match; any difference gives
                                                 ' it a separate entry.
-                                                If vCPFDepImovel = vtRegBenef(lin).CPF And _
+                                                If sCPFBenef = vtRegBenef(lin).CPF And _
                                                     vDtNascDep = vtRegBenef(lin).DataNasc And _
                                                     vNomeDepExt = vtRegBenef(lin).Nome Then
                                                     iNroBenRBen = lin
@@ -820,10 +820,10 @@ Partial Class f77ComprovRendimentosRRA2013
                                         Else
                                             Fim = False
                                             For lin = 2 To VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1)
-                                                vCPFDepImovel = Trim("" & dsetpsa("finBenefCPF").Value) & ""
+                                                sCPFBenef = Trim("" & dsetpsa("finBenefCPF").Value) & ""
                                                 vDtNascDep = "" & dsetpsa("finBenefDataNascimento").Value
                                                 vNomeDepExt = CR77Lib.oModObj.CR_fGetNomeDependente(dsetpsa("finCodPessoa").Value, dsetpsa("finNroDependente").Value) 'Melhoria da Comparação da ordenação de dependentes
-                                                If vCPFDepImovel = vtRegBenef(lin).CPF And _
+                                                If sCPFBenef = vtRegBenef(lin).CPF And _
                                                     vDtNascDep = vtRegBenef(lin).DataNasc And _
                                                     vNomeDepExt = vtRegBenef(lin).Nome Then
                                                     iNroBenRBen = lin
@@ -863,10 +863,10 @@ Partial Class f77ComprovRendimentosRRA2013
                                     Else
                                         Fim = False
                                         For lin = 2 To VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1)
-                                            vCPFDepImovel = Trim("" & dsetpsa("finBenefCPF").Value) & ""
+                                            sCPFBenef = Trim("" & dsetpsa("finBenefCPF").Value) & ""
                                             vDtNascDep = "" & dsetpsa("finBenefDataNascimento").Value
                                             vNomeDepExt = CR77Lib.oModObj.CR_fGetNomeDependente(dsetpsa("finCodPessoa").Value, dsetpsa("finNroDependente").Value) 'Melhoria da Comparação da ordenação de dependentes
-                                            If vCPFDepImovel = vtRegBenef(lin).CPF And _
+                                            If sCPFBenef = vtRegBenef(lin).CPF And _
                                                 vDtNascDep = vtRegBenef(lin).DataNasc And _
                                                 vNomeDepExt = vtRegBenef(lin).Nome Then
                                                 iNroBenRBen = lin

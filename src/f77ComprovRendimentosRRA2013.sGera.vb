@@ -17,27 +17,27 @@ Partial Class f77ComprovRendimentosRRA2013
         Dim fProporc As Single
         Dim iMesAtu As Short
         Dim sSelect As String = ""
-        Dim sMAEmpr As String = ""
-        Dim sMAFilial As String = ""
+        Dim sMACGC As String = ""
+        Dim sMACPF As String = ""
         Dim iPos As Short
         Dim iTam As Short
         Dim iChar As Short
         Dim icount As Integer
 
-        Dim sMascEmpr As String = ""
-        Dim sMascFilial As String = ""
-        Dim sMascCPF As String = ""
-        Dim sMascCEI As String = ""
+        Dim CGCMask As String = ""
+        Dim CPFMask As String = ""
+        Dim CPFFormat As String = ""
+        Dim CGCFormat As String = ""
         Dim dRetRd As Double
-        Dim sMensag As String = ""
-        Dim sObsProc As String = ""
+        Dim sCPF As String = ""
+        Dim sFormulaRep As String = ""
         Dim sExpr As String = ""
         Dim iRetIR As Short
 
         ' Any runtime error goes to TrataErro.
         On Error GoTo TrataErro
 
-        sMensag = ""
+        sCPF = ""
 
         Call CR77LibRelats.CR_s77SetRPreviewDim(Report1, "Comprovante de Rendimentos")
 
@@ -100,12 +100,12 @@ Partial Class f77ComprovRendimentosRRA2013
             Exit Sub
         End If
 
-        If oModObj.CR_fGetMascEdicao(4, "global", sMascEmpr, sMascCEI) > 0 Then
+        If oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat) > 0 Then
             iRet = oErr.CR_Msg(30, 64, "Crítica")
             Exit Sub
         End If
 
-        If oModObj.CR_fGetMascEdicao(6, "global", sMascFilial, sMascCPF) > 0 Then
+        If oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat) > 0 Then
             iRet = oErr.CR_Msg(30, 64, "Crítica")
             Exit Sub
         End If
@@ -196,8 +196,8 @@ BuscaEmp:
                 .CodRetencao = txCdRetIR.Text
                 If opAbrang(2).Value = True Then
                     .CodPessoa = vrCodPessoa
-                    sMensag = oModObj.CR_fBuscaCPF(vrCodPessoa)
-                    .CPF = sMensag
+                    sCPF = oModObj.CR_fBuscaCPF(vrCodPessoa)
+                    .CPF = sCPF
                     .Limpa(2)                       ''exclui pesoas deste codigo
                 Else
                     .Limpa(0)       ''Limpa todos os beneficiarios para esta empresa,filial e ano
@@ -210,8 +210,8 @@ BuscaEmp:
                 .CodRetencao = txCdRetIR.Text
                 If opAbrang(2).Value = True Then
                     .CodPessoa = vrCodPessoa
-                    sMensag = oModObj.CR_fBuscaCPF(vrCodPessoa)
-                    .CPF = sMensag
+                    sCPF = oModObj.CR_fBuscaCPF(vrCodPessoa)
+                    .CPF = sCPF
                     .Limpa(2)                       ''exclui pesoas deste codigo
                 Else
                     .Limpa(0)       ''Limpa todos os beneficiarios para esta empresa,filial e ano
@@ -791,50 +791,50 @@ FimEmp:
         ' Turns the edit mask into a print mask. It stops at the first blank, '@' becomes 'X', '\'
         ' is dropped and other characters are kept, so "@@.@@@" becomes "XX.XXX".
         For iChar = 1 To 30
-            Select Case Mid(sMascCEI, iChar, 1)
+            Select Case Mid(CGCFormat, iChar, 1)
                 Case " "
                     Exit For
                 Case "@"
-                    sMAEmpr = sMAEmpr & "X"
+                    sMACGC = sMACGC & "X"
                 Case "\"
                 Case Else
-                    sMAEmpr = sMAEmpr & Mid(sMascCEI, iChar, 1)
+                    sMACGC = sMACGC & Mid(CGCFormat, iChar, 1)
             End Select
         Next
 
         For iChar = 1 To 30
-            Select Case Mid(sMascCPF, iChar, 1)
+            Select Case Mid(CPFFormat, iChar, 1)
                 Case " "
                     Exit For
                 Case "@"
-                    sMAFilial = sMAFilial & "X"
+                    sMACPF = sMACPF & "X"
                 Case "\"
                 Case Else
-                    sMAFilial = sMAFilial & Mid(sMascCPF, iChar, 1)
+                    sMACPF = sMACPF & Mid(CPFFormat, iChar, 1)
             End Select
         Next
 
         Report1.LogOnServer(CR_oRegConexao.FonteDados, CR_oRegConexao.UserID, CR_oRegConexao.UserPWD)
 
-        sObsProc = " {COMPR_REND_PAGOS.cprCodRetencao} = '" & txCdRetIR.Text & "' "
+        sFormulaRep = " {COMPR_REND_PAGOS.cprCodRetencao} = '" & txCdRetIR.Text & "' "
 
         If opAbrang(3).Value = False Then
-            sObsProc &= " And {COMPR_REND_PAGOS.cprCodEmpresa} = '" & sCodEmp & "'"
+            sFormulaRep &= " And {COMPR_REND_PAGOS.cprCodEmpresa} = '" & sCodEmp & "'"
             If opAbrang(1).Value Then
-                sObsProc &= " AND {COMPR_REND_PAGOS.cprNroFilial} = " & Val(cbFilial.Text)
+                sFormulaRep &= " AND {COMPR_REND_PAGOS.cprNroFilial} = " & Val(cbFilial.Text)
             ElseIf opAbrang(2).Value Then
-                ' Single person: rows match by person code or by the CPF read into sMensag
+                ' Single person: rows match by person code or by the CPF read into sCPF
                 ' earlier.
-                sObsProc &= " AND ({COMPR_REND_PAGOS.cprCodPessoa} = " & vrCodPessoa
-                sObsProc &= " OR {COMPR_REND_PAGOS.cprCPF} = '" & sMensag & "')"
+                sFormulaRep &= " AND ({COMPR_REND_PAGOS.cprCodPessoa} = " & vrCodPessoa
+                sFormulaRep &= " OR {COMPR_REND_PAGOS.cprCPF} = '" & sCPF & "')"
             End If
         End If
 
-        Report1.SelectionFormula = sObsProc
+        Report1.SelectionFormula = sFormulaRep
 
         Report1.SetFormula("NomEmpr= '" & Replace(HSIS.NomeEmpresa, "'", "''") & "'", 0)
-        Report1.SetFormula("maskImpCPF= '" & sMAFilial & "'", 1)
-        Report1.SetFormula("maskImpFilial= '" & sMAEmpr & "'", 2)
+        Report1.SetFormula("maskImpCPF= '" & sMACPF & "'", 1)
+        Report1.SetFormula("maskImpFilial= '" & sMACGC & "'", 2)
         Report1.SetFormula("AnoBase= '" & CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) & "'", 3)
         Report1.SetFormula("NatRend= '" & vrDescrRetIR & "'", 4)
         Report1.SetFormula("DtEmissao= '" & txeDtEmissao.Text & "'", 5)
