@@ -22,19 +22,19 @@ Partial Friend Class fManadArqMg1002
         Dim FiltraFol, k, l As Short
         ' File name chosen in the save dialog. Empty ends the routine before any file is opened or
         ' any data is deleted.
-        Dim m As String = ""
+        Dim sArqTexto As String = ""
         ' Set to -1 only after FileOpen6 returns, so Trata_Fim closes the file only when it was
         ' opened.
         Dim ArqAberto As Short
         ' Header count from the same filter as the main query. Zero ends the run with message 289
         ' before any record is saved.
-        Dim n As Integer
-        ' Percent of progress per header. Example: n = 400 gives 0,25, so after 200 headers the
+        Dim nRegs As Integer
+        ' Percent of progress per header. Example: nRegs = 400 gives 0,25, so after 200 headers the
         ' bar shows 50.
-        Dim f As Single
+        Dim vrPercRegsOk As Single
         ' Counts the headers processed. Both the count and the main query use the same filter
-        ' string, so q reaches n on the last header and the bar reaches 100.
-        Dim q As Integer
+        ' string, so iConta reaches nRegs on the last header and the bar reaches 100.
+        Dim iConta As Integer
         ' These arrays are 1-based, and slot 0 is never filled. The group rows arrive in
         ' descending subgroup order, so a rubric listed in several subgroups matches the highest
         ' one first (19 before 12 before 11, or 29 down to 21).
@@ -55,10 +55,10 @@ Partial Friend Class fManadArqMg1002
         Dim sitIdentProv() As Short
         ' Last fihTipoFolhaSecund whose type was looked up. It starts empty, so the first row
         ' always triggers the lookup.
-        Dim z As String = ""
+        Dim vrTpFolha As String = ""
         ' aa is the payment month whose rubric 425/650 values are held. It is set to 0 when the
         ' detail person changes, which forces those values to be cleared. It is first read from
-        ' the header set before the loop, which n > 0 guarantees is not empty.
+        ' the header set before the loop, which nRegs > 0 guarantees is not empty.
         Dim aa, MesPagto As Short
         ' The rubric 650 value is written net of rubric 425 from the same payment month, and a
         ' negative net is floored to zero. Example: 650 = 1.000,00 and 425 = 300,00 give 700,00,
@@ -311,12 +311,12 @@ Partial Friend Class fManadArqMg1002
 192000: oCmDialog.Action = 2
 193000: VB6Methods.DoEvents6()
 194000: Me.Refresh()
-195000: m = oCmDialog.FileName
-196000: If m = "" Then
+195000: sArqTexto = oCmDialog.FileName
+196000: If sArqTexto = "" Then
 197000:     Exit Sub
 198000: End If
 199000: ArqMagto = VB6FileMethods.FreeFile6(0)
-200000: VB6FileMethods.FileOpen6(ArqMagto, m, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 250)
+200000: VB6FileMethods.FileOpen6(ArqMagto, sArqTexto, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 250)
 201000: ArqAberto = -1
 202000: '-->Variável MousePointer
 203000: MyBase.MousePointer = VBRUN.MousePointerConstants.vbHourglass
@@ -560,17 +560,17 @@ Partial Friend Class fManadArqMg1002
 441000: Sql = "SELECT Count(*) AS C" & Sqln
 442000: dsethd = HSIS.BDConexao.Execute(Sql)
 443000: '-->Conta os registros lidos e calcula o porcentual do Progress Bar
-444000: n = 0
+444000: nRegs = 0
 445000: If Not dsethd.EOF Then
-446000:     n = 0 & dsethd.Fields("c").Value
+446000:     nRegs = 0 & dsethd.Fields("c").Value
 447000: End If
-448000: If n = 0 Then
+448000: If nRegs = 0 Then
 449000:     c = oErr.CR_Msg(289, 16, "Crítica")
 450000:     GoTo Trata_Fim
 451000: End If
 452000: '-->Variáveis de progresso da rotina
-453000: f = 100 / n
-454000: q = 0
+453000: vrPercRegsOk = 100 / nRegs
+454000: iConta = 0
 455000:
 456000: Sql = "SELECT  FICHAFINANC_HEADER.* , FILIAL.*,"
 457000: Sql = Sql & " PESSOA_PESS.pesNomeExtenso, PESSOA_FISICA.pfiDataNascim, PESSOA_FISICA.pfiCPFNumeroDigito,"
@@ -586,7 +586,7 @@ Partial Friend Class fManadArqMg1002
 467000: '-->Zera o sequencial dos registros gravados
 468000: vrNrSeq = 0
 469000:
-470000: z = ""
+470000: vrTpFolha = ""
 471000:
 472000: aa = Month(dsethd.Fields("fihDataPagto").Value)
 473000: vrRubEmp = 0
@@ -805,9 +805,9 @@ Partial Friend Class fManadArqMg1002
 691000:
 Trata_Tipo_Folha:
 692000:         '-->Prepara o Tipo de Folha
-693000:         If dset.Fields("fihTipoFolhaSecund").Value <> z Then
+693000:         If dset.Fields("fihTipoFolhaSecund").Value <> vrTpFolha Then
 694000:             iTpFolha = oModObj.CR_fGetTipoFolha(P_EmpTpFolha, dset.Fields("fihTipoFolhaSecund").Value)
-695000:             z = dset.Fields("fihTipoFolhaSecund").Value
+695000:             vrTpFolha = dset.Fields("fihTipoFolhaSecund").Value
 696000:         End If
 697000:
 698000:         sInicializaK300()
@@ -857,7 +857,7 @@ Trata_Tipo_Folha:
 742000:                 RegK300.IND_FL.Value = "6"
 743000:             End If
 744000:             If CStr(HSIS.CustomID) = "CST0003" Then
-745000:                 If z = "0901" Then
+745000:                 If vrTpFolha = "0901" Then
 746000:                     RegK300.IND_FL.Value = "4"
 747000:                 End If
 748000:             End If
@@ -1179,7 +1179,7 @@ Trata_Prox:
 1061000:            RegK250.IND_FL.Value = "6"
 1062000:        End If
 1063000:        If CStr(HSIS.CustomID) = "CST0003" Then
-1064000:            If z = "0901" Then
+1064000:            If vrTpFolha = "0901" Then
 1065000:                RegK250.IND_FL.Value = "4"
 1066000:            End If
 1067000:        End If
@@ -1339,8 +1339,8 @@ Trata_Prox:
 ' vrTempINS are still zero here, because every skipped row leaves them untouched.
 Trata_Prox2:
 1217000:
-1218000:    q = q + 1
-1219000:    c = CR77LibView.CR_fSetProgresso("Manad (V.1.0.0.2./V.1.0.0.3.)...", 1, "Processando Fase 1/2...", "", CShort(q * f))
+1218000:    iConta = iConta + 1
+1219000:    c = CR77LibView.CR_fSetProgresso("Manad (V.1.0.0.2./V.1.0.0.3.)...", 1, "Processando Fase 1/2...", "", CShort(iConta * vrPercRegsOk))
 1220000:    dsethd.MoveNext()
 1221000:    VB6Methods.DoEvents6()
 1222000: Loop
