@@ -277,7 +277,7 @@ Erro_fGeraRegK001:
     End Function
 
     Private Function fGeraReg0000() As Short
-        Dim vI As Short, vtSUFR As String = ""
+        Dim vI As Short, Cod_Suframa As String = ""
 
         On Error GoTo Erro_fGeraReg0000
 
@@ -316,13 +316,13 @@ Erro_fGeraRegK001:
 
             CR77Lib.oModObj.CR_CodEmpresa = ZENTATRA.CodEmpresa
 
-            vtSUFR = CR77Lib.oModObj.CR_fPesqPrFil(dsethd.Fields("FilNroFilial").Value, 70) '70    Número da Inscrição SUFRAMA
+            Cod_Suframa = CR77Lib.oModObj.CR_fPesqPrFil(dsethd.Fields("FilNroFilial").Value, 70) '70    Número da Inscrição SUFRAMA
             ' Pads with spaces or cuts to exactly 9 characters, so "123" becomes "123" followed by
             ' six spaces.
-            .SUFRAMA.Value = VB.Left(VB.Trim(vtSUFR) & Space(9), 9)
+            .SUFRAMA.Value = VB.Left(VB.Trim(Cod_Suframa) & Space(9), 9)
 
-            vtSUFR = CR77Lib.oModObj.CR_fPesqPrFil(dsethd.Fields("FilNroFilial").Value, 71) '71    Indica Centro
-            .IND_CENTER.Value = VB.Trim(vtSUFR)
+            Cod_Suframa = CR77Lib.oModObj.CR_fPesqPrFil(dsethd.Fields("FilNroFilial").Value, 71) '71    Indica Centro
+            .IND_CENTER.Value = VB.Trim(Cod_Suframa)
 
             ' Dates are written as ddmmyyyy, so 5 March 2024 becomes "05032024". Text that CDate
             ' cannot parse goes to the error handler.
