@@ -223,16 +223,16 @@ Erro:
 		CR_f76GetDescHorario = ""
 		sSQL = sSQL & " AND CodHorario='" & Replace(pCodHor, "'", "''") & "'"
 		
-		Dim Tempregador As ADODB.Recordset
-		Tempregador = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
-		If Not Tempregador.EOF Then
-			CR_f76GetDescHorario = "" & Tempregador.Fields("Descricao").Value
+		Dim rs As ADODB.Recordset
+		rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
+		If Not rs.EOF Then
+			CR_f76GetDescHorario = "" & rs.Fields("Descricao").Value
 		End If
 Fim: 
-		If Not Tempregador Is Nothing Then
-			Tempregador.Close()
+		If Not rs Is Nothing Then
+			rs.Close()
 		End If
-		Tempregador = Nothing
+		rs = Nothing
 		Exit Function
 Erro: 
 		Dim erro_Renamed As Short
@@ -244,7 +244,7 @@ Erro:
 	Public Function CR_f76GetDescrCampoTabelaDic(ByVal pTabela As String, ByVal pCodCampo As String) As String
 		Dim vSQL As String
 		Dim vPesquisaDB2 As Boolean
-		Dim Tempregador As ADODB.Recordset
+		Dim rs As ADODB.Recordset
 		
 		On Error GoTo Erro
 		vSQL = "SELECT cmpDescricao FROM DCN_CAMPO "
@@ -257,23 +257,23 @@ Erro:
 		
 Sql_aux: 
 		
-		Tempregador = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
-		If Not Tempregador.EOF Then
+		rs = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
+		If Not rs.EOF Then
 			' A Null or blank description falls back to the field name, and so does the error
 			' path.
-			If IsDBNull(Tempregador.Fields("cmpdescricao").Value) Then
+			If IsDBNull(rs.Fields("cmpdescricao").Value) Then
 				CR_f76GetDescrCampoTabelaDic = pCodCampo
-			ElseIf Trim(Tempregador.Fields("cmpdescricao").Value) = "" Then 
+			ElseIf Trim(rs.Fields("cmpdescricao").Value) = "" Then 
 				CR_f76GetDescrCampoTabelaDic = pCodCampo
 			Else
-				CR_f76GetDescrCampoTabelaDic = Tempregador.Fields("cmpdescricao").Value
+				CR_f76GetDescrCampoTabelaDic = rs.Fields("cmpdescricao").Value
 			End If
 		Else
 			' When mvarTipoBanco is 1, one retry compares UPPER(cmpNome). vPesquisaDB2 makes sure
 			' the jump back to Sql_aux happens at most once.
 			If mvarTipoBanco = 1 And Not vPesquisaDB2 Then
-				Tempregador.Close()
-				Tempregador = Nothing
+				rs.Close()
+				rs = Nothing
 				vSQL = "SELECT cmpDescricao FROM DCN_CAMPO "
 				vSQL = vSQL & " WHERE cmpTabNome = '" & Replace(pTabela, "'", "''") & "' "
 				vSQL = vSQL & " AND UPPER(cmpNome) =  '" & UCase(Replace(pCodCampo, "'", "''")) & "'"
@@ -282,10 +282,10 @@ Sql_aux:
 			End If
 		End If
 Fim: 
-		If Not Tempregador Is Nothing Then
-			Tempregador.Close()
+		If Not rs Is Nothing Then
+			rs.Close()
 		End If
-		Tempregador = Nothing
+		rs = Nothing
 		Exit Function
 Erro: 
 		CR_f76GetDescrCampoTabelaDic = pCodCampo
@@ -294,7 +294,7 @@ Erro:
 	
 	Public Function CR_f76GetDescrFator(ByVal pCodGrupo As String, ByVal pCdFator As String, ByVal pNroGrau As String) As String
 		Dim vSQL As String
-		Dim Tempregador As ADODB.Recordset
+		Dim rs As ADODB.Recordset
 		Dim vDescr As String
 		On Error GoTo Erro
 		
@@ -304,22 +304,22 @@ Erro:
 		
 		vSQL = vSQL & " WHERE CodGrupoFator='" & Replace(pCodGrupo, "'", "''") & "'"
 		vSQL = vSQL & " AND CodFator='" & Replace(pCdFator, "'", "''") & "'"
-		Tempregador = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
-		If Not Tempregador.EOF Then
-			If Not IsDBNull(Tempregador.Fields("DescricaoFator").Value) Then
-				vDescr = Tempregador.Fields("DescricaoFator").Value
+		rs = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
+		If Not rs.EOF Then
+			If Not IsDBNull(rs.Fields("DescricaoFator").Value) Then
+				vDescr = rs.Fields("DescricaoFator").Value
 			End If
 			' The first part is assigned before the concatenation. If reading or joining the other
 			' three parts raises, the error path keeps this value as the result.
 			CR_f76GetDescrFator = vDescr
-			vDescr = vDescr & (Tempregador.Fields("DescricaoFator1").Value & Tempregador.Fields("DescricaoFator2").Value & Tempregador.Fields("DescricaoFator3").Value)
+			vDescr = vDescr & (rs.Fields("DescricaoFator1").Value & rs.Fields("DescricaoFator2").Value & rs.Fields("DescricaoFator3").Value)
 			CR_f76GetDescrFator = vDescr
 		End If
 Fim: 
-		If Not Tempregador Is Nothing Then
-			Tempregador.Close()
+		If Not rs Is Nothing Then
+			rs.Close()
 		End If
-		Tempregador = Nothing
+		rs = Nothing
 		Exit Function
 Erro: 
 		Resume Fim
@@ -327,7 +327,7 @@ Erro:
 	
 	Public Function CR_f76GetDescrGrau(ByVal pCodGrupo As String, ByVal pCdFator As String, ByVal pNroGrau As String) As String
 		Dim vSQL As String
-		Dim Tempregador As ADODB.Recordset
+		Dim rs As ADODB.Recordset
 		Dim vDescr As String
 		On Error GoTo Erro
 		
@@ -339,20 +339,20 @@ Erro:
 		vSQL = vSQL & " AND CodFator='" & Replace(pCdFator, "'", "''") & "'"
 		' Val turns a non-numeric grade into 0, so the query still has a valid number.
 		vSQL = vSQL & " AND OrdemGrau=" & CStr(Val(pNroGrau))
-		Tempregador = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
-		If Not Tempregador.EOF Then
-			If Not IsDBNull(Tempregador.Fields("DescricaoGrau").Value) Then
-				vDescr = Tempregador.Fields("DescricaoGrau").Value
+		rs = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
+		If Not rs.EOF Then
+			If Not IsDBNull(rs.Fields("DescricaoGrau").Value) Then
+				vDescr = rs.Fields("DescricaoGrau").Value
 			End If
 			CR_f76GetDescrGrau = vDescr
-			vDescr = vDescr & (Tempregador.Fields("DescricaoGrau1").Value & Tempregador.Fields("DescricaoGrau2").Value & Tempregador.Fields("DescricaoGrau3").Value)
+			vDescr = vDescr & (rs.Fields("DescricaoGrau1").Value & rs.Fields("DescricaoGrau2").Value & rs.Fields("DescricaoGrau3").Value)
 			CR_f76GetDescrGrau = vDescr
 		End If
 Fim: 
-		If Not Tempregador Is Nothing Then
-			Tempregador.Close()
+		If Not rs Is Nothing Then
+			rs.Close()
 		End If
-		Tempregador = Nothing
+		rs = Nothing
 		Exit Function
 Erro: 
 		Resume Fim
@@ -360,7 +360,7 @@ Erro:
 	
 	Public Function CR_f76GetDescrTabelaDic(ByVal pTabela As String) As String
 		Dim vSQL As String
-		Dim Tempregador As ADODB.Recordset
+		Dim rs As ADODB.Recordset
 		
 		On Error GoTo Erro
 		vSQL = "SELECT tabDescricao FROM DCN_Tabela "
@@ -369,23 +369,23 @@ Erro:
 		vSQL = vSQL & " WHERE tabNome = '" & Replace(pTabela, "'", "''") & "' "
 		
 		
-		Tempregador = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
-		If Not Tempregador.EOF Then
+		rs = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
+		If Not rs.EOF Then
 			' A Null or blank description falls back to the table name, and so does the error
 			' path.
-			If IsDBNull(Tempregador.Fields("tabdescricao").Value) Then
+			If IsDBNull(rs.Fields("tabdescricao").Value) Then
 				CR_f76GetDescrTabelaDic = pTabela
-			ElseIf Trim(Tempregador.Fields("tabdescricao").Value) = "" Then 
+			ElseIf Trim(rs.Fields("tabdescricao").Value) = "" Then 
 				CR_f76GetDescrTabelaDic = pTabela
 			Else
-				CR_f76GetDescrTabelaDic = Tempregador.Fields("tabdescricao").Value
+				CR_f76GetDescrTabelaDic = rs.Fields("tabdescricao").Value
 			End If
 		End If
 Fim: 
-		If Not Tempregador Is Nothing Then
-			Tempregador.Close()
+		If Not rs Is Nothing Then
+			rs.Close()
 		End If
-		Tempregador = Nothing
+		rs = Nothing
 		Exit Function
 Erro: 
 		CR_f76GetDescrTabelaDic = pTabela
@@ -394,7 +394,7 @@ Erro:
 	
 	' essa rotina retorna o dia da semana e Status se existir em Horario Calendario
 	Public Function CR_f76GetDiaSemana(ByVal pEmp As String, ByVal pData As String, ByVal pCodPessoa As Integer) As String
-		Dim Tempregador As ADODB.Recordset
+		Dim rs As ADODB.Recordset
 		Dim sSQL As String
 		' Index 0 is unused. Weekday6 with first day 1 (Sunday) returns 1 to 7, which matches the
 		' entries below.
@@ -427,25 +427,25 @@ Erro:
 		sSQL = sSQL & " WHERE H.CodEmpresa='" & Replace(pEmp, "'", "''") & "'"
 		sSQL = sSQL & " AND H.CodHorario=PFF.pffCodHorario"
 		sSQL = sSQL & " AND PFF.pffCodPessoa=" & CStr(pCodPessoa) & ")"
-		Tempregador = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
+		rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
 		' Only the first row is read. A TipoOcorrencia other than 1 to 4 leaves the plain weekday
 		' name.
-		If Not Tempregador.EOF Then
-			If Tempregador.Fields("TipoOcorrencia").Value = 1 Then
+		If Not rs.EOF Then
+			If rs.Fields("TipoOcorrencia").Value = 1 Then
 				CR_f76GetDiaSemana = vSem(Weekday6(CDate(pData), 1)) & ", Descanso"
-			ElseIf Tempregador.Fields("TipoOcorrencia").Value = 2 Then 
+			ElseIf rs.Fields("TipoOcorrencia").Value = 2 Then 
 				CR_f76GetDiaSemana = vSem(Weekday6(CDate(pData), 1)) & ", Feriado"
-			ElseIf Tempregador.Fields("TipoOcorrencia").Value = 3 Then 
+			ElseIf rs.Fields("TipoOcorrencia").Value = 3 Then 
 				CR_f76GetDiaSemana = vSem(Weekday6(CDate(pData), 1)) & ", Sem Vale"
-			ElseIf Tempregador.Fields("TipoOcorrencia").Value = 4 Then 
+			ElseIf rs.Fields("TipoOcorrencia").Value = 4 Then 
 				CR_f76GetDiaSemana = vSem(Weekday6(CDate(pData), 1)) & ", Feriado Trb."
 			End If
 		End If
 Fim: 
-		If Not Tempregador Is Nothing Then
-			Tempregador.Close()
+		If Not rs Is Nothing Then
+			rs.Close()
 		End If
-		Tempregador = Nothing
+		rs = Nothing
 		Exit Function
 Erro: 
 		Dim erro_Renamed As Short
