@@ -174,18 +174,18 @@ Erro:
 			TRs = CR77LibLogin.HSIS.BDConexao.Execute(vSQL, , 0)
 			If Not TRs.EOF Then
 				sSubVerDb = "" & TRs.Fields("dbvVersao").Value
-				sDtVerDb = Format6(CStr("") & TRs.Fields("dbvDataGeracao").Value, "dd/mm/yyyy", 0, 0)
+				sDtVerDb = Format6("" & TRs.Fields("dbvDataGeracao").Value, "dd/mm/yyyy", 0, 0)
 			End If
 			' The service-pack number is read numerically from the seventh character on, because
 			' text order would put "SP9" above "SP12". For example, "7700SP12" gives 12.
-			vNroSp = Val(Mid(CStr("") & TRs.Fields("dbvVersao").Value, 7))
+			vNroSp = Val(Mid("" & TRs.Fields("dbvVersao").Value, 7))
 			Do While Not TRs.EOF
-				Sp_Pos = Val(Mid(CStr("") & TRs.Fields("dbvVersao").Value, 7))
+				Sp_Pos = Val(Mid("" & TRs.Fields("dbvVersao").Value, 7))
 				' Only a strictly larger number replaces the kept row, so on a tie the first row
 				' in the text-descending order wins.
 				If Sp_Pos > vNroSp Then
-					sSubVerDb = CStr("") & TRs.Fields("dbvVersao").Value
-					sDtVerDb = Format6(CStr("") & TRs.Fields("dbvDataGeracao").Value, "dd/mm/yyyy", 0, 0)
+					sSubVerDb = "" & TRs.Fields("dbvVersao").Value
+					sDtVerDb = Format6("" & TRs.Fields("dbvDataGeracao").Value, "dd/mm/yyyy", 0, 0)
 					vNroSp = Sp_Pos
 				End If
 				TRs.MoveNext()

@@ -34,17 +34,17 @@ Partial Friend Class o77CRLib
 
         If Not rs.EOF Then
             pMobilityId = CShort(0) & rs.Fields("pfiMobilityId").Value
-            pMobilityInicio = CStr("") & rs.Fields("pfiMobilityInicio").Value
-            pMobilityFinal = CStr("") & rs.Fields("pfiMobilityFinal").Value
-            pMobilityJob = CStr("") & rs.Fields("pfiMobilityJob").Value
-            pMobilityPrograma = CStr("") & rs.Fields("pfiMobilityPrograma").Value
-            pMobilityHome = CStr("") & rs.Fields("pfiMobilityHome").Value
-            pMobilityProgr1 = CStr("") & rs.Fields("pfiMobilityProgr1").Value
-            pMobilityProgr2 = CStr("") & rs.Fields("pfiMobilityProgr2").Value
-            pMobilityEmailHome = CStr("") & rs.Fields("pfiMobilityEmailHome").Value
-            pMobilityGpid = CStr("") & rs.Fields("pesgpid").Value
-            pMobilitySapid = CStr("") & rs.Fields("pessapid").Value
-            pMobilityEscaninho = CStr("") & rs.Fields("pfiEscaninho").Value
+            pMobilityInicio = "" & rs.Fields("pfiMobilityInicio").Value
+            pMobilityFinal = "" & rs.Fields("pfiMobilityFinal").Value
+            pMobilityJob = "" & rs.Fields("pfiMobilityJob").Value
+            pMobilityPrograma = "" & rs.Fields("pfiMobilityPrograma").Value
+            pMobilityHome = "" & rs.Fields("pfiMobilityHome").Value
+            pMobilityProgr1 = "" & rs.Fields("pfiMobilityProgr1").Value
+            pMobilityProgr2 = "" & rs.Fields("pfiMobilityProgr2").Value
+            pMobilityEmailHome = "" & rs.Fields("pfiMobilityEmailHome").Value
+            pMobilityGpid = "" & rs.Fields("pesgpid").Value
+            pMobilitySapid = "" & rs.Fields("pessapid").Value
+            pMobilityEscaninho = "" & rs.Fields("pfiEscaninho").Value
         End If
 
         CR_f77MobilityBusca = True
@@ -117,7 +117,7 @@ cr_trata:
         rs = HSIS.BDConexao.Execute(lSql, , 0)
 
         If Not rs.EOF Then
-            pRacaCor = CStr("") & rs.Fields("pfiRacaCor").Value
+            pRacaCor = "" & rs.Fields("pfiRacaCor").Value
         End If
 
         CR_f77RacaCorBusca = True
@@ -289,7 +289,7 @@ cr_trata:
         rs = HSIS.BDConexao.Execute(lSql, , 0)
 
         If Not rs.EOF Then
-            pCotaPNE = CStr("") & rs.Fields("pfiCotaPNE").Value
+            pCotaPNE = "" & rs.Fields("pfiCotaPNE").Value
         End If
 
         CR_f77CotaPNEBusca = True
@@ -387,7 +387,7 @@ cr_trata:
         rs = HSIS.BDConexao.Execute(lSql, , 0)
 
         If Not rs.EOF Then
-            pCotaPNP = CStr("") & rs.Fields("pfiCotaPNP").Value
+            pCotaPNP = "" & rs.Fields("pfiCotaPNP").Value
         End If
 
         CR_f77CotaPNPBusca = True
