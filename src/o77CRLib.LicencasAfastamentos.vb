@@ -387,7 +387,7 @@ State_Err:
             Else
                 ' pValorPerc is a multiplier, not a percentage, e.g. 1000 * 1.05 + 50 gives 1100.
                 ' Prefixing "0" keeps an empty formatted value numeric.
-                pValor = ("0" & oLib.CR_fFormataValor(wrsRegs.Fields("cusValorDbl").Value)) * CDbl(pValorPerc) + CDbl(pValorAgregar)
+                pValor = ("0" & oLib.CR_fFormataValor(wrsRegs.Fields("cusValorDbl").Value)) * pValorPerc + pValorAgregar
             End If
 
             whsSql = "UPDATE CAMPO_USUARIO SET"
