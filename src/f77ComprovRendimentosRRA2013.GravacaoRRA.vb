@@ -105,13 +105,13 @@ Partial Friend Class f77ComprovRendimentosRRA2013
 	Public Function fGravaRegRRA() As Boolean
 		Dim LoopControl As Short
 		Dim iFilialCentral As String = ""
-		Dim w77VtGlCla As Short
+		Dim iMesAtu As Short
 		With oCRndPagoRRA
 			On Error GoTo Proc_Erro
 			'Zera o Vetor Auxiliar
 			For LoopControl = 4 To 8 'Geral Rend Pagos
-				For w77VtGlCla = 1 To 120
-					vtCprGloAux(LoopControl, w77VtGlCla) = 0
+				For iMesAtu = 1 To 120
+					vtCprGloAux(LoopControl, iMesAtu) = 0
 				Next
 			Next
 			For LoopControl = 0 To 9

@@ -15,7 +15,7 @@ Partial Class f77ComprovRendimentosRRA2013
 
         Dim vtPilha As New Stack(Of Integer)
         Dim iMsgRet As Short
-        Dim lin As Short, col As Short, nSubGrupo As Short, nctv As Short
+        Dim lin As Short, col As Short, nSubGrupo As Short, iSubGrupo As Short
         Dim sqlRead As String = ""
         Dim vlDedPen As Double, vlPensaoAlim As Double
         Dim iNroDep As Short
@@ -335,9 +335,9 @@ Partial Class f77ComprovRendimentosRRA2013
                 End If
                 'Obtem os Subgrupos conforme Comprovante
                 nSubGrupo = 0
-                nctv = 0 'Identifica Quantidade de Subgrupo/Incrementa Subgrupo por Subgrupo Sem Rubrica dentro da DH
+                iSubGrupo = 0 'Identifica Quantidade de Subgrupo/Incrementa Subgrupo por Subgrupo Sem Rubrica dentro da DH
                 ' Subgroups are read in code order, so codes sharing a first digit come together.
-                ' nctv restarts at each new first digit.
+                ' iSubGrupo restarts at each new first digit.
                 sqlRead = "SELECT * FROM GRUPAMENTO WHERE gsgCodEmpresa ='" _
                         & Replace(P_EmpRubrica, "'", "''") & "'"
                 sqlRead = sqlRead & " AND gsgCodGrupo = " & vrCodGrupo
@@ -364,7 +364,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                 vtCprGlo(lin, col) <> 0 Then
                                 If lin <> nSubGrupo Then
                                     nSubGrupo = lin
-                                    nctv = 0
+                                    iSubGrupo = 0
                                 End If
                                 vlDedPen = 0
                                 vlPensaoAlim = 0
@@ -404,7 +404,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                     .CodGrupo = vrCodGrupo
                                     ' CodCampo holds the first digit and NroSeqSGrupo the position
                                     ' within it, counting from 1.
-                                    nctv = nctv + 1 'Incrementa Subgrupo por Subgrupo Sem Rubrica do mesmo codSubgrupo
+                                    iSubGrupo = iSubGrupo + 1 'Incrementa Subgrupo por Subgrupo Sem Rubrica do mesmo codSubgrupo
                                     .CodCampo = nSubGrupo
                                     .CodSubGrupo = dsetgsg("gsgCodSubGrupo").Value
                                     'Verifica se subgrupo é o "702", se sim, altera descrição padrão 
@@ -418,7 +418,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                     ' VALOR merges this person's total with the amounts of the
                                     ' record just deleted.
                                     .VALOR = vtCprGlo(lin, col) + vlDedPen + vlPensaoAlim
-                                    .NroSeqSGrupo = nctv
+                                    .NroSeqSGrupo = iSubGrupo
                                     'Seta Valor Total das Deduções
                                     If .CodSubGrupo = 601 Then
                                         .DedDep = vlDepend
@@ -528,7 +528,7 @@ Partial Class f77ComprovRendimentosRRA2013
 
                 'Gravação das informações do colaborador - Dependentes
                 'SOMENTE GERAR INFORMAÇÕES CASO POSSUA RENDIMENTOS A TRIBUTAR
-                nctv = 0
+                iSubGrupo = 0
                 ' Court-ordered pension dependents are written only when (4,4) is non-zero.
                 If vtCprGlo(4, 4) <> 0 Then
                     iNroDep = 0
@@ -552,7 +552,7 @@ Partial Class f77ComprovRendimentosRRA2013
                             .CodRetencao = codRetAnt
                             .CPF = cpfAnt
                             .CodGrupo = 999
-                            .CodSubGrupo = nctv
+                            .CodSubGrupo = iSubGrupo
                             .MontaSet()
                             If .Retorno = 1 Then
                                 .CodEmpresa = sCodEmp
@@ -566,13 +566,13 @@ Partial Class f77ComprovRendimentosRRA2013
                                 ' Pass 0 writes a summary record under subgroup 1000, with no name
                                 ' or CPF, from (4,19) and (4,20). From pass 1 on, each dependent
                                 ' gets its own record.
-                                If nctv > 0 Then
+                                If iSubGrupo > 0 Then
                                     ' With exactly one dependent, the summary columns are reused
                                     ' under subgroup 1001 with that dependent's name and CPF.
                                     If iNroDep = 1 Then
                                         .VALOR = vtCprGlo(4, 19)
                                         .DedDep = vtCprGlo(4, 20)
-                                        .CodSubGrupo = 1000 + nctv
+                                        .CodSubGrupo = 1000 + iSubGrupo
                                     Else
                                         If IsDBNull(dsetdep("depIdDep1").Value) Then
                                             nIdDep = 0
@@ -618,7 +618,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                                 .VALOR = 0
                                                 .DedDep = 0
                                         End Select
-                                        .CodSubGrupo = nctv
+                                        .CodSubGrupo = iSubGrupo
                                     End If
                                     .NomeSubGrupo = dsetdep("depNomeDepend").Value
                                     .CPFDepend = "" & dsetdep("depCPFNumeroDigito").Value
@@ -627,10 +627,10 @@ Partial Class f77ComprovRendimentosRRA2013
                                     .CPFDepend = ""
                                     .VALOR = vtCprGlo(4, 19)
                                     .DedDep = vtCprGlo(4, 20)
-                                    .CodSubGrupo = 1000 + nctv
+                                    .CodSubGrupo = 1000 + iSubGrupo
                                 End If
 
-                                .NroSeqSGrupo = nctv
+                                .NroSeqSGrupo = iSubGrupo
                                 If opIdFilial(0).Value = True Then
                                     .NroFilialCentral = filialAnt
                                 ElseIf opIdFilial(1).Value = True Then
@@ -653,11 +653,11 @@ Partial Class f77ComprovRendimentosRRA2013
                         End With
                         ' The recordset moves only after pass 0, so the first dependent row is
                         ' read twice: once for the summary pass and once for its own record.
-                        If nctv > 0 Then
+                        If iSubGrupo > 0 Then
                             dsetdep.MoveNext()
                         End If
                         VBLibrary.VB6Methods.DoEvents6()
-                        nctv = nctv + 1
+                        iSubGrupo = iSubGrupo + 1
                     Loop
                 End If
 
@@ -895,9 +895,9 @@ Partial Class f77ComprovRendimentosRRA2013
                                     vtRegBenef(1).Nome = CR77Lib.oModObj.CR_fGetNomePessoa(dsetpsa("finCodPessoa").Value)
                                 End If
                             Else
-                                ' The finished group is written. nctv and sPesPrFil are passed as
+                                ' The finished group is written. iSubGrupo and sPesPrFil are passed as
                                 ' left above; sPesPrFil is "" unless a central-branch lookup ran.
-                                If GeraRegBenefAssMed(nctv, sPesPrFil) = -1 Then
+                                If GeraRegBenefAssMed(iSubGrupo, sPesPrFil) = -1 Then
                                     fGravaCprCol = -1
                                     Exit Function
                                 End If
@@ -927,7 +927,7 @@ Partial Class f77ComprovRendimentosRRA2013
                             dsetpsa.MoveNext()
                         Loop
                         ' Writes the last group, which the loop leaves pending.
-                        If GeraRegBenefAssMed(nctv, sPesPrFil) = -1 Then
+                        If GeraRegBenefAssMed(iSubGrupo, sPesPrFil) = -1 Then
                             fGravaCprCol = -1
                             Exit Function
                         End If
