@@ -87,8 +87,8 @@ vErro:
         Dim intervalo As Single
         Dim Progride As Integer
         Dim TamLin As Short
-        Dim vtFinal As String
-        Dim vtLetra As String
+        Dim vrCampoTx As String
+        Dim vrCaracter As String
 
         Sql = "SELECT Count(*) AS C FROM MANAD " _
             & "WHERE manCodEmpresa ='" & Replace(CR77LibLogin.HSIS.CodEmpresa, "'", "''") & "'"
@@ -131,23 +131,23 @@ vErro:
                 Texto = Trim(dset.Fields("manRegParte1").Value)
                 TamLin = VBLibrary.VB6Methods.Len6(Texto)
                 If TamLin > 0 Then
-                    vtFinal = ""
+                    vrCampoTx = ""
                     For I = 1 To TamLin
-                        vtLetra = Mid(Texto, I, 1)
-                        If vtLetra = "_" Then
-                            vtFinal = vtFinal & "|"
+                        vrCaracter = Mid(Texto, I, 1)
+                        If vrCaracter = "_" Then
+                            vrCampoTx = vrCampoTx & "|"
                         Else
                             ' Spaces right after a bar are skipped, and a run of them all goes,
-                            ' because vtFinal still ends in "|". Spaces before an underscore stay.
+                            ' because vrCampoTx still ends in "|". Spaces before an underscore stay.
                             ' Every underscore becomes a bar, including one inside field text.
                             ' Example: "K150_ 123_ ABC" gives "K150|123|ABC".
-                            If vtLetra = " " And Strings.Right(vtFinal, 1) = "|" Then
+                            If vrCaracter = " " And Strings.Right(vrCampoTx, 1) = "|" Then
                             Else
-                                vtFinal = vtFinal & vtLetra
+                                vrCampoTx = vrCampoTx & vrCaracter
                             End If
                         End If
                     Next
-                    Texto = vtFinal
+                    Texto = vrCampoTx
                 End If
 
                 VBLibrary.VB6FileMethods.FilePrintLine6(ArqMagto, Texto)

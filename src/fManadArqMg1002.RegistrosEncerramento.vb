@@ -176,7 +176,7 @@ Erro_Lista:
     '-----------------------------------------------------------------
     Private Function fGravaTxMANAD() As Short
         Dim vrRetorno As Short
-        Dim vrLinha As String
+        Dim Sql As String
         Dim i As Short
         Dim vrLinX As String
         Dim ITotalLinhas As Integer
@@ -188,10 +188,10 @@ Erro_Lista:
 
         On Error GoTo Erro_MANAD
 
-        vrLinha = "SELECT Count(*) AS C FROM MANAD WHERE manCodEmpresa = ?"
+        Sql = "SELECT Count(*) AS C FROM MANAD WHERE manCodEmpresa = ?"
         ' This replaces the module-level dset, so it must not be called while another routine is
         ' walking dset. It is closed and cleared at Fim.
-        dset = fExecutaSql(vrLinha, "" & HSIS.CodEmpresa)
+        dset = fExecutaSql(Sql, "" & HSIS.CodEmpresa)
 
         'L100, Manad (V.1.0.0.2./V.1.0.0.3.), Carrega Dataset
         ITotalLinhas = 0
@@ -210,14 +210,14 @@ Erro_Lista:
 
         ICont = 0
 
-        vrLinha = "SELECT * FROM MANAD WHERE manCodEmpresa = ?"
+        Sql = "SELECT * FROM MANAD WHERE manCodEmpresa = ?"
 
         ' ChaveAux4 sorts first, so the closing block records, all saved with "9", come after rows
         ' with a lower key. manNroSequencia keeps save order among rows with equal keys.
-        vrLinha = vrLinha & " ORDER BY manChaveAux4, manChavePrincipal, manChaveAux1, manChaveAux2, manChaveAux3, manNroSequencia ASC"
+        Sql = Sql & " ORDER BY manChaveAux4, manChavePrincipal, manChaveAux1, manChaveAux2, manChaveAux3, manNroSequencia ASC"
         dset.Close()
         dset = Nothing
-        dset = fExecutaSql(vrLinha, "" & HSIS.CodEmpresa)
+        dset = fExecutaSql(Sql, "" & HSIS.CodEmpresa)
 
         'L100, Manad (V.1.0.0.2./V.1.0.0.3.), Carrega Dataset
         vrRetorno = CR_fSetProgresso("Manad (V.1.0.0.2./V.1.0.0.3.)...", 2, "Inicializando Fase 2/2... ", "", 0)
@@ -259,7 +259,7 @@ Fim:
 
         If Not dset Is Nothing Then dset.Close()
         dset = Nothing
-        vrLinha = ""
+        Sql = ""
 
         Exit Function
 Erro_MANAD:
