@@ -142,7 +142,7 @@ TrataErro:
       DirImagem = HSIS.DiretorioRoot & "BIN\"
     End If
 
-    Aspecto = "_" & GetAspectRadio()
+    Aspecto = "_" & GetAspectRatio()
     Aspecto = Aspecto.Replace("5:4", "16:9")
     Aspecto = Aspecto.Replace("5:4", "16:9")
     Aspecto = Aspecto.Replace(":", ".")
@@ -183,7 +183,7 @@ TrataErro:
     End If
   End Function
 
-  Private Function GetAspectRadio() As String
+  Private Function GetAspectRatio() As String
     Dim Largura, Altura As Integer
     If Windows.Forms.Screen.PrimaryScreen.Primary Then
       Largura = Windows.Forms.Screen.PrimaryScreen.Bounds.Width
