@@ -323,8 +323,8 @@ Partial Friend Class f77ComprovRendimentos2013
 							i_Seq = 0
 						End If
 
-						Dim flagVL, flagDP As Double
-						flagVL = 0 : flagDP = 0
+						Dim vlValorAnt, vlDedDepAnt As Double
+						vlValorAnt = 0 : vlDedDepAnt = 0
 
 						With oCRndPago
 							.CodEmpresa = sCodEmp
@@ -337,8 +337,8 @@ Partial Friend Class f77ComprovRendimentos2013
 							' An existing line for this key is deleted, and its value plus its
 							' dependant deduction are added to the new value.
 							If .Retorno = 0 Then
-								flagVL = oLib.CR_fFormataValor(.VALOR)
-								flagDP = oLib.CR_fFormataValor(.DedDep)
+								vlValorAnt = oLib.CR_fFormataValor(.VALOR)
+								vlDedDepAnt = oLib.CR_fFormataValor(.DedDep)
 								.Exclui()
 							End If
 						End With
@@ -355,7 +355,7 @@ Partial Friend Class f77ComprovRendimentos2013
 							.CodCampo = i_Linha
 							.CodSubGrupo = dsetgsg.Fields("gsgCodSubGrupo").Value
 							.NomeSubGrupo = dsetgsg.Fields("gsgDenomGrupamento").Value
-							.VALOR = vtCprGlo(linha, coluna) + flagVL + flagDP
+							.VALOR = vtCprGlo(linha, coluna) + vlValorAnt + vlDedDepAnt
 
 							.NroSeqSGrupo = i_Seq
 

@@ -17,8 +17,8 @@ Partial Class f77ComprovRendimentos2013
         Dim iNroDep As Short
 
         Dim sSQL As String = ""
-        Dim vDedDep As Double
-        Dim nVlDedDep As Double
+        Dim vlValorAnt As Double
+        Dim vlDedDepAnt As Double
         Dim sNroFilialC As String = ""
         Dim iIdDep As Short
         Dim scnpjAnt As String = ""
@@ -354,8 +354,8 @@ Partial Class f77ComprovRendimentos2013
                             iSubGrupo = 0
                         End If
 
-                        vDedDep = 0
-                        nVlDedDep = 0
+                        vlValorAnt = 0
+                        vlDedDepAnt = 0
                         ' If a row already exists for this key, its VALOR and DedDep are read and
                         ' added into the new value before the row is deleted. Flushing the same
                         ' key a second time therefore adds to the stored amount instead of
@@ -369,8 +369,8 @@ Partial Class f77ComprovRendimentos2013
                             .CodSubGrupo = dsetgsg.Fields("gsgCodSubGrupo").Value
                             .MontaSet()
                             If .Retorno = 0 Then
-                                vDedDep = CR77Lib.oLib.CR_fFormataValor(.VALOR)
-                                nVlDedDep = CR77Lib.oLib.CR_fFormataValor(.DedDep)
+                                vlValorAnt = CR77Lib.oLib.CR_fFormataValor(.VALOR)
+                                vlDedDepAnt = CR77Lib.oLib.CR_fFormataValor(.DedDep)
                                 .Exclui()
                                 If .Retorno Then
                                     fGravaCprCol = -1
@@ -398,7 +398,7 @@ Partial Class f77ComprovRendimentos2013
                             End If
                             ' The stored value includes the previous row's VALOR and DedDep, which
                             ' were read before it was deleted.
-                            .VALOR = vtCprGlo(iLinha, iColuna) + vDedDep + nVlDedDep
+                            .VALOR = vtCprGlo(iLinha, iColuna) + vlValorAnt + vlDedDepAnt
                             .NroSeqSGrupo = iSubGrupo
                             If .CodSubGrupo = 601 Then
                                 .DedDep = vlDepend

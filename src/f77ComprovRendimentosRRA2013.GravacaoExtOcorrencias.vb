@@ -9,8 +9,8 @@ Partial Class f77ComprovRendimentosRRA2013
     Dim vPtLin As Short
     Dim vPtCol As Short
     Dim sSelect As String = ""
-    Dim vVlJurosEsp As Double
-    Dim vVlMultaEsp As Double
+    Dim vlValorAnt As Double
+    Dim vlDedDepAnt As Double
     Dim vNomeFil As String = ""
     On Error GoTo TrataErro
 
@@ -194,8 +194,8 @@ Partial Class f77ComprovRendimentosRRA2013
                 vNrSg = 0
               End If
 
-              vVlJurosEsp = 0
-              vVlMultaEsp = 0
+              vlValorAnt = 0
+              vlDedDepAnt = 0
 
               With oCRndPago
                 .CodEmpresa = sCodEmp
@@ -209,8 +209,8 @@ Partial Class f77ComprovRendimentosRRA2013
                 ' When MontaSet returns 0, the existing record's VALOR and DedDep are added into
                 ' the new VALOR and the old record is deleted before saving.
                 If .Retorno = 0 Then
-                  vVlJurosEsp = oLib.CR_fFormataValor(.VALOR)
-                  vVlMultaEsp = oLib.CR_fFormataValor(.DedDep)
+                  vlValorAnt = oLib.CR_fFormataValor(.VALOR)
+                  vlDedDepAnt = oLib.CR_fFormataValor(.DedDep)
                   .Exclui()
                 End If
 
@@ -225,7 +225,7 @@ Partial Class f77ComprovRendimentosRRA2013
                 .CodCampo = vNrCp
                 .CodSubGrupo = dsetgsg.Fields("gsgCodSubGrupo").Value
                 .NomeSubGrupo = dsetgsg.Fields("gsgDenomGrupamento").Value
-                .VALOR = vtCprGlo(vPtLin, vPtCol) + vVlJurosEsp + vVlMultaEsp
+                .VALOR = vtCprGlo(vPtLin, vPtCol) + vlValorAnt + vlDedDepAnt
                 .NroSeqSGrupo = vNrSg
                 If .CodSubGrupo = 601 Then
                   .DedDep = vlDepend

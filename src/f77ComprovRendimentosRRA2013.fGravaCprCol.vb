@@ -17,7 +17,7 @@ Partial Class f77ComprovRendimentosRRA2013
         Dim iMsgRet As Short
         Dim lin As Short, col As Short, nSubGrupo As Short, iSubGrupo As Short
         Dim sqlRead As String = ""
-        Dim vlDedPen As Double, vlPensaoAlim As Double
+        Dim vlValorAnt As Double, vlDedDepAnt As Double
         Dim iNroDep As Short
         Dim sPesPrFil As String = ""
         Dim nIdDep As Short
@@ -366,8 +366,8 @@ Partial Class f77ComprovRendimentosRRA2013
                                     nSubGrupo = lin
                                     iSubGrupo = 0
                                 End If
-                                vlDedPen = 0
-                                vlPensaoAlim = 0
+                                vlValorAnt = 0
+                                vlDedDepAnt = 0
                                 'Verifica tabela descritor de dedução
                                 'Com informações para outro cpf
                                 With oCRndPago
@@ -383,8 +383,8 @@ Partial Class f77ComprovRendimentosRRA2013
                                     .CodSubGrupo = dsetgsg("gsgCodSubGrupo").Value
                                     .MontaSet()
                                     If .Retorno = 0 Then
-                                        vlDedPen = CR77Lib.oLib.CR_fFormataValor(.VALOR)
-                                        vlPensaoAlim = CR77Lib.oLib.CR_fFormataValor(.DedDep)
+                                        vlValorAnt = CR77Lib.oLib.CR_fFormataValor(.VALOR)
+                                        vlDedDepAnt = CR77Lib.oLib.CR_fFormataValor(.DedDep)
                                         .Exclui()
                                         If .Retorno <> 0 Then
                                             ' A failed delete returns -1 before this subgroup is
@@ -417,7 +417,7 @@ Partial Class f77ComprovRendimentosRRA2013
                                     End If
                                     ' VALOR merges this person's total with the amounts of the
                                     ' record just deleted.
-                                    .VALOR = vtCprGlo(lin, col) + vlDedPen + vlPensaoAlim
+                                    .VALOR = vtCprGlo(lin, col) + vlValorAnt + vlDedDepAnt
                                     .NroSeqSGrupo = iSubGrupo
                                     'Seta Valor Total das Deduções
                                     If .CodSubGrupo = 601 Then
