@@ -10,7 +10,7 @@ Partial Friend Class fManadArqMg1002
     ''' </summary>
     Private Sub cmdGeraArquivo_Click() Handles cmdGeraArquivo.Click
         '-->Declaração de variáveis
-        Dim c, Ret, i, PosSep, j As Short
+        Dim c, Ret, i, PosSep, iAchei As Short
         ' The folha code drops the third character of the list entry, e.g. "01-05 ..." becomes
         ' "0105", and this is compared with fihTipoFolhaSecund.
         Dim t As String = ""
@@ -138,13 +138,13 @@ Partial Friend Class fManadArqMg1002
 17000:      Exit Sub
 18000:  End If
 19000:  '-->Verifica os Códigos de Folha selecionados
-20000:  j = 0
+20000:  iAchei = 0
 21000:  For i = 0 To lstTpFol.ListCount - 1
 22000:      If lstTpFol.Selected(i) Then
 23000:          t = lstTpFol.List(i)
 24000:          t = Strings.Left(t, 2) & Mid(t, 4, 2)
-25000:          j = j + 1
-26000:          vtTpFol(j) = t
+25000:          iAchei = iAchei + 1
+26000:          vtTpFol(iAchei) = t
 27000:          '-->Associa o Código de Folha passado ao Tipo de Recolhimento (MANAD)
 28000:          If opCodFolManad(1).Value = True Or opCodFolManad(2).Value = True Then
 29000:              t = lstTpFol.List(i)
@@ -153,24 +153,24 @@ Partial Friend Class fManadArqMg1002
 32000:              If c > 0 Then
 33000:                  t = Mid(t, c + 5, l - (c + 5))
 34000:                  If Not VB6Methods.IsNumeric6(t) Then
-35000:                      VB6Methods.MsgBox6("Código de folha MANAD incorreto (Folha: " & vtTpFol(j) & ")!", MsgBoxStyle.Critical, "Crítica")
+35000:                      VB6Methods.MsgBox6("Código de folha MANAD incorreto (Folha: " & vtTpFol(iAchei) & ")!", MsgBoxStyle.Critical, "Crítica")
 36000:                      Exit Sub
 37000:                  End If
 38000:              Else
 39000:                  t = "0"
-40000:                  VB6Methods.MsgBox6("Código de folha MANAD incorreto (Folha: " & vtTpFol(j) & ")!", MsgBoxStyle.Critical, "Crítica")
+40000:                  VB6Methods.MsgBox6("Código de folha MANAD incorreto (Folha: " & vtTpFol(iAchei) & ")!", MsgBoxStyle.Critical, "Crítica")
 41000:                  Exit Sub
 42000:              End If
-43000:              vtTpFolManad(j) = CShort(t)
+43000:              vtTpFolManad(iAchei) = CShort(t)
 44000:          End If
 45000:      End If
 46000:  Next
-47000:  If j = 0 Then
+47000:  If iAchei = 0 Then
 48000:      SSTab1.Tab = 0
 49000:      c = oErr.CR_Msg(267, 16, "Crítica")
 50000:      Exit Sub
 51000:  End If
-52000:  If j = lstTpFol.ListCount Then
+52000:  If iAchei = lstTpFol.ListCount Then
 53000:      FiltraFol = 0
 54000:  Else
 55000:      FiltraFol = -1
@@ -514,14 +514,14 @@ Partial Friend Class fManadArqMg1002
 395000: Loop
 396000: Sqln = Sqln & ")"
 397000: If FiltraFol = -1 Then
-398000:     For i = 1 To j
+398000:     For i = 1 To iAchei
 399000:         If i = 1 Then
 400000:             Sqln = Sqln & " AND (fihTipoFolhaSecund = '" & vtTpFol(i) & "'"
 401000:         Else
 402000:             Sqln = Sqln & " OR fihTipoFolhaSecund = '" & vtTpFol(i) & "'"
 403000:         End If
 404000:     Next
-405000:     If j > 0 Then
+405000:     If iAchei > 0 Then
 406000:         Sqln = Sqln & ")"
 407000:     End If
 408000: End If
@@ -863,7 +863,7 @@ Trata_Tipo_Folha:
 748000:             End If
 749000:         Else
 750000:             aux56 = 0
-751000:             For i = 1 To j
+751000:             For i = 1 To iAchei
 752000:                 If vtTpFol(i) = dsethd.Fields("fihTipoFolhaSecund").Value Then
 753000:                     aux56 = vtTpFolManad(i)
 754000:                     Exit For
@@ -1185,7 +1185,7 @@ Trata_Prox:
 1067000:        End If
 1068000:    Else
 1069000:        aux56 = 0
-1070000:        For i = 1 To j
+1070000:        For i = 1 To iAchei
 1071000:            If vtTpFol(i) = dsethd.Fields("fihTipoFolhaSecund").Value Then
 1072000:                aux56 = vtTpFolManad(i)
 1073000:                Exit For
