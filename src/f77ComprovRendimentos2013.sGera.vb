@@ -19,7 +19,7 @@ Partial Friend Class f77ComprovRendimentos2013
         Dim CGCFormat, CGCMask, CPFFormat, CPFMask As String
         Dim vi, vj As Short
         Dim K As Integer
-        Dim C As String
+        Dim sSelect As String
 
         Dim vMaskCGC As String
 
@@ -237,8 +237,8 @@ TrataEmp:
             End If
 
             K = 0
-            C = "SELECT Count(*) AS C" & Sql
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(C, , 0)
+            sSelect = "SELECT Count(*) AS C" & Sql
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(sSelect, , 0)
             ' Appending to "0" turns a Null count into 0, e.g. Null gives "0" and 57 gives "057",
             ' which is 57.
             K = 0 & dsethea.Fields("c").Value
@@ -260,24 +260,24 @@ TrataEmp:
 
             lgTotRegs = 0
 
-            C = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
-            C = C & " TIPO_PESSOA.*, TIPOFOLHA.*, MATRICULA_EXTERNA.*,"
-            C = C & " PESSOA_FISICA.pfiCPFNumeroDigito"
-            C = C & Sql
+            sSelect = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
+            sSelect = sSelect & " TIPO_PESSOA.*, TIPOFOLHA.*, MATRICULA_EXTERNA.*,"
+            sSelect = sSelect & " PESSOA_FISICA.pfiCPFNumeroDigito"
+            sSelect = sSelect & Sql
 
             ' Ordering by retention code and CPF keeps each taxpayer's rows together. Without
             ' unification, branch follows CPF, so the rows of one person in one branch sit
             ' together. With unification, branch is left out so the person's rows from all
             ' branches run together.
             If chkUnifCompr.Value = 0 Then
-                C = C & " ORDER BY fihCodEmpresa, tppCodRetencao, pfiCPFNumeroDigito,"
-                C = C & " fihNroFilial, fihCodPessoa, fihDataPagto ASC"
+                sSelect = sSelect & " ORDER BY fihCodEmpresa, tppCodRetencao, pfiCPFNumeroDigito,"
+                sSelect = sSelect & " fihNroFilial, fihCodPessoa, fihDataPagto ASC"
             Else
-                C = C & " ORDER BY fihCodEmpresa,  tppCodRetencao, pfiCPFNumeroDigito,"
-                C = C & " fihCodPessoa, fihDataPagto ASC"
+                sSelect = sSelect & " ORDER BY fihCodEmpresa,  tppCodRetencao, pfiCPFNumeroDigito,"
+                sSelect = sSelect & " fihCodPessoa, fihDataPagto ASC"
             End If
 
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(C, , 0)
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(sSelect, , 0)
 
             lRetorno = CR77LibView.CR_fSetProgresso("Geração Comprovante de Rendimentos...", 2, "Inicializando...Empresa " & sCodEmp)
 
@@ -559,8 +559,8 @@ NxtReg:
             Sql = Sql & " AND behCodRetencao = '" & Replace(txCdRetIR.Text, "'", "''") & "'"
 
             K = 0
-            C = "SELECT Count(*) AS C" & Sql
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(C, , 0)
+            sSelect = "SELECT Count(*) AS C" & Sql
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(sSelect, , 0)
             K = 0 & dsethea.Fields("c").Value
 
             If K = 0 Then
@@ -576,17 +576,17 @@ NxtReg:
 
             lgTotRegs = 0
 
-            C = "SELECT *" & Sql
+            sSelect = "SELECT *" & Sql
 
             If chkUnifCompr.Value = 0 Then
-                C = C & " ORDER BY behCodEmpresa, behCodRetencao, behCPF,"
-                C = C & " behNroFilial, behCodBenefExt ASC"
+                sSelect = sSelect & " ORDER BY behCodEmpresa, behCodRetencao, behCPF,"
+                sSelect = sSelect & " behNroFilial, behCodBenefExt ASC"
             Else
-                C = C & " ORDER BY behCodEmpresa,  behCodRetencao, behCPF,"
-                C = C & " behCodBenefExt ASC"
+                sSelect = sSelect & " ORDER BY behCodEmpresa,  behCodRetencao, behCPF,"
+                sSelect = sSelect & " behCodBenefExt ASC"
             End If
 
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(C, , 0)
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(sSelect, , 0)
 
             lRetorno = CR77LibView.CR_fSetProgresso("Geração Comprovante de Rendimentos...", 2, "Inicializando...Empresa " & sCodEmp)
 
