@@ -97,11 +97,11 @@ Partial Friend Class fManadArqMg1002
         Dim vrTotValor As Double
         ' When the For loop finds no match, iCnpj ends one past UBound, and that marks a new
         ' CNPJ/CEI. bRs becomes 1 once a K300 is saved for the header, which allows the K250.
-        ' aux56 is the "(Tp: n)" code of the header's folha type, 0 when it is not selected, and
+        ' iTpFolManad is the "(Tp: n)" code of the header's folha type, 0 when it is not selected, and
         ' is mapped to IND_FL by fihCaracFolha (1→"1"/"4", 2→"2"/"5", 6→"6"/"7"). Code 3 becomes
         ' "8" in a vacation competence not starting on DtIniFerias, and any other code is written
         ' as it is.
-        Dim iCnpj, bRs, NroFilialPess, aux56 As Short
+        Dim iCnpj, bRs, NroFilialPess, iTpFolManad As Short
         ' Prefixed to COD_LTC only for recolhimento codes 150 and 155, as a 12-digit CEI or a
         ' 14-digit CNPJ. It stays empty when the tomador's number equals the branch's own number.
         Dim vrCodLotTom As String = ""
@@ -862,43 +862,43 @@ Trata_Tipo_Folha:
 747000:                 End If
 748000:             End If
 749000:         Else
-750000:             aux56 = 0
+750000:             iTpFolManad = 0
 751000:             For i = 1 To iAchei
 752000:                 If vtTpFol(i) = dsethd.Fields("fihTipoFolhaSecund").Value Then
-753000:                     aux56 = vtTpFolManad(i)
+753000:                     iTpFolManad = vtTpFolManad(i)
 754000:                     Exit For
 755000:                 End If
 756000:             Next
-757000:             If aux56 = 1 Then
+757000:             If iTpFolManad = 1 Then
 758000:                 If dsethd.Fields("fihCaracFolha").Value = 0 Then
 759000:                     RegK300.IND_FL.Value = "1"
 760000:                 Else
 761000:                     RegK300.IND_FL.Value = "4"
 762000:                 End If
-763000:             ElseIf aux56 = 2 Then
+763000:             ElseIf iTpFolManad = 2 Then
 764000:                 If dsethd.Fields("fihCaracFolha").Value = 0 Then
 765000:                     RegK300.IND_FL.Value = "2"
 766000:                 Else
 767000:                     RegK300.IND_FL.Value = "5"
 768000:                 End If
-769000:             ElseIf aux56 = 6 Then
+769000:             ElseIf iTpFolManad = 6 Then
 770000:                 If dsethd.Fields("fihCaracFolha").Value = 0 Then
 771000:                     RegK300.IND_FL.Value = "6"
 772000:                 Else
 773000:                     RegK300.IND_FL.Value = "7"
 774000:                 End If
-775000:             ElseIf aux56 = 3 Then
+775000:             ElseIf iTpFolManad = 3 Then
 776000:                 If bFeriasCompet = False Then
-777000:                     RegK300.IND_FL.Value = CStr(aux56)
+777000:                     RegK300.IND_FL.Value = CStr(iTpFolManad)
 778000:                 Else
 779000:                     If dsethd.Fields("fihDtInicVigencia").Value = DtIniFerias Then
-780000:                         RegK300.IND_FL.Value = CStr(aux56)
+780000:                         RegK300.IND_FL.Value = CStr(iTpFolManad)
 781000:                     Else
 782000:                         RegK300.IND_FL.Value = "8"
 783000:                     End If
 784000:                 End If
 785000:             Else
-786000:                 RegK300.IND_FL.Value = CStr(aux56)
+786000:                 RegK300.IND_FL.Value = CStr(iTpFolManad)
 787000:             End If
 788000:         End If
 789000:         '--> ID 4 - Lotação
@@ -1184,43 +1184,43 @@ Trata_Prox:
 1066000:            End If
 1067000:        End If
 1068000:    Else
-1069000:        aux56 = 0
+1069000:        iTpFolManad = 0
 1070000:        For i = 1 To iAchei
 1071000:            If vtTpFol(i) = dsethd.Fields("fihTipoFolhaSecund").Value Then
-1072000:                aux56 = vtTpFolManad(i)
+1072000:                iTpFolManad = vtTpFolManad(i)
 1073000:                Exit For
 1074000:            End If
 1075000:        Next
-1076000:        If aux56 = 1 Then
+1076000:        If iTpFolManad = 1 Then
 1077000:            If dsethd.Fields("fihCaracFolha").Value = 0 Then
 1078000:                RegK250.IND_FL.Value = "1"
 1079000:            Else
 1080000:                RegK250.IND_FL.Value = "4"
 1081000:            End If
-1082000:        ElseIf aux56 = 2 Then
+1082000:        ElseIf iTpFolManad = 2 Then
 1083000:            If dsethd.Fields("fihCaracFolha").Value = 0 Then
 1084000:                RegK250.IND_FL.Value = "2"
 1085000:            Else
 1086000:                RegK250.IND_FL.Value = "5"
 1087000:            End If
-1088000:        ElseIf aux56 = 6 Then
+1088000:        ElseIf iTpFolManad = 6 Then
 1089000:            If dsethd.Fields("fihCaracFolha").Value = 0 Then
 1090000:                RegK250.IND_FL.Value = "6"
 1091000:            Else
 1092000:                RegK250.IND_FL.Value = "7"
 1093000:            End If
-1094000:        ElseIf aux56 = 3 Then
+1094000:        ElseIf iTpFolManad = 3 Then
 1095000:            If bFeriasCompet = False Then
-1096000:                RegK250.IND_FL.Value = CStr(aux56)
+1096000:                RegK250.IND_FL.Value = CStr(iTpFolManad)
 1097000:            Else
 1098000:                If dsethd.Fields("fihDtInicVigencia").Value = DtIniFerias Then
-1099000:                    RegK250.IND_FL.Value = CStr(aux56)
+1099000:                    RegK250.IND_FL.Value = CStr(iTpFolManad)
 1100000:                Else
 1101000:                    RegK250.IND_FL.Value = "8"
 1102000:                End If
 1103000:            End If
 1104000:        Else
-1105000:            RegK250.IND_FL.Value = CStr(aux56)
+1105000:            RegK250.IND_FL.Value = CStr(iTpFolManad)
 1106000:        End If
 1107000:    End If
 1108000:    '--> Lotação
