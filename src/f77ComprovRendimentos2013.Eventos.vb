@@ -363,7 +363,7 @@ TrataErro:
 			ElseIf Indice = 1 Then
 				txCdRetIR.Text = PL1.Retorno1
 				lblCdRet.Caption = PL1.Retorno2
-				vrDescrRetIR = CStr(txCdRetIR.Text) & " - " & lblCdRet.Caption
+				vrDescrRetIR = txCdRetIR.Text & " - " & lblCdRet.Caption
 			ElseIf Indice = 4 Then
 				vrCodGrupo = Val(PL1.Retorno1)
 				txDenomGrupo.Text = PL1.Retorno2

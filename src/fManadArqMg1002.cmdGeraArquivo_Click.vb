@@ -856,7 +856,7 @@ Trata_Tipo_Folha:
 741000:             Else
 742000:                 RegK300.IND_FL.Value = "6"
 743000:             End If
-744000:             If CStr(HSIS.CustomID) = "CST0003" Then
+744000:             If HSIS.CustomID = "CST0003" Then
 745000:                 If vrTpFolha = "0901" Then
 746000:                     RegK300.IND_FL.Value = "4"
 747000:                 End If
@@ -1178,7 +1178,7 @@ Trata_Prox:
 1060000:        Else
 1061000:            RegK250.IND_FL.Value = "6"
 1062000:        End If
-1063000:        If CStr(HSIS.CustomID) = "CST0003" Then
+1063000:        If HSIS.CustomID = "CST0003" Then
 1064000:            If vrTpFolha = "0901" Then
 1065000:                RegK250.IND_FL.Value = "4"
 1066000:            End If
