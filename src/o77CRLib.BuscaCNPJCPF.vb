@@ -263,7 +263,7 @@ TrataErro:
         rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
         If Not rs.EOF Then
             ' Concatenating with "" turns a Null field into an empty string.
-            CR_f77BuscaCNPJ = CStr("" & rs.Fields("pjuCGCCompleto").Value)
+            CR_f77BuscaCNPJ = "" & rs.Fields("pjuCGCCompleto").Value
         Else
             CR_f77BuscaCNPJ = ""
         End If
@@ -291,9 +291,9 @@ TrataErro:
         rs = CR77LibLogin.HSIS.BDConexao.Execute(sSQL, , 0)
         If Not rs.EOF Then
             If rs.Fields("pjuTipoPJuridica").Value = 1 Then
-                CR_f77BuscaCNPJCEI = CStr("" & rs.Fields("pjuCGCCompleto").Value)
+                CR_f77BuscaCNPJCEI = "" & rs.Fields("pjuCGCCompleto").Value
             Else
-                CR_f77BuscaCNPJCEI = CStr("" & rs.Fields("pjuCEINumero").Value)
+                CR_f77BuscaCNPJCEI = "" & rs.Fields("pjuCEINumero").Value
             End If
         Else
             CR_f77BuscaCNPJCEI = ""
@@ -436,7 +436,7 @@ TrataErro:
                 rs.MoveNext()
                 Do While Not rs.EOF
                     pListaCodPessoa = pListaCodPessoa & ","
-                    pListaCodPessoa = CStr(pListaCodPessoa & rs.Fields("pfiCodPessoa").Value)
+                    pListaCodPessoa = pListaCodPessoa & rs.Fields("pfiCodPessoa").Value
                     rs.MoveNext()
                 Loop
             End If
