@@ -273,12 +273,12 @@ Trata_Erro:
     End Property
 
     ''' <summary>
-    ''' Counts the leave days of pCodPessoa inside p1..p2, both ends inclusive. p1 and p2 are date
-    ''' strings that CDate must accept. P3 = 1 limits the count to leave types whose tafAfetaFerias
-    ''' is 1 or 3. On error the result stays 0 after CR_ExibeErros, so it reads the same as no
-    ''' leave.
+    ''' Counts the leave days of pCodPessoa inside pDataIni..pDataFim, both ends inclusive.
+    ''' pDataIni and pDataFim are date strings that CDate must accept. pAfetaFerias = 1 limits the
+    ''' count to leave types whose tafAfetaFerias is 1 or 3. On error the result stays 0 after
+    ''' CR_ExibeErros, so it reads the same as no leave.
     ''' </summary>
-    Public Function CR_f760047(ByVal pCodPessoa As Integer, ByVal p1 As String, ByVal p2 As String, ByVal P3 As Integer) As Short
+    Public Function CR_f760047(ByVal pCodPessoa As Integer, ByVal pDataIni As String, ByVal pDataFim As String, ByVal pAfetaFerias As Integer) As Short
 
         On Error GoTo Trata_Erro
 
@@ -292,7 +292,7 @@ Trata_Erro:
 
         sSQL = "SELECT hafDataInicioAfast, hafDataRetorno"
         sSQL = sSQL & " FROM HIST_AFASTAMENTO"
-        If CShort(P3) = 1 Then 'Verificar apenas os afastamentos que afetam férias
+        If CShort(pAfetaFerias) = 1 Then 'Verificar apenas os afastamentos que afetam férias
             sSQL = sSQL & " ,TIPO_AFASTAMENTO"
             sSQL = sSQL & " WHERE hafTipoAfastamento=tafTipoAfastamento"
             sSQL = sSQL & " AND (tafAfetaFerias=1 OR tafAfetaFerias=3)"
@@ -300,28 +300,28 @@ Trata_Erro:
         Else
             sSQL = sSQL & " WHERE hafCodPessoa=" & pCodPessoa
         End If
-        ' A leave overlaps the period when it starts by p2 and either has no return date or
-        ' returns on or after p1.
-        sSQL = sSQL & " AND hafDataInicioAfast <= " & CR77Lib.oLib.CR_FormatData(p2, CR77LibLogin.HSIS.BDClasse)
-        sSQL = sSQL & " AND (hafDataRetorno is Null or hafDataRetorno >=" & CR77Lib.oLib.CR_FormatData(p1, CR77LibLogin.HSIS.BDClasse) & ")"
+        ' A leave overlaps the period when it starts by pDataFim and either has no return date or
+        ' returns on or after pDataIni.
+        sSQL = sSQL & " AND hafDataInicioAfast <= " & CR77Lib.oLib.CR_FormatData(pDataFim, CR77LibLogin.HSIS.BDClasse)
+        sSQL = sSQL & " AND (hafDataRetorno is Null or hafDataRetorno >=" & CR77Lib.oLib.CR_FormatData(pDataIni, CR77LibLogin.HSIS.BDClasse) & ")"
         sSQL = sSQL & " ORDER BY hafDataInicioAfast ASC"
         RdoTmp = CR77LibLogin.HSIS.BDConexao.Execute(sSQL)
 
         If Not RdoTmp.EOF Then
             Do While Not RdoTmp.EOF
-                ' A leave that began before p1 is clipped to start at p1.
-                If VB6VariantMethods.DateDiff6("d", CDate(p1), RdoTmp.Fields("hafDataInicioAfast").Value, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
-                    PosIni1 = p1
+                ' A leave that began before pDataIni is clipped to start at pDataIni.
+                If VB6VariantMethods.DateDiff6("d", CDate(pDataIni), RdoTmp.Fields("hafDataInicioAfast").Value, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
+                    PosIni1 = pDataIni
                 Else
                     PosIni1 = RdoTmp.Fields("hafDataInicioAfast").Value
                 End If
-                ' A leave with no return date is still open and runs to p2.
+                ' A leave with no return date is still open and runs to pDataFim.
                 If IsDBNull(RdoTmp.Fields("hafDataRetorno").Value) Then
-                    PosFim1 = p2
+                    PosFim1 = pDataFim
                 Else
-                    ' A return after p2 is clipped to p2.
-                    If VB6VariantMethods.DateDiff6("d", RdoTmp.Fields("hafDataRetorno").Value, CDate(p2), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
-                        PosFim1 = p2
+                    ' A return after pDataFim is clipped to pDataFim.
+                    If VB6VariantMethods.DateDiff6("d", RdoTmp.Fields("hafDataRetorno").Value, CDate(pDataFim), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
+                        PosFim1 = pDataFim
                     Else
                         PosFim1 = RdoTmp.Fields("hafDataRetorno").Value
                     End If
