@@ -14,12 +14,12 @@ Partial Friend Class f76Dirf2017ES
     ''' </summary>
     Private Function fGeraReg2() As Short
         Dim iRetorno As Short
-        Dim frtsx As String = ""
-        Dim iretsx As Short
-        Dim ix As Short
-        Dim iiz As String = ""
-        Dim iw As String = ""
-        Dim iwz As Object = Nothing
+        Dim sExprGrupamento As String = ""
+        Dim wFim As Short
+        Dim wInicio As Short
+        Dim sTipoRendimento As String = ""
+        Dim sCodRubrica As String = ""
+        Dim sDescrRubrica As Object = Nothing
 
         On Error GoTo Erro_Renamed
 
@@ -329,26 +329,26 @@ Partial Friend Class f76Dirf2017ES
             ' The result is read as three parts separated by '#'. None of the arguments come from
             ' oDrf, so every beneficiary in the same P_EmpRubrica and vrCodGrupo gets the same
             ' INFPC data and the same tag choice.
-            frtsx = oModObj.CR_f77GetExprGrupamento(P_EmpRubrica, vrCodGrupo, 207)
+            sExprGrupamento = oModObj.CR_f77GetExprGrupamento(P_EmpRubrica, vrCodGrupo, 207)
 
-            ' Split example: "1#AAA#BBB" gives iiz = "1", iw = "AAA" and iwz = "BBB". The third
-            ' part runs to the end of the string, so any further '#' stays inside iwz. If a '#' is
+            ' Split example: "1#AAA#BBB" gives sTipoRendimento = "1", sCodRubrica = "AAA" and sDescrRubrica = "BBB". The third
+            ' part runs to the end of the string, so any further '#' stays inside sDescrRubrica. If a '#' is
             ' missing, InStr returns 0 and the Mid length goes negative, which raises an error
             ' handled at Erro_Renamed.
-            ix = 1
-            iretsx = InStr(ix, frtsx, "#")
-            iiz = Mid$(frtsx, ix, iretsx - ix)
-            ix = iretsx + 1
-            iretsx = InStr(ix, frtsx, "#")
-            iw = Mid$(frtsx, ix, iretsx - ix)
-            ix = iretsx + 1
-            iwz = Mid$(frtsx, ix)
+            wInicio = 1
+            wFim = InStr(wInicio, sExprGrupamento, "#")
+            sTipoRendimento = Mid$(sExprGrupamento, wInicio, wFim - wInicio)
+            wInicio = wFim + 1
+            wFim = InStr(wInicio, sExprGrupamento, "#")
+            sCodRubrica = Mid$(sExprGrupamento, wInicio, wFim - wInicio)
+            wInicio = wFim + 1
+            sDescrRubrica = Mid$(sExprGrupamento, wInicio)
             ' A first part other than 1 to 4 has no tag pair, so neither line can be written. It
             ' raises the error a malformed string raises, so the handler names the beneficiary.
-            If Val(iiz) <> 1 And Val(iiz) <> 2 And Val(iiz) <> 3 And Val(iiz) <> 4 Then Err.Raise(5)
+            If Val(sTipoRendimento) <> 1 And Val(sTipoRendimento) <> 2 And Val(sTipoRendimento) <> 3 And Val(sTipoRendimento) <> 4 Then Err.Raise(5)
 
-            ' iwz is an Object, so it is joined with & rather than +.
-            RegDirf02Tx = "INFPC|" & iw & "|" & iwz & "|"
+            ' sDescrRubrica is an Object, so it is joined with & rather than +.
+            RegDirf02Tx = "INFPC|" & sCodRubrica & "|" & sDescrRubrica & "|"
 
             ' INFPC must be written before the private-pension value line. If this write fails,
             ' the value line is never written.
@@ -358,13 +358,13 @@ Partial Friend Class f76Dirf2017ES
             ' Val turns the first part into a number, and Val returns 0 for text that does not
             ' start with digits. Codes 1 to 4 each pick their own tag pair, and the RT or ES
             ' prefix again follows chkExigSusp.
-            If Val(iiz) = 1 Then
+            If Val(sTipoRendimento) = 1 Then
                 RegDirf02Tx = If(chkExigSusp.Value = 0, "RTPP", "ESPP")
-            ElseIf Val(iiz) = 2 Then
+            ElseIf Val(sTipoRendimento) = 2 Then
                 RegDirf02Tx = If(chkExigSusp.Value = 0, "RTFA", "ESFA")
-            ElseIf Val(iiz) = 3 Then
+            ElseIf Val(sTipoRendimento) = 3 Then
                 RegDirf02Tx = If(chkExigSusp.Value = 0, "RTSP", "ESSP")
-            ElseIf Val(iiz) = 4 Then
+            ElseIf Val(sTipoRendimento) = 4 Then
                 RegDirf02Tx = If(chkExigSusp.Value = 0, "RTEP", "ESEP")
             End If
 
