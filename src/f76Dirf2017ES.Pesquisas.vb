@@ -401,11 +401,11 @@ DeuErro:
 
     Private Function fPesqPrDirfFil() As Short
         Dim cErrRegRec, cErrStatus As Short
-        Dim Erro, fldx, fldmaxi As Short
+        Dim Erro, iEmp, qtd As Short
         Dim parRegistroRecupera As String
         Dim parStatus As String
         Dim rds As ADODB.Recordset
-        Dim rt As ADODB.Recordset
+        Dim rsParamFil As ADODB.Recordset
 
         On Error GoTo TrataErro
 
@@ -422,14 +422,14 @@ DeuErro:
         If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & "  filCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
         Else
-            fldmaxi = VB6ArrayMethods.UBound6(tbEmpUnif, 1)
-            For fldx = 1 To fldmaxi
-                If fldx = 1 Then
-                    Sql = Sql & " (filCodEmpresa = '" & Replace(tbEmpUnif(fldx), "'", "''") & "'"
+            qtd = VB6ArrayMethods.UBound6(tbEmpUnif, 1)
+            For iEmp = 1 To qtd
+                If iEmp = 1 Then
+                    Sql = Sql & " (filCodEmpresa = '" & Replace(tbEmpUnif(iEmp), "'", "''") & "'"
                 Else
-                    Sql = Sql & " OR filCodEmpresa = '" & Replace(tbEmpUnif(fldx), "'", "''") & "'"
+                    Sql = Sql & " OR filCodEmpresa = '" & Replace(tbEmpUnif(iEmp), "'", "''") & "'"
                 End If
-            Next fldx
+            Next iEmp
             Sql = Sql & " )"
         End If
 
@@ -453,14 +453,14 @@ DeuErro:
         If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & "  filCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
         Else
-            fldmaxi = VB6ArrayMethods.UBound6(tbEmpUnif, 1)
-            For fldx = 1 To fldmaxi
-                If fldx = 1 Then
-                    Sql = Sql & " (filCodEmpresa = '" & Replace(tbEmpUnif(fldx), "'", "''") & "'"
+            qtd = VB6ArrayMethods.UBound6(tbEmpUnif, 1)
+            For iEmp = 1 To qtd
+                If iEmp = 1 Then
+                    Sql = Sql & " (filCodEmpresa = '" & Replace(tbEmpUnif(iEmp), "'", "''") & "'"
                 Else
-                    Sql = Sql & " OR filCodEmpresa = '" & Replace(tbEmpUnif(fldx), "'", "''") & "'"
+                    Sql = Sql & " OR filCodEmpresa = '" & Replace(tbEmpUnif(iEmp), "'", "''") & "'"
                 End If
-            Next fldx
+            Next iEmp
             Sql = Sql & " )"
         End If
         ' The order by company and then branch decides which branch is reported first when a
@@ -476,13 +476,13 @@ DeuErro:
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
             ' Parameters 14 (recovery register) and 15 (status) are read per branch, using the
             ' branch's own company code.
-            If Not rt Is Nothing AndAlso rt.State <> ADODB.ObjectStateEnum.adStateClosed Then rt.Close()
-            rt = HSIS.BDConexao.Execute(Sql)
+            If Not rsParamFil Is Nothing AndAlso rsParamFil.State <> ADODB.ObjectStateEnum.adStateClosed Then rsParamFil.Close()
+            rsParamFil = HSIS.BDConexao.Execute(Sql)
 
             ' A branch with neither parameter 14 nor 15 is reported by company and branch, and the
             ' loop stops. Both flags are reset so that the generic message after the loop is not
             ' shown as well.
-            If rt.EOF Then
+            If rsParamFil.EOF Then
 
                 'Verifica se as filiais informaram regime/status
                 If opRegRec(1).Value Then
@@ -503,15 +503,15 @@ DeuErro:
                 End If
             End If
 
-            Do Until rt.EOF
-                Select Case rt.Fields("parFilNroSequencial").Value
+            Do Until rsParamFil.EOF
+                Select Case rsParamFil.Fields("parFilNroSequencial").Value
                     Case 14
-                        parRegistroRecupera = Trim(rt.Fields("parFilConteudoParam").Value)
+                        parRegistroRecupera = Trim(rsParamFil.Fields("parFilConteudoParam").Value)
                     Case 15
-                        parStatus = Trim(rt.Fields("parFilConteudoParam").Value)
+                        parStatus = Trim(rsParamFil.Fields("parFilConteudoParam").Value)
                 End Select
 
-                rt.MoveNext()
+                rsParamFil.MoveNext()
                 DoEvents6()
             Loop
 
@@ -562,9 +562,9 @@ DeuErro:
 
 Final:
         If Not rds Is Nothing AndAlso rds.State <> ADODB.ObjectStateEnum.adStateClosed Then rds.Close()
-        If Not rt Is Nothing AndAlso rt.State <> ADODB.ObjectStateEnum.adStateClosed Then rt.Close()
+        If Not rsParamFil Is Nothing AndAlso rsParamFil.State <> ADODB.ObjectStateEnum.adStateClosed Then rsParamFil.Close()
         rds = Nothing
-        rt = Nothing
+        rsParamFil = Nothing
         Exit Function
 TrataErro:
         Erro = oErr.CR_TrataErros(ERR.Number, ErrorToString(), 0, "PesquisaParâmFilial")
