@@ -271,27 +271,27 @@ Erro_Trap:
     ''' </summary>
     Function fElimEsp(ByRef ptexto) As String
         'tratamento string inaceitáveis
-        Dim psTexto1, psAcento, psTesAcento As String
+        Dim psTexto1, psCaracter, psNovoTexto As String
         Dim iCont As Short
 
         psTexto1 = Trim(ptexto)
-        psTesAcento = ""
-        psAcento = ""
+        psNovoTexto = ""
+        psCaracter = ""
 
         iCont = 1
         ' Mid returns "" past the end, which stops the loop. iCont is Short, so text longer than
         ' 32767 characters overflows.
         Do While Mid(psTexto1, iCont, 1) <> ""
-            psAcento = Mid(psTexto1, iCont, 1)
-            Select Case psAcento
+            psCaracter = Mid(psTexto1, iCont, 1)
+            Select Case psCaracter
                 Case ",", ".", ";", ":", "?", "<", ">", "/", "|", "\", "!", "@", "#", "$", "%", "&", "*", "(", ")", "-", "_", "+", "=", "§", "[", "]", "{", "}"
-                    psTesAcento = psTesAcento & " "
+                    psNovoTexto = psNovoTexto & " "
                 Case Else
-                    psTesAcento = psTesAcento & psAcento
+                    psNovoTexto = psNovoTexto & psCaracter
             End Select
             iCont = iCont + 1
         Loop
-        fElimEsp = psTesAcento
+        fElimEsp = psNovoTexto
 
     End Function
 
