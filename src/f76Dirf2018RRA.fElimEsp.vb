@@ -6,29 +6,29 @@ Partial Friend Class f76Dirf2018RRA
         ' Descripcion:  Limpia caracteres especiales
         ' Retorna:      Devuelve el texto con los caracteres especiales cambiados por espacios
         ' ----------------------------------------------------------------
-        Dim localtexto, qtexto As String
+        Dim vCaracter, vNovoTexto As String
         Dim vptexto As String
         ' A Short counter means trimmed text longer than 32767 characters raises an overflow.
         Dim i As Short
 
-        i = 1 : qtexto = "" : localtexto = ""
+        i = 1 : vNovoTexto = "" : vCaracter = ""
         ' Only edge spaces are removed; inner spaces stay.
         vptexto = Trim(ptexto)
         ' Mid returns "" past the end, so the loop stops there; the result keeps the trimmed
         ' length, one character per input character.
         While Mid(vptexto, i, 1) <> ""
-            localtexto = Mid(vptexto, i, 1)
-            Select Case localtexto
+            vCaracter = Mid(vptexto, i, 1)
+            Select Case vCaracter
                 Case ",", ".", ";", ":", "?", "<", ">", "/", "|", "\", "!", "@", "#", "$", "%", "&", "*"
-                    qtexto = qtexto & " "
+                    vNovoTexto = vNovoTexto & " "
                 Case "(", ")", "-", "_", "+", "=", "§", "[", "]", "{", "}"
-                    qtexto = qtexto & " "
+                    vNovoTexto = vNovoTexto & " "
                 Case Else
-                    qtexto = qtexto & localtexto
+                    vNovoTexto = vNovoTexto & vCaracter
             End Select
             i = i + 1
         End While
-        fElimEsp = qtexto
+        fElimEsp = vNovoTexto
 
     End Function
 
