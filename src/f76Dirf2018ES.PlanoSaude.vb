@@ -35,7 +35,7 @@ Partial Friend Class f76Dirf2018ES
         Dim i As Short
         Dim j As Short
         Dim iret As Short
-        Dim wReterNum As Short
+        Dim wPassada As Short
 
         On Error GoTo GeraRegBenefPlanoPriv_Err
 
@@ -62,13 +62,13 @@ Partial Friend Class f76Dirf2018ES
 
         ' Two passes over the dependents. Pass 1 writes only those without a CPF and pass 2 only
         ' those with one, so CPF-less dependents always come first.
-        For wReterNum = 1 To 2
+        For wPassada = 1 To 2
 
             ' Index 1 is the holder, so dependents start at 2. If there are no dependents, neither
             ' pass writes anything.
             For i = 2 To VBLibrary.VB6ArrayMethods.UBound6(vtRegBenef, 1)
 
-                If wReterNum = 1 And Trim(vtRegBenef(i).CPF) = "" Then 'primeiro dependentes s/ CPF (nihil obstat)
+                If wPassada = 1 And Trim(vtRegBenef(i).CPF) = "" Then 'primeiro dependentes s/ CPF (nihil obstat)
 
                     If GeraDependente(sValor, i, j) = -1 Then
                         fGeraRegBenefAssMed = -1
@@ -79,7 +79,7 @@ Partial Friend Class f76Dirf2018ES
 
                 End If
 
-                If wReterNum = 2 And Trim(vtRegBenef(i).CPF) <> "" Then 'após os dependentes s/ CPF (nihil obstat)
+                If wPassada = 2 And Trim(vtRegBenef(i).CPF) <> "" Then 'após os dependentes s/ CPF (nihil obstat)
 
                     If GeraDependente(sValor, i, j) = -1 Then
                         fGeraRegBenefAssMed = -1
