@@ -12,7 +12,7 @@ Partial Friend Class f76Dirf2018RRA
     Private Function fGeraReg2RRA() As Short
         ' Holds each fGravaDirf result. Only -1 counts as failure; any other value lets the record
         ' continue.
-        Dim sGrava As Short
+        Dim nRet As Short
 
         ' Every runtime error jumps to L0, where CR_TrataErros chooses between retrying, skipping
         ' the statement or failing.
@@ -32,10 +32,10 @@ Partial Friend Class f76Dirf2018RRA
         If oDrfRRA.RTRT14 Then
             'Rendtos Informados como Exigibilidade Suspensa devem ir para os totais no Informe
             RegDirf02Tx = "BPFRRA|" & oDrfRRA.Identificacao & "|" & VB.Left(fElimEsp(VB6SpecialMethods.ByVal6(oDrfRRA.NomeBenef)), 60) & "|" & VB.Left(fElimEsp(VB6SpecialMethods.ByVal6(oDrfRRA.Natureza)), 50) & "||" : RegDirf02Tx = RegDirf02Tx & "S|" 'Dir.02
-            sGrava = fGravaDirf(RegDirf02Tx)
+            nRet = fGravaDirf(RegDirf02Tx)
             ' A -1 from fGravaDirf abandons the rest of the record; the same check follows every
             ' write below.
-            If sGrava = -1 Then
+            If nRet = -1 Then
                 fGeraReg2RRA = -1
                 Exit Function
             End If
@@ -88,8 +88,8 @@ Partial Friend Class f76Dirf2018RRA
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|" 'Dir.02
-            sGrava = fGravaDirf(RegDirf02Tx)
-            If sGrava = -1 Then
+            nRet = fGravaDirf(RegDirf02Tx)
+            If nRet = -1 Then
                 fGeraReg2RRA = -1
                 Exit Function
             End If
@@ -132,8 +132,8 @@ Partial Friend Class f76Dirf2018RRA
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|" 'Dir02
-            sGrava = fGravaDirf(RegDirf02Tx)
-            If sGrava = -1 Then
+            nRet = fGravaDirf(RegDirf02Tx)
+            If nRet = -1 Then
                 fGeraReg2RRA = -1
                 Exit Function
             End If
@@ -176,8 +176,8 @@ Partial Friend Class f76Dirf2018RRA
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|" 'Dir02
-            sGrava = fGravaDirf(RegDirf02Tx)
-            If sGrava = -1 Then
+            nRet = fGravaDirf(RegDirf02Tx)
+            If nRet = -1 Then
                 fGeraReg2RRA = -1
                 Exit Function
             End If
@@ -249,8 +249,8 @@ Partial Friend Class f76Dirf2018RRA
                     RegDirf02Tx = RegDirf02Tx & oDrfDet.DepRelacao & "|"
                     ' The INFPA line is written first, so each dependant's amount line comes
                     ' directly after its identification line.
-                    sGrava = fGravaDirf(RegDirf02Tx)
-                    If sGrava = -1 Then
+                    nRet = fGravaDirf(RegDirf02Tx)
+                    If nRet = -1 Then
                         fGeraReg2RRA = -1
                         Exit Function
                     End If
@@ -262,8 +262,8 @@ Partial Friend Class f76Dirf2018RRA
                     RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
                     RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
                     RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|" 'Dir.02
-                    sGrava = fGravaDirf(RegDirf02Tx)
-                    If sGrava = -1 Then
+                    nRet = fGravaDirf(RegDirf02Tx)
+                    If nRet = -1 Then
                         fGeraReg2RRA = -1
                         Exit Function
                     End If
@@ -309,8 +309,8 @@ Partial Friend Class f76Dirf2018RRA
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|" 'Dir02
-            sGrava = fGravaDirf(RegDirf02Tx)
-            If sGrava = -1 Then
+            nRet = fGravaDirf(RegDirf02Tx)
+            If nRet = -1 Then
                 fGeraReg2RRA = -1
                 Exit Function
             End If
@@ -353,8 +353,8 @@ Partial Friend Class f76Dirf2018RRA
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|" 'Dir02
-            sGrava = fGravaDirf(RegDirf02Tx)
-            If sGrava = -1 Then
+            nRet = fGravaDirf(RegDirf02Tx)
+            If nRet = -1 Then
                 fGeraReg2RRA = -1
                 Exit Function
             End If
@@ -400,8 +400,8 @@ Partial Friend Class f76Dirf2018RRA
         ' Unlike the amount lines, this line carries only twelve values, 01 to 12, so it has
         ' thirteen fields including the tag.
         RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|"
-        sGrava = fGravaDirf(RegDirf02Tx)
-        If sGrava = -1 Then
+        nRet = fGravaDirf(RegDirf02Tx)
+        If nRet = -1 Then
             fGeraReg2RRA = -1
             Exit Function
         End If
