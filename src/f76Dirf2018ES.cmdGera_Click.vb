@@ -34,7 +34,7 @@ Partial Friend Class f76Dirf2018ES
 		Dim baa As Short
 		Dim nroregs As Integer
 		Dim vr_prog_linhas As Single
-		Dim aux_baas As Short
+		Dim iFlag As Short
 		Dim aux_col As Short
 		Dim Deducao_n2 As Double
 		Dim aux_col_4 As Short
@@ -328,13 +328,13 @@ L3:
 4:
 		' If fCargaDedDep fails, nothing is written and the file just opened is closed empty at
 		' L14.
-		aux_baas = fCargaDedDep()
-		If aux_baas <> -1 Then
+		iFlag = fCargaDedDep()
+		If iFlag <> -1 Then
 5:
 			' DIRF UNIFICADO
 			If chkProcUnif.Value = System.Windows.Forms.CheckState.Checked Then
-				aux_baas = fMontaProcUnif()
-				If aux_baas = -1 Then GoTo L14
+				iFlag = fMontaProcUnif()
+				If iFlag = -1 Then GoTo L14
 			End If
 			
 6:
@@ -383,16 +383,16 @@ L4:
             P_Result = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
 			
             'Pesquisa Parametros de Pessoa Juridica
-            aux_baas = fPesqPrDirfEmp()
-            If aux_baas = -1 Then
+            iFlag = fPesqPrDirfEmp()
+            If iFlag = -1 Then
                 CR77Lib.CR_sResetProgresso()
                 GoTo L14
             End If
 
 9:
             'Pesquisa Parametros da Filial
-            aux_baas = fPesqPrDirfFil()
-            If aux_baas = -1 Then
+            iFlag = fPesqPrDirfFil()
+            If iFlag = -1 Then
                 CR77Lib.CR_sResetProgresso()
                 GoTo L14
             End If
@@ -541,8 +541,8 @@ L4:
                 ' and processing goes on with the next record.
                 If IsDBNull(dsethea.Fields("pfiCPFNumeroDigito").Value) OrElse Trim(dsethea.Fields("pfiCPFNumeroDigito").Value) = "" Then
                     'Gerar ocorrencia e processar o proximo registro
-                    aux_baas = fGravaOccor(1)
-                    If aux_baas = -1 Then
+                    iFlag = fGravaOccor(1)
+                    If iFlag = -1 Then
                         CR77Lib.CR_sResetProgresso()
                         GoTo L14
                     End If
@@ -724,8 +724,8 @@ L4:
 26:
                 ' fGrvDirfCol is called with 0 for each record, and once with 1 after the loop.
                 ' The second argument is 1 in this section and 2 in the legal-entity section.
-                aux_baas = fGrvDirfCol(0, 1)
-                If aux_baas = -1 Then
+                iFlag = fGrvDirfCol(0, 1)
+                If iFlag = -1 Then
                     CR77Lib.CR_sResetProgresso()
                     GoTo L14
                 End If
@@ -738,8 +738,8 @@ Proximo_Reg_Fixos:
                 dsethea.MoveNext()
             End While
 
-            aux_baas = fGrvDirfCol(1, 1)
-            If (aux_baas = -1) Then
+            iFlag = fGrvDirfCol(1, 1)
+            If (iFlag = -1) Then
                 CR77Lib.CR_sResetProgresso()
                 GoTo L14
             End If
@@ -832,8 +832,8 @@ Proc_Depend:
             While dsethea.EOF <> True
                 If IsDBNull(dsethea.Fields("pjuCGCCompleto").Value) OrElse Trim(dsethea.Fields("pjuCGCCompleto").Value) = "" Then
                     'Gerar ocorrencia e processar o proximo registro
-                    aux_baas = fGravaOccor(1)
-                    If aux_baas = -1 Then
+                    iFlag = fGravaOccor(1)
+                    If iFlag = -1 Then
                         CR77Lib.CR_sResetProgresso()
                         GoTo L14
                     End If
@@ -899,8 +899,8 @@ Proc_Depend:
 
                 End While
 
-                aux_baas = fGrvDirfCol(0, 2)
-                If aux_baas = -1 Then
+                iFlag = fGrvDirfCol(0, 2)
+                If iFlag = -1 Then
                     CR77Lib.CR_sResetProgresso()
                     GoTo L14
                 End If
@@ -912,8 +912,8 @@ L22:
                 dsethea.MoveNext()
             End While
 
-            aux_baas = fGrvDirfCol(1, 2)
-            If aux_baas = -1 Then
+            iFlag = fGrvDirfCol(1, 2)
+            If iFlag = -1 Then
                 CR77Lib.CR_sResetProgresso()
                 GoTo L14
             End If
@@ -1008,8 +1008,8 @@ L24:
             While dsethea.EOF <> True
                 If IsDBNull(dsethea.Fields("behCPF").Value) OrElse Trim(dsethea.Fields("behCPF").Value) = "" Then
                     'Gerar ocorrencia e processar o proximo registro
-                    aux_baas = fGravaOccor(2)
-                    If aux_baas = -1 Then
+                    iFlag = fGravaOccor(2)
+                    If iFlag = -1 Then
                         CR77Lib.CR_sResetProgresso()
                         GoTo L14
                     End If
@@ -1067,8 +1067,8 @@ L24:
                     ' columns of the same month, so the check at the end of each row already sees
                     ' that month's deduction.
                     If iMesBE <> dsetdet.Fields("bedMesRef").Value Then
-                        aux_baas = fGrvDirfExt(0, 1)
-                        If aux_baas = -1 Then
+                        iFlag = fGrvDirfExt(0, 1)
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
@@ -1133,8 +1133,8 @@ L24:
                     dsetdet.MoveNext()
                 Loop
 
-                aux_baas = fGrvDirfExt(0, 1)
-                If aux_baas = -1 Then
+                iFlag = fGrvDirfExt(0, 1)
+                If iFlag = -1 Then
                     CR77Lib.CR_sResetProgresso()
                     GoTo L14
                 End If
@@ -1148,8 +1148,8 @@ L28:
                 VB6Methods.DoEvents6()
             End While
 
-            aux_baas = fGrvDirfExt(1, 1)
-            If aux_baas = -1 Then
+            iFlag = fGrvDirfExt(1, 1)
+            If iFlag = -1 Then
                 CR77Lib.CR_sResetProgresso()
                 GoTo L14
             End If
@@ -1236,8 +1236,8 @@ L32:
             While dsethea.EOF <> True
                 If IsDBNull(dsethea.Fields("behCGC").Value) OrElse Trim(dsethea.Fields("behCGC").Value) = "" Then
                     'Gerar ocorrencia e processar o proximo registro
-                    aux_baas = fGravaOccor(2)
-                    If aux_baas = -1 Then
+                    iFlag = fGravaOccor(2)
+                    If iFlag = -1 Then
                         CR77Lib.CR_sResetProgresso()
                         GoTo L14
                     End If
@@ -1301,8 +1301,8 @@ L32:
 
                 End While
 
-                aux_baas = fGrvDirfExt(0, 2)
-                If aux_baas = -1 Then
+                iFlag = fGrvDirfExt(0, 2)
+                If iFlag = -1 Then
                     CR77Lib.CR_sResetProgresso()
                     GoTo L14
                 End If
@@ -1314,8 +1314,8 @@ L35:
                 dsethea.MoveNext()
             End While
 
-            aux_baas = fGrvDirfExt(1, 2)
-            If aux_baas = -1 Then
+            iFlag = fGrvDirfExt(1, 2)
+            If iFlag = -1 Then
                 CR77Lib.CR_sResetProgresso()
                 GoTo L14
             End If
@@ -1383,20 +1383,20 @@ L36:
                         cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(.NroFilial))
                         If Trim(cgcDecl) = "-1" Then CR77Lib.CR_sResetProgresso() : GoTo L14
                         filialCGCCompleto = cgcDecl
-                        aux_baas = fPesqFil(VB6SpecialMethods.ByVal6(.NroFilial))
-                        If aux_baas = -1 Then
+                        iFlag = fPesqFil(VB6SpecialMethods.ByVal6(.NroFilial))
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
 
-                        aux_baas = fGeraReg1()
-                        If aux_baas = -1 Then
+                        iFlag = fGeraReg1()
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
 
-                        aux_baas = fGeraRegCodReceita(.CodRetencao)
-                        If aux_baas = -1 Then
+                        iFlag = fGeraRegCodReceita(.CodRetencao)
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
@@ -1408,14 +1408,14 @@ L36:
                     ' restarts.
                     If .NroFilial <> filial_ant Then
                         'Grava tabelas sem movim nos meses
-                        aux_baas = fGeraReg3()
-                        If aux_baas = -1 Then
+                        iFlag = fGeraReg3()
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
                         If opTpProc(1).Value = True Then
-                            aux_baas = fGeraRegFimDirf()
-                            If aux_baas = -1 Then
+                            iFlag = fGeraRegFimDirf()
+                            If iFlag = -1 Then
                                 CR77Lib.CR_sResetProgresso()
                                 GoTo L14
                             End If
@@ -1432,20 +1432,20 @@ L36:
                         cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(.NroFilial))
                         If Trim(cgcDecl) = "-1" Then CR77Lib.CR_sResetProgresso() : GoTo L14
                         filialCGCCompleto = cgcDecl
-                        aux_baas = fPesqFil(VB6SpecialMethods.ByVal6(.NroFilial))
-                        If aux_baas = -1 Then
+                        iFlag = fPesqFil(VB6SpecialMethods.ByVal6(.NroFilial))
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
 
-                        aux_baas = fGeraReg1()
-                        If aux_baas = -1 Then
+                        iFlag = fGeraReg1()
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
 
-                        aux_baas = fGeraRegCodReceita(.CodRetencao)
-                        If aux_baas = -1 Then
+                        iFlag = fGeraRegCodReceita(.CodRetencao)
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
@@ -1456,14 +1456,14 @@ L36:
                     ' starting the new one.
                     If .CodRetencao <> cdret_ant Then
                         'Grava tabelas sem movim nos meses
-                        aux_baas = fGeraReg3()
-                        If aux_baas = -1 Then
+                        iFlag = fGeraReg3()
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
 
-                        aux_baas = fGeraRegCodReceita(.CodRetencao)
-                        If aux_baas = -1 Then
+                        iFlag = fGeraRegCodReceita(.CodRetencao)
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
@@ -1472,8 +1472,8 @@ L36:
 
 L9:
                     'Gera resumo das Bases IR
-                    aux_baas = fGeraReg2()
-                    If aux_baas = -1 Then
+                    iFlag = fGeraReg2()
+                    If iFlag = -1 Then
                         CR77Lib.CR_sResetProgresso()
                         GoTo L14
                     End If
@@ -1485,8 +1485,8 @@ L9:
                         ' ver_revendo of -1 from TrocaDisq stops generation and goes straight to
                         ' the report.
                         If vrRegDisq > 1900 Then
-                            aux_baas = fGeraRegFimDirf()
-                            If aux_baas = -1 Then
+                            iFlag = fGeraRegFimDirf()
+                            If iFlag = -1 Then
                                 CR77Lib.CR_sResetProgresso()
                                 GoTo L14
                             End If
@@ -1506,8 +1506,8 @@ L9:
             End With
 
             'Grava filial sem movim
-            aux_baas = fGeraReg3()
-            If aux_baas = -1 Then
+            iFlag = fGeraReg3()
+            If iFlag = -1 Then
                 CR77Lib.CR_sResetProgresso()
                 GoTo L14
             End If
@@ -1603,16 +1603,16 @@ L9:
 
                 dsethea = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
                 ' This record is written once per company, before the first operator record.
-                aux_baas = fGeraRegIndPagPlanoPrivAssMed()
-                If aux_baas = -1 Then
+                iFlag = fGeraRegIndPagPlanoPrivAssMed()
+                If iFlag = -1 Then
                     CR77Lib.CR_sResetProgresso()
                     GoTo L14
                 End If
 
                 ' The first provider's operator record comes from the first row. EOF was ruled out
                 ' above, so the row exists.
-                aux_baas = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
-                If (aux_baas = -1) Then
+                iFlag = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
+                If (iFlag = -1) Then
                     CR77Lib.CR_sResetProgresso()
                     GoTo L14
                 End If
@@ -1808,8 +1808,8 @@ L9:
                         ' A change of holder CPF or provider CNPJ closes the group. The
                         ' accumulated holder and dependents are written first. If the provider
                         ' changed, its operator record is written before the new group starts.
-                        aux_baas = fGeraRegBenefAssMed()
-                        If aux_baas = -1 Then
+                        iFlag = fGeraRegBenefAssMed()
+                        If iFlag = -1 Then
                             CR77Lib.CR_sResetProgresso()
                             GoTo L14
                         End If
@@ -1824,8 +1824,8 @@ L9:
                             If CDbl(txNRegistros.Text) > 0 And wind_prog_itens >= CDbl(txNRegistros.Text) Then
                                 VB6Methods.MsgBox6("Display 11 CodPessoa:" & dsethea.Fields("finCodPessoa").Value & " CPF:" & dsethea.Fields("finBenefCPFTitular").Value & "/" & aux_montcpf & " Cnpj Prest." & dsethea.Fields("prsCGCCompleto").Value & "/" & aux_montcnpj, MsgBoxStyle.Critical, "Monitoramento")
                             End If
-                            aux_baas = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
-                            If aux_baas = -1 Then
+                            iFlag = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
+                            If iFlag = -1 Then
                                 CR77Lib.CR_sResetProgresso()
                                 GoTo L14
                             End If
@@ -1843,8 +1843,8 @@ L9:
                     P_Result = CR77LibView.CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 7/7 Reg.: " & wind_prog_itens, wind_prog_itens * vr_prog_linhas)
                     dsethea.MoveNext()
                 Loop
-                aux_baas = fGeraRegBenefAssMed()
-                If aux_baas = -1 Then
+                iFlag = fGeraRegBenefAssMed()
+                If iFlag = -1 Then
                     CR77Lib.CR_sResetProgresso()
                     GoTo L14
                 End If
@@ -1859,8 +1859,8 @@ L10:
 
 L11:
             ' The final record is written once, for the last open volume.
-            aux_baas = fGeraRegFimDirf()
-            If aux_baas = -1 Then
+            iFlag = fGeraRegFimDirf()
+            If iFlag = -1 Then
                 CR77Lib.CR_sResetProgresso()
                 GoTo L14
             End If
