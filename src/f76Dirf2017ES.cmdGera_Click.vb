@@ -15,7 +15,7 @@ Partial Friend Class f76Dirf2017ES
 		' pushed just before jumping there and popped at RetornaPilha.
 		Dim stkPilha As New Stack(Of Integer)
 		Dim vrArqDest As String
-		Dim StrConv As String
+		Dim unid_grav As String
 		Dim LFim_Cp As Short
 		Dim LFim_Dp As Short
 		Dim LFim_Eq As Short
@@ -259,15 +259,15 @@ LbReStart: 'Para recomeço do arquivo
 
 		' The first character of the chosen path is the drive letter. A and B are the diskette
 		' drives. The first two destinations must not use them, and the diskette destination must.
-		StrConv = VB.Left(vrArqDest, 1)
+		unid_grav = VB.Left(vrArqDest, 1)
 		If opMgDest(0).Value Or opMgDest(1).Value Then
-			If StrConv = "A" Or StrConv = "B" Then
+			If unid_grav = "A" Or unid_grav = "B" Then
 				Ret_Erro = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
 				Exit Sub
 			End If
 		End If
 		If opMgDest(2).Value Then
-			If StrConv <> "A" And StrConv <> "B" Then
+			If unid_grav <> "A" And unid_grav <> "B" Then
 				Ret_Erro = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
 				Exit Sub
 			End If

@@ -25,7 +25,7 @@ Partial Class f76Dirf2017RRA
         Dim col As Short
         Dim valTotDedINSS As Double
         Dim sfntDirf As Short
-        Dim mnemar As String
+        Dim unid_grav As String
         Dim valDepend As Double
         Dim lin As Short, nPrimeiro As Short
         Dim qLinhas As Integer
@@ -243,16 +243,16 @@ PrepPathDirf:
         dirfFile = oCmDialog.FileName
         ' Drives A and B are allowed only for the diskette destination opMgDest(2), and that
         ' destination allows only them.
-        mnemar = Strings.Left(dirfFile, 1)
+        unid_grav = Strings.Left(dirfFile, 1)
         If opMgDest(0).Value Or opMgDest(1).Value Then
-            If mnemar = "A" Or mnemar = "B" Then
+            If unid_grav = "A" Or unid_grav = "B" Then
                 Call oErr.CR_Msg(279, 64, "Crítica")
                 Exit Sub
             End If
         End If
 
         If opMgDest(2).Value Then        'opMgDest(2) = Disquete
-            If mnemar <> "A" And mnemar <> "B" Then
+            If unid_grav <> "A" And unid_grav <> "B" Then
                 Call oErr.CR_Msg(279, 64, "Crítica")
                 Exit Sub
             End If

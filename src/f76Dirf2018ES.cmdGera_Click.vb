@@ -38,7 +38,7 @@ Partial Friend Class f76Dirf2018ES
 		Dim aux_col As Short
 		Dim Deducao_n2 As Double
 		Dim aux_col_4 As Short
-		Dim predio_aux As String
+		Dim unid_grav As String
 		Dim Deducao_n3 As Double
 		Dim aux_baas_ben As Short
 		Dim Baa_Resp As Short
@@ -291,18 +291,18 @@ L3:
         Me.Refresh()
 
 		aux_str = oCmDialog.FileName
-		predio_aux = Microsoft.VisualBasic.Left(aux_str, 1)
+		unid_grav = Microsoft.VisualBasic.Left(aux_str, 1)
 		
         ' FileName is a full path, so its first character is the drive letter. opMgDest(0) and (1)
         ' reject drives A and B, and opMgDest(2) requires one of them.
         If opMgDest(0).Value = True Or opMgDest(1).Value = True Then
-            If predio_aux = "A" Or predio_aux = "B" Then
+            If unid_grav = "A" Or unid_grav = "B" Then
                 P_Result = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
                 Exit Sub
             End If
         End If
         If opMgDest(2).Value = True Then
-            If Not (predio_aux = "A" Or predio_aux = "B") Then
+            If Not (unid_grav = "A" Or unid_grav = "B") Then
                 P_Result = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
                 Exit Sub
             End If
