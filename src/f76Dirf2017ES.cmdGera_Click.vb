@@ -16,9 +16,9 @@ Partial Friend Class f76Dirf2017ES
 		Dim stkPilha As New Stack(Of Integer)
 		Dim vrArqDest As String
 		Dim unid_grav As String
-		Dim LFim_Cp As Short
+		Dim ArquivoAberto As Short
 		Dim LFim_Dp As Short
-		Dim LFim_Eq As Short
+		Dim iFlag As Short
 		Dim Ret_Erro As Short
 		Dim LIndL As Short
 		Dim Erro_TABELA As Integer
@@ -238,13 +238,13 @@ Partial Friend Class f76Dirf2017ES
 			sListaEmp = sListaEmp & ","
 		End If
 		tErrFn = 2
-' Restart point after a drive or path error on the first file. LFim_Cp = 0 marks that no output
+' Restart point after a drive or path error on the first file. ArquivoAberto = 0 marks that no output
 ' file is open.
 LbReStart: 'Para recomeço do arquivo
-		If LFim_Cp = -1 Then
+		If ArquivoAberto = -1 Then
 			VB6FileMethods.FileClose6(ArqMagto)
 		End If
-		LFim_Cp = 0
+		ArquivoAberto = 0
 		oCmDialog.DialogTitle = "Salva arquivo DIRF como"
 		oCmDialog.Filter = "DIRF.TXT"
 		oCmDialog.FileName = "DIRF.TXT"
@@ -285,21 +285,21 @@ LbReStart: 'Para recomeço do arquivo
 		ArqMagto = VB6FileMethods.FreeFile6(0)
 		VB6FileMethods.FileOpen6(ArqMagto, vrArqDest, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 1000)
 		' Marks the file as open so LbFim and ReturnFromGosub close it exactly once.
-		LFim_Cp = -1
+		ArquivoAberto = -1
 
 		MousePointer = VBRUN.MousePointerConstants.vbHourglass
 
 		'Carrega Grupamento Dedução p/ Dependente
 		tErrFn = 4
-		LFim_Eq = fCargaDedDep()
-		If LFim_Eq = -1 Then
+		iFlag = fCargaDedDep()
+		If iFlag = -1 Then
 			GoTo LbFim
 		End If
 
 		tErrFn = 5
 		If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbChecked Then
-			LFim_Eq = fMontaProcUnif()
-			If LFim_Eq = -1 Then
+			iFlag = fMontaProcUnif()
+			If iFlag = -1 Then
 				GoTo LbFim
 			End If
 		End If
@@ -356,15 +356,15 @@ LbProxEmpresa:
 		'------ Montagem do Cabeçalho do arquivo ----------
 		'---------------- Header DIRF ---------------------
 
-		LFim_Eq = fPesqPrDirfEmp()
-		If LFim_Eq = -1 Then
+		iFlag = fPesqPrDirfEmp()
+		If iFlag = -1 Then
 			CR77Lib.CR_sResetProgresso()
 			GoTo LbFim
 		End If
 
 		tErrFn = 9
-		LFim_Eq = fPesqPrDirfFil()
-		If LFim_Eq = -1 Then
+		iFlag = fPesqPrDirfFil()
+		If iFlag = -1 Then
 			CR77Lib.CR_sResetProgresso()
 			GoTo LbFim
 		End If
@@ -1429,8 +1429,8 @@ Segue:
                 'Limite de registros em meio eletronico - Avulsos que nao estão dentro de uma DIRF consolidada: 2000
                 If vrRegDisq > 1900 Then
 
-                    LFim_Eq = fGeraRegFimDirf()
-                    If LFim_Eq = -1 Then
+                    iFlag = fGeraRegFimDirf()
+                    If iFlag = -1 Then
                         CR77Lib.CR_sResetProgresso()
                         GoTo LbFim
                     End If
@@ -1967,7 +1967,7 @@ LbFim:
 		Refresh()
 
 		' Closes the output only if it is open.
-		If LFim_Cp = -1 Then
+		If ArquivoAberto = -1 Then
 			VB6FileMethods.FileClose6(ArqMagto)
 		End If
         MousePointer = VBRUN.MousePointerConstants.vbDefault
@@ -2022,13 +2022,13 @@ TrataErroGeral:
         Resume
 
 ' Closes the current volume and opens the next one. It is reached only through TratarSaida after a
-' value has been pushed on stkPilha. LFim_Cp is cleared first, so a failure before the new file
+' value has been pushed on stkPilha. ArquivoAberto is cleared first, so a failure before the new file
 ' opens does not close ArqMagto twice.
 ReturnFromGosub:
-        If LFim_Cp = -1 Then
+        If ArquivoAberto = -1 Then
             VB6FileMethods.FileClose6(ArqMagto)
         End If
-        LFim_Cp = 0
+        ArquivoAberto = 0
 
         If opMgDest(2).Value Then
             Ret_Erro = VB6Methods.MsgBox6("Coloque outro disquete na unidade!", MsgBoxStyle.OkCancel, "Troca de Disquete")
@@ -2058,7 +2058,7 @@ ReturnFromGosub:
         VB6FileMethods.FileOpen6(ArqMagto, vrArqDest, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 730)
 
 
-        LFim_Cp = -1
+        ArquivoAberto = -1
         vrRegDisq = 0
 
 ' Together with stkPilha this stands in for GoSub/Return. Each Push names the place to resume
