@@ -35,7 +35,7 @@ Partial Friend Class f76Dirf2017ES
 		Dim vr_Vl_Rb As Double
 		Dim vrNrArq As Short
 		Dim numAnos As Short
-		Dim E_S_Nd_CPF As String
+		Dim CPFBenef As String
 		Dim sMensagem As String
 		'------------------------------------------------------------------------------------------------------------------------
 		On Error GoTo TrataErro
@@ -1596,8 +1596,8 @@ LeoProxDecl:
         Dim LIndBen As Short
         Dim CPFTitular As String
         Dim CNPJPrestador As String
-        Dim nomeDepAnt As String
-        Dim dataNascAnt As Object
+        Dim NomeDep As String
+        Dim DataNascBenef As Object
         Dim achou As Boolean
 
         'vtRegBenef
@@ -1681,14 +1681,14 @@ LeoProxDecl:
                             For LIndL = 2 To VB6ArrayMethods.UBound6(vtRegBenef, 1)
                                 'verifica se o dependente já foi processado na
                                 ' tabela de dependente obtendo o total de outras despesas médicas e odonto.
-                                E_S_Nd_CPF = "" & dsethea.Fields("finBenefCPF").Value
-                                dataNascAnt = "" & dsethea.Fields("finBenefDataNascimento").Value
-                                nomeDepAnt = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                                CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                                DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                NomeDep = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
                                 ' A dependent already stored is recognised by matching CPF, birth
                                 ' date and name. Its amount is then added to the existing slot
                                 ' instead of creating a new one.
-                                If E_S_Nd_CPF = vtRegBenef(LIndL).CPF And dataNascAnt = vtRegBenef(LIndL).DataNasc And nomeDepAnt = vtRegBenef(LIndL).Nome Then
+                                If CPFBenef = vtRegBenef(LIndL).CPF And DataNascBenef = vtRegBenef(LIndL).DataNasc And NomeDep = vtRegBenef(LIndL).Nome Then
                                     LIndBen = LIndL
                                     achou = True
                                     Exit For
@@ -1734,11 +1734,11 @@ LeoProxDecl:
                             For LIndL = 2 To VB6ArrayMethods.UBound6(vtRegBenef, 1)
                                 'verifica se o dependente já foi processado na
                                 ' tabela de dependente obtendo o total de outras despesas médicas e odonto.
-                                E_S_Nd_CPF = "" & dsethea.Fields("finBenefCPF").Value
-                                dataNascAnt = "" & dsethea.Fields("finBenefDataNascimento").Value
-                                nomeDepAnt = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                                CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                                DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                NomeDep = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
-                                If E_S_Nd_CPF = vtRegBenef(LIndL).CPF And dataNascAnt = vtRegBenef(LIndL).DataNasc And nomeDepAnt = vtRegBenef(LIndL).Nome Then
+                                If CPFBenef = vtRegBenef(LIndL).CPF And DataNascBenef = vtRegBenef(LIndL).DataNasc And NomeDep = vtRegBenef(LIndL).Nome Then
                                     LIndBen = LIndL
                                     achou = True
                                     Exit For
@@ -1798,11 +1798,11 @@ LeoProxDecl:
                         For LIndL = 2 To VB6ArrayMethods.UBound6(vtRegBenef, 1)
                             'verifica se o dependente já foi processado na
                             ' tabela de dependente obtendo o total de outras despesas médicas e odonto.
-                            E_S_Nd_CPF = "" & dsethea.Fields("finBenefCPF").Value
-                            dataNascAnt = "" & dsethea.Fields("finBenefDataNascimento").Value
-                            nomeDepAnt = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                            CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                            DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value
+                            NomeDep = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
-                            If E_S_Nd_CPF = vtRegBenef(LIndL).CPF And dataNascAnt = vtRegBenef(LIndL).DataNasc And nomeDepAnt = vtRegBenef(LIndL).Nome Then
+                            If CPFBenef = vtRegBenef(LIndL).CPF And DataNascBenef = vtRegBenef(LIndL).DataNasc And NomeDep = vtRegBenef(LIndL).Nome Then
                                 LIndBen = LIndL
                                 achou = True
                                 Exit For

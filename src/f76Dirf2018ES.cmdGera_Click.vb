@@ -50,10 +50,10 @@ Partial Friend Class f76Dirf2018ES
 		Dim aux_montcpf As String
 		Dim aux_conta As Short
 		Dim aux_idade As Short
-		Dim aux_monta_cpf As String
-		Dim data_hoje_aux As Object
+		Dim CPFBenef As String
+		Dim DataNascBenef As Object
 		Dim aux_flag As Boolean
-		Dim noemdep As String
+		Dim NomeDep As String
 		Dim Texto As String
 
         On Error GoTo L16
@@ -1679,15 +1679,15 @@ L9:
                                 Else
                                     aux_flag = False
                                     For baa = 2 To VB6ArrayMethods.UBound6(vtRegBenef, 1)
-                                        aux_monta_cpf = "" & dsethea.Fields("finBenefCPF").Value
-                                        data_hoje_aux = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                        CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                                        DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value
 
-                                        noemdep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                                        NomeDep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
                                         ' A dependent is matched on CPF, birth date and name
                                         ' together, so repeated rows for the same dependent add
                                         ' into one entry instead of opening another.
-                                        If aux_monta_cpf = vtRegBenef(baa).CPF And data_hoje_aux = vtRegBenef(baa).DataNasc And noemdep = vtRegBenef(baa).Nome Then
+                                        If CPFBenef = vtRegBenef(baa).CPF And DataNascBenef = vtRegBenef(baa).DataNasc And NomeDep = vtRegBenef(baa).Nome Then
                                             aux_conta = baa
                                             aux_flag = True
                                             Exit For
@@ -1719,12 +1719,12 @@ L9:
                                 Else
                                     aux_flag = False
                                     For baa = 2 To VB6ArrayMethods.UBound6(vtRegBenef, 1)
-                                        aux_monta_cpf = "" & dsethea.Fields("finBenefCPF").Value
-                                        data_hoje_aux = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                        CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                                        DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value
 
-                                        noemdep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                                        NomeDep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
-                                        If aux_monta_cpf = vtRegBenef(baa).CPF And data_hoje_aux = vtRegBenef(baa).DataNasc And noemdep = vtRegBenef(baa).Nome Then
+                                        If CPFBenef = vtRegBenef(baa).CPF And DataNascBenef = vtRegBenef(baa).DataNasc And NomeDep = vtRegBenef(baa).Nome Then
                                             aux_conta = baa
                                             aux_flag = True
                                             Exit For
@@ -1765,12 +1765,12 @@ L9:
                             Else
                                 aux_flag = False
                                 For baa = 2 To VB6ArrayMethods.UBound6(vtRegBenef, 1)
-                                    aux_monta_cpf = "" & dsethea.Fields("finBenefCPF").Value
-                                    data_hoje_aux = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                    CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                                    DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value
 
-                                    noemdep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                                    NomeDep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
-                                    If aux_monta_cpf = vtRegBenef(baa).CPF And data_hoje_aux = vtRegBenef(baa).DataNasc And noemdep = vtRegBenef(baa).Nome Then
+                                    If CPFBenef = vtRegBenef(baa).CPF And DataNascBenef = vtRegBenef(baa).DataNasc And NomeDep = vtRegBenef(baa).Nome Then
                                         aux_conta = baa
                                         aux_flag = True
                                         Exit For
