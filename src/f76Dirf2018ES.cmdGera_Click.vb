@@ -44,8 +44,8 @@ Partial Friend Class f76Dirf2018ES
 		Dim Baa_Resp As Short
 		Dim wind_prog_itens As Integer
 		Dim login_cpf As String
-		Dim instr1 As String
-		Dim variavel_aux As Double
+		Dim ProcSQL As String
+		Dim nValorCpo As Double
 		Dim aux_montcnpj As String
 		Dim aux_montcpf As String
 		Dim aux_conta As Short
@@ -453,8 +453,8 @@ L4:
             End If
         
 			nroregs = 0
-			instr1 = "SELECT Count(*) AS C" & Sql
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(instr1)
+			ProcSQL = "SELECT Count(*) AS C" & Sql
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 12:
             If Not dsethea.EOF Then
                 ' "0 &" turns a null count into "0"; a count of 57 becomes "057", which converts
@@ -471,13 +471,13 @@ L4:
             vr_prog_linhas = 100 / nroregs
             wind_prog_itens = 0
 
-            instr1 = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
-            instr1 = instr1 & " TIPO_PESSOA.*, TIPOFOLHA.*, MATRICULA_EXTERNA.*,"
-            instr1 = instr1 & " PESSOA_FISICA.pfiCPFNumeroDigito"
-            instr1 = instr1 & Sql
-            instr1 = instr1 & " ORDER BY fihCodEmpresa, tppCodRetencao, pfiCPFNumeroDigito,"
-            instr1 = instr1 & " fihCodPessoa, fihDataPagto ASC"
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(instr1)
+            ProcSQL = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
+            ProcSQL = ProcSQL & " TIPO_PESSOA.*, TIPOFOLHA.*, MATRICULA_EXTERNA.*,"
+            ProcSQL = ProcSQL & " PESSOA_FISICA.pfiCPFNumeroDigito"
+            ProcSQL = ProcSQL & Sql
+            ProcSQL = ProcSQL & " ORDER BY fihCodEmpresa, tppCodRetencao, pfiCPFNumeroDigito,"
+            ProcSQL = ProcSQL & " fihCodPessoa, fihDataPagto ASC"
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
 14:
             P_Result = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
@@ -600,28 +600,28 @@ L4:
 20:
                 ' Processar Relacao de Bases do Funcionario / Condomino / Socio
                 While dsetdet.EOF <> True
-                    variavel_aux = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
+                    nValorCpo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
 
                     If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                        Deducao_n2 = variavel_aux
+                        Deducao_n2 = nValorCpo
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 102 Then
-                        DedTotINSS = variavel_aux
+                        DedTotINSS = nValorCpo
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 103 Then
-                        DedParcINSS = variavel_aux
+                        DedParcINSS = nValorCpo
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 104 Then
                         ' Negative totals for these bases are recorded as 0.
-                        RendSal = If(variavel_aux > 0, variavel_aux, 0)
+                        RendSal = If(nValorCpo > 0, nValorCpo, 0)
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 105 Then
-                        RendFer = If(variavel_aux > 0, variavel_aux, 0)
+                        RendFer = If(nValorCpo > 0, nValorCpo, 0)
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 106 Then
                         ' Subgroup 106 counts only for reference years before 2013.
                         If Val(txeAnoRef.Text) < 2013 Then
-                            RendPL = If(variavel_aux > 0, variavel_aux, 0)
+                            RendPL = If(nValorCpo > 0, nValorCpo, 0)
                         Else
                             RendPL = 0
                         End If
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                        Deducao_n3 = variavel_aux
+                        Deducao_n3 = nValorCpo
 
                     Else
                         baa = Month(dsethea.Fields("fihDataPagto").Value)
@@ -634,9 +634,9 @@ L4:
                         aux_col_4 = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
 
                         If aux_col_4 = 2 Then
-                            vtDirf(baa, aux_col) = variavel_aux
+                            vtDirf(baa, aux_col) = nValorCpo
                         ElseIf aux_col_4 = 3 Then ' 13oSALAR
-                            vtDirf(13, aux_col) = variavel_aux
+                            vtDirf(13, aux_col) = nValorCpo
                         ElseIf aux_col_4 = 4 Then
 
                             If dsetdet.Fields("grrCodSubGrupo").Value >= 451 And dsetdet.Fields("grrCodSubGrupo").Value <= 480 Then
@@ -648,16 +648,16 @@ L4:
                                         ' with the code before it. For example, 454 writes column
                                         ' 134 of the payment month, and 455 writes column 134 of
                                         ' row 13. In the same way, 451 and 452 share column 131.
-                                        vtDirf(13, aux_col - 1 - 50 + 130) = variavel_aux
+                                        vtDirf(13, aux_col - 1 - 50 + 130) = nValorCpo
                                     Case Else
-                                        vtDirf(baa, aux_col - 50 + 130) = variavel_aux
+                                        vtDirf(baa, aux_col - 50 + 130) = nValorCpo
                                 End Select
                             Else
-                                vtDirf(baa, aux_col + 30) = variavel_aux
+                                vtDirf(baa, aux_col + 30) = nValorCpo
                             End If
 
                         ElseIf aux_col_4 = 5 Then
-                            vtDirf(baa, aux_col + 20) = variavel_aux
+                            vtDirf(baa, aux_col + 20) = nValorCpo
                         End If
 
                     End If
@@ -775,8 +775,8 @@ Proc_Depend:
             End If
 
             nroregs = 0
-            instr1 = "SELECT Count(*) AS C" & Sql
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(instr1)
+            ProcSQL = "SELECT Count(*) AS C" & Sql
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
             If Not dsethea.EOF Then nroregs = 0 & dsethea.Fields("c").Value
             If nroregs = 0 Then
                 GoTo L24
@@ -784,13 +784,13 @@ Proc_Depend:
             vr_prog_linhas = 100 / nroregs
             wind_prog_itens = 0
 
-            instr1 = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
-            instr1 = instr1 & " TIPO_PESSOA.*, MATRICULA_EXTERNA.*,"
-            instr1 = instr1 & " PESSOA_JURIDICA.pjuCGCCompleto"
-            instr1 = instr1 & Sql
-            instr1 = instr1 & " ORDER BY fihCodEmpresa, tppCodRetencao, pjuCGCCompleto,"
-            instr1 = instr1 & " fihCodPessoa, fihDataPagto ASC"
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(instr1)
+            ProcSQL = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
+            ProcSQL = ProcSQL & " TIPO_PESSOA.*, MATRICULA_EXTERNA.*,"
+            ProcSQL = ProcSQL & " PESSOA_JURIDICA.pjuCGCCompleto"
+            ProcSQL = ProcSQL & Sql
+            ProcSQL = ProcSQL & " ORDER BY fihCodEmpresa, tppCodRetencao, pjuCGCCompleto,"
+            ProcSQL = ProcSQL & " fihCodPessoa, fihDataPagto ASC"
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
             P_Result = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
 
@@ -873,7 +873,7 @@ Proc_Depend:
 
                 While dsetdet.EOF <> True
 
-                    variavel_aux = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
+                    nValorCpo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
 
                     baa = Month(dsethea.Fields("fihDataPagto").Value)
 
@@ -884,15 +884,15 @@ Proc_Depend:
                     ' deductions are not used.
                     If aux_col_4 = 2 Then
                         If (aux_col = 1) Then
-                            vtDirf(baa, aux_col) = variavel_aux
+                            vtDirf(baa, aux_col) = nValorCpo
                         ElseIf (aux_col = 3) Then
-                            vtDirf(baa, aux_col) = variavel_aux
+                            vtDirf(baa, aux_col) = nValorCpo
                         End If
 
                     ElseIf aux_col_4 = 4 Then
-                        vtDirf(baa, aux_col + 30) = variavel_aux
+                        vtDirf(baa, aux_col + 30) = nValorCpo
                     ElseIf aux_col_4 = 5 Then
-                        vtDirf(baa, aux_col + 20) = variavel_aux
+                        vtDirf(baa, aux_col + 20) = nValorCpo
                     End If
 
                     dsetdet.MoveNext()
@@ -940,9 +940,9 @@ L24:
             Sql = Sql & " AND behTipoPessoa = 1"
 
             nroregs = 0
-            instr1 = "SELECT Count(*) AS C" & Sql
+            ProcSQL = "SELECT Count(*) AS C" & Sql
 
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(instr1)
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
             If Not dsethea.EOF Then
                 nroregs = 0 & dsethea.Fields("c").Value
@@ -955,12 +955,12 @@ L24:
             vr_prog_linhas = 100 / nroregs
             wind_prog_itens = 0
 
-            instr1 = "SELECT * "
-            instr1 = instr1 & Sql
-            instr1 = instr1 & " ORDER BY behCodEmpresa, behNroFilial, behCodRetencao, behCPF,"
-            instr1 = instr1 & " behCodBenefExt ASC"
+            ProcSQL = "SELECT * "
+            ProcSQL = ProcSQL & Sql
+            ProcSQL = ProcSQL & " ORDER BY behCodEmpresa, behNroFilial, behCodRetencao, behCPF,"
+            ProcSQL = ProcSQL & " behCodBenefExt ASC"
 
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(instr1)
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
             P_Result = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
 
@@ -1084,34 +1084,34 @@ L24:
                     baa = dsetdet.Fields("bedMesRef").Value
                     aux_baas_ben = baa
 
-                    variavel_aux = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
+                    nValorCpo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
 
                     If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                        Deducao_n2 = variavel_aux
+                        Deducao_n2 = nValorCpo
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 104 Then
-                        RendSal = If(variavel_aux > 0, variavel_aux, 0)
+                        RendSal = If(nValorCpo > 0, nValorCpo, 0)
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 105 Then
-                        RendFer = If(variavel_aux > 0, variavel_aux, 0)
+                        RendFer = If(nValorCpo > 0, nValorCpo, 0)
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 106 Then
                         If Val(txeAnoRef.Text) < 2013 Then
-                            RendPL = If(variavel_aux > 0, variavel_aux, 0)
+                            RendPL = If(nValorCpo > 0, nValorCpo, 0)
                         Else
                             RendPL = 0
                         End If
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                        Deducao_n3 = variavel_aux
+                        Deducao_n3 = nValorCpo
                     Else
                         aux_col = Microsoft.VisualBasic.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2)
                         aux_col_4 = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
 
                         If aux_col_4 = 2 Then
-                            vtDirf(baa, aux_col) = variavel_aux
+                            vtDirf(baa, aux_col) = nValorCpo
                         ElseIf aux_col_4 = 3 Then ' 13oSALAR
-                            vtDirf(13, aux_col) = variavel_aux
+                            vtDirf(13, aux_col) = nValorCpo
                         ElseIf aux_col_4 = 4 Then
-                            vtDirf(baa, aux_col + 30) = variavel_aux
+                            vtDirf(baa, aux_col + 30) = nValorCpo
                         ElseIf aux_col_4 = 5 Then
-                            vtDirf(baa, aux_col + 20) = variavel_aux
+                            vtDirf(baa, aux_col + 20) = nValorCpo
                         End If
 
                     End If
@@ -1175,8 +1175,8 @@ L32:
             Sql = Sql & " AND behTipoPessoa = 2"
 
             nroregs = 0
-            instr1 = "SELECT Count(*) AS C" & Sql
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(instr1)
+            ProcSQL = "SELECT Count(*) AS C" & Sql
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
             If Not dsethea.EOF Then
                 nroregs = 0 & dsethea.Fields("c").Value
@@ -1188,12 +1188,12 @@ L32:
             vr_prog_linhas = 100 / nroregs
             wind_prog_itens = 0
 
-            instr1 = "SELECT * "
-            instr1 = instr1 & Sql
-            instr1 = instr1 & " ORDER BY behCodEmpresa, behNroFilial, behCodRetencao, behCGC,"
-            instr1 = instr1 & " behCodBenefExt ASC"
+            ProcSQL = "SELECT * "
+            ProcSQL = ProcSQL & Sql
+            ProcSQL = ProcSQL & " ORDER BY behCodEmpresa, behNroFilial, behCodRetencao, behCGC,"
+            ProcSQL = ProcSQL & " behCodBenefExt ASC"
 
-            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(instr1)
+            dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
             P_Result = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
 
@@ -1276,7 +1276,7 @@ L32:
 
                 While dsetdet.EOF <> True
 
-                    variavel_aux = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
+                    nValorCpo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
 
                     ' For external legal entities, the month comes from bedMesRef rather than from
                     ' a payment date.
@@ -1286,14 +1286,14 @@ L32:
 
                     If aux_col_4 = 2 Then
                         If aux_col = 1 Then
-                            vtDirf(baa, aux_col) = variavel_aux
+                            vtDirf(baa, aux_col) = nValorCpo
                         ElseIf (aux_col = 3) Then
-                            vtDirf(baa, aux_col) = variavel_aux
+                            vtDirf(baa, aux_col) = nValorCpo
                         End If
                     ElseIf aux_col_4 = 4 Then
-                        vtDirf(baa, aux_col + 30) = variavel_aux
+                        vtDirf(baa, aux_col + 30) = nValorCpo
                     ElseIf aux_col_4 = 5 Then
-                        vtDirf(baa, aux_col + 20) = variavel_aux
+                        vtDirf(baa, aux_col + 20) = nValorCpo
                     End If
 
                     dsetdet.MoveNext()
