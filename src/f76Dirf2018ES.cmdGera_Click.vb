@@ -26,10 +26,10 @@ Partial Friend Class f76Dirf2018ES
 	Private Sub cmdGera_Click() Handles cmdGera.Click
 		
 		Dim PilhaDisq As New Stack(Of Integer)
-		Dim aux_str As String
+		Dim ArqSaida As String
 		Dim ArqDisq As Short
-		Dim ver_revendo As Short
-		Dim arquivo_nome As Short
+		Dim prCancel As Short
+		Dim nrDisq As Short
 		Dim P_Result As Short
 		Dim baa As Short
 		Dim nroregs As Integer
@@ -290,8 +290,8 @@ L3:
         VB6Methods.DoEvents6()
         Me.Refresh()
 
-		aux_str = oCmDialog.FileName
-		unid_grav = Microsoft.VisualBasic.Left(aux_str, 1)
+		ArqSaida = oCmDialog.FileName
+		unid_grav = Microsoft.VisualBasic.Left(ArqSaida, 1)
 		
         ' FileName is a full path, so its first character is the drive letter. opMgDest(0) and (1)
         ' reject drives A and B, and opMgDest(2) requires one of them.
@@ -309,16 +309,16 @@ L3:
         End If
 
 3:
-        If aux_str = "" Then Exit Sub
+        If ArqSaida = "" Then Exit Sub
 		
-        ' Split output starts with a ".001" volume; arquivo_nome counts the volumes.
+        ' Split output starts with a ".001" volume; nrDisq counts the volumes.
         If opMgDest(1).Value Or opTpProc(1).Value Then
-            aux_str = aux_str & ".001"
+            ArqSaida = ArqSaida & ".001"
         End If
-		arquivo_nome = 1
+		nrDisq = 1
         ArqMagto = VB6FileMethods.FreeFile6(0)
 		
-		VB6FileMethods.FileOpen6(ArqMagto, aux_str, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 1000)
+		VB6FileMethods.FileOpen6(ArqMagto, ArqSaida, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 1000)
 		
 		' ArqDisq -1 marks the file as open so L14 closes it. It is set only after FileOpen
 		' succeeded.
@@ -359,7 +359,7 @@ L3:
 			iNrEmpProc = 0
 			lgOcorr = 0
 			vrRegDisq = 0
-			ver_revendo = 0
+			prCancel = 0
 			vrNrSeq = 0
 			
 7:
@@ -1335,7 +1335,7 @@ L36:
             ' global mode they carry on across companies in the same file.
             If chkGlobal.Value = 0 Then
                 vrRegDisq = 0
-                ver_revendo = 0
+                prCancel = 0
                 vrNrSeq = 0
             End If
 
@@ -1421,8 +1421,8 @@ L36:
                             End If
 
                             vrNrSeq = 0
-                            TrocaDisq(ArqDisq, P_Result, ver_revendo, arquivo_nome, aux_str)
-                            If ver_revendo = -1 Then
+                            TrocaDisq(ArqDisq, P_Result, prCancel, nrDisq, ArqSaida)
+                            If prCancel = -1 Then
                                 GoTo L12
                             End If
                         End If
@@ -1482,7 +1482,7 @@ L9:
                     If Not opMgDest(0).Value Then
                         ' Except with opMgDest(0), once more than 1900 records are in the current
                         ' volume it is closed with a final record and the next is opened. A
-                        ' ver_revendo of -1 from TrocaDisq stops generation and goes straight to
+                        ' prCancel of -1 from TrocaDisq stops generation and goes straight to
                         ' the report.
                         If vrRegDisq > 1900 Then
                             iFlag = fGeraRegFimDirf()
@@ -1490,8 +1490,8 @@ L9:
                                 CR77Lib.CR_sResetProgresso()
                                 GoTo L14
                             End If
-                            TrocaDisq(ArqDisq, P_Result, ver_revendo, arquivo_nome, aux_str)
-                            If ver_revendo = -1 Then
+                            TrocaDisq(ArqDisq, P_Result, prCancel, nrDisq, ArqSaida)
+                            If prCancel = -1 Then
                                 GoTo L12
                             End If
                         End If
@@ -1911,7 +1911,7 @@ L16:
         Else
             ' Errors 71 (drive not ready) and 76 (path not found) on the first volume go back to
             ' L3 to choose another file. Once later volumes have started, they end generation.
-            If arquivo_nome > 1 Then
+            If nrDisq > 1 Then
                 If Err.Number = 71 Then
                     VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração DIRF")
                     GoTo L14
