@@ -31,10 +31,10 @@ Partial Friend Class f76Dirf2018RRA
         Dim vlr As Double
         Dim txprsCGCCompleto, txfinBenefCPFTitular As String
         Dim indexpos, iano As Short
-        Dim padoraux As String
-        Dim benefdtnascDpto As Object
+        Dim CPFBenef As String
+        Dim DataNascBenef As Object
         Dim indBenRegSaudetrat As Boolean
-        Dim nomeDpto As String
+        Dim NomeDep As String
         Dim msg As String
         Dim padoraux2 As String
         Dim l1, posFim As Short
@@ -2058,13 +2058,13 @@ PlanoSaude:
                         Else
                             indBenRegSaudetrat = False 'SS62072
                             For h = 2 To UBound6(vtRegBenef, 1)
-                                padoraux = "" & dsethea.Fields("finBenefCPF").Value
-                                benefdtnascDpto = "" & dsethea.Fields("finBenefDataNascimento").Value 'SS65631
-                                nomeDpto = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value) 'SS71064
+                                CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                                DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value 'SS65631
+                                NomeDep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value) 'SS71064
 
                                 ' A dependent is matched by CPF, birth date and name. A match
                                 ' reuses slot h, and that slot's Valor keeps adding up.
-                                If (padoraux = vtRegBenef(h).CPF And benefdtnascDpto = vtRegBenef(h).DataNasc And nomeDpto = vtRegBenef(h).Nome) Then 'SS61401
+                                If (CPFBenef = vtRegBenef(h).CPF And DataNascBenef = vtRegBenef(h).DataNasc And NomeDep = vtRegBenef(h).Nome) Then 'SS61401
                                     indexpos = h
                                     indBenRegSaudetrat = True 'SS62072
                                     Exit For
@@ -2104,11 +2104,11 @@ PlanoSaude:
                         Else
                             indBenRegSaudetrat = False 'SS62072
                             For h = 2 To UBound6(vtRegBenef, 1)
-                                padoraux = "" & dsethea.Fields("finBenefCPF").Value
-                                benefdtnascDpto = "" & dsethea.Fields("finBenefDataNascimento").Value 'SS65631
-                                nomeDpto = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value) 'SS71064
+                                CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                                DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value 'SS65631
+                                NomeDep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value) 'SS71064
 
-                                If (padoraux = vtRegBenef(h).CPF And benefdtnascDpto = vtRegBenef(h).DataNasc And nomeDpto = vtRegBenef(h).Nome) Then 'SS61401
+                                If (CPFBenef = vtRegBenef(h).CPF And DataNascBenef = vtRegBenef(h).DataNasc And NomeDep = vtRegBenef(h).Nome) Then 'SS61401
                                     indexpos = h
                                     indBenRegSaudetrat = True 'SS62072
                                     Exit For
@@ -2159,11 +2159,11 @@ PlanoSaude:
                     Else
                         indBenRegSaudetrat = False 'SS62072
                         For h = 2 To UBound6(vtRegBenef, 1)
-                            padoraux = "" & dsethea.Fields("finBenefCPF").Value
-                            benefdtnascDpto = "" & dsethea.Fields("finBenefDataNascimento").Value 'SS65631
-                            nomeDpto = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value) 'SS71064
+                            CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
+                            DataNascBenef = "" & dsethea.Fields("finBenefDataNascimento").Value 'SS65631
+                            NomeDep = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value) 'SS71064
 
-                            If (padoraux = vtRegBenef(h).CPF And benefdtnascDpto = vtRegBenef(h).DataNasc And nomeDpto = vtRegBenef(h).Nome) Then
+                            If (CPFBenef = vtRegBenef(h).CPF And DataNascBenef = vtRegBenef(h).DataNasc And NomeDep = vtRegBenef(h).Nome) Then
                                 indexpos = h
                                 indBenRegSaudetrat = True 'SS62072
                                 Exit For
