@@ -36,7 +36,7 @@ Partial Friend Class f76Dirf2018RRA
         Dim indBenRegSaudetrat As Boolean
         Dim NomeDep As String
         Dim msg As String
-        Dim padoraux2 As String
+        Dim GrupoRRA As String
         Dim l1, posFim As Short
         Dim vlr9 As Double
         Dim aux As String
@@ -754,41 +754,41 @@ Partial Friend Class f76Dirf2018RRA
                         ' vtDirfRRA from the group expression.
                         vtDirf(h, l + 50) = vlr
                         If l < 10 Then
-                            padoraux2 = oModObj.CR_f77GetExprGrupamento("000", vrCodGrupo, dsetdet.Fields("grrCodSubGrupo").Value)
+                            GrupoRRA = oModObj.CR_f77GetExprGrupamento("000", vrCodGrupo, dsetdet.Fields("grrCodSubGrupo").Value)
                             ' The expression is read as
                             ' CodRetencao#DeclPagador#NroProcesso#IdTpAdv#InscrAdv#NomeAdv#Natureza,
                             ' optionally followed by #VrPgAdv. Each of the first six fields must
                             ' be followed by '#'.
                             l1 = 1
-                            posFim = InStr(l1, padoraux2, "#")
-                            vtDirfRRA(l).CodRetencao = Mid(padoraux2, l1, posFim - l1)
+                            posFim = InStr(l1, GrupoRRA, "#")
+                            vtDirfRRA(l).CodRetencao = Mid(GrupoRRA, l1, posFim - l1)
                             l1 = posFim + 1
-                            posFim = InStr(l1, padoraux2, "#")
-                            vtDirfRRA(l).DeclPagador = Mid(padoraux2, l1, posFim - l1)
+                            posFim = InStr(l1, GrupoRRA, "#")
+                            vtDirfRRA(l).DeclPagador = Mid(GrupoRRA, l1, posFim - l1)
                             l1 = posFim + 1
-                            posFim = InStr(l1, padoraux2, "#")
-                            vtDirfRRA(l).NroProcesso = Mid(padoraux2, l1, posFim - l1)
+                            posFim = InStr(l1, GrupoRRA, "#")
+                            vtDirfRRA(l).NroProcesso = Mid(GrupoRRA, l1, posFim - l1)
                             l1 = posFim + 1
-                            posFim = InStr(l1, padoraux2, "#")
-                            vtDirfRRA(l).IdTpAdv = Mid(padoraux2, l1, posFim - l1)
+                            posFim = InStr(l1, GrupoRRA, "#")
+                            vtDirfRRA(l).IdTpAdv = Mid(GrupoRRA, l1, posFim - l1)
                             l1 = posFim + 1
-                            posFim = InStr(l1, padoraux2, "#")
-                            vtDirfRRA(l).InscrAdv = Mid(padoraux2, l1, posFim - l1)
+                            posFim = InStr(l1, GrupoRRA, "#")
+                            vtDirfRRA(l).InscrAdv = Mid(GrupoRRA, l1, posFim - l1)
                             l1 = posFim + 1
-                            posFim = InStr(l1, padoraux2, "#")
-                            vtDirfRRA(l).NomeAdv = Mid(padoraux2, l1, posFim - l1)
+                            posFim = InStr(l1, GrupoRRA, "#")
+                            vtDirfRRA(l).NomeAdv = Mid(GrupoRRA, l1, posFim - l1)
                             l1 = posFim + 1
-                            posFim = InStr(l1, padoraux2, "#")
+                            posFim = InStr(l1, GrupoRRA, "#")
                             ' Example: 'a#b#c#d#e#f#g' has no seventh '#', so Natureza is 'g' and
                             ' VrPgAdv is '0'. With 'a#b#c#d#e#f#g#12.5', VrPgAdv is '12.5'.
                             If posFim = 0 Then 'sem o caracter # de separação
-                                vtDirfRRA(l).Natureza = Mid(padoraux2, l1)
+                                vtDirfRRA(l).Natureza = Mid(GrupoRRA, l1)
                                 vtDirfRRA(l).VrPgAdv = "0"
                             Else
-                                vtDirfRRA(l).Natureza = Mid(padoraux2, l1, posFim - l1)
+                                vtDirfRRA(l).Natureza = Mid(GrupoRRA, l1, posFim - l1)
                                 l1 = posFim + 1
-                                vlr9 = Mid(padoraux2, l1)
-                                vtDirfRRA(l).VrPgAdv = Mid(padoraux2, l1)
+                                vlr9 = Mid(GrupoRRA, l1)
+                                vtDirfRRA(l).VrPgAdv = Mid(GrupoRRA, l1)
                             End If
                         End If
                     ElseIf n = 9 Then
