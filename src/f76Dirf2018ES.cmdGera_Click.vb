@@ -41,7 +41,7 @@ Partial Friend Class f76Dirf2018ES
 		Dim unid_grav As String
 		Dim Deducao_n3 As Double
 		Dim aux_baas_ben As Short
-		Dim Baa_Resp As Short
+		Dim iQuebra As Short
 		Dim wind_prog_itens As Integer
 		Dim login_cpf As String
 		Dim ProcSQL As String
@@ -1370,14 +1370,14 @@ L36:
 
                 P_Result = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & oDrf.CodEmpresa, "", 0)
 
-                Baa_Resp = 0
+                iQuebra = 0
                 ' Processar Relacao de DIRF->DIRFDET->DIRFOCOR->TABDEPR->BENEFNAC
                 While .Retorno = 0
-                    ' Baa_Resp 0 means nothing has been written yet. The first record opens its
+                    ' iQuebra 0 means nothing has been written yet. The first record opens its
                     ' branch with the header and its first retention code, then jumps to L9 to
                     ' write its own summary.
-                    If Baa_Resp = 0 Then
-                        Baa_Resp = 1
+                    If iQuebra = 0 Then
+                        iQuebra = 1
                         filial_ant = .NroFilial
                         cdret_ant = .CodRetencao
                         cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(.NroFilial))
