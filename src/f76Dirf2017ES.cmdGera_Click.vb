@@ -22,7 +22,7 @@ Partial Friend Class f76Dirf2017ES
 		Dim Ret_Erro As Short
 		Dim LIndL As Short
 		Dim Erro_TABELA As Integer
-		Dim VrStr As String
+		Dim ProcSQL As String
 		Dim vr_Pc_Pr As Single
 		Dim vr_Mn_Tp As Short
 		Dim vrCdTpFl As Short
@@ -426,8 +426,8 @@ LbProxEmpresa:
 		End If
 
 		Erro_TABELA = 0
-		VrStr = "SELECT Count(*) AS C" & Sql
-		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(VrStr)
+		ProcSQL = "SELECT Count(*) AS C" & Sql
+		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 		tErrFn = 12
 		If Not dsethea.EOF Then
 			' Prefixing "0" turns a Null count into "0". A real count such as 37 reads as "037",
@@ -444,15 +444,15 @@ LbProxEmpresa:
 		' Percent per record. For example, 400 records give 0.25, so record 200 shows 50.
 		vr_Pc_Pr = 100 / Erro_TABELA
 		vrQtReg = 0
-		VrStr = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
-		VrStr = VrStr & " TIPO_PESSOA.*, TIPOFOLHA.*, MATRICULA_EXTERNA.*,"
-		VrStr = VrStr & " PESSOA_FISICA.pfiCPFNumeroDigito"
-		VrStr = VrStr & Sql
+		ProcSQL = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
+		ProcSQL = ProcSQL & " TIPO_PESSOA.*, TIPOFOLHA.*, MATRICULA_EXTERNA.*,"
+		ProcSQL = ProcSQL & " PESSOA_FISICA.pfiCPFNumeroDigito"
+		ProcSQL = ProcSQL & Sql
 		' The ordering keeps rows of the same retention code, CPF and person together in
 		' payment-date order.
-		VrStr = VrStr & " ORDER BY fihCodEmpresa, tppCodRetencao, pfiCPFNumeroDigito,"
-		VrStr = VrStr & " fihCodPessoa, fihDataPagto ASC"
-		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(VrStr)
+		ProcSQL = ProcSQL & " ORDER BY fihCodEmpresa, tppCodRetencao, pfiCPFNumeroDigito,"
+		ProcSQL = ProcSQL & " fihCodPessoa, fihDataPagto ASC"
+		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
 		tErrFn = 14
 		Ret_Erro = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
@@ -744,8 +744,8 @@ ProxEmpPessoaFisica:
 			Sql = Sql & " AND not (fihTipoFolhaSecund in ('0121','0302','0501','0602','0603','0604','1000'))"
 		End If
 		Erro_TABELA = 0
-		VrStr = "SELECT Count(*) AS C" & Sql
-		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(VrStr)
+		ProcSQL = "SELECT Count(*) AS C" & Sql
+		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 		If Not dsethea.EOF Then
 			Erro_TABELA = 0 & dsethea.Fields("c").Value
 		End If
@@ -755,13 +755,13 @@ ProxEmpPessoaFisica:
 		End If
 		vr_Pc_Pr = 100 / Erro_TABELA
 		vrQtReg = 0
-		VrStr = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
-		VrStr = VrStr & " TIPO_PESSOA.*, MATRICULA_EXTERNA.*,"
-		VrStr = VrStr & " PESSOA_JURIDICA.pjuCGCCompleto"
-		VrStr = VrStr & Sql
-		VrStr = VrStr & " ORDER BY fihCodEmpresa, tppCodRetencao, pjuCGCCompleto,"
-		VrStr = VrStr & " fihCodPessoa, fihDataPagto ASC"
-		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(VrStr)
+		ProcSQL = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
+		ProcSQL = ProcSQL & " TIPO_PESSOA.*, MATRICULA_EXTERNA.*,"
+		ProcSQL = ProcSQL & " PESSOA_JURIDICA.pjuCGCCompleto"
+		ProcSQL = ProcSQL & Sql
+		ProcSQL = ProcSQL & " ORDER BY fihCodEmpresa, tppCodRetencao, pjuCGCCompleto,"
+		ProcSQL = ProcSQL & " fihCodPessoa, fihDataPagto ASC"
+		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 		Ret_Erro = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
 
 		If opRegRec(0).Value Then
@@ -900,8 +900,8 @@ ProxSetFinanc2:
 		Sql = Sql & " AND behTipoPessoa = 1" 'Pessoa Física
 
 		Erro_TABELA = 0
-		VrStr = "SELECT Count(*) AS C" & Sql
-		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(VrStr)
+		ProcSQL = "SELECT Count(*) AS C" & Sql
+		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 		If Not dsethea.EOF Then
 			Erro_TABELA = 0 & dsethea.Fields("c").Value
 		End If
@@ -912,11 +912,11 @@ ProxSetFinanc2:
 		vr_Pc_Pr = 100 / Erro_TABELA
 		vrQtReg = 0
 		'From beneficiário externo
-		VrStr = "SELECT * "
-		VrStr = VrStr & Sql
-		VrStr = VrStr & " ORDER BY behCodEmpresa, behNroFilial, behCodRetencao, behCPF,"
-		VrStr = VrStr & " behCodBenefExt ASC"
-		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(VrStr)
+		ProcSQL = "SELECT * "
+		ProcSQL = ProcSQL & Sql
+		ProcSQL = ProcSQL & " ORDER BY behCodEmpresa, behNroFilial, behCodRetencao, behCPF,"
+		ProcSQL = ProcSQL & " behCodBenefExt ASC"
+		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
 
 		Ret_Erro = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
@@ -1123,8 +1123,8 @@ ProxBeneficExtPessoaJur:
 		Sql = Sql & " AND behTipoPessoa = 2" 'Pessoa Jurídica
 
 		Erro_TABELA = 0
-		VrStr = "SELECT Count(*) AS C" & Sql
-		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(VrStr)
+		ProcSQL = "SELECT Count(*) AS C" & Sql
+		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 		If Not dsethea.EOF Then
 			Erro_TABELA = 0 & dsethea.Fields("c").Value
 		End If
@@ -1135,11 +1135,11 @@ ProxBeneficExtPessoaJur:
 		vr_Pc_Pr = 100 / Erro_TABELA
 		vrQtReg = 0
 		'From beneficiário externo
-		VrStr = "SELECT * "
-		VrStr = VrStr & Sql
-		VrStr = VrStr & " ORDER BY behCodEmpresa, behNroFilial, behCodRetencao, behCGC,"
-		VrStr = VrStr & " behCodBenefExt ASC"
-		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(VrStr)
+		ProcSQL = "SELECT * "
+		ProcSQL = ProcSQL & Sql
+		ProcSQL = ProcSQL & " ORDER BY behCodEmpresa, behNroFilial, behCodRetencao, behCGC,"
+		ProcSQL = ProcSQL & " behCodBenefExt ASC"
+		dsethea = CR77LibLogin.HSIS.BDConexao.Execute(ProcSQL)
 
 		Ret_Erro = CR77LibView.CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
 
