@@ -24,7 +24,7 @@ Partial Class f76Dirf2017RRA
         Dim porc As Single
         Dim col As Short
         Dim valTotDedINSS As Double
-        Dim sfntDirf As Short
+        Dim iGrupRub As Short
         Dim unid_grav As String
         Dim valDepend As Double
         Dim lin As Short, nPrimeiro As Short
@@ -588,15 +588,15 @@ ProcProxEmp:        'Loop para cada empresa selecionada
                     i = Month(dsethea.Fields("fihDataPagto").Value)
                     ' The subgroup is zero-padded to three digits and split. The last two digits
                     ' give the column and the first digit the source, so 205 gives col 5 and
-                    ' sfntDirf 2. Both conversions from string to Short are implicit.
+                    ' iGrupRub 2. Both conversions from string to Short are implicit.
                     col = Strings.Right(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
-                    sfntDirf = Strings.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
+                    iGrupRub = Strings.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
 
-                    If sfntDirf = 2 Then                              'Pagamentos
+                    If iGrupRub = 2 Then                              'Pagamentos
                         vtDirf(i, col) = nValorCpo
-                    ElseIf sfntDirf = 3 Then                          'Décimo Terceiro
+                    ElseIf iGrupRub = 3 Then                          'Décimo Terceiro
                         vtDirf(13, col) = nValorCpo
-                    ElseIf sfntDirf = 4 Then
+                    ElseIf iGrupRub = 4 Then
                         ' Codes 451 to 480 move up to columns 131 to 160 (col - 50 + 130). Other
                         ' 4xx codes use col + 30, so 410 goes to column 40.
                         If dsetdet.Fields("grrCodSubGrupo").Value >= 451 And dsetdet.Fields("grrCodSubGrupo").Value <= 480 Then
@@ -614,10 +614,10 @@ ProcProxEmp:        'Loop para cada empresa selecionada
                             vtDirf(i, col + 30) = nValorCpo
                         End If
 
-                    ElseIf sfntDirf = 5 Then
+                    ElseIf iGrupRub = 5 Then
                         vtDirf(i, col + 20) = nValorCpo
 
-                    ElseIf sfntDirf = 8 Then
+                    ElseIf iGrupRub = 8 Then
                         vtDirf(i, col + 50) = nValorCpo
                         ' Only codes 800 to 809 carry a descriptor, one for each vtDirfRRA slot 0
                         ' to 9. Every 8xx amount still goes to column col + 50.
@@ -667,7 +667,7 @@ ProcProxEmp:        'Loop para cada empresa selecionada
                                 vtDirfRRA(col).VrPgAdv = Mid(GrupoRRA, PosIniBusca)
                             End If
                         End If
-                    ElseIf sfntDirf = 9 Then
+                    ElseIf iGrupRub = 9 Then
                         vtDirf(i, col + 170) = nValorCpo
                     End If
                 End If
@@ -877,20 +877,20 @@ ProcPessJuridica:
                 nValorCpo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
                 i = Month(dsethea.Fields("fihDataPagto").Value)
                 col = Strings.Right(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
-                sfntDirf = Strings.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
+                iGrupRub = Strings.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
 
                 ' For legal entities only subgroups 201 and 203 are taken from the 2xx range.
                 ' There is no handling of 1xx, 3xx, 8xx or 9xx and no 13th-salary move.
-                If sfntDirf = 2 Then                              'Pagamentos
+                If iGrupRub = 2 Then                              'Pagamentos
                     If col = 1 Then
                         vtDirf(i, col) = nValorCpo
                     ElseIf col = 3 Then
                         vtDirf(i, col) = nValorCpo
                     End If
-                ElseIf sfntDirf = 4 Then
+                ElseIf iGrupRub = 4 Then
                     vtDirf(i, col + 30) = nValorCpo
 
-                ElseIf sfntDirf = 5 Then
+                ElseIf iGrupRub = 5 Then
                     vtDirf(i, col + 20) = nValorCpo
                 End If
                 dsetdet.MoveNext()
@@ -1078,15 +1078,15 @@ ProcBenefExtFis:
                     valDepend = nValorCpo
                 Else
                     col = Strings.Right(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
-                    sfntDirf = Strings.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
+                    iGrupRub = Strings.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
 
-                    If sfntDirf = 2 Then                              'Pagamentos
+                    If iGrupRub = 2 Then                              'Pagamentos
                         vtDirf(i, col) = nValorCpo
-                    ElseIf sfntDirf = 3 Then                          'Décimo Terceiro
+                    ElseIf iGrupRub = 3 Then                          'Décimo Terceiro
                         vtDirf(13, col) = nValorCpo
-                    ElseIf sfntDirf = 4 Then
+                    ElseIf iGrupRub = 4 Then
                         vtDirf(i, col + 30) = nValorCpo
-                    ElseIf sfntDirf = 5 Then
+                    ElseIf iGrupRub = 5 Then
                         vtDirf(i, col + 20) = nValorCpo
                     End If
                 End If
@@ -1239,17 +1239,17 @@ ProcBenefExtJur:
                 nValorCpo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
                 i = dsetdet.Fields("bedMesRef").Value
                 col = Strings.Right(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
-                sfntDirf = Strings.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
+                iGrupRub = Strings.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
 
-                If sfntDirf = 2 Then                              'Pagamentos
+                If iGrupRub = 2 Then                              'Pagamentos
                     If col = 1 Then
                         vtDirf(i, col) = nValorCpo
                     ElseIf col = 3 Then
                         vtDirf(i, col) = nValorCpo
                     End If
-                ElseIf sfntDirf = 4 Then
+                ElseIf iGrupRub = 4 Then
                     vtDirf(i, col + 30) = nValorCpo
-                ElseIf sfntDirf = 5 Then
+                ElseIf iGrupRub = 5 Then
                     vtDirf(i, col + 20) = nValorCpo
                 End If
                 dsetdet.MoveNext()

@@ -37,7 +37,7 @@ Partial Friend Class f76Dirf2018ES
 		Dim iFlag As Short
 		Dim aux_col As Short
 		Dim Deducao_n2 As Double
-		Dim aux_col_4 As Short
+		Dim iGrupRub As Short
 		Dim unid_grav As String
 		Dim Deducao_n3 As Double
 		Dim aux_baas_ben As Short
@@ -631,13 +631,13 @@ L4:
                         ' adds 20, so 520 lands in column 40. Block 3 always writes row 13, and
                         ' the other blocks write the payment month.
                         aux_col = Microsoft.VisualBasic.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2)
-                        aux_col_4 = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
+                        iGrupRub = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
 
-                        If aux_col_4 = 2 Then
+                        If iGrupRub = 2 Then
                             vtDirf(baa, aux_col) = nValorCpo
-                        ElseIf aux_col_4 = 3 Then ' 13oSALAR
+                        ElseIf iGrupRub = 3 Then ' 13oSALAR
                             vtDirf(13, aux_col) = nValorCpo
-                        ElseIf aux_col_4 = 4 Then
+                        ElseIf iGrupRub = 4 Then
 
                             If dsetdet.Fields("grrCodSubGrupo").Value >= 451 And dsetdet.Fields("grrCodSubGrupo").Value <= 480 Then
                                 Select Case (dsetdet.Fields("grrCodSubGrupo").Value)
@@ -656,7 +656,7 @@ L4:
                                 vtDirf(baa, aux_col + 30) = nValorCpo
                             End If
 
-                        ElseIf aux_col_4 = 5 Then
+                        ElseIf iGrupRub = 5 Then
                             vtDirf(baa, aux_col + 20) = nValorCpo
                         End If
 
@@ -878,20 +878,20 @@ Proc_Depend:
                     baa = Month(dsethea.Fields("fihDataPagto").Value)
 
                     aux_col = Microsoft.VisualBasic.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2)
-                    aux_col_4 = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
+                    iGrupRub = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
 
                     ' For legal entities, block 2 keeps only columns 1 and 3. Block 3 and the 1xx
                     ' deductions are not used.
-                    If aux_col_4 = 2 Then
+                    If iGrupRub = 2 Then
                         If (aux_col = 1) Then
                             vtDirf(baa, aux_col) = nValorCpo
                         ElseIf (aux_col = 3) Then
                             vtDirf(baa, aux_col) = nValorCpo
                         End If
 
-                    ElseIf aux_col_4 = 4 Then
+                    ElseIf iGrupRub = 4 Then
                         vtDirf(baa, aux_col + 30) = nValorCpo
-                    ElseIf aux_col_4 = 5 Then
+                    ElseIf iGrupRub = 5 Then
                         vtDirf(baa, aux_col + 20) = nValorCpo
                     End If
 
@@ -1102,15 +1102,15 @@ L24:
                         Deducao_n3 = nValorCpo
                     Else
                         aux_col = Microsoft.VisualBasic.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2)
-                        aux_col_4 = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
+                        iGrupRub = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
 
-                        If aux_col_4 = 2 Then
+                        If iGrupRub = 2 Then
                             vtDirf(baa, aux_col) = nValorCpo
-                        ElseIf aux_col_4 = 3 Then ' 13oSALAR
+                        ElseIf iGrupRub = 3 Then ' 13oSALAR
                             vtDirf(13, aux_col) = nValorCpo
-                        ElseIf aux_col_4 = 4 Then
+                        ElseIf iGrupRub = 4 Then
                             vtDirf(baa, aux_col + 30) = nValorCpo
-                        ElseIf aux_col_4 = 5 Then
+                        ElseIf iGrupRub = 5 Then
                             vtDirf(baa, aux_col + 20) = nValorCpo
                         End If
 
@@ -1282,17 +1282,17 @@ L32:
                     ' a payment date.
                     baa = dsetdet.Fields("bedMesRef").Value
                     aux_col = Microsoft.VisualBasic.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2)
-                    aux_col_4 = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
+                    iGrupRub = Microsoft.VisualBasic.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1)
 
-                    If aux_col_4 = 2 Then
+                    If iGrupRub = 2 Then
                         If aux_col = 1 Then
                             vtDirf(baa, aux_col) = nValorCpo
                         ElseIf (aux_col = 3) Then
                             vtDirf(baa, aux_col) = nValorCpo
                         End If
-                    ElseIf aux_col_4 = 4 Then
+                    ElseIf iGrupRub = 4 Then
                         vtDirf(baa, aux_col + 30) = nValorCpo
-                    ElseIf aux_col_4 = 5 Then
+                    ElseIf iGrupRub = 5 Then
                         vtDirf(baa, aux_col + 20) = nValorCpo
                     End If
 
