@@ -2034,7 +2034,7 @@ ReturnFromGosub:
             Ret_Erro = VB6Methods.MsgBox6("Coloque outro disquete na unidade!", MsgBoxStyle.OkCancel, "Troca de Disquete")
             ' The user pressed Cancel on the diskette prompt (MsgBox result 2). LFim_Dp = -1 tells
             ' Reseta or Retoma to stop writing and jump to the occurrence report.
-            If Ret_Erro = 2 Then
+            If Ret_Erro = MsgBoxResult.Cancel Then
                 LFim_Dp = -1
                 GoTo RetornaPilha
             End If

@@ -36,7 +36,7 @@ Partial Friend Class f76Dirf2018ES
 			' Only the destination in opMgDest(2) asks for a new disk. Cancel (2) sets prCancel to
 			' -1 and exits without opening a new file.
 			X = VBLibrary.VB6Methods.MsgBox6("Coloque outro disquete na unidade!", MsgBoxStyle.OkCancel, "Troca de Disquete")
-			If X = 2 Then
+			If X = MsgBoxResult.Cancel Then
 				prCancel = -1
 				Exit Sub
 			Else

@@ -20,7 +20,7 @@ Partial Friend Class f76Dirf2018RRA
         ' Only option 2 asks for a new diskette. MsgBox returns 2 for Cancel.
         If opMgDest(2).Value = True Then
             X = CShort(MsgBox6("Coloque outro disquete na unidade!", MsgBoxStyle.OkCancel, "Troca de Disquete"))
-            If X = 2 Then
+            If X = MsgBoxResult.Cancel Then
                 prCancel = -1
                 Exit Sub
             Else
