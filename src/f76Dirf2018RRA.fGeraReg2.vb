@@ -17,7 +17,7 @@ Partial Friend Class f76Dirf2018RRA
 		
         Dim iRetorno As Short
         Dim iRetForn As Short
-		Dim sInstrucoes As String = ""
+		Dim sExprGrupamento As String = ""
         Dim iPosIni As Short
         Dim iPosFim As Short
         Dim sTpRendBenef As String = ""
@@ -42,16 +42,16 @@ Partial Friend Class f76Dirf2018RRA
 			
             ' TipoPessoa 1 gives a BPFDEC header, and any other value gives BPJDEC.
             If oDrf.TipoPessoa = 1 Then
-                sInstrucoes = CR77Lib.oModObj.CR_f77GetExprGrupamento(CR77Lib.P_EmpRubrica, vrCodGrupo, 207)
+                sExprGrupamento = CR77Lib.oModObj.CR_f77GetExprGrupamento(CR77Lib.P_EmpRubrica, vrCodGrupo, 207)
                 ' The name is passed through fElimEsp and cut to 60 characters. The empty field
                 ' between "||" must stay so the later fields keep their positions.
                 RegDirf02Tx = "BPFDEC|" & oDrf.Identificacao & "|" & VB.Left(fElimEsp(VB6SpecialMethods.ByVal6(oDrf.NomeBenef)), 60) & "||"
                 RegDirf02Tx = RegDirf02Tx & "S|"
 
-                If Trim(sInstrucoes) = "" Then
+                If Trim(sExprGrupamento) = "" Then
                     RegDirf02Tx = RegDirf02Tx & "N|"
                 Else
-                    If Trim(sInstrucoes) = "1" Or Trim(sInstrucoes) = "2" Or Trim(sInstrucoes) = "3" Or Trim(sInstrucoes) = "4" Then
+                    If Trim(sExprGrupamento) = "1" Or Trim(sExprGrupamento) = "2" Or Trim(sExprGrupamento) = "3" Or Trim(sExprGrupamento) = "4" Then
                         RegDirf02Tx = RegDirf02Tx & "N|"
                     Else
                         RegDirf02Tx = RegDirf02Tx & "S|"
@@ -291,24 +291,24 @@ Partial Friend Class f76Dirf2018RRA
 			RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
 			RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
 			
-            sInstrucoes = CR77Lib.oModObj.CR_f77GetExprGrupamento(CR77Lib.P_EmpRubrica, vrCodGrupo, 207)
+            sExprGrupamento = CR77Lib.oModObj.CR_f77GetExprGrupamento(CR77Lib.P_EmpRubrica, vrCodGrupo, 207)
 			
 			' A blank expression gives no INFPC line and leaves sTpRendBenef empty.
-			If Trim(sInstrucoes) <> "" Then
-				If Trim(sInstrucoes) = "1" Or Trim(sInstrucoes) = "2" Or Trim(sInstrucoes) = "3" Or Trim(sInstrucoes) = "4" Then
-					sTpRendBenef = sInstrucoes
+			If Trim(sExprGrupamento) <> "" Then
+				If Trim(sExprGrupamento) = "1" Or Trim(sExprGrupamento) = "2" Or Trim(sExprGrupamento) = "3" Or Trim(sExprGrupamento) = "4" Then
+					sTpRendBenef = sExprGrupamento
 				Else
 					iPosIni = 1
-					iPosFim = InStr(iPosIni, sInstrucoes, "#")
+					iPosFim = InStr(iPosIni, sExprGrupamento, "#")
 					' With no "#" in the text, InStr returns 0 and the length passed to Mid is
 					' negative. Mid then raises an error and control goes to Trata_Erro, so what
 					' happens next depends on CR_TrataErros.
-					sTpRendBenef = Mid(sInstrucoes, iPosIni, iPosFim - iPosIni)
+					sTpRendBenef = Mid(sExprGrupamento, iPosIni, iPosFim - iPosIni)
 					iPosIni = iPosFim + 1
-					iPosFim = InStr(iPosIni, sInstrucoes, "#")
-					sCNPJ = Mid(sInstrucoes, iPosIni, iPosFim - iPosIni)
+					iPosFim = InStr(iPosIni, sExprGrupamento, "#")
+					sCNPJ = Mid(sExprGrupamento, iPosIni, iPosFim - iPosIni)
 					iPosIni = iPosFim + 1
-					sNomePessoa = Mid(sInstrucoes, iPosIni)
+					sNomePessoa = Mid(sExprGrupamento, iPosIni)
 					' The INFPC line is written before the amounts line built below, so the entity
 					' line always comes first in the file. Nothing is written here in the
 					' single-digit form.
