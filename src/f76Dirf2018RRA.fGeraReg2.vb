@@ -16,7 +16,7 @@ Partial Friend Class f76Dirf2018RRA
 	Private Function fGeraReg2() As Short
 		
         Dim iRetorno As Short
-        Dim iRetForn As Short
+        Dim nRet As Short
 		Dim sExprGrupamento As String = ""
         Dim iPosIni As Short
         Dim iPosFim As Short
@@ -65,8 +65,8 @@ Partial Friend Class f76Dirf2018RRA
 
             ' A failed header write stops the payee at once, so no category line is written
             ' without its header having been tried first.
-            iRetForn = fGravaDirf(RegDirf02Tx)
-            If iRetForn = -1 Then
+            nRet = fGravaDirf(RegDirf02Tx)
+            If nRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -120,8 +120,8 @@ Partial Friend Class f76Dirf2018RRA
 			' a pipe.
 			RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTRT", "ESRT") & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -162,8 +162,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPO", "ESPO") & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -204,8 +204,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTDP", "ESDP") & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 				
@@ -249,8 +249,8 @@ Partial Friend Class f76Dirf2018RRA
 			' so each literal must be edited on its own.
 			RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTIRF", "ESIR") & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -313,8 +313,8 @@ Partial Friend Class f76Dirf2018RRA
 					' line always comes first in the file. Nothing is written here in the
 					' single-digit form.
 					RegDirf02Tx = "INFPC|" & sCNPJ & "|" & sNomePessoa & "|"
-					iRetForn = fGravaDirf(RegDirf02Tx)
-					If iRetForn = -1 Then
+					nRet = fGravaDirf(RegDirf02Tx)
+					If nRet = -1 Then
 						fGeraReg2 = -1
 						Exit Function
 					End If
@@ -340,8 +340,8 @@ Partial Friend Class f76Dirf2018RRA
 			If RegDirf02Tx <> "" Then
 				RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 				
-				iRetForn = fGravaDirf(RegDirf02Tx)
-				If iRetForn = -1 Then
+				nRet = fGravaDirf(RegDirf02Tx)
+				If nRet = -1 Then
 					fGeraReg2 = -1
 					Exit Function
 				End If
@@ -415,16 +415,16 @@ Partial Friend Class f76Dirf2018RRA
 				RegDirf02Tx = RegDirf02Tx & fElimEsp(VB6SpecialMethods.ByVal6(oDrfDet.NomeBenef)) & "|"
 				RegDirf02Tx = RegDirf02Tx & oDrfDet.DepRelacao & "|"
 				
-				iRetForn = fGravaDirf(RegDirf02Tx)
-				If iRetForn = -1 Then
+				nRet = fGravaDirf(RegDirf02Tx)
+				If nRet = -1 Then
 					fGeraReg2 = -1
 					Exit Function
 				End If
 				
 				RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPA", "ESPA") & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 				
-				iRetForn = fGravaDirf(RegDirf02Tx)
-				If iRetForn = -1 Then
+				nRet = fGravaDirf(RegDirf02Tx)
+				If nRet = -1 Then
 					fGeraReg2 = -1
 					Exit Function
 				End If
@@ -470,8 +470,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIP65|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -512,8 +512,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIDAC|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -554,8 +554,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIIRP|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -596,8 +596,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIAP|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -638,8 +638,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIMOG|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -680,8 +680,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIVC|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -722,8 +722,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIBMR|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03 & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05 & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07 & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09 & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11 & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -743,8 +743,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIL96|" & RegDirf02.Dir02Rend01 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -761,8 +761,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIPTS|" & RegDirf02.Dir02Rend01 & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
@@ -779,8 +779,8 @@ Partial Friend Class f76Dirf2018RRA
 			
 			RegDirf02Tx = "RIO|" & RegDirf02.Dir02Rend01 & "|" & VB.Left(oDrf.OutrRendIsentosDenom, 60) & "|"
 			
-			iRetForn = fGravaDirf(RegDirf02Tx)
-			If iRetForn = -1 Then
+			nRet = fGravaDirf(RegDirf02Tx)
+			If nRet = -1 Then
 				fGeraReg2 = -1
 				Exit Function
 			End If
