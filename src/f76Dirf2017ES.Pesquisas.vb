@@ -365,8 +365,8 @@ TrataErro:
     Private Function fFmtVlr13x2(ByVal pValor As Object) As String
         Dim sVlr13x2 As String
         Dim bZero As Boolean
-        Dim sVlrIn13x2 As String
-        Dim savalor As String
+        Dim ParteDec As String
+        Dim ParteInt As String
 
         On Error GoTo DeuErro
 
@@ -375,24 +375,24 @@ TrataErro:
             Exit Function
         End If
 
-        sVlrIn13x2 = VB.Right(CStr(pValor), 3)
-        savalor = VB.Left(CStr(pValor), 10)
+        ParteDec = VB.Right(CStr(pValor), 3)
+        ParteInt = VB.Left(CStr(pValor), 10)
 
         bZero = True
 
         sVlr13x2 = ""
         For i As Short = 1 To 10
             If bZero Then
-                If Mid(savalor, i, 1) <> 0 Then
-                    sVlr13x2 = sVlr13x2 & Mid(savalor, i, 1)
+                If Mid(ParteInt, i, 1) <> 0 Then
+                    sVlr13x2 = sVlr13x2 & Mid(ParteInt, i, 1)
                     bZero = False
                 End If
             Else
-                sVlr13x2 = sVlr13x2 & Mid(savalor, i, 1)
+                sVlr13x2 = sVlr13x2 & Mid(ParteInt, i, 1)
             End If
         Next i
 
-        fFmtVlr13x2 = sVlr13x2 & sVlrIn13x2
+        fFmtVlr13x2 = sVlr13x2 & ParteDec
 
         Exit Function
 DeuErro:
