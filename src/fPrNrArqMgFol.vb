@@ -93,20 +93,17 @@ Friend Class fPrNrArqMgFol
         On Error GoTo Sai
         '
         If Not VB6Methods.IsDate6(txeDataInicio.Text) Then
-            Dim st1 As Short = 22, st2 As Short = 64, st3 As String = "Crítica"
-            RetMens = oErr.CR_Msg(st1, st2, st3)
+            RetMens = oErr.CR_Msg(22, 64, "Crítica")
             txeDataInicio.SetFocus()
             Exit Sub
         End If
         If Not VB6Methods.IsDate6(txeDataFinal.Text) Then
-            Dim st1 As Short = 22, st2 As Short = 64, st3 As String = "Crítica"
-            RetMens = oErr.CR_Msg(st1, st2, st3)
+            RetMens = oErr.CR_Msg(22, 64, "Crítica")
             txeDataFinal.SetFocus()
             Exit Sub
         End If
         If VB6VariantMethods.DateDiff6("d", txeDataInicio.Text, txeDataFinal.Text, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
-            Dim st1 As Short = 238, st2 As Short = 16, st3 As String = "Crítica"
-            RetMens = oErr.CR_Msg(st1, st2, st3)
+            RetMens = oErr.CR_Msg(238, 16, "Crítica")
             txeDataInicio.SetFocus()
             Exit Sub
         End If
@@ -121,8 +118,7 @@ Friend Class fPrNrArqMgFol
             End If
         Next i_tp
         If CTpFol = 0 Then
-            Dim st1 As Short = 267, st2 As Short = 16, st3 As String = "Crítica"
-            RetMens = oErr.CR_Msg(st1, st2, st3)
+            RetMens = oErr.CR_Msg(267, 16, "Crítica")
             Exit Sub
         Else
             If CTpFol = lstTpFol.ListCount Then
@@ -135,15 +131,13 @@ Friend Class fPrNrArqMgFol
         If chkInclAux.Value = 0 Then
             If chkProcRub650.Value = 1 Then
                 If Trim(txProv.Text) = "" Then
-                    Dim st1 As Short = 48, st2 As Short = 16, st3 As String = "Crítica"
-                    RetMens = oErr.CR_Msg(st1, st2, st3)
+                    RetMens = oErr.CR_Msg(48, 16, "Crítica")
                     cmdPlst(0).SetFocus()
                     Exit Sub
                 End If
                 '
                 If Trim(txDesc.Text) = "" Then
-                    Dim st1 As Short = 48, st2 As Short = 16, st3 As String = "Crítica"
-                    RetMens = oErr.CR_Msg(st1, st2, st3)
+                    RetMens = oErr.CR_Msg(48, 16, "Crítica")
                     cmdPlst(1).SetFocus()
                     Exit Sub
                 End If
@@ -167,8 +161,7 @@ Friend Class fPrNrArqMgFol
             X = Microsoft.VisualBasic.Left(sNomArq, 1)
             If (opMgDest(0).Value Or opMgDest(1).Value) Then
                 If X = "A" Or X = "B" Then
-                    Dim st1 As Short = 279, st2 As Short = 64, st3 As String = "Crítica"
-                    RetMens = oErr.CR_Msg(st1, st2, st3)
+                    RetMens = oErr.CR_Msg(279, 64, "Crítica")
                     Exit Sub
                 End If
             End If
@@ -200,8 +193,7 @@ Friend Class fPrNrArqMgFol
             X = Microsoft.VisualBasic.Left(sNomArqD, 1)
             If (opMgDest(0).Value Or opMgDest(1).Value) Then
                 If X = "A" Or X = "B" Then
-                    Dim st1 As Short = 279, st2 As Short = 64, st3 As String = "Crítica"
-                    RetMens = oErr.CR_Msg(st1, st2, st3)
+                    RetMens = oErr.CR_Msg(279, 64, "Crítica")
                     Exit Sub
                 End If
             End If
@@ -407,8 +399,7 @@ Friend Class fPrNrArqMgFol
             vrQtdReg = 0 & dsethd.Fields("c").Value
         End If
         If vrQtdReg = 0 Then
-            Dim st1 As Short = 289, st2 As Short = 16, st3 As String = "Crítica"
-            RetMens = oErr.CR_Msg(st1, st2, st3)
+            RetMens = oErr.CR_Msg(289, 16, "Crítica")
             GoTo Fim
         End If
         vrPrcreaj = 100 / vrQtdReg
