@@ -135,13 +135,13 @@ Friend Class fPrNrArqMgTab
 
             If Trim(Me.txProv.Text) = "" Then
                 Erro = oErr.CR_Msg(48, 16, "Crítica")
-                CType(cmdPlst(0), VBLibrary.VB6CommandButton).SetFocus()
+                cmdPlst(0).SetFocus()
                 Exit Sub
             End If
 
             If Trim(Me.txDesc.Text) = "" Then
                 Erro = oErr.CR_Msg(48, 16, "Crítica")
-                CType(cmdPlst(1), VBLibrary.VB6CommandButton).SetFocus()
+                cmdPlst(1).SetFocus()
                 Exit Sub
             End If
 

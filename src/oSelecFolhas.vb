@@ -969,7 +969,7 @@ Trata_Erro:
                     ssql = ssql & " pclESDtEfAcConv =" & oLib.CR_FormatDataEdit(mpclESDtEfAcConv, mvarTipoBanco, "") & ","
                 End If
 
-                ssql = ssql & "pclESDscAcConv ='" & CR77Lib.oLib.CR_fCheckTexto(CStr(mpclESDscAcConv)) & "',"
+                ssql = ssql & "pclESDscAcConv ='" & CR77Lib.oLib.CR_fCheckTexto(mpclESDscAcConv) & "',"
 
                 If Trim(mpclESDtLei) = "" Then
                     ssql = ssql & " pclESDtLei = NULL,"
@@ -1025,7 +1025,7 @@ Trata_Erro:
                     ssql = ssql & " pclESDtEfAcConv1 =" & oLib.CR_FormatDataEdit(mpclESDtEfAcConv1, mvarTipoBanco, "") & ","
                 End If
 
-                ssql = ssql & "pclESDscAcConv1 ='" & CR77Lib.oLib.CR_fCheckTexto(CStr(mpclESDscAcConv1)) & "',"
+                ssql = ssql & "pclESDscAcConv1 ='" & CR77Lib.oLib.CR_fCheckTexto(mpclESDscAcConv1) & "',"
 
                 If Trim(mpclESDtLei1) = "" Then
                     ssql = ssql & " pclESDtLei1 = NULL,"
@@ -1068,7 +1068,7 @@ Trata_Erro:
                     ssql = ssql & " pclESDtEfAcConv2 =" & oLib.CR_FormatDataEdit(mpclESDtEfAcConv2, mvarTipoBanco, "") & ","
                 End If
 
-                ssql = ssql & "pclESDscAcConv2 ='" & CR77Lib.oLib.CR_fCheckTexto(CStr(mpclESDscAcConv2)) & "',"
+                ssql = ssql & "pclESDscAcConv2 ='" & CR77Lib.oLib.CR_fCheckTexto(mpclESDscAcConv2) & "',"
 
                 If Trim(mpclESDtLei2) = "" Then
                     ssql = ssql & " pclESDtLei2 = NULL,"
