@@ -499,8 +499,8 @@ Friend Class oSelecFolhas
     ''' </summary>
     Public Sub MontaSet(ByVal pEmp As String)
         Dim ssql As String
-        Dim spd As Short
-        Dim dsped2 As Short
+        Dim iMes As Short
+        Dim iAno As Short
         ssql = ""
         ' Without a connection nothing is read and Retorno is 2, the same code used for database
         ' errors.
@@ -542,29 +542,29 @@ Friend Class oSelecFolhas
             ' returned.
             If mpclDataCompetencia <> 0 Then
                 ' In period mode DataCompetencia is read as YYYYMM, and the lower bound is the
-                ' month before it, rolling back across January. Example: 202401 gives spd 0, so
+                ' month before it, rolling back across January. Example: 202401 gives iMes 0, so
                 ' the year becomes 2023 and the bound is 202312; 202405 gives 202404.
-                spd = Val(Right(CStr(mpclDataCompetencia), 2)) - 1
-                dsped2 = Val(Left(CStr(mpclDataCompetencia), 4))
-                If spd = 0 Then
-                    dsped2 -= 1
-                    spd = 12
+                iMes = Val(Right(CStr(mpclDataCompetencia), 2)) - 1
+                iAno = Val(Left(CStr(mpclDataCompetencia), 4))
+                If iMes = 0 Then
+                    iAno -= 1
+                    iMes = 12
                 End If
                 ' The "0#" format pads the month to two digits, so the concatenation stays a
                 ' six-digit YYYYMM number. Example: year 2024 and month 4 give 202404, not 20244.
-                ssql = ssql & " AND pclDataCompetencia >=" & dsped2 & Format6(spd, "0#", 0, 0)
+                ssql = ssql & " AND pclDataCompetencia >=" & iAno & Format6(iMes, "0#", 0, 0)
                 If mvarSetParcial = 1 Then
                     ' With SetParcial 1, an upper bound of the following month is added, rolling
                     ' into January of the next year. Example: 202412 gives 202501, so the window
                     ' is 202411 to 202501.
-                    spd = Val(Right(CStr(mpclDataCompetencia), 2))
-                    dsped2 = Val(Left(CStr(mpclDataCompetencia), 4))
-                    spd = spd + 1
-                    If spd = 13 Then
-                        dsped2 = dsped2 + 1
-                        spd = 1
+                    iMes = Val(Right(CStr(mpclDataCompetencia), 2))
+                    iAno = Val(Left(CStr(mpclDataCompetencia), 4))
+                    iMes = iMes + 1
+                    If iMes = 13 Then
+                        iAno = iAno + 1
+                        iMes = 1
                     End If
-                    ssql = ssql & " AND pclDataCompetencia <=" & dsped2 & Format6(spd, "0#", 0, 0)
+                    ssql = ssql & " AND pclDataCompetencia <=" & iAno & Format6(iMes, "0#", 0, 0)
                 End If
             End If
 
