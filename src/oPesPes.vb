@@ -330,7 +330,7 @@ MyErr:
     Public Sub Salva(ByVal pModo As Short)
         Dim SQL As String
         Dim dsetSalva As ADODB.Recordset
-        Dim uma As Short
+        Dim vInsere As Short
 
         SQL = ""
 
@@ -344,21 +344,21 @@ MyErr:
 
         If dsetSalva.EOF Then
             If pModo = 1 Then
-                uma = 1
+                vInsere = 1
             Else
                 mvarRetorno = 45
-                GoTo oSaimd
+                GoTo Sai
             End If
         Else
             If pModo = 1 Then
                 mvarRetorno = 15
-                GoTo oSaimd
+                GoTo Sai
             Else
-                uma = 0
+                vInsere = 0
             End If
         End If
 
-        If uma = 1 Then
+        If vInsere = 1 Then
             ' Monta o insert
             SQL = "INSERT INTO PESSOA_PESS("
             SQL = SQL & " pesCodPessoa,"
@@ -449,7 +449,7 @@ MyErr:
         mvarCn.Execute(SQL, , -1)
         mvarRetorno = 0
 
-oSaimd:
+Sai:
         If Not (dsetSalva Is Nothing) Then
             dsetSalva.Close()
         End If
@@ -459,7 +459,7 @@ oSaimd:
 MyErr:
         oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: Salva")
         mvarRetorno = 2
-        Resume oSaimd
+        Resume Sai
 
     End Sub
 
