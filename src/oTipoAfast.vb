@@ -194,9 +194,9 @@ Friend Class oTipoAfast
     End Property
 
     '*-> Duplica os apóstrofos de um texto usado no SQL
-    Private Function sSqlTexto(ByVal pTexto As String) As String
+    Private Function fSqlTexto(ByVal pTexto As String) As String
         ' Single quotes are doubled so that O'X becomes O''X inside the quoted SQL literal.
-        sSqlTexto = Replace(pTexto, "'", "''")
+        fSqlTexto = Replace(pTexto, "'", "''")
     End Function
 
     Public Sub MontaSet()
@@ -226,7 +226,7 @@ Friend Class oTipoAfast
         If mvarTotalSet = False Then
             ' In single-record mode the key in TipoAfastamento picks the row, so set it before
             ' calling MontaSet.
-            sSQL = sSQL & " WHERE tafTipoAfastamento = '" & sSqlTexto(mtafTipoAfastamento) & "'"
+            sSQL = sSQL & " WHERE tafTipoAfastamento = '" & fSqlTexto(mtafTipoAfastamento) & "'"
         Else
             sSQL = sSQL & " ORDER BY tafTipoAfastamento"
         End If
@@ -260,7 +260,7 @@ TrataErro:
 
         sSQL = "SELECT * FROM TIPO_AFASTAMENTO"
         sSQL = sSQL & " WHERE "
-        sSQL = sSQL & " tafTipoAfastamento ='" & sSqlTexto(mtafTipoAfastamento) & "'"
+        sSQL = sSQL & " tafTipoAfastamento ='" & fSqlTexto(mtafTipoAfastamento) & "'"
 
         ' This lookup on the key decides between INSERT and UPDATE.
         dset = CR77LibLogin.ZENTATRA.BDConexao.Execute(sSQL, , 0)
@@ -309,20 +309,20 @@ TrataErro:
             sSQL = sSQL & "tafRetCodRAIS,"
             sSQL = sSQL & "tafRetCodCAGED, tafESIntegraESocial,tafESCodESocial, tafESContemplaCAT, tafIndEstabilidade)"
             sSQL = sSQL & " VALUES ("
-            sSQL = sSQL & "'" & sSqlTexto(mtafTipoAfastamento) & "',"
+            sSQL = sSQL & "'" & fSqlTexto(mtafTipoAfastamento) & "',"
             sSQL = sSQL & "'" & CR77Lib.oLib.CR_fCheckTexto(mtafDenominacao) & "',"
             sSQL = sSQL & "'" & CR77Lib.oLib.CR_fCheckTexto(mtafReserva) & "',"
             ' The Short fields are written without quotes, as numbers.
             sSQL = sSQL & mtafAfetaFerias & ","
             sSQL = sSQL & mtafAfetaRais & ","
-            sSQL = sSQL & "'" & sSqlTexto(mtafCodFGTS) & "',"
-            sSQL = sSQL & "'" & sSqlTexto(mtafCodRAIS) & "',"
-            sSQL = sSQL & "'" & sSqlTexto(mtafCodCAGED) & "',"
-            sSQL = sSQL & "'" & sSqlTexto(mtafRetCodFGTS) & "',"
-            sSQL = sSQL & "'" & sSqlTexto(mtafRetCodRAIS) & "',"
-            sSQL = sSQL & "'" & sSqlTexto(mtafRetCodCAGED) & "',"
+            sSQL = sSQL & "'" & fSqlTexto(mtafCodFGTS) & "',"
+            sSQL = sSQL & "'" & fSqlTexto(mtafCodRAIS) & "',"
+            sSQL = sSQL & "'" & fSqlTexto(mtafCodCAGED) & "',"
+            sSQL = sSQL & "'" & fSqlTexto(mtafRetCodFGTS) & "',"
+            sSQL = sSQL & "'" & fSqlTexto(mtafRetCodRAIS) & "',"
+            sSQL = sSQL & "'" & fSqlTexto(mtafRetCodCAGED) & "',"
             sSQL = sSQL & mtafESIntegraESocial & ","
-            sSQL = sSQL & "'" & sSqlTexto(mtafESCodESocial) & "',"
+            sSQL = sSQL & "'" & fSqlTexto(mtafESCodESocial) & "',"
             sSQL = sSQL & mtafESContemplaCAT & ","
             sSQL = sSQL & mtafIndEstabilidade & ")"
             '*******************************************************************************
@@ -335,21 +335,21 @@ TrataErro:
             sSQL = sSQL & "tafReserva ='" & CR77Lib.oLib.CR_fCheckTexto(mtafReserva) & "',"
             sSQL = sSQL & "tafAfetaFerias =" & mtafAfetaFerias & ","
             sSQL = sSQL & "tafAfetaRais =" & mtafAfetaRais & ","
-            sSQL = sSQL & "tafCodFGTS ='" & sSqlTexto(mtafCodFGTS) & "',"
-            sSQL = sSQL & "tafCodRAIS ='" & sSqlTexto(mtafCodRAIS) & "',"
-            sSQL = sSQL & "tafCodCAGED ='" & sSqlTexto(mtafCodCAGED) & "',"
-            sSQL = sSQL & "tafRetCodFGTS ='" & sSqlTexto(mtafRetCodFGTS) & "',"
-            sSQL = sSQL & "tafRetCodRAIS ='" & sSqlTexto(mtafRetCodRAIS) & "',"
-            sSQL = sSQL & "tafRetCodCAGED ='" & sSqlTexto(mtafRetCodCAGED) & "',"
+            sSQL = sSQL & "tafCodFGTS ='" & fSqlTexto(mtafCodFGTS) & "',"
+            sSQL = sSQL & "tafCodRAIS ='" & fSqlTexto(mtafCodRAIS) & "',"
+            sSQL = sSQL & "tafCodCAGED ='" & fSqlTexto(mtafCodCAGED) & "',"
+            sSQL = sSQL & "tafRetCodFGTS ='" & fSqlTexto(mtafRetCodFGTS) & "',"
+            sSQL = sSQL & "tafRetCodRAIS ='" & fSqlTexto(mtafRetCodRAIS) & "',"
+            sSQL = sSQL & "tafRetCodCAGED ='" & fSqlTexto(mtafRetCodCAGED) & "',"
             sSQL = sSQL & "tafESIntegraESocial =" & mtafESIntegraESocial & ","
-            sSQL = sSQL & "tafESCodESocial ='" & sSqlTexto(mtafESCodESocial) & "',"
+            sSQL = sSQL & "tafESCodESocial ='" & fSqlTexto(mtafESCodESocial) & "',"
             sSQL = sSQL & "tafESContemplaCAT =" & mtafESContemplaCAT & ","
             sSQL = sSQL & "tafIndEstabilidade =" & mtafIndEstabilidade
 
             ' The key is only used to find the row and is never changed. Salva cannot rename a
             ' type, because a new key with a mode other than 1 fails the existence check.
             sSQL = sSQL & " WHERE "
-            sSQL = sSQL & " tafTipoAfastamento ='" & sSqlTexto(mtafTipoAfastamento) & "'"
+            sSQL = sSQL & " tafTipoAfastamento ='" & fSqlTexto(mtafTipoAfastamento) & "'"
         End If
 
         Call CR77LibLogin.ZENTATRA.BDConexao.Execute(sSQL)
@@ -428,7 +428,7 @@ TrataErro:
 
         On Error GoTo TrataErro
         sSQL = "DELETE FROM TIPO_AFASTAMENTO"
-        sSQL = sSQL & " WHERE tafTipoAfastamento = '" & sSqlTexto(mtafTipoAfastamento) & "'"
+        sSQL = sSQL & " WHERE tafTipoAfastamento = '" & fSqlTexto(mtafTipoAfastamento) & "'"
 
         ' No existence check is made, so deleting a key that is not in the table still ends with
         ' Retorno 0.
