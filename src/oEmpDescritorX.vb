@@ -195,8 +195,8 @@ Friend Class oEmpDescritorX
 	''' Doubles single quotes so a value stays inside its SQL literal, e.g. a'b becomes 'a''b'.
 	''' Every value put into the SQL strings must go through this function.
 	''' </summary>
-	Private Function sTexto(ByVal pValor As String) As String
-		sTexto = Replace(pValor, "'", "''")
+	Private Function fSqlTexto(ByVal pValor As String) As String
+		fSqlTexto = Replace(pValor, "'", "''")
 	End Function
 	
 	Public Sub MontaSet()
@@ -221,7 +221,7 @@ Friend Class oEmpDescritorX
 		' unqualified.
 		wSql = "SELECT * FROM " & mvarEsquema & "EMPRESA_DESCRITOR"
 		wSql = wSql & " WHERE "
-		wSql = wSql & " dcrCodEmpresa ='" & sTexto(mdcrCodEmpresa) & "'"
+		wSql = wSql & " dcrCodEmpresa ='" & fSqlTexto(mdcrCodEmpresa) & "'"
 		
 		mvarDset = mvarCn.Execute(wSql, , 0)
 		
@@ -267,7 +267,7 @@ Erro_MontaSet:
 		
 		wSql = "SELECT * FROM " & mvarEsquema & "EMPRESA_DESCRITOR"
 		wSql = wSql & " WHERE "
-		wSql = wSql & " dcrCodEmpresa ='" & sTexto(mdcrCodEmpresa) & "'"
+		wSql = wSql & " dcrCodEmpresa ='" & fSqlTexto(mdcrCodEmpresa) & "'"
 		
 		wRst = mvarCn.Execute(wSql, , 0)
 		
@@ -304,39 +304,39 @@ Erro_MontaSet:
 			wSql = wSql & "dcrCodEmpEquip,"
 			wSql = wSql & "dcrCodEmpExMed)"
 			wSql = wSql & " VALUES ("
-			wSql = wSql & "'" & sTexto(mdcrCodEmpresa) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpLotac) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpCCusto) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpCargo) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpTabSal) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpCurso) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpPrest) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpPlnContbl) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpRubrica) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpTpFolha) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpHorar) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpBenef) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpEquip) & "',"
-			wSql = wSql & "'" & sTexto(mdcrCodEmpExMed) & "')"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpresa) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpLotac) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpCCusto) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpCargo) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpTabSal) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpCurso) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpPrest) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpPlnContbl) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpRubrica) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpTpFolha) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpHorar) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpBenef) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpEquip) & "',"
+			wSql = wSql & "'" & fSqlTexto(mdcrCodEmpExMed) & "')"
 		Else
 			' The key column is only used in the WHERE clause, so an update never moves a row to
 			' another company code.
 			wSql = "UPDATE " & mvarEsquema & "EMPRESA_DESCRITOR SET "
-			wSql = wSql & "dcrCodEmpLotac ='" & sTexto(mdcrCodEmpLotac) & "',"
-			wSql = wSql & "dcrCodEmpCCusto ='" & sTexto(mdcrCodEmpCCusto) & "',"
-			wSql = wSql & "dcrCodEmpCargo ='" & sTexto(mdcrCodEmpCargo) & "',"
-			wSql = wSql & "dcrCodEmpTabSal ='" & sTexto(mdcrCodEmpTabSal) & "',"
-			wSql = wSql & "dcrCodEmpCurso ='" & sTexto(mdcrCodEmpCurso) & "',"
-			wSql = wSql & "dcrCodEmpPrest ='" & sTexto(mdcrCodEmpPrest) & "',"
-			wSql = wSql & "dcrCodEmpPlnContbl ='" & sTexto(mdcrCodEmpPlnContbl) & "',"
-			wSql = wSql & "dcrCodEmpRubrica ='" & sTexto(mdcrCodEmpRubrica) & "',"
-			wSql = wSql & "dcrCodEmpTpFolha ='" & sTexto(mdcrCodEmpTpFolha) & "',"
-			wSql = wSql & "dcrCodEmpHorar ='" & sTexto(mdcrCodEmpHorar) & "',"
-			wSql = wSql & "dcrCodEmpBenef ='" & sTexto(mdcrCodEmpBenef) & "',"
-			wSql = wSql & "dcrCodEmpEquip ='" & sTexto(mdcrCodEmpEquip) & "',"
-			wSql = wSql & "dcrCodEmpExMed ='" & sTexto(mdcrCodEmpExMed) & "'"
+			wSql = wSql & "dcrCodEmpLotac ='" & fSqlTexto(mdcrCodEmpLotac) & "',"
+			wSql = wSql & "dcrCodEmpCCusto ='" & fSqlTexto(mdcrCodEmpCCusto) & "',"
+			wSql = wSql & "dcrCodEmpCargo ='" & fSqlTexto(mdcrCodEmpCargo) & "',"
+			wSql = wSql & "dcrCodEmpTabSal ='" & fSqlTexto(mdcrCodEmpTabSal) & "',"
+			wSql = wSql & "dcrCodEmpCurso ='" & fSqlTexto(mdcrCodEmpCurso) & "',"
+			wSql = wSql & "dcrCodEmpPrest ='" & fSqlTexto(mdcrCodEmpPrest) & "',"
+			wSql = wSql & "dcrCodEmpPlnContbl ='" & fSqlTexto(mdcrCodEmpPlnContbl) & "',"
+			wSql = wSql & "dcrCodEmpRubrica ='" & fSqlTexto(mdcrCodEmpRubrica) & "',"
+			wSql = wSql & "dcrCodEmpTpFolha ='" & fSqlTexto(mdcrCodEmpTpFolha) & "',"
+			wSql = wSql & "dcrCodEmpHorar ='" & fSqlTexto(mdcrCodEmpHorar) & "',"
+			wSql = wSql & "dcrCodEmpBenef ='" & fSqlTexto(mdcrCodEmpBenef) & "',"
+			wSql = wSql & "dcrCodEmpEquip ='" & fSqlTexto(mdcrCodEmpEquip) & "',"
+			wSql = wSql & "dcrCodEmpExMed ='" & fSqlTexto(mdcrCodEmpExMed) & "'"
 			wSql = wSql & " WHERE "
-			wSql = wSql & " dcrCodEmpresa ='" & sTexto(mdcrCodEmpresa) & "'"
+			wSql = wSql & " dcrCodEmpresa ='" & fSqlTexto(mdcrCodEmpresa) & "'"
 		End If
 		
         mvarCn.Execute(wSql, , -1)
