@@ -73,7 +73,7 @@ Friend Class fPrNrArqMgFol
         Dim sNomArqD As String = ""
         Dim MGeraA, MGeraD As Short
         Dim vrQtdReg As Integer
-        Dim vrPrcreaj As Single
+        Dim vrFator As Single
         Dim vrInterrompe As Short
         Dim nNroSeqH, nNroSeqD As Short
         Dim I As Integer
@@ -402,7 +402,7 @@ Friend Class fPrNrArqMgFol
             RetMens = oErr.CR_Msg(289, 16, "Crítica")
             GoTo Fim
         End If
-        vrPrcreaj = 100 / vrQtdReg
+        vrFator = 100 / vrQtdReg
         I = 0
         '**************************************************************************
         Sql = "SELECT  FICHAFINANC_HEADER.* "
@@ -653,7 +653,7 @@ EscrevAqH:
             VB6FileMethods.FilePrintLine6(ArqMagtoH, PrNorFlHedx.Value)
             vrRegDisqH = vrRegDisqH + 1
             I = I + 1
-            RetMens = CR_fSetProgresso("Portaria INSS/DIREP 42/2003...", 1, "Processando...", "", CShort(I * vrPrcreaj))
+            RetMens = CR_fSetProgresso("Portaria INSS/DIREP 42/2003...", 1, "Processando...", "", CShort(I * vrFator))
             '
 Leu_Ficha_Novade:
             dsethd.MoveNext()
