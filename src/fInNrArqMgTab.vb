@@ -29,7 +29,7 @@ Friend Class fInNrArqMgTab
 		Dim rst As Short
 		Dim xMsg As String = ""
 		Dim sNomeArq As String = ""
-		Dim Wdrive As Short
+		Dim wArqAberto As Short
 		Dim Wperc As Single
 		Dim LimitPorArq As Integer
 		Dim wCancela As Short
@@ -63,7 +63,7 @@ Friend Class fInNrArqMgTab
 		
 Get_Driver: 
 		
-		Wdrive = 0
+		wArqAberto = 0
 		
 		With oCmDialog
 			.DialogTitle = "Salva arquivo Tabelas de Códigos como"
@@ -104,7 +104,7 @@ Get_Driver:
 		ContArq = 1
 		ArqMagto = VB6FileMethods.FreeFile6(0)
 		VB6FileMethods.FileOpen6(ArqMagto, sNomeArq, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 56)
-		Wdrive = -1
+		wArqAberto = -1
 		
 		Me.MousePointer = VBRUN.MousePointerConstants.vbHourglass
 		
@@ -209,14 +209,14 @@ LabelIF2:
 		
 Fim_Geracao: 
 		
-		If Wdrive = -1 Then
+		If wArqAberto = -1 Then
 			VB6FileMethods.FileClose6(ArqMagto)
 		End If
 		
 Saida_Prinj: 
 		
 		CR77Lib.CR_sResetProgresso()
-		' Wdrive = -1 means a file is open. Only then is it closed.
+		' wArqAberto = -1 means a file is open. Only then is it closed.
 		Me.Refresh()
 		Me.MousePointer = VBRUN.MousePointerConstants.vbDefault
         Exit Sub
@@ -242,7 +242,7 @@ Cria_Erro:
             ' the run is abandoned.
             If Err.Number = 71 Then
                 VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Instr. Nomativa SRF 086/2001")
-                If Wdrive = -1 Then VB6FileMethods.FileClose6(ArqMagto)
+                If wArqAberto = -1 Then VB6FileMethods.FileClose6(ArqMagto)
                 Resume Get_Driver
             End If
             If Err.Number = 76 Then
@@ -266,7 +266,7 @@ Cria_Erro:
 		
 Troca_Disco: 
 		
-		If Wdrive = -1 Then
+		If wArqAberto = -1 Then
 			VB6FileMethods.FileClose6(ArqMagto)
 		End If
 		
@@ -286,7 +286,7 @@ Troca_Disco:
 
         ContArq = ContArq + 1
 
-        Wdrive = 0
+        wArqAberto = 0
 
         If opMgDest(1).Value = True Then
             ' Replaces the last three characters of the name (".001" on the first volume) with the
@@ -297,7 +297,7 @@ Troca_Disco:
 
         ArqMagto = VB6FileMethods.FreeFile6(0)
         VB6FileMethods.FileOpen6(ArqMagto, sNomeArq, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 72)
-        Wdrive = -1
+        wArqAberto = -1
         vrRegDisq = 0
         GoTo Jump
 
