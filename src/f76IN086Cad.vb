@@ -32,7 +32,7 @@ Partial Friend Class f76IN086Cad
         Dim vrNrMaxReg As Integer
         Dim vrPerCent As Double
         Dim vrNrLimite As Integer
-        Dim DgtCai As Short
+        Dim vrCancela As Short
         Dim vrNrDisco As Short
         Dim vrNrPessoa As Integer
         Dim vrNrTrocas As Short
@@ -271,7 +271,7 @@ L1S:
 
         vrNrSeq = 0
         vrRegDisq = 0
-        DgtCai = 0
+        vrCancela = 0
         vrNrPessoa = 0
         oRs.MoveFirst()
         ' The second pass must apply exactly the same skip and change rules as the first.
@@ -380,9 +380,9 @@ L1S:
             GoTo L4
 
 L3:
-            ' DgtCai is -1 only when the user cancelled the diskette swap. Generation then stops
+            ' vrCancela is -1 only when the user cancelled the diskette swap. Generation then stops
             ' without writing the trailer row.
-            If DgtCai = -1 Then
+            If vrCancela = -1 Then
                 GoTo L14
             End If
 
@@ -506,17 +506,17 @@ L17:
             VB6FileMethods.FileClose6(ArqMagto)
         End If
         If opMgDest(2).Value = True Then
-            ' OK continues on the next diskette. Cancel returns 2, which sets DgtCai to -1 and
+            ' OK continues on the next diskette. Cancel returns 2, which sets vrCancela to -1 and
             ' ends the run once control is back at L3.
             CR_Erro = VB6Methods.MsgBox6("Coloque outro disquete na unidade!", MsgBoxStyle.OkCancel, "Troca de Disquete")
             If CR_Erro = 2 Then
-                DgtCai = -1
+                vrCancela = -1
                 GoTo L19
             Else
-                DgtCai = 0
+                vrCancela = 0
             End If
         Else
-            DgtCai = 0
+            vrCancela = 0
         End If
 
         vrNrDisco = vrNrDisco + 1
