@@ -18,7 +18,7 @@ Friend Class fInNrLayImp
 
     Private Sub sImprime()
 
-        On Error GoTo Labela
+        On Error GoTo LabelErro
         Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbHourglass
     Report1.LogOnServer(CR77Lib.CR_oRegConexao.FonteDados, CR77Lib.CR_oRegConexao.UserID, CR77Lib.CR_oRegConexao.UserPWD)
 	  ' The option buttons are checked in control array order, so anything other than the first
@@ -47,7 +47,7 @@ LabelSai:
 
     Exit Sub
 
-Labela:
+LabelErro:
 
   Dim i_ret77 As Short
 
@@ -64,7 +64,7 @@ End Sub
 	
 Private Sub CRTBAR1_Clicado(ByVal button As VBLibrary.VB6Button) Handles CRTBAR1.Clicado
 
-    On Error GoTo Labela
+    On Error GoTo LabelErro
 
     Select Case button.Key
                 Case "SAI"
@@ -79,7 +79,7 @@ LabelSai:
 
     Exit Sub
 
-Labela:
+LabelErro:
 
   Dim i_ret77 As Short
 
