@@ -272,7 +272,7 @@ Trata_Erro:
     Public Function CR_GetSqlRelRestricao(ByVal pEmp As String, ByVal pTxFilial As String, ByVal pTxLotacao As String, ByVal pTipo As Short) As String
         On Error GoTo Trata_Erro
         Dim nEMP, nFIL, LinkLOT, LinkFIL As Short
-        Dim Sql, LngAdaptSQL, Sxcd As String
+        Dim Sql, LngAdaptSQL, Separador As String
 
 
         ' Verificar se a Classe foi Inicializada
@@ -341,11 +341,11 @@ Trata_Erro:
             Else
                 Sql = Sql & " AND {PESSOA_PESS.PESTIPOPESSOA} IN ["
             End If
-            Sxcd = ""
+            Separador = ""
             For nEMP = 0 To UBound(m_vTipoPessoa)
                 If m_vTipoPessoa(nEMP).Codigo <> "" Then
-                    Sql = Sql & Sxcd & "'" & m_vTipoPessoa(nEMP).Codigo & "'"
-                    Sxcd = ","
+                    Sql = Sql & Separador & "'" & m_vTipoPessoa(nEMP).Codigo & "'"
+                    Separador = ","
                 End If
             Next nEMP
             Sql = Sql & "]"
@@ -374,7 +374,7 @@ Trata_Erro:
     Public Function CR_Inicializa() As Boolean
         On Error GoTo Trata_Erro
         Dim RsAux As ADODB.Recordset
-        Dim TpRest As String
+        Dim Sql As String
         Dim nEMP, Ccod, nFIL, nLOT As Short
         Dim cteE, cteF, cteL, ctTP, ctEMP As Integer
 
@@ -410,10 +410,10 @@ Trata_Erro:
         ' Unrestricted users get only the non-reserved companies, with no branch, work-unit or
         ' person-type data.
         If mUsrNivel = 0 Or mUsrNivel = -1 Then
-            TpRest = "SELECT empCodEmpresa FROM EMPRESA "
-            TpRest = TpRest & " WHERE (empReserva Is Null Or empReserva <> '1')"
-            TpRest = TpRest & " ORDER BY empCodEmpresa"
-            RsAux = mvarCn.Execute(TpRest)
+            Sql = "SELECT empCodEmpresa FROM EMPRESA "
+            Sql = Sql & " WHERE (empReserva Is Null Or empReserva <> '1')"
+            Sql = Sql & " ORDER BY empCodEmpresa"
+            RsAux = mvarCn.Execute(Sql)
 
             Ccod = 0
             While Not RsAux.EOF
@@ -432,17 +432,17 @@ Trata_Erro:
 
         ctEMP = 4
         ' Verificar se o Usuário tem acesso a Todo o Grupo de Empresas
-        TpRest = "SELECT DISTINCT PE.CodEmpresa FROM SIS_PERFIL_EMPRESA PE"
-        TpRest = TpRest & " WHERE PE.CodPerfil IN "
-        TpRest = TpRest & " (SELECT UP.CodPerfil FROM SIS_USUARIO_PERFIL UP"
+        Sql = "SELECT DISTINCT PE.CodEmpresa FROM SIS_PERFIL_EMPRESA PE"
+        Sql = Sql & " WHERE PE.CodPerfil IN "
+        Sql = Sql & " (SELECT UP.CodPerfil FROM SIS_USUARIO_PERFIL UP"
         ' The user code is compared in upper case, and quotes are doubled so the code stays one
         ' SQL literal. The same applies to every profile query below.
-        TpRest = TpRest & " WHERE UP.CodUsuario='" & Replace(UCase(mUsrCodigo), "'", "''") & "')"
-        TpRest = TpRest & " ORDER BY PE.CodEmpresa ASC"
+        Sql = Sql & " WHERE UP.CodUsuario='" & Replace(UCase(mUsrCodigo), "'", "''") & "')"
+        Sql = Sql & " ORDER BY PE.CodEmpresa ASC"
 
 
         ctEMP = 5
-        RsAux = mvarCn.Execute(TpRest)
+        RsAux = mvarCn.Execute(Sql)
 
         ctEMP = 6
         Ccod = 0
@@ -464,18 +464,18 @@ Trata_Erro:
         ctEMP = 10
         For nEMP = 0 To UBound(m_vEmpresa)
             ctEMP = 11
-            TpRest = "SELECT DISTINCT PF.NroFilial FROM SIS_PERFIL_FILIAL PF"
-            TpRest = TpRest & " WHERE PF.CodEmpresa = '" & Replace(m_vEmpresa(nEMP).Codigo, "'", "''") & "'"
-            TpRest = TpRest & " AND PF.CodPerfil IN "
-            TpRest = TpRest & " (SELECT UP.CodPerfil FROM SIS_USUARIO_PERFIL UP"
-            TpRest = TpRest & " WHERE UP.CodUsuario='" & Replace(UCase(mUsrCodigo), "'", "''") & "')"
+            Sql = "SELECT DISTINCT PF.NroFilial FROM SIS_PERFIL_FILIAL PF"
+            Sql = Sql & " WHERE PF.CodEmpresa = '" & Replace(m_vEmpresa(nEMP).Codigo, "'", "''") & "'"
+            Sql = Sql & " AND PF.CodPerfil IN "
+            Sql = Sql & " (SELECT UP.CodPerfil FROM SIS_USUARIO_PERFIL UP"
+            Sql = Sql & " WHERE UP.CodUsuario='" & Replace(UCase(mUsrCodigo), "'", "''") & "')"
 
-            TpRest = TpRest & " ORDER BY PF.NroFilial ASC"
+            Sql = Sql & " ORDER BY PF.NroFilial ASC"
 
             ctEMP = 12
             If Not RsAux Is Nothing Then RsAux.Close()
             RsAux = Nothing
-            RsAux = mvarCn.Execute(TpRest)
+            RsAux = mvarCn.Execute(Sql)
 
             ctEMP = 13
             If Not RsAux.EOF Then
@@ -515,19 +515,19 @@ Trata_Erro:
         ctEMP = 23
         For nFIL = 0 To UBound(m_vFilial)
             ctEMP = 24
-            TpRest = "SELECT DISTINCT PL.CodLotacao FROM SIS_PERFIL_LOTACAO PL"
-            TpRest = TpRest & " WHERE PL.CodEmpresa = '" & Replace(m_vFilial(nFIL).CodEmp, "'", "''") & "'"
-            TpRest = TpRest & " AND PL.NroFilial = " & m_vFilial(nFIL).numero
-            TpRest = TpRest & " AND PL.CodPerfil IN "
-            TpRest = TpRest & " (SELECT UP.CodPerfil FROM SIS_USUARIO_PERFIL UP"
-            TpRest = TpRest & " WHERE UP.CodUsuario='" & Replace(UCase(mUsrCodigo), "'", "''") & "')"
+            Sql = "SELECT DISTINCT PL.CodLotacao FROM SIS_PERFIL_LOTACAO PL"
+            Sql = Sql & " WHERE PL.CodEmpresa = '" & Replace(m_vFilial(nFIL).CodEmp, "'", "''") & "'"
+            Sql = Sql & " AND PL.NroFilial = " & m_vFilial(nFIL).numero
+            Sql = Sql & " AND PL.CodPerfil IN "
+            Sql = Sql & " (SELECT UP.CodPerfil FROM SIS_USUARIO_PERFIL UP"
+            Sql = Sql & " WHERE UP.CodUsuario='" & Replace(UCase(mUsrCodigo), "'", "''") & "')"
 
-            TpRest = TpRest & " ORDER BY PL.CodLotacao ASC"
+            Sql = Sql & " ORDER BY PL.CodLotacao ASC"
 
             ctEMP = 25
             If Not RsAux Is Nothing Then RsAux.Close()
             RsAux = Nothing
-            RsAux = mvarCn.Execute(TpRest)
+            RsAux = mvarCn.Execute(Sql)
 
             ctEMP = 26
             If Not RsAux.EOF Then
@@ -558,13 +558,13 @@ Trata_Erro:
         ctEMP = 34
         ' Verificar qual é o tipo de restrição de uso das Empresas:
         ' NENHUMA, Todas as Empresas /Filiais /Lotações
-        TpRest = " SELECT COUNT(empCodEmpresa) as C FROM EMPRESA E"
-        TpRest = TpRest & " WHERE (E.empReserva Is Null Or E.empReserva <> '1')"
+        Sql = " SELECT COUNT(empCodEmpresa) as C FROM EMPRESA E"
+        Sql = Sql & " WHERE (E.empReserva Is Null Or E.empReserva <> '1')"
 
         ctEMP = 35
         If Not RsAux Is Nothing Then RsAux.Close()
         RsAux = Nothing
-        RsAux = mvarCn.Execute(TpRest)
+        RsAux = mvarCn.Execute(Sql)
 
         ctEMP = 36
         ' Prefixing "0" turns a null count into 0; a count of 12 becomes "012", which converts to
@@ -595,19 +595,19 @@ Trata_Erro:
         ctEMP = 40
         ' Verificar se o Usuário tem acesso aos vários tipos de pessoa
         If mRestrEmpresa = 2 Or mRestrEmpresa = 3 Then
-            TpRest = "SELECT DISTINCT PTP.CodTipoPessoa  "
-            TpRest = TpRest & " FROM SIS_PERFIL_TIPOPESSOA PTP"
-            TpRest = TpRest & " WHERE PTP.CodPerfil IN"
-            TpRest = TpRest & " (SELECT UP.CodPerfil "
-            TpRest = TpRest & " FROM  SIS_USUARIO_PERFIL UP"
-            TpRest = TpRest & " WHERE UP.CodUsuario='" & Replace(UCase(mUsrCodigo), "'", "''") & "')"
+            Sql = "SELECT DISTINCT PTP.CodTipoPessoa  "
+            Sql = Sql & " FROM SIS_PERFIL_TIPOPESSOA PTP"
+            Sql = Sql & " WHERE PTP.CodPerfil IN"
+            Sql = Sql & " (SELECT UP.CodPerfil "
+            Sql = Sql & " FROM  SIS_USUARIO_PERFIL UP"
+            Sql = Sql & " WHERE UP.CodUsuario='" & Replace(UCase(mUsrCodigo), "'", "''") & "')"
 
-            TpRest = TpRest & " ORDER BY PTP.CodTipoPessoa"
+            Sql = Sql & " ORDER BY PTP.CodTipoPessoa"
 
             ctEMP = 41
             If Not RsAux Is Nothing Then RsAux.Close()
             RsAux = Nothing
-            RsAux = mvarCn.Execute(TpRest)
+            RsAux = mvarCn.Execute(Sql)
 
             ctEMP = 42
             Ccod = 0
