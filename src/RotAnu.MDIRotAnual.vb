@@ -167,7 +167,7 @@ Trata_Erro:
 
         'Verifica se o sistema foi inicializado 
         If (Not oModObj.CR_fSistemaInicializado) Then
-            iRetorno = oErr.CR_Msg(23, 16, "Inicialização")
+            iRetorno = oErr.CR_Msg(23, vbCritical, "Inicialização")
             GoTo NaoCarregado
         End If
 

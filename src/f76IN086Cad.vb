@@ -47,19 +47,19 @@ Partial Friend Class f76IN086Cad
 
         ''-------------------------- Verifica campos obrigatórios
         If Not VB6Methods.IsDate6(txeDataInicio.Text) Then
-            CR_Erro = oErr.CR_Msg(22, 64, "Crítica")
+            CR_Erro = oErr.CR_Msg(22, vbInformation, "Crítica")
             txeDataInicio.SetFocus()
             Exit Sub
         End If
 
         If Not VB6Methods.IsDate6(txeDataFinal.Text) Then
-            CR_Erro = oErr.CR_Msg(22, 64, "Crítica")
+            CR_Erro = oErr.CR_Msg(22, vbInformation, "Crítica")
             txeDataFinal.SetFocus()
             Exit Sub
         End If
 
         If VB6VariantMethods.DateDiff6("d", txeDataInicio.Text, txeDataFinal.Text, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
-            CR_Erro = oErr.CR_Msg(238, 16, "Crítica")
+            CR_Erro = oErr.CR_Msg(238, vbCritical, "Crítica")
             txeDataInicio.SetFocus()
             Exit Sub
         End If
@@ -81,13 +81,13 @@ L1:
         ' drives A and B, and the removable option requires one of them.
         If opMgDest(0).Value Or opMgDest(1).Value Then
             If WrkCodFun = "A" Or WrkCodFun = "B" Then
-                CR_Erro = oErr.CR_Msg(279, 64, "Crítica")
+                CR_Erro = oErr.CR_Msg(279, vbInformation, "Crítica")
                 Exit Sub
             End If
         End If
         If opMgDest(2).Value Then
             If WrkCodFun <> "A" And WrkCodFun <> "B" Then
-                CR_Erro = oErr.CR_Msg(279, 64, "Crítica")
+                CR_Erro = oErr.CR_Msg(279, vbInformation, "Crítica")
                 Exit Sub
             End If
         End If
@@ -155,7 +155,7 @@ L1:
         End With
         vrNrMaxReg = oRs.Fields("c").Value
         If vrNrMaxReg = 0 Then
-            CR_Erro = oErr.CR_Msg(289, 16, "Crítica")
+            CR_Erro = oErr.CR_Msg(289, vbCritical, "Crítica")
             GoTo L11
         End If
         ''----------------------------------------------- Define o valor percentual

@@ -21,11 +21,11 @@ Partial Friend Class fBenefExtImp
 		' A result above zero means the mask could not be read. This check runs before the
 		' hourglass is set, so exiting here leaves no cursor to reset.
 		If CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", CGCMask, CGCFormat) > 0 Then
-			CR77Lib.oErr.CR_Msg(30, 64, "Crítica")
+			CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO30, vbInformation, "Crítica")
 			Exit Sub
 		End If
 		If CR77Lib.oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat) > 0 Then
-			CR77Lib.oErr.CR_Msg(32, 64, "Crítica")
+			CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO32, vbInformation, "Crítica")
 			Exit Sub
 		End If
 

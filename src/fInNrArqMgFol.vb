@@ -100,17 +100,17 @@ Partial Friend Class fInNrArqMgFol
 		Dim vpCompet As Integer
 		
 		If Not VB6.VB6Methods.IsDate6(txeDataInicio.Text) Then
-			vpRetorno = CR77Lib.oErr.CR_Msg(22, 64, "Crítica")
+			vpRetorno = CR77Lib.oErr.CR_Msg(22, vbInformation, "Crítica")
 			txeDataInicio.SetFocus()
 			Exit Sub
 		End If
 		If Not VB6.VB6Methods.IsDate6(txeDataFinal.Text) Then
-			vpRetorno = CR77Lib.oErr.CR_Msg(22, 64, "Crítica")
+			vpRetorno = CR77Lib.oErr.CR_Msg(22, vbInformation, "Crítica")
 			txeDataFinal.SetFocus()
 			Exit Sub
 		End If
 		If VB6.VB6VariantMethods.DateDiff6("d", txeDataInicio.Text, txeDataFinal.Text) < 0 Then
-			vpRetorno = CR77Lib.oErr.CR_Msg(238, 16, "Crítica")
+			vpRetorno = CR77Lib.oErr.CR_Msg(238, vbCritical, "Crítica")
 			txeDataInicio.SetFocus()
 			Exit Sub
 		End If
@@ -130,7 +130,7 @@ Partial Friend Class fInNrArqMgFol
 		Next
 		
 		If vpQtdFolhas = 0 Then
-			vpRetorno = CR77Lib.oErr.CR_Msg(267, 16, "Crítica")
+			vpRetorno = CR77Lib.oErr.CR_Msg(267, vbCritical, "Crítica")
 			Exit Sub
 		End If
 		
@@ -146,12 +146,12 @@ Partial Friend Class fInNrArqMgFol
 		If chkInclAux.Value = 0 Then
 			If chkProcRub650.Value = 1 Then
 				If Trim(txProv.Text) = "" Then
-					vpRetorno = CR77Lib.oErr.CR_Msg(48, 16, "Crítica")
+					vpRetorno = CR77Lib.oErr.CR_Msg(48, vbCritical, "Crítica")
 					cmdPlst(0).SetFocus()
 					Exit Sub
 				End If
 				If Trim(txDesc.Text) = "" Then
-					vpRetorno = CR77Lib.oErr.CR_Msg(48, 16, "Crítica")
+					vpRetorno = CR77Lib.oErr.CR_Msg(48, vbCritical, "Crítica")
 					cmdPlst(1).SetFocus()
 					Exit Sub
 				End If
@@ -176,13 +176,13 @@ SelecionaArquivo:
 		' accepted only for diskettes.
 		If opMgDest(0).Value Or opMgDest(1).Value Then
 			If vpAux = "A" Or vpAux = "B" Then
-				vpRetorno = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
+				vpRetorno = CR77Lib.oErr.CR_Msg(279, vbInformation, "Crítica")
 				Exit Sub
 			End If
 		End If
 		If opMgDest(2).Value Then
 			If vpAux <> "A" And vpAux <> "B" Then
-				vpRetorno = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
+				vpRetorno = CR77Lib.oErr.CR_Msg(279, vbInformation, "Crítica")
 				Exit Sub
 			End If
 		End If
@@ -355,7 +355,7 @@ SelecionaArquivo:
 			vpTotReg = 0 & dsethd.Fields("c").Value
 		End If
 		If vpTotReg = 0 Then
-			vpRetorno = CR77Lib.oErr.CR_Msg(289, 16, "Crítica")
+			vpRetorno = CR77Lib.oErr.CR_Msg(289, vbCritical, "Crítica")
 			GoTo FechaArquivo
 		End If
 		' Percent per header for the progress bar, e.g. 400 headers give 0.25.

@@ -41,7 +41,7 @@ Friend Class fInNrArqMgTab
 		
 		'Verifica Data Geração
 		If Not VB6Methods.IsDate6(txeDtGeracao.Text) Then
-			rst = CR77Lib.oErr.CR_Msg(22, 64, "Crítica")
+			rst = CR77Lib.oErr.CR_Msg(22, vbInformation, "Crítica")
 			txeDtGeracao.SetFocus()
 			Exit Sub
 		End If
@@ -49,12 +49,12 @@ Friend Class fInNrArqMgTab
 		'Parâmetros de geração da rubrica 650
 		If chkProcRub650.Value = 1 Then
 			If Trim(txProv.Text) = "" Then
-				rst = CR77Lib.oErr.CR_Msg(48, 16, "Crítica")
+				rst = CR77Lib.oErr.CR_Msg(48, vbCritical, "Crítica")
 				cmdPlst(0).SetFocus()
 				Exit Sub
 			End If
 			If Trim(txDesc.Text) = "" Then
-				rst = CR77Lib.oErr.CR_Msg(48, 16, "Crítica")
+				rst = CR77Lib.oErr.CR_Msg(48, vbCritical, "Crítica")
 				cmdPlst(1).SetFocus()
 				Exit Sub
 			End If
@@ -82,14 +82,14 @@ Get_Driver:
 			' on the first character of the path.
 			If opMgDest(0).Value = True Or opMgDest(1).Value = True Then
 				If xMsg = "A" Or xMsg = "B" Then
-					rst = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
+					rst = CR77Lib.oErr.CR_Msg(279, vbInformation, "Crítica")
 					Exit Sub
 				End If
 			End If
 			
 			If opMgDest(2).Value = True Then
 				If xMsg <> "A" And xMsg <> "B" Then
-					rst = CR77Lib.oErr.CR_Msg(279, 64, "Crítica")
+					rst = CR77Lib.oErr.CR_Msg(279, vbInformation, "Crítica")
 					Exit Sub
 				End If
 			End If

@@ -41,7 +41,7 @@ Partial Friend Class fInNrEtq
         ' A nonzero return means no mask was obtained. The routine leaves before the hourglass is
         ' set, so there is no pointer to restore.
         If i > 0 Then
-            Call oErr.CR_Msg(30, vbExclamation, "Crítica")
+            Call oErr.CR_Msg(cr77LibMens.CR_ERRO30, vbExclamation, "Crítica")
             Exit Sub
         End If
 

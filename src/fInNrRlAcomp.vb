@@ -73,7 +73,7 @@ Partial Friend Class fInNrRlAcomp
 
         If opTpMagto(4).Value = True Then
             If Trim(txOutrMagto.Text) = "" Then
-                Call CR77Lib.oErr.CR_Msg(24, vbInformation, "Crítica")
+                Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO24, vbInformation, "Crítica")
                 SSTab1.Tab = 1
                 txOutrMagto.SetFocus()
                 Exit Sub
@@ -81,14 +81,14 @@ Partial Friend Class fInNrRlAcomp
         End If
 
         If Trim(txTamArq.Text) = "" Then
-            Call CR77Lib.oErr.CR_Msg(24, vbInformation, "Crítica")
+            Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO24, vbInformation, "Crítica")
             SSTab1.Tab = 2
             txTamArq.SetFocus()
             Exit Sub
         End If
 
         If Trim(txNomFuncResp.Text) = "" Then
-            Call CR77Lib.oErr.CR_Msg(24, vbInformation, "Crítica")
+            Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO24, vbInformation, "Crítica")
             SSTab1.Tab = 3
             txNomFuncResp.SetFocus()
             Exit Sub
@@ -99,14 +99,14 @@ Partial Friend Class fInNrRlAcomp
         ' confirm, with No as the default button, and may still continue.
         If VBLibrary.VB6Methods.Len6(CPFAux) = 11 Then
             If Not CR77Lib.oLib.CR_fCalcDgCPF(CPFAux) Then
-                If CR77Lib.oErr.CR_Msg(276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") <> vbYes Then
+                If CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") <> vbYes Then
                     SSTab1.Tab = 3
                     txeCPF.SetFocus()
                     Exit Sub
                 End If
             End If
         Else
-            If CR77Lib.oErr.CR_Msg(276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") = vbYes Then
+            If CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") = vbYes Then
             Else
                 SSTab1.Tab = 3
                 txeCPF.SetFocus()
@@ -115,7 +115,7 @@ Partial Friend Class fInNrRlAcomp
         End If
 
         If Trim(txNomAnalistResp.Text) = "" Then
-            Call CR77Lib.oErr.CR_Msg(24, vbInformation, "Crítica")
+            Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO24, vbInformation, "Crítica")
             SSTab1.Tab = 3
             txNomAnalistResp.SetFocus()
             Exit Sub
@@ -124,14 +124,14 @@ Partial Friend Class fInNrRlAcomp
         CPFAux = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCPFAnalistResp))
         If VBLibrary.VB6Methods.Len6(CPFAux) = 11 Then
             If Not CR77Lib.oLib.CR_fCalcDgCPF(CPFAux) Then
-                If CR77Lib.oErr.CR_Msg(276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") <> vbYes Then
+                If CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") <> vbYes Then
                     SSTab1.Tab = 3
                     txeCPFAnalistResp.SetFocus()
                     Exit Sub
                 End If
             End If
         Else
-            If CR77Lib.oErr.CR_Msg(276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") = vbYes Then
+            If CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO276, vbYesNo + vbQuestion + vbDefaultButton2, "Confirmação de Parâmetros") = vbYes Then
             Else
                 SSTab1.Tab = 3
                 txeCPFAnalistResp.SetFocus()
@@ -141,7 +141,7 @@ Partial Friend Class fInNrRlAcomp
 
         ' A positive return from CR_fGetMascEdicao is treated as failure and aborts printing.
         If CR77Lib.oModObj.CR_fGetMascEdicao(4, "global", tNulo, FormatCnpj) > 0 Then
-            Call CR77Lib.oErr.CR_Msg(30, vbInformation, "Crítica")
+            Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO30, vbInformation, "Crítica")
             Exit Sub
         End If
 
@@ -317,7 +317,7 @@ Erro:
         ' The CPF mask and format are reloaded on every activation. The display Format is
         ' reapplied here, and GotFocus swaps it for the edit mask while the field is being typed
         ' in.
-        If CR77Lib.oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat) > 0 Then Call CR77Lib.oErr.CR_Msg(32, vbCritical, "Crítica")
+        If CR77Lib.oModObj.CR_fGetMascEdicao(6, "global", CPFMask, CPFFormat) > 0 Then Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO32, vbCritical, "Crítica")
 
         Call CRTBAR1.CR_MostraTitulo(CR77LibLogin.HSIS.MostraTituloTBar)
         Call CRTBAR1.CR_SetBarra("0000001")
@@ -380,11 +380,11 @@ Erro:
         CPFNumericAux = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF))
         If VBLibrary.VB6Methods.Len6(CPFNumericAux) = 11 Then
             If Not CR77Lib.oLib.CR_fCalcDgCPF(CPFNumericAux) Then
-                Call CR77Lib.oErr.CR_Msg(275, vbInformation, "Crítica")
+                Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO275, vbInformation, "Crítica")
                 txeCPF.SetFocus()
             End If
         Else
-            Call CR77Lib.oErr.CR_Msg(275, vbInformation, "Crítica")
+            Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO275, vbInformation, "Crítica")
             txeCPF.SetFocus()
         End If
 
@@ -406,11 +406,11 @@ Erro:
         CPFNumericAux = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCPFAnalistResp))
         If VBLibrary.VB6Methods.Len6(CPFNumericAux) = 11 Then
             If Not CR77Lib.oLib.CR_fCalcDgCPF(CPFNumericAux) Then
-                Call CR77Lib.oErr.CR_Msg(275, vbInformation, "Crítica")
+                Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO275, vbInformation, "Crítica")
                 txeCPFAnalistResp.SetFocus()
             End If
         Else
-            Call CR77Lib.oErr.CR_Msg(275, vbInformation, "Crítica")
+            Call CR77Lib.oErr.CR_Msg(cr77LibMens.CR_ERRO275, vbInformation, "Crítica")
             txeCPFAnalistResp.SetFocus()
         End If
 

@@ -93,17 +93,17 @@ Friend Class fPrNrArqMgFol
         On Error GoTo Sai
         '
         If Not VB6Methods.IsDate6(txeDataInicio.Text) Then
-            RetMens = oErr.CR_Msg(22, 64, "Crítica")
+            RetMens = oErr.CR_Msg(22, vbInformation, "Crítica")
             txeDataInicio.SetFocus()
             Exit Sub
         End If
         If Not VB6Methods.IsDate6(txeDataFinal.Text) Then
-            RetMens = oErr.CR_Msg(22, 64, "Crítica")
+            RetMens = oErr.CR_Msg(22, vbInformation, "Crítica")
             txeDataFinal.SetFocus()
             Exit Sub
         End If
         If VB6VariantMethods.DateDiff6("d", txeDataInicio.Text, txeDataFinal.Text, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
-            RetMens = oErr.CR_Msg(238, 16, "Crítica")
+            RetMens = oErr.CR_Msg(238, vbCritical, "Crítica")
             txeDataInicio.SetFocus()
             Exit Sub
         End If
@@ -118,7 +118,7 @@ Friend Class fPrNrArqMgFol
             End If
         Next i_tp
         If CTpFol = 0 Then
-            RetMens = oErr.CR_Msg(267, 16, "Crítica")
+            RetMens = oErr.CR_Msg(267, vbCritical, "Crítica")
             Exit Sub
         Else
             If CTpFol = lstTpFol.ListCount Then
@@ -131,13 +131,13 @@ Friend Class fPrNrArqMgFol
         If chkInclAux.Value = 0 Then
             If chkProcRub650.Value = 1 Then
                 If Trim(txProv.Text) = "" Then
-                    RetMens = oErr.CR_Msg(48, 16, "Crítica")
+                    RetMens = oErr.CR_Msg(48, vbCritical, "Crítica")
                     cmdPlst(0).SetFocus()
                     Exit Sub
                 End If
                 '
                 If Trim(txDesc.Text) = "" Then
-                    RetMens = oErr.CR_Msg(48, 16, "Crítica")
+                    RetMens = oErr.CR_Msg(48, vbCritical, "Crítica")
                     cmdPlst(1).SetFocus()
                     Exit Sub
                 End If
@@ -161,7 +161,7 @@ Friend Class fPrNrArqMgFol
             X = Microsoft.VisualBasic.Left(sNomArq, 1)
             If (opMgDest(0).Value Or opMgDest(1).Value) Then
                 If X = "A" Or X = "B" Then
-                    RetMens = oErr.CR_Msg(279, 64, "Crítica")
+                    RetMens = oErr.CR_Msg(279, vbInformation, "Crítica")
                     Exit Sub
                 End If
             End If
@@ -193,7 +193,7 @@ Friend Class fPrNrArqMgFol
             X = Microsoft.VisualBasic.Left(sNomArqD, 1)
             If (opMgDest(0).Value Or opMgDest(1).Value) Then
                 If X = "A" Or X = "B" Then
-                    RetMens = oErr.CR_Msg(279, 64, "Crítica")
+                    RetMens = oErr.CR_Msg(279, vbInformation, "Crítica")
                     Exit Sub
                 End If
             End If
@@ -399,7 +399,7 @@ Friend Class fPrNrArqMgFol
             vrQtdReg = 0 & dsethd.Fields("c").Value
         End If
         If vrQtdReg = 0 Then
-            RetMens = oErr.CR_Msg(289, 16, "Crítica")
+            RetMens = oErr.CR_Msg(289, vbCritical, "Crítica")
             GoTo Fim
         End If
         vrFator = 100 / vrQtdReg

@@ -124,7 +124,7 @@ Friend Class fPrNrArqMgTab
         On Error GoTo Trata_Erros
 
         If IsDate6(txeDtGeracao.Text) = False Then
-            Erro = oErr.CR_Msg(22, 64, "Crítica")
+            Erro = oErr.CR_Msg(22, vbInformation, "Crítica")
             txeDtGeracao.SetFocus()
             Exit Sub
         End If
@@ -134,13 +134,13 @@ Friend Class fPrNrArqMgTab
         If (chkInclAux.Value = 0 AndAlso chkProcRub650.Value = 1) Then
 
             If Trim(Me.txProv.Text) = "" Then
-                Erro = oErr.CR_Msg(48, 16, "Crítica")
+                Erro = oErr.CR_Msg(48, vbCritical, "Crítica")
                 cmdPlst(0).SetFocus()
                 Exit Sub
             End If
 
             If Trim(Me.txDesc.Text) = "" Then
-                Erro = oErr.CR_Msg(48, 16, "Crítica")
+                Erro = oErr.CR_Msg(48, vbCritical, "Crítica")
                 cmdPlst(1).SetFocus()
                 Exit Sub
             End If
@@ -163,7 +163,7 @@ Friend Class fPrNrArqMgTab
         wPath = Strings.Left(wFile, 1)         'folha pagto INSS: Se <> A, <> B
         If opMgDest(0).Value = True Or opMgDest(1).Value = True Then
             If wPath = "A" Or wPath = "B" Then
-                Erro = oErr.CR_Msg(279, 64, "Crítica")
+                Erro = oErr.CR_Msg(279, vbInformation, "Crítica")
                 Exit Sub
             End If
         End If
