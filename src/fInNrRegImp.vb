@@ -56,8 +56,7 @@ Friend Class fInNrRegImp
 		' A false result carries the report manager's own code and message; runtime errors go to
 		' L1 instead.
 		If Not Report1.Action(1) Then
-			Dim tmpVar As Short
-			tmpVar = CShort(oErr.CR_ExibeErros(Report1.CodErro, Report1.MsgErro, vbCritical + vbOKOnly, "Impressão", 0))
+			oErr.CR_ExibeErros(Report1.CodErro, Report1.MsgErro, vbCritical + vbOKOnly, "Impressão", 0)
 		End If
 		
 ' Reached from both the normal and the error path, so the hourglass is always restored.
@@ -65,8 +64,7 @@ L0:
 		MousePointer = VBRUN.MousePointerConstants.vbDefault
 		Exit Sub
 L1: 
-		Dim tmpVar2 As Short
-		tmpVar2 = CShort(oErr.CR_ExibeErros(Err.Number, Err.Description, vbCritical + vbOKOnly, "Impressão", 0))
+		oErr.CR_ExibeErros(Err.Number, Err.Description, vbCritical + vbOKOnly, "Impressão", 0)
 		Resume L0
 	End Sub
 	
@@ -82,8 +80,7 @@ L1:
 		End Select
 		Exit Sub
 L1: 
-        Dim tmpVar As Short
-        tmpVar = CShort(oErr.CR_ExibeErros(Err.Number, Err.Description, vbCritical + vbOKOnly, "Operação", 0))
+        oErr.CR_ExibeErros(Err.Number, Err.Description, vbCritical + vbOKOnly, "Operação", 0)
     End Sub
 
     Private Sub Form_Load() Handles MyBase.Load

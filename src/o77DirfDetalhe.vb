@@ -403,8 +403,7 @@ Class o77DirfDetalhe
 		wSQL = ""
 		
 		If mCnx Is Nothing Then
-			Dim tmpShort As Short
-			tmpShort = CR77Lib.oErr.CR_ExibeErros(1002, "", 16, "Método: MontaSet", 1)
+			CR77Lib.oErr.CR_ExibeErros(1002, "", 16, "Método: MontaSet", 1)
 			mRetorno = 2
 			Exit Sub
 		End If
@@ -412,8 +411,7 @@ Class o77DirfDetalhe
 		' -1 means BDClasse was never assigned. Both MontaSet and BuscaChave refuse to build SQL
 		' until it is.
 		If mTipoBanco = -1 Then
-			Dim tmpShort2 As Short
-			tmpShort2 = CR77Lib.oErr.CR_ExibeErros(1020, "", 16, "Método: MontaSet", 1)
+			CR77Lib.oErr.CR_ExibeErros(1020, "", 16, "Método: MontaSet", 1)
 			mRetorno = 2
 			Exit Sub
 		End If
@@ -450,8 +448,7 @@ Class o77DirfDetalhe
 		If oSQL.CR_Traduz(wSQL, False) Then
 			mDset = mCnx.Execute(oSQL.CR_SQLGerado, , 0)
 		Else
-			Dim tmpShort3 As Short
-			tmpShort3 = CR77Lib.oErr.CR_ExibeErros(1019, oSQL.CR_MsgErro & vbNewLine & oSQL.CR_SQLGerado, 16, "Método: MontaSet", 0)
+			CR77Lib.oErr.CR_ExibeErros(1019, oSQL.CR_MsgErro & vbNewLine & oSQL.CR_SQLGerado, 16, "Método: MontaSet", 0)
 			mRetorno = 2
 			Exit Sub
 		End If
@@ -471,8 +468,7 @@ Class o77DirfDetalhe
 		Exit Sub
 		
 ErrorHandler: 
-		Dim tmpShort4 As Short
-		tmpShort4 = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: MontaSet", 0)
+		CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: MontaSet", 0)
 		mRetorno = 2
 		
 	End Sub
@@ -491,15 +487,13 @@ ErrorHandler:
 		BuscaChave = False
 		
 		If mCnx Is Nothing Then
-			Dim tmpShort As Short
-			tmpShort = CR77Lib.oErr.CR_ExibeErros(1002, "", 16, "Método: BuscaChave", 1)
+			CR77Lib.oErr.CR_ExibeErros(1002, "", 16, "Método: BuscaChave", 1)
 			BuscaChave = False
 			Exit Function
 		End If
 		
 		If mTipoBanco = -1 Then
-			Dim tmpShort2 As Short
-			tmpShort2 = CR77Lib.oErr.CR_ExibeErros(1020, "", 16, "Método: BuscaChave", 1)
+			CR77Lib.oErr.CR_ExibeErros(1020, "", 16, "Método: BuscaChave", 1)
 			BuscaChave = False
 			Exit Function
 		End If
@@ -523,8 +517,7 @@ ErrorHandler:
 			' Only EOF is read from this recordset. It is released at ExitProc on every path.
 			wRset = mCnx.Execute(oSQL.CR_SQLGerado, , 0)
 		Else
-			Dim tmpShort3 As Short
-			tmpShort3 = CR77Lib.oErr.CR_ExibeErros(1019, oSQL.CR_MsgErro & vbNewLine & oSQL.CR_SQLGerado, 16, "Método: BuscaChave", 0)
+			CR77Lib.oErr.CR_ExibeErros(1019, oSQL.CR_MsgErro & vbNewLine & oSQL.CR_SQLGerado, 16, "Método: BuscaChave", 0)
 			' The translation failure returns False with mBuscaChave still False, so Salva stays
 			' blocked.
 			GoTo ExitProc
@@ -547,8 +540,7 @@ ExitProc:
 		Exit Function
 		
 ErrorHandler: 
-		Dim tmpShort4 As Short
-		tmpShort4 = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: BuscaChave", 0)
+		CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: BuscaChave", 0)
 		mBuscaChave = False
 		BuscaChave = False
 		Resume ExitProc
@@ -567,8 +559,7 @@ ErrorHandler:
 		' Salva uses the result of the latest BuscaChave and never repeats the lookup itself. Run
 		' BuscaChave with the current key fields before each save.
 		If Not mBuscaChave Then
-			Dim tmpShort As Short
-			tmpShort = CR77Lib.oErr.CR_ExibeErros(1024, "", 16, "Método: Salva", 1)
+			CR77Lib.oErr.CR_ExibeErros(1024, "", 16, "Método: Salva", 1)
 			mRetorno = 2
 			Exit Sub
 		End If
@@ -582,15 +573,13 @@ ErrorHandler:
 			If pModo = 1 Then
 				SqlInsert = 1
 			Else
-				Dim tmpShort2 As Short
-				tmpShort2 = CR77Lib.oErr.CR_ExibeErros(45, "", 16, "Método: Salva", 0)
+				CR77Lib.oErr.CR_ExibeErros(45, "", 16, "Método: Salva", 0)
 				mRetorno = 2
 				Exit Sub
 			End If
 		Else
 			If pModo = 1 Then
-				Dim tmpShort3 As Short
-				tmpShort3 = CR77Lib.oErr.CR_ExibeErros(15, "", 16, "Método: Salva", 0)
+				CR77Lib.oErr.CR_ExibeErros(15, "", 16, "Método: Salva", 0)
 				mRetorno = 2
 				Exit Sub
 			Else
@@ -714,8 +703,7 @@ ProseguirSalvar:
 		If oSQL.CR_Traduz(wSQL, False) Then
 			mCnx.Execute(oSQL.CR_SQLGerado)
 		Else
-			Dim tmpShort4 As Short
-			tmpShort4 = CR77Lib.oErr.CR_ExibeErros(1019, oSQL.CR_MsgErro & vbNewLine & oSQL.CR_SQLGerado, 16, "Método: Salva", 0)
+			CR77Lib.oErr.CR_ExibeErros(1019, oSQL.CR_MsgErro & vbNewLine & oSQL.CR_SQLGerado, 16, "Método: Salva", 0)
 			mRetorno = 2
 			Exit Sub
 		End If
@@ -939,10 +927,9 @@ ErrorHandler:
 		Exit Sub
 		
 ErrorHandler: 
-		Dim tmpShort As Short
 		' Any failure part-way leaves the earlier holders updated with the new row and the later
 		' ones still holding the previous row.
-		tmpShort = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: MoveDados", 0)
+		CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: MoveDados", 0)
 		mRetorno = 2
 		
 	End Sub
