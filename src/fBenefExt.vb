@@ -1161,7 +1161,7 @@ Control_Exit:
 
 ' Shows the error, then resumes at Control_Exit, which restores the pointer.
 Control_Err:
-    lretorno = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, cr77LibMens.CR_ERRO16, "Operação", 0)
+    lretorno = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, vbCritical, "Operação", 0)
     Resume Control_Exit
     Resume
 End Sub
