@@ -1289,7 +1289,7 @@ MetodoErro:
 		
 		' This local recordset hides the field of the same name. Closing it below leaves the
 		' cursor opened by MontaSet untouched.
-		Dim mvarDset As ADODB.Recordset
+		Dim vDset As ADODB.Recordset
 		Dim mvarTrabSQL As String
 		
 		'--- Verifica se o Tipo do Banco foi informado
@@ -1312,11 +1312,11 @@ MetodoErro:
 		mvarTrabSQL = mvarTrabSQL & " AND drfCodRetencao ='" & fSqlTexto(mdrfCodRetencao) & "'"
 		mvarTrabSQL = mvarTrabSQL & " AND drfIdentificacao ='" & fSqlTexto(mdrfIdentificacao) & "'"
 		
-		mvarDset = mvarCn.Execute(mvarTrabSQL, , 0)
+		vDset = mvarCn.Execute(mvarTrabSQL, , 0)
 		
 		' Only the existence of a row matters. The row's values are not copied into the
 		' properties.
-		If mvarDset.EOF Then
+		If vDset.EOF Then
 			mvarChaveExiste = False
 			BuscaChave = False
 		Else
@@ -1330,10 +1330,10 @@ MetodoErro:
 MetodoSaida: 
 		
 		'--- Fecha e libera o objeto do Resultset
-		If Not mvarDset Is Nothing Then
-			mvarDset.Close()
+		If Not vDset Is Nothing Then
+			vDset.Close()
 		End If
-		mvarDset = Nothing
+		vDset = Nothing
 		
 		Exit Function
 		
@@ -1362,7 +1362,7 @@ MetodoErro:
 	Public Sub Salva(ByVal pModo As Short)
 		
 		Dim mvarTrabSQL As String
-		Dim pModoTrab As Short
+		Dim vInsere As Short
 		
 		'--- Verifica se foi executado o método de busca por chaves
 		If Not mvarBuscaChave Then
@@ -1385,7 +1385,7 @@ MetodoErro:
 				Exit Sub
 			End If
 			' 0 selects the UPDATE branch below.
-			pModoTrab = 0
+			vInsere = 0
 		Else 
 			'--- Registro não existe (INSERT), mas o pModo requisitado não é inclusão
 			If pModo <> 1 Then
@@ -1393,11 +1393,11 @@ MetodoErro:
 				mvarRetorno = 45
 				Exit Sub
 			End If
-			pModoTrab = 1
+			vInsere = 1
 		End If
 		
 		'--- Monta SQL de Inclusão
-		If pModoTrab = 1 Then
+		If vInsere = 1 Then
 			
 			'--- Comando SQL de Inclusão
 			mvarTrabSQL = "INSERT INTO " & mvarBDEsquema & "DIRF("
@@ -1629,7 +1629,7 @@ MetodoErro:
 			' The closing parenthesis ends the VALUES list. No comma may follow the last value.
 			mvarTrabSQL = mvarTrabSQL & mdrfNroMatrExterno & ")"
 			
-		Else  'Else do If pModoTrab = 1 (inclusão)
+		Else  'Else do If vInsere = 1 (inclusão)
 			
 			'--- Comando SQL de Alteração
 			mvarTrabSQL = "UPDATE " & mvarBDEsquema & "DIRF SET "
@@ -1785,7 +1785,7 @@ MetodoErro:
 	Public Function CalcNroRegs() As Integer
 		
 		' This local recordset hides the field, so counting does not disturb the MontaSet cursor.
-		Dim mvarDset As ADODB.Recordset
+		Dim vDset As ADODB.Recordset
 		Dim mvarTrabSQL As String
 		
 		'--- Verifica se o Tipo do Banco foi informado
@@ -1812,25 +1812,25 @@ MetodoErro:
 			mvarTrabSQL = mvarTrabSQL & " AND drfIdentificacao ='" & fSqlTexto(mdrfIdentificacao) & "'"
 		End If
 		
-		mvarDset = mvarCn.Execute(mvarTrabSQL, , 0)
+		vDset = mvarCn.Execute(mvarTrabSQL, , 0)
 		
 		' Count(*) always returns one row, so this branch is taken only if the provider returns
 		' none.
-		If mvarDset.EOF Then
+		If vDset.EOF Then
 			CalcNroRegs = 0
 		Else
 			' The count is appended to "0" as text, then converted back on assignment under Option
 			' Strict Off. For example, a count of 5 gives "05" and then 5.
-			CalcNroRegs = 0 & mvarDset.Fields("c").Value
+			CalcNroRegs = 0 & vDset.Fields("c").Value
 		End If
 		
 MetodoSaida: 
 		
 		'--- Fecha e libera o objeto do Resultset
-		If Not mvarDset Is Nothing Then
-			mvarDset.Close()
+		If Not vDset Is Nothing Then
+			vDset.Close()
 		End If
-		mvarDset = Nothing
+		vDset = Nothing
 		
 		Exit Function
 		
