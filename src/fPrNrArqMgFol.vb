@@ -79,8 +79,8 @@ Friend Class fPrNrArqMgFol
         Dim I As Integer
         Dim PrNorFlHedx As New VBLibrary.VB6FixedString(76)
         Dim PrNorFlDetx As New VBLibrary.VB6FixedString(44)
-        Dim X As String
-        Dim Y As String = ""
+        Dim Letra As String
+        Dim vrTpFolhaAnt As String = ""
         Dim vrDataCompet, vrDataCompetAux As Short
         Dim vrBase_IRRF_Det_C425, vrBase_IRRF_Det As Double
         Dim vr650Prov As Boolean
@@ -158,9 +158,9 @@ Friend Class fPrNrArqMgFol
             VB6Methods.DoEvents6()
             Me.Refresh()
             sNomArq = .FileName
-            X = Microsoft.VisualBasic.Left(sNomArq, 1)
+            Letra = Microsoft.VisualBasic.Left(sNomArq, 1)
             If (opMgDest(0).Value Or opMgDest(1).Value) Then
-                If X = "A" Or X = "B" Then
+                If Letra = "A" Or Letra = "B" Then
                     RetMens = oErr.CR_Msg(279, vbInformation, "Crítica")
                     Exit Sub
                 End If
@@ -190,9 +190,9 @@ Friend Class fPrNrArqMgFol
             VB6Methods.DoEvents6()
             Me.Refresh()
             sNomArqD = .FileName
-            X = Microsoft.VisualBasic.Left(sNomArqD, 1)
+            Letra = Microsoft.VisualBasic.Left(sNomArqD, 1)
             If (opMgDest(0).Value Or opMgDest(1).Value) Then
-                If X = "A" Or X = "B" Then
+                If Letra = "A" Or Letra = "B" Then
                     RetMens = oErr.CR_Msg(279, vbInformation, "Crítica")
                     Exit Sub
                 End If
@@ -487,9 +487,9 @@ Friend Class fPrNrArqMgFol
                 End If
                 '
 Escreve_Det:
-                If dset.Fields("fihTipoFolhaSecund").Value <> Y Then
+                If dset.Fields("fihTipoFolhaSecund").Value <> vrTpFolhaAnt Then
                     vrArqGrav = oModObj.CR_fGetTipoFolha(P_EmpTpFolha, dset.Fields("fihTipoFolhaSecund").Value)
-                    Y = dset.Fields("fihTipoFolhaSecund").Value
+                    vrTpFolhaAnt = dset.Fields("fihTipoFolhaSecund").Value
                 End If
                 If vrArqGrav = 1 Then
                     RegPRFlDet.PrNorFlTpFol.Value = "1"
