@@ -27,7 +27,7 @@ Friend Class fInNrArqMgTab
 	Private Sub cmdGeraAMTab_Click() Handles cmdGeraAMTab.Click
 		Dim stack As New Stack(Of Int32)
 		Dim rst As Short
-		Dim xMsg As String = ""
+		Dim Letra As String = ""
 		Dim sNomeArq As String = ""
 		Dim wArqAberto As Short
 		Dim Wperc As Single
@@ -76,19 +76,19 @@ Get_Driver:
 			Me.Refresh()
 			
 			sNomeArq = .FileName
-			xMsg = VB.Left(sNomeArq, 1)
+			Letra = VB.Left(sNomeArq, 1)
 			
 			' Floppy output must target drive A or B, and hard-disk output must not. The check is
 			' on the first character of the path.
 			If opMgDest(0).Value = True Or opMgDest(1).Value = True Then
-				If xMsg = "A" Or xMsg = "B" Then
+				If Letra = "A" Or Letra = "B" Then
 					rst = CR77Lib.oErr.CR_Msg(279, vbInformation, "Crítica")
 					Exit Sub
 				End If
 			End If
 			
 			If opMgDest(2).Value = True Then
-				If xMsg <> "A" And xMsg <> "B" Then
+				If Letra <> "A" And Letra <> "B" Then
 					rst = CR77Lib.oErr.CR_Msg(279, vbInformation, "Crítica")
 					Exit Sub
 				End If
