@@ -24,7 +24,7 @@ Partial Friend Class f76IN086Cad
 
         Dim oRs As ADODB.Recordset
         Dim CR_Erro As Short
-        Dim WrkCodFun As String = ""
+        Dim Letra As String = ""
         Dim WrkNom As String = ""
         Dim sql2 As String = ""
         Dim ordenacao As String = ""
@@ -76,17 +76,17 @@ L1:
         VB6Methods.DoEvents6()
         Me.Refresh()
         WrkNom = oCmDialog.FileName
-        WrkCodFun = Strings.Left(WrkNom, 1)
+        Letra = Strings.Left(WrkNom, 1)
         ' The first character of the chosen path is its drive letter. The hard-disk options refuse
         ' drives A and B, and the removable option requires one of them.
         If opMgDest(0).Value Or opMgDest(1).Value Then
-            If WrkCodFun = "A" Or WrkCodFun = "B" Then
+            If Letra = "A" Or Letra = "B" Then
                 CR_Erro = oErr.CR_Msg(279, vbInformation, "Crítica")
                 Exit Sub
             End If
         End If
         If opMgDest(2).Value Then
-            If WrkCodFun <> "A" And WrkCodFun <> "B" Then
+            If Letra <> "A" And Letra <> "B" Then
                 CR_Erro = oErr.CR_Msg(279, vbInformation, "Crítica")
                 Exit Sub
             End If
