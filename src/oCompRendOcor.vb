@@ -239,7 +239,7 @@ Friend Class oCompRendOcor
 	Public Sub MontaSet()
 		On Error GoTo Montar_Erro
 		''----------------------------------------------------------------------------------
-		Dim pDescCmd As String = ""
+		Dim sSQL As String = ""
 		'  Verificação de possíveis erros e retorno de descrição e código
 		If mvarCn Is Nothing Then
 			VB6Methods.MsgBox6("oCompRendOcor:Banco de Dados não informado!", MsgBoxStyle.Critical, "Método: MontaSet")
@@ -261,18 +261,18 @@ Friend Class oCompRendOcor
 		End If
 		mvarDset = Nothing
 		mvarDset = New Recordset
-		pDescCmd = "SELECT * FROM COMPR_REND_OCORR"
-		pDescCmd = pDescCmd & " WHERE "
+		sSQL = "SELECT * FROM COMPR_REND_OCORR"
+		sSQL = sSQL & " WHERE "
 		' Single quotes are doubled so the value stays inside its literal. For example, abc'd
 		' is sent as 'abc''d'. Numeric keys are written with CStr and are not quoted.
-		pDescCmd = pDescCmd & " cpoCodEmpresa ='" & Replace(mcpoCodEmpresa, "'", "''") & "'"
-		pDescCmd = pDescCmd & " AND cpoNroFilial = " & CStr(mcpoNroFilial)
-		pDescCmd = pDescCmd & " AND cpoCodRetencao ='" & Replace(mcpoCodRetencao, "'", "''") & "'"
-		pDescCmd = pDescCmd & " AND cpoCodPessoa = " & CStr(mcpoCodPessoa)
+		sSQL = sSQL & " cpoCodEmpresa ='" & Replace(mcpoCodEmpresa, "'", "''") & "'"
+		sSQL = sSQL & " AND cpoNroFilial = " & CStr(mcpoNroFilial)
+		sSQL = sSQL & " AND cpoCodRetencao ='" & Replace(mcpoCodRetencao, "'", "''") & "'"
+		sSQL = sSQL & " AND cpoCodPessoa = " & CStr(mcpoCodPessoa)
 		' This leaves the cursor on the first matching row, but the row is not copied into the
 		' properties. Only sMoveDados does that, and it is reached here only through
 		' LeProximo, whose first call after this copies that row without moving.
-		mvarDset = mvarCn.Execute(pDescCmd, , 0)
+		mvarDset = mvarCn.Execute(sSQL, , 0)
 		mvarPrimeiro = True
 		' When EOF is already true right after opening, no row matched the four keys. That is
 		' reported as 1, not as an error.
@@ -300,45 +300,45 @@ Montar_Erro:
 		''
 		'' Definição e Carga de variáveis do tipo caracter
 		''----------------------------------------------------------------------------------
-		Dim pDescCmd As String = ""
+		Dim sSQL As String = ""
 
 		''
 		'' Monta comando Sql para INSERT na tabela
 		''----------------------------------------------------------------------------------
-		pDescCmd = "INSERT INTO COMPR_REND_OCORR("
-		pDescCmd = pDescCmd & "cpoCodEmpresa,"
-		pDescCmd = pDescCmd & "cpoNroFilial,"
-		pDescCmd = pDescCmd & "cpoCodRetencao,"
-		pDescCmd = pDescCmd & "cpoCodPessoa,"
-		pDescCmd = pDescCmd & "cpoCodTipoPessoa,"
-		pDescCmd = pDescCmd & "cpoCodAgrupMatr,"
-		pDescCmd = pDescCmd & "cpoNroMatrExterno,"
-		pDescCmd = pDescCmd & "cpoNomeBenef,"
-		pDescCmd = pDescCmd & "cpoCodEmpresaAtu,"
-		pDescCmd = pDescCmd & "cpoNroFilialAtu,"
-		pDescCmd = pDescCmd & "cpoCodTipoPessoaAtu,"
-		pDescCmd = pDescCmd & "cpoNroMatrExternoAtu,"
-		pDescCmd = pDescCmd & "cpoOcorrencia)"
-		pDescCmd = pDescCmd & " VALUES ("
-		pDescCmd = pDescCmd & "'" & Replace(mcpoCodEmpresa, "'", "''") & "',"
-		pDescCmd = pDescCmd & CStr(mcpoNroFilial) & ","
-		pDescCmd = pDescCmd & "'" & Replace(mcpoCodRetencao, "'", "''") & "',"
-		pDescCmd = pDescCmd & CStr(mcpoCodPessoa) & ","
-		pDescCmd = pDescCmd & "'" & Replace(mcpoCodTipoPessoa, "'", "''") & "',"
-		pDescCmd = pDescCmd & "'" & Replace(mcpoCodAgrupMatr, "'", "''") & "',"
-		pDescCmd = pDescCmd & CStr(mcpoNroMatrExterno) & ","
+		sSQL = "INSERT INTO COMPR_REND_OCORR("
+		sSQL = sSQL & "cpoCodEmpresa,"
+		sSQL = sSQL & "cpoNroFilial,"
+		sSQL = sSQL & "cpoCodRetencao,"
+		sSQL = sSQL & "cpoCodPessoa,"
+		sSQL = sSQL & "cpoCodTipoPessoa,"
+		sSQL = sSQL & "cpoCodAgrupMatr,"
+		sSQL = sSQL & "cpoNroMatrExterno,"
+		sSQL = sSQL & "cpoNomeBenef,"
+		sSQL = sSQL & "cpoCodEmpresaAtu,"
+		sSQL = sSQL & "cpoNroFilialAtu,"
+		sSQL = sSQL & "cpoCodTipoPessoaAtu,"
+		sSQL = sSQL & "cpoNroMatrExternoAtu,"
+		sSQL = sSQL & "cpoOcorrencia)"
+		sSQL = sSQL & " VALUES ("
+		sSQL = sSQL & "'" & Replace(mcpoCodEmpresa, "'", "''") & "',"
+		sSQL = sSQL & CStr(mcpoNroFilial) & ","
+		sSQL = sSQL & "'" & Replace(mcpoCodRetencao, "'", "''") & "',"
+		sSQL = sSQL & CStr(mcpoCodPessoa) & ","
+		sSQL = sSQL & "'" & Replace(mcpoCodTipoPessoa, "'", "''") & "',"
+		sSQL = sSQL & "'" & Replace(mcpoCodAgrupMatr, "'", "''") & "',"
+		sSQL = sSQL & CStr(mcpoNroMatrExterno) & ","
 		' NomeBenef and Ocorrencia go through CR_fCheckTexto instead of the quote doubling
 		' used for the other text columns.
-		pDescCmd = pDescCmd & "'" & oLib.CR_fCheckTexto(mcpoNomeBenef) & "',"
-		pDescCmd = pDescCmd & "'" & Replace(mcpoCodEmpresaAtu, "'", "''") & "',"
-		pDescCmd = pDescCmd & CStr(mcpoNroFilialAtu) & ","
-		pDescCmd = pDescCmd & "'" & Replace(mcpoCodTipoPessoaAtu, "'", "''") & "',"
-		pDescCmd = pDescCmd & CStr(mcpoNroMatrExternoAtu) & ","
-		pDescCmd = pDescCmd & "'" & oLib.CR_fCheckTexto(mcpoOcorrencia) & "')"
+		sSQL = sSQL & "'" & oLib.CR_fCheckTexto(mcpoNomeBenef) & "',"
+		sSQL = sSQL & "'" & Replace(mcpoCodEmpresaAtu, "'", "''") & "',"
+		sSQL = sSQL & CStr(mcpoNroFilialAtu) & ","
+		sSQL = sSQL & "'" & Replace(mcpoCodTipoPessoaAtu, "'", "''") & "',"
+		sSQL = sSQL & CStr(mcpoNroMatrExternoAtu) & ","
+		sSQL = sSQL & "'" & oLib.CR_fCheckTexto(mcpoOcorrencia) & "')"
 
 		' Retorno becomes 0 only after Execute returns. Any error the provider raises, such as
 		' a rejected row, jumps to Salvar_Erro and sets Retorno to 2.
-		mvarCn.Execute(pDescCmd, , -1)
+		mvarCn.Execute(sSQL, , -1)
 		mvarRetorno = 0
 Salvar_Fim: 
 		Exit Sub
@@ -513,17 +513,17 @@ MoveDados_Erro:
 		'
 		' Monta sql para excluir registros da tabela
 		'
-		Dim pDescCmd As String = ""
+		Dim sSQL As String = ""
 		On Error GoTo Excluir_Erro
 		''----------------------------------------------------------------------------------
-		pDescCmd = "DELETE FROM COMPR_REND_OCORR"
+		sSQL = "DELETE FROM COMPR_REND_OCORR"
 		' Only pModo = 0 limits the delete to the current CodEmpresa. Any other value sends
 		' the DELETE with no WHERE clause, so every row of the table is removed.
 		If pModo = 0 Then
-			pDescCmd = pDescCmd & " WHERE cpoCodEmpresa = " & "'" & Replace(mcpoCodEmpresa, "'", "''") & "'"
+			sSQL = sSQL & " WHERE cpoCodEmpresa = " & "'" & Replace(mcpoCodEmpresa, "'", "''") & "'"
 		End If
 
-		mvarCn.Execute(pDescCmd, , -1)
+		mvarCn.Execute(sSQL, , -1)
 		mvarRetorno = 0
 		Exit Sub
 
