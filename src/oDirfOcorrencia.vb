@@ -349,7 +349,7 @@ End Function
 Public Sub Salva(ByVal pModo As Short)
 	
 	Dim sSQL As String
-	Dim pAcao As Short
+	Dim vInsere As Short
 	
 	' Salva never clears this flag, so the last BuscaChave result keeps deciding insert or update
 	' until BuscaChave runs again.
@@ -364,7 +364,7 @@ Public Sub Salva(ByVal pModo As Short)
 	
 	If mvarChaveExiste = False Then
 		If pModo = 1 Then
-			pAcao = 1
+			vInsere = 1
 		Else
 			mvarRetorno = 45
 			Exit Sub
@@ -374,11 +374,11 @@ Public Sub Salva(ByVal pModo As Short)
 			mvarRetorno = 15
 			Exit Sub
 		Else
-			pAcao = 0
+			vInsere = 0
 		End If
 	End If
 	
-	If pAcao = 1 Then
+	If vInsere = 1 Then
 		' The column list and the VALUES list must stay in the same order, thirteen entries each.
 		sSQL = "INSERT INTO " & mvarBDEsquema & "DIRF_OCORR("
 		sSQL = sSQL & "dfoCodEmpresa,"
