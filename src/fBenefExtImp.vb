@@ -12,7 +12,7 @@ Partial Friend Class fBenefExtImp
 
 	Private Sub sImprime()
 
-		On Error GoTo trataerr
+		On Error GoTo trataerro
 		Dim i As Short
 		Dim sMaskImpFilial As String = ""
 		Dim sMaskImpCPF As String = ""
@@ -86,18 +86,18 @@ Partial Friend Class fBenefExtImp
 
 		Report1.ReportFileName = CR77Lib.CR_f76MontaNomeExterno("rrbnex", False, 0)
 
-		' A failed Action is reported here and does not raise an error, so trataerr does not run.
+		' A failed Action is reported here and does not raise an error, so trataerro does not run.
 		If Not Report1.Action(1) Then
 			Dim s As Short = CR77Lib.oErr.CR_ExibeErros(Report1.CodErro, Report1.MsgErro, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Impressão", 0)
 		End If
 
 ' Both the normal path and the error handler end here, so the cursor is always restored.
-trataerro:
+Sai:
 		Me.MousePointer = VBRUN.MousePointerConstants.vbDefault
 		Exit Sub
-trataerr:
+trataerro:
 		Dim s1 As Short = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Impressão", 0)
-		Resume trataerro
+		Resume Sai
 
 	End Sub
 	Private Sub CRTBAR1_Clicado(ByVal button As VB6Button) Handles CRTBAR1.Clicado
