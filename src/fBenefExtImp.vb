@@ -88,7 +88,7 @@ Partial Friend Class fBenefExtImp
 
 		' A failed Action is reported here and does not raise an error, so trataerro does not run.
 		If Not Report1.Action(1) Then
-			Dim s As Short = CR77Lib.oErr.CR_ExibeErros(Report1.CodErro, Report1.MsgErro, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Impressão", 0)
+			CR77Lib.oErr.CR_ExibeErros(Report1.CodErro, Report1.MsgErro, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Impressão", 0)
 		End If
 
 ' Both the normal path and the error handler end here, so the cursor is always restored.
@@ -96,7 +96,7 @@ Sai:
 		Me.MousePointer = VBRUN.MousePointerConstants.vbDefault
 		Exit Sub
 trataerro:
-		Dim s1 As Short = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Impressão", 0)
+		CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Impressão", 0)
 		Resume Sai
 
 	End Sub
@@ -110,7 +110,7 @@ trataerro:
 		End Select
 		Exit Sub
 trataerro:
-		Dim s As Short = CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Operação", 0)
+		CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Operação", 0)
 	End Sub
 
 	Private Sub Form_Load() Handles MyBase.Load
