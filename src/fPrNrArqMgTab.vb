@@ -112,8 +112,8 @@ Friend Class fPrNrArqMgTab
         Dim Erro As Short
         Dim w_NroPar As Short
         Dim wFile As String = ""
-        Dim wPath As String = ""
-        Dim nrTabPesquisar As Short
+        Dim Letra As String = ""
+        Dim wArqAberto As Short
         Dim Perc As Single
         Dim nrSeq As Short
         Dim nrArq As Short
@@ -148,7 +148,7 @@ Friend Class fPrNrArqMgTab
 
         End If
 
-        nrTabPesquisar = 0 'todas
+        wArqAberto = 0
         oCmDialog.DialogTitle = "Salva arquivo Tabelas de Códigos como"
         oCmDialog.Filter = "TABCODIG"
         oCmDialog.FileName = "TABCODIG"
@@ -160,9 +160,9 @@ Friend Class fPrNrArqMgTab
         wFile = oCmDialog.FileName
 
         ' The first character of the chosen path is the drive letter; A and B are rejected.
-        wPath = Strings.Left(wFile, 1)         'folha pagto INSS: Se <> A, <> B
+        Letra = Strings.Left(wFile, 1)         'folha pagto INSS: Se <> A, <> B
         If opMgDest(0).Value = True Or opMgDest(1).Value = True Then
-            If wPath = "A" Or wPath = "B" Then
+            If Letra = "A" Or Letra = "B" Then
                 Erro = oErr.CR_Msg(279, vbInformation, "Crítica")
                 Exit Sub
             End If
@@ -180,7 +180,7 @@ Friend Class fPrNrArqMgTab
         'abre arquivos de planos quando 
         ArqMagto = FreeFile6(0)
         FileOpen6(ArqMagto, wFile, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 56)
-        nrTabPesquisar = -1
+        wArqAberto = -1
 
         Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbHourglass
 
@@ -315,7 +315,7 @@ grFimArq:
 
 FimRot:
         'fecha arquivos de Instruções normativas 
-        If nrTabPesquisar = -1 Then
+        If wArqAberto = -1 Then
             FileClose6(ArqMagto)
         End If
 
@@ -349,7 +349,7 @@ Trata_Erros:
 gravaTab1:
         ' Fecha arquivo antigo abre novo arquivo mesmo nome com .00x
 
-        If nrTabPesquisar = -1 Then
+        If wArqAberto = -1 Then
             FileClose6(ArqMagto)
         End If
 
@@ -357,7 +357,7 @@ gravaTab1:
         nrArq = nrArq + 1
         ' Cleared between close and reopen so that an error in the reopen does not make FimRot
         ' close the handle a second time.
-        nrTabPesquisar = 0
+        wArqAberto = 0
         If opMgDest(1).Value Then 'Disquete
             ' Replaces the three-digit extension with the file count, e.g. TABCODIG.001 becomes
             ' TABCODIG.002.
@@ -370,7 +370,7 @@ gravaTab1:
         FileOpen6(ArqMagto, wFile, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 72)
 
         ' Marks the handle open; FimRot closes the file only when this is -1.
-        nrTabPesquisar = -1
+        wArqAberto = -1
         vrRegDisq = 0
 
         GoTo return_
