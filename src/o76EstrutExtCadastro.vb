@@ -195,7 +195,7 @@ Friend Class o76EstrutExtCadastro
     Public Sub BuscaEstrTpPessoa(ByVal pTpPessoa As String, _
                                 Optional ByVal pOrdemAlfa As Boolean = False)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
 
         Dim mSQL As String
@@ -237,7 +237,7 @@ Friend Class o76EstrutExtCadastro
 
 
         Exit Sub
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: BuscaEstTpPEssoa")
         mvarRetorno = 2
 
@@ -248,7 +248,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub ExcluiCmpUsr(ByVal pCodPess As Integer, _
                             ByVal pNroSeql As Short)
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -262,7 +262,7 @@ Err_Renamed:
 
         Exit Sub
 
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: ExclusãoCmpUsr", 0)
         mvarRetorno = 2
 
@@ -275,7 +275,7 @@ Err_Renamed:
     ''' that already exists.
     ''' </summary>
     Public Function GetProximoCampo() As Short
-        On Error GoTo Err_Renamed1
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
         Dim mRs As ADODB.Recordset
@@ -297,13 +297,13 @@ Err_Renamed:
         End If
 
 ' This label is the common exit: the success path falls into it, and the error path resumes here.
-Err_Renamed:
+Sai:
         mRs = Nothing
         Exit Function
-Err_Renamed1:
+Trata_Erro:
         Call CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: GetProximoCampo", 0)
         GetProximoCampo = -1
-        Resume Err_Renamed
+        Resume Sai
     End Function
 
     ''' <summary>
@@ -311,7 +311,7 @@ Err_Renamed1:
     ''' </summary>
     Public Sub BuscaEstrutura(ByVal pNroSeql As Short)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -337,7 +337,7 @@ Err_Renamed1:
 
 
         Exit Sub
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: BuscaEstrutura")
         mvarRetorno = 2
 
@@ -351,7 +351,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub ENUMGravaValor(ByVal pNroSeql As Short, ByVal pValor As String)
 
-        On Error GoTo Err_Renamed1
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -384,12 +384,12 @@ Err_Renamed:
 
         mvarRetorno = 0
 
-Err_Renamed:
+Sai:
         Exit Sub
-Err_Renamed1:
+Trata_Erro:
         Call CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: ENUMGravaValor", 0)
         mvarRetorno = 2
-        Resume Err_Renamed
+        Resume Sai
     End Sub
 
     ''' <summary>
@@ -430,7 +430,7 @@ Err_Renamed1:
     ''' </summary>
     Public Sub ENUMExcluiValor(ByVal pNroSeql As Short, ByVal pValor As String)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -451,7 +451,7 @@ Err_Renamed1:
 
 
         Exit Sub
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: ENUMExcluiValor")
         mvarRetorno = 2
 
@@ -465,7 +465,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub ENUMBuscaValores(ByVal pNroSeql As Short)
 
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -509,7 +509,7 @@ Err_Renamed:
 
 
         Exit Sub
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: ENUMBuscaValores")
         mvarRetorno = 2
 
@@ -520,7 +520,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub MontaSet()
 
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -546,7 +546,7 @@ Err_Renamed:
 
 
         Exit Sub
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: MontaSet")
         mvarRetorno = 2
 
@@ -559,7 +559,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub Salva(ByVal pModo As Short)
 
-        On Error GoTo Err_Renamed1
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
         Dim mRs As ADODB.Recordset
@@ -577,7 +577,7 @@ Err_Renamed:
             Else
                 Call CR77Lib.oErr.CR_ExibeErros(45, "", 16, "Método: Salva", 1)
                 mvarRetorno = 2
-                GoTo Err_Renamed
+                GoTo Sai
             End If
         Else
             If pModo <> 1 Then
@@ -585,7 +585,7 @@ Err_Renamed:
             Else
                 Call CR77Lib.oErr.CR_ExibeErros(15, "", 16, "Método: Salva", 1)
                 mvarRetorno = 2
-                GoTo Err_Renamed
+                GoTo Sai
             End If
         End If
 
@@ -630,7 +630,7 @@ Err_Renamed:
         mvarRetorno = 0
 
 ' The success path falls into this cleanup too, so the check recordset is always closed.
-Err_Renamed:
+Sai:
 
         If mRs Is Nothing = False Then
             mRs.Close()
@@ -639,10 +639,10 @@ Err_Renamed:
         mRs = Nothing
 
         Exit Sub
-Err_Renamed1:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: Salva")
         mvarRetorno = 2
-        Resume Err_Renamed
+        Resume Sai
 
     End Sub
 
@@ -651,7 +651,7 @@ Err_Renamed1:
     ''' </summary>
     Private Sub sMoveDados()
 
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         If mvarDset Is Nothing Then
             mvarRetorno = 1
@@ -720,7 +720,7 @@ Err_Renamed1:
 
 
         Exit Sub
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: MoveDados")
         mvarRetorno = 2
 
@@ -734,7 +734,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub Exclui()
 
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -771,7 +771,7 @@ Err_Renamed:
 
 
         Exit Sub
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: Exclui")
         ' This rollback is paired with the BeginTrans above, so it uses the same TipoBanco test.
         If mvarTipoBanco <> 2 Then
@@ -809,7 +809,7 @@ Err_Renamed:
     ''' columns become NULL.
     ''' </summary>
     Public Sub AltGeral()
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -826,7 +826,7 @@ Err_Renamed:
         mvarRetorno = 0
 
         Exit Sub
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: Exclui", 0)
         mvarRetorno = 2
 
@@ -838,7 +838,7 @@ Err_Renamed:
     ''' Double.
     ''' </summary>
     Public Function BuscaValorCmpUsr(ByVal pCodPess As Integer, ByVal pNroSeql As Short) As Boolean
-        On Error GoTo Err_Renamed
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
         mSQL = ""
@@ -888,7 +888,7 @@ Err_Renamed:
         BuscaValorCmpUsr = True
 
         Exit Function
-Err_Renamed:
+Trata_Erro:
         Call CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Método: BuscaValorCmpUsr")
 
     End Function
@@ -899,7 +899,7 @@ Err_Renamed:
     ''' </summary>
     Public Sub SalvaValorCmpUsr(ByVal pCodPess As Integer, _
                                 ByVal pNroSeql As Short)
-        On Error GoTo Err_Renamed1
+        On Error GoTo Trata_Erro
 
         Dim mSQL As String
 
@@ -984,13 +984,13 @@ Err_Renamed:
         mvarCn.Execute(mSQL, , -1)
         mvarRetorno = 0
 
-Err_Renamed:
+Sai:
         Exit Sub
-Err_Renamed1:
+Trata_Erro:
 
         Call CR77Lib.oErr.CR_ExibeErros(Err.Number, Err.Description, 16, "Método: SalvaValorCmpUsr", 0)
         mvarRetorno = 2
-        Resume Err_Renamed
+        Resume Sai
 
     End Sub
 
