@@ -242,15 +242,15 @@ TrataErro:
 
     Private Function fPesqPrDirfFil() As Short
         Dim Erro, vCont, vCont1, vCont2 As Short
-        Dim vTelef, vFax As String
+        Dim vrRegRec, vrSitEst As String
         Dim vRecs, vRecs1 As Recordset
 
         On Error GoTo TrataErro
 
         vCont1 = 0
         vCont2 = 0
-        vTelef = ""
-        vFax = ""
+        vrRegRec = ""
+        vrSitEst = ""
         fPesqPrDirfFil = 0
 
         'Consultando unidades para alocar Telefone e Regime de Receitas e/ou Recolhimento
@@ -308,8 +308,8 @@ TrataErro:
             Sql = "SELECT * FROM PARAMETRO_FILIAL WHERE"
             Sql = Sql & " parFilCodEmpresa = '" & Replace("" & vRecs.Fields("filCodEmpresa").Value, "'", "''") & "'"
             Sql = Sql & " AND parFilNroFilial = " & vRecs.Fields("FilNroFilial").Value
-            ' Sequence 14 is read into vTelef and used as the numeric revenue-regime value.
-            ' Sequence 15 is read into vFax and used as the bookkeeping status, whatever the
+            ' Sequence 14 is read into vrRegRec and used as the numeric revenue-regime value.
+            ' Sequence 15 is read into vrSitEst and used as the bookkeeping status, whatever the
             ' labels below say.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 
@@ -341,9 +341,9 @@ TrataErro:
 
                     Select Case vRecs1.Fields("parFilNroSequencial").Value
                         Case 14 'Telefone
-                            vTelef = Trim(vRecs1.Fields("parFilConteudoParam").Value)
+                            vrRegRec = Trim(vRecs1.Fields("parFilConteudoParam").Value)
                         Case 15 'Fax
-                            vFax = Trim(vRecs1.Fields("parFilConteudoParam").Value)
+                            vrSitEst = Trim(vRecs1.Fields("parFilConteudoParam").Value)
                     End Select
                     vRecs1.MoveNext()
                     ' Lets the form repaint while many branches are read.
@@ -352,31 +352,31 @@ TrataErro:
                 Loop
 
                 If opRegRec(1).Value Then
-                    If vTelef = "" Or Not IsNumeric6(vTelef) Then
+                    If vrRegRec = "" Or Not IsNumeric6(vrRegRec) Then
                         vCont1 = -1
                         Exit Do
                     End If
-                    vtRegRec(vRecs.Fields("FilNroFilial").Value) = Val(vTelef)
+                    vtRegRec(vRecs.Fields("FilNroFilial").Value) = Val(vrRegRec)
                 End If
 
                 If opSitEst(3).Value Then
                     ' Only O, R, E and N are accepted, and E is stored as R. The loop stops at the
                     ' first failing branch, so only one of the two flags is ever set.
-                    If vFax <> "O" And vFax <> "R" And vFax <> "E" And vFax <> "N" Then
+                    If vrSitEst <> "O" And vrSitEst <> "R" And vrSitEst <> "E" And vrSitEst <> "N" Then
                         vCont2 = -1
                         Exit Do
                     End If
 
-                    If vFax = "E" Then
+                    If vrSitEst = "E" Then
                         vtSitEst(vRecs.Fields("FilNroFilial").Value) = "R"
                     Else
-                        vtSitEst(vRecs.Fields("FilNroFilial").Value) = vFax
+                        vtSitEst(vRecs.Fields("FilNroFilial").Value) = vrSitEst
                     End If
                 End If
 
                 ' Cleared so one branch's values never carry over to the next.
-                vTelef = ""
-                vFax = ""
+                vrRegRec = ""
+                vrSitEst = ""
 
             End If
             vRecs.MoveNext()

@@ -468,13 +468,13 @@ neg:
         Dim regrec As Short
         Dim sitest As Short
 
-        Dim PosFilial As String
-        Dim PosEmpresa As String
+        Dim vrRegRec As String
+        Dim vrSitEst As String
 
         regrec = 0
         sitest = 0
-        PosFilial = ""
-        PosEmpresa = ""
+        vrRegRec = ""
+        vrSitEst = ""
 
         fPesqPrDirfFil = 0
 
@@ -536,8 +536,8 @@ neg:
             Sql = "SELECT * FROM PARAMETRO_FILIAL WHERE"
             Sql = Sql & " parFilCodEmpresa = '" & Replace(rstem.Fields("filCodEmpresa").Value & "", "'", "''") & "'"
             Sql = Sql & " AND parFilNroFilial = " & rstem.Fields("FilNroFilial").Value
-            ' Only branch parameters 14 and 15 are read. 14 fills PosFilial and 15 fills
-            ' PosEmpresa.
+            ' Only branch parameters 14 and 15 are read. 14 fills vrRegRec and 15 fills
+            ' vrSitEst.
             Sql = Sql & " AND (parFilNroSequencial = 14 OR parFilNroSequencial = 15)"
 
             If Not rstemf Is Nothing AndAlso rstemf.State = ADODB.ObjectStateEnum.adStateOpen Then
@@ -568,9 +568,9 @@ neg:
             Do While Not rstemf.EOF
 
                 If rstemf.Fields("parFilNroSequencial").Value = 14 Then
-                    PosFilial = VB.Trim(CStr(rstemf.Fields("parFilConteudoParam").Value)) 'Posição filial
+                    vrRegRec = VB.Trim(CStr(rstemf.Fields("parFilConteudoParam").Value)) 'Posição filial
                 ElseIf rstemf.Fields("parFilNroSequencial").Value = 15 Then
-                    PosEmpresa = VB.Trim(CStr(rstemf.Fields("parFilConteudoParam").Value)) 'Posição Empresa
+                    vrSitEst = VB.Trim(CStr(rstemf.Fields("parFilConteudoParam").Value)) 'Posição Empresa
                 End If
 
                 rstemf.MoveNext()
@@ -579,33 +579,33 @@ neg:
 
 
             If Me.opRegRec.Item(1).Value = True Then
-                If PosFilial = "" Or Not VBLibrary.VB6Methods.IsNumeric6(PosFilial) Then
+                If vrRegRec = "" Or Not VBLibrary.VB6Methods.IsNumeric6(vrRegRec) Then
                     regrec = -1
                     ' An invalid value stops the scan at this branch. The message after the loop
                     ' does not name the branch, unlike the missing-parameter messages.
                     Exit Do
                 Else
-                    vtRegRec(CDec(rstem.Fields("FilNroFilial").Value)) = Val(PosFilial)
+                    vtRegRec(CDec(rstem.Fields("FilNroFilial").Value)) = Val(vrRegRec)
                 End If
             End If
 
             If Me.opSitEst.Item(3).Value = True Then
                 ' Only O, R, E and N are accepted, and E is stored as R.
-                If PosEmpresa <> "O" And PosEmpresa <> "R" And PosEmpresa <> "E" And PosEmpresa <> "N" Then
+                If vrSitEst <> "O" And vrSitEst <> "R" And vrSitEst <> "E" And vrSitEst <> "N" Then
                     sitest = -1
                     Exit Do
                 Else
-                    If PosEmpresa = "E" Then
+                    If vrSitEst = "E" Then
                         vtSitEst(CDec(rstem.Fields("FilNroFilial").Value)) = "R"
                     Else
-                        vtSitEst(CDec(rstem.Fields("FilNroFilial").Value)) = PosEmpresa
+                        vtSitEst(CDec(rstem.Fields("FilNroFilial").Value)) = vrSitEst
                     End If
                 End If
             End If
 
             ' Cleared after each branch so one branch's parameters never carry over to the next.
-            PosFilial = ""
-            PosEmpresa = ""
+            vrRegRec = ""
+            vrSitEst = ""
 proximo:
             rstem.MoveNext()
             VBLibrary.VB6Methods.DoEvents6()
