@@ -193,32 +193,32 @@ TrataErro:
 		' and the last 3 are appended unchanged. For example, "0000012345678" gives "12345" &
 		' "678" = "12345678", and "0000000000050" gives "050". A zero result from
 		' CR_fFormataValor, or any error, returns "".
-		Dim Retorno As Boolean
-		Dim c1 As String
-		Dim c2 As String
+		Dim inicio As Boolean
+		Dim parteDir As String
+		Dim parteEsq As String
 		Dim Contador As Short
 		On Error GoTo Trata_Erro
 		If CR77Lib.oLib.CR_fFormataValor(pValor) = 0 Then
 			fFmtVlr13x2 = ""
 			Exit Function
 		End If
-		c1 = Strings.Right(pValor, 3)
-		c2 = Strings.Left(pValor, 10)
-		Retorno = True
+		parteDir = Strings.Right(pValor, 3)
+		parteEsq = Strings.Left(pValor, 10)
+		inicio = True
 		vlrFinal = ""
 		For Contador = 1 To 10
-			If Retorno Then
+			If inicio Then
 				' The character is compared with the number 0 through implicit conversion, so a
 				' non-digit raises an error and the function returns "".
-				If Mid(c2, Contador, 1) <> 0 Then
-					vlrFinal = vlrFinal & Mid(c2, Contador, 1)
-					Retorno = False
+				If Mid(parteEsq, Contador, 1) <> 0 Then
+					vlrFinal = vlrFinal & Mid(parteEsq, Contador, 1)
+					inicio = False
 				End If
 			Else
-				vlrFinal = vlrFinal & Mid(c2, Contador, 1)
+				vlrFinal = vlrFinal & Mid(parteEsq, Contador, 1)
 			End If
 		Next
-		fFmtVlr13x2 = vlrFinal & c1
+		fFmtVlr13x2 = vlrFinal & parteDir
 		Exit Function
 Trata_Erro:
 		fFmtVlr13x2 = ""

@@ -321,10 +321,10 @@ TrataErro:
     End Function
 
     Private Function fFmtVlr13x2(ByVal pValor As String) As String
-        Dim ind As Boolean
+        Dim inicio As Boolean
         Dim MontaVlr As String
-        Dim LEFT13 As String
-        Dim right2 As String
+        Dim parteEsq As String
+        Dim parteDir As String
 
         On Error GoTo SemVlr
 
@@ -337,23 +337,23 @@ TrataErro:
         ' The first 10 and last 3 characters are rebuilt with the leading zeros of the first part
         ' dropped. For example, "0000000150099" gives "150" & "099" = "150099". If the first 10
         ' characters are all zeros, only the last 3 are returned.
-        right2 = VB.Right(pValor, 3)
-        LEFT13 = VB.Left(pValor, 10)
-        ind = True
+        parteDir = VB.Right(pValor, 3)
+        parteEsq = VB.Left(pValor, 10)
+        inicio = True
         MontaVlr = ""
         For x As Short = 1 To 10
-            If ind Then
+            If inicio Then
                 ' Comparing a character with 0 converts it to a number. A non-numeric character
                 ' raises an error, which lands in SemVlr and returns "".
-                If Mid(LEFT13, x, 1) <> 0 Then
-                    MontaVlr = MontaVlr & Mid(LEFT13, x, 1)
-                    ind = False
+                If Mid(parteEsq, x, 1) <> 0 Then
+                    MontaVlr = MontaVlr & Mid(parteEsq, x, 1)
+                    inicio = False
                 End If
             Else
-                MontaVlr = MontaVlr & Mid(LEFT13, x, 1)
+                MontaVlr = MontaVlr & Mid(parteEsq, x, 1)
             End If
         Next x
-        fFmtVlr13x2 = MontaVlr & right2
+        fFmtVlr13x2 = MontaVlr & parteDir
 
         Exit Function
 SemVlr:

@@ -417,8 +417,8 @@ TrataErro:
         On Error GoTo neg
 
         Dim i As Short
-        Dim fmt_cont, fmt_dir As String
-        Dim conta As Boolean
+        Dim parteEsq, parteDir As String
+        Dim inicio As Boolean
 
         'Formata como valor 13x2 moeda
 
@@ -429,24 +429,24 @@ TrataErro:
 
         ' pValor is read as 10 leading characters plus the last 3. For example, "0000001234567"
         ' gives "1234" plus "567", which is "1234567".
-        fmt_dir = VB.Right(pValor, 3)
-        fmt_cont = VB.Left(pValor, 10)
+        parteDir = VB.Right(pValor, 3)
+        parteEsq = VB.Left(pValor, 10)
 
-        conta = True
+        inicio = True
         fFmtVlr13x2 = ""
         For i = 1 To 10
-            If conta Then
+            If inicio Then
                 ' Retirar os zeros à esquerda
-                If CDbl(Mid(fmt_cont, i, 1)) <> 0 Then
-                    fFmtVlr13x2 = fFmtVlr13x2 & Mid(fmt_cont, i, 1)
-                    conta = False
+                If CDbl(Mid(parteEsq, i, 1)) <> 0 Then
+                    fFmtVlr13x2 = fFmtVlr13x2 & Mid(parteEsq, i, 1)
+                    inicio = False
                 End If
             Else
-                fFmtVlr13x2 = fFmtVlr13x2 & Mid(fmt_cont, i, 1)
+                fFmtVlr13x2 = fFmtVlr13x2 & Mid(parteEsq, i, 1)
             End If
         Next i
 
-        fFmtVlr13x2 = fFmtVlr13x2 & fmt_dir
+        fFmtVlr13x2 = fFmtVlr13x2 & parteDir
         Exit Function
 neg:
         fFmtVlr13x2 = ""
