@@ -9,7 +9,7 @@ Partial Friend Class f76Dirf2007Retr
     Private Function fGrvDirfExt(ByRef pPtGrv As Short, ByRef pTpPess As Short) As Short
         On Error GoTo Trata_Erro
 
-        Dim iEvento As Short
+        Dim indice As Short
         Dim j As Short
 
         ' A call with pPtGrv 0 is made per record. While branch, code and identifier match the
@@ -51,24 +51,24 @@ Partial Friend Class f76Dirf2007Retr
             If filialAtu = filialAnt Then
                 If dsethea.Fields("behCodRetencao").Value = codRetAnt Then
                     If identifAtu = identifAnt Then
-                        iEvento = 1
+                        indice = 1
                         Do
                             For j = 1 To 7
-                                vtDirfGlo(iEvento, j) = vtDirfGlo(iEvento, j) + vtDirf(iEvento, j)
+                                vtDirfGlo(indice, j) = vtDirfGlo(indice, j) + vtDirf(indice, j)
                             Next
                             ' Column 4 is not summed like the others: a positive monthly value
                             ' replaces the running one, and zero or negative keeps the earlier
                             ' one. With 50 held and 30 arriving, the row ends at 30, not 80.
-                            If vtDirf(iEvento, 4) > 0 Then
-                                vtDirfGlo(iEvento, 4) = vtDirf(iEvento, 4)
+                            If vtDirf(indice, 4) > 0 Then
+                                vtDirfGlo(indice, 4) = vtDirf(indice, 4)
                             End If
-                            vtDirf(iEvento, 4) = 0
+                            vtDirf(indice, 4) = 0
                             ' The dependent deduction applies only when the box is ticked, the
                             ' reference year is 2004, the beneficiary is a person and the code is
                             ' 0561, and only to rows 8 to 12.
                             If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
-                                If iEvento >= 8 And iEvento <= 12 Then
-                                    If vtDirf(iEvento, 1) > 0 And RendSal > 0 Then
+                                If indice >= 8 And indice <= 12 Then
+                                    If vtDirf(indice, 1) > 0 And RendSal > 0 Then
                                         ' Each of salary, vacation and profit sharing is deducted
                                         ' at most once per iMesBE, tracked by its own mesAnt*DD
                                         ' value. The amount is 100, or the income itself when the
@@ -80,29 +80,29 @@ Partial Friend Class f76Dirf2007Retr
                                             Else
                                                 vRedExt = 100
                                             End If
-                                            vtDirfGlo(iEvento, 1) = vtDirfGlo(iEvento, 1) - vRedExt
+                                            vtDirfGlo(indice, 1) = vtDirfGlo(indice, 1) - vRedExt
                                             mesAntSalDD = iMesBE
                                         End If
                                     End If
-                                    If vtDirf(iEvento, 1) > 0 And RendFer > 0 Then
+                                    If vtDirf(indice, 1) > 0 And RendFer > 0 Then
                                         If iMesBE <> mesAntFerDD Then
                                             If RendFer < 100 And chkLimDed.Value = 1 Then
                                                 vRedExt = RendFer
                                             Else
                                                 vRedExt = 100
                                             End If
-                                            vtDirfGlo(iEvento, 1) = vtDirfGlo(iEvento, 1) - vRedExt
+                                            vtDirfGlo(indice, 1) = vtDirfGlo(indice, 1) - vRedExt
                                             mesAntFerDD = iMesBE
                                         End If
                                     End If
-                                    If vtDirf(iEvento, 1) > 0 And RendPL > 0 Then
+                                    If vtDirf(indice, 1) > 0 And RendPL > 0 Then
                                         If iMesBE <> mesAntPLDD Then
                                             If RendPL < 100 And chkLimDed.Value = 1 Then
                                                 vRedExt = RendPL
                                             Else
                                                 vRedExt = 100
                                             End If
-                                            vtDirfGlo(iEvento, 1) = vtDirfGlo(iEvento, 1) - vRedExt
+                                            vtDirfGlo(indice, 1) = vtDirfGlo(indice, 1) - vRedExt
                                             mesAntPLDD = iMesBE
                                         End If
                                     End If
@@ -110,15 +110,15 @@ Partial Friend Class f76Dirf2007Retr
                             End If
                             ' vtDirf is cleared so the next record's monthly figures do not carry
                             ' over.
-                            vtDirf(iEvento, 1) = 0
-                            vtDirf(iEvento, 2) = 0
-                            vtDirf(iEvento, 3) = 0
-                            vtDirf(iEvento, 4) = 0
-                            vtDirf(iEvento, 5) = 0
-                            vtDirf(iEvento, 6) = 0
-                            vtDirf(iEvento, 7) = 0
-                            iEvento = iEvento + 1
-                        Loop While iEvento <= 13
+                            vtDirf(indice, 1) = 0
+                            vtDirf(indice, 2) = 0
+                            vtDirf(indice, 3) = 0
+                            vtDirf(indice, 4) = 0
+                            vtDirf(indice, 5) = 0
+                            vtDirf(indice, 6) = 0
+                            vtDirf(indice, 7) = 0
+                            indice = indice + 1
+                        Loop While indice <= 13
                         ' The income amounts are per record and must not leak into the next call.
                         RendSal = 0
                         RendFer = 0
@@ -138,42 +138,42 @@ Partial Friend Class f76Dirf2007Retr
         ' For these two customer IDs, only the negative columns are raised to zero. For everyone
         ' else, a month whose column 1 is zero or less has all seven columns cleared.
         If CR77LibLogin.HSIS.CustomID = "CST0041" Or CR77LibLogin.HSIS.CustomID = "CST0057" Then
-            iEvento = 1
+            indice = 1
             Do
-                If vtDirfGlo(iEvento, 1) < 0 Then vtDirfGlo(iEvento, 1) = 0
-                If vtDirfGlo(iEvento, 2) < 0 Then vtDirfGlo(iEvento, 2) = 0
-                If vtDirfGlo(iEvento, 3) < 0 Then vtDirfGlo(iEvento, 3) = 0
-                If vtDirfGlo(iEvento, 4) < 0 Then vtDirfGlo(iEvento, 4) = 0
-                If vtDirfGlo(iEvento, 5) < 0 Then vtDirfGlo(iEvento, 5) = 0
-                If vtDirfGlo(iEvento, 6) < 0 Then vtDirfGlo(iEvento, 6) = 0
-                If vtDirfGlo(iEvento, 7) < 0 Then vtDirfGlo(iEvento, 7) = 0
-                iEvento = iEvento + 1
-            Loop While iEvento <= 13
+                If vtDirfGlo(indice, 1) < 0 Then vtDirfGlo(indice, 1) = 0
+                If vtDirfGlo(indice, 2) < 0 Then vtDirfGlo(indice, 2) = 0
+                If vtDirfGlo(indice, 3) < 0 Then vtDirfGlo(indice, 3) = 0
+                If vtDirfGlo(indice, 4) < 0 Then vtDirfGlo(indice, 4) = 0
+                If vtDirfGlo(indice, 5) < 0 Then vtDirfGlo(indice, 5) = 0
+                If vtDirfGlo(indice, 6) < 0 Then vtDirfGlo(indice, 6) = 0
+                If vtDirfGlo(indice, 7) < 0 Then vtDirfGlo(indice, 7) = 0
+                indice = indice + 1
+            Loop While indice <= 13
         Else
-            iEvento = 1
+            indice = 1
             Do
-                If vtDirfGlo(iEvento, 1) <= 0 Then
-                    vtDirfGlo(iEvento, 1) = 0
-                    vtDirfGlo(iEvento, 2) = 0
-                    vtDirfGlo(iEvento, 3) = 0
-                    vtDirfGlo(iEvento, 4) = 0
-                    vtDirfGlo(iEvento, 5) = 0
-                    vtDirfGlo(iEvento, 6) = 0
-                    vtDirfGlo(iEvento, 7) = 0
+                If vtDirfGlo(indice, 1) <= 0 Then
+                    vtDirfGlo(indice, 1) = 0
+                    vtDirfGlo(indice, 2) = 0
+                    vtDirfGlo(indice, 3) = 0
+                    vtDirfGlo(indice, 4) = 0
+                    vtDirfGlo(indice, 5) = 0
+                    vtDirfGlo(indice, 6) = 0
+                    vtDirfGlo(indice, 7) = 0
                 End If
-                iEvento = iEvento + 1
-            Loop While iEvento <= 13
+                indice = indice + 1
+            Loop While indice <= 13
         End If
 
         ' Row 14 holds the annual totals of rows 1 to 13. It is summed after the monthly clearing,
         ' so cleared months add nothing.
-        iEvento = 1
+        indice = 1
         Do
             For j = 1 To 7
-                vtDirfGlo(14, j) = vtDirfGlo(14, j) + vtDirfGlo(iEvento, j)
+                vtDirfGlo(14, j) = vtDirfGlo(14, j) + vtDirfGlo(indice, j)
             Next
-            iEvento = iEvento + 1
-        Loop While iEvento <= 13
+            indice = indice + 1
+        Loop While indice <= 13
         ' For codes 0561, 0588 and 3208, a group is written only if its annual column 1 exceeds
         ' the value typed in txVal, or column 3 is positive. Other codes need either one to be
         ' positive. A non-numeric txVal raises an error that goes to Trata_Erro.
@@ -194,13 +194,13 @@ Processa:
         ' below.
         If identifAnt = "" Then
         Else
-            iEvento = 1
+            indice = 1
             Do
                 For j = 1 To 7
-                    vtDirfAux(iEvento, j) = 0
+                    vtDirfAux(indice, j) = 0
                 Next
-                iEvento = iEvento + 1
-            Loop While iEvento <= 14
+                indice = indice + 1
+            Loop While indice <= 14
             '.Gravação do registro
             If Not fGravaRegDirf(pTpPess) Then
                 fGrvDirfExt = -1
@@ -239,66 +239,66 @@ MudaFilial:
         End If
         identifAtu = identifAnt
         ' Row 14 is cleared with the months so the next group's totals start at zero.
-        iEvento = 1
+        indice = 1
         Do
             For j = 1 To 7
-                vtDirfGlo(iEvento, j) = 0
+                vtDirfGlo(indice, j) = 0
             Next
-            iEvento = iEvento + 1
-        Loop While iEvento <= 14
+            indice = indice + 1
+        Loop While indice <= 14
         ' The current record seeds the new group, with the same deduction rules as the
         ' accumulating branch above.
-        iEvento = 1
+        indice = 1
         Do
             For j = 1 To 7
-                vtDirfGlo(iEvento, j) = vtDirfGlo(iEvento, j) + vtDirf(iEvento, j)
+                vtDirfGlo(indice, j) = vtDirfGlo(indice, j) + vtDirf(indice, j)
             Next
             If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
-                If iEvento >= 8 And iEvento <= 12 Then
-                    If vtDirf(iEvento, 1) > 0 And RendSal > 0 Then
+                If indice >= 8 And indice <= 12 Then
+                    If vtDirf(indice, 1) > 0 And RendSal > 0 Then
                         If iMesBE <> mesAntSalDD Then
                             If RendSal < 100 And chkLimDed.Value = 1 Then
                                 vRedExt = RendSal
                             Else
                                 vRedExt = 100
                             End If
-                            vtDirfGlo(iEvento, 1) = vtDirfGlo(iEvento, 1) - vRedExt
+                            vtDirfGlo(indice, 1) = vtDirfGlo(indice, 1) - vRedExt
                             mesAntSalDD = iMesBE
                         End If
                     End If
-                    If vtDirf(iEvento, 1) > 0 And RendFer > 0 Then
+                    If vtDirf(indice, 1) > 0 And RendFer > 0 Then
                         If iMesBE <> mesAntFerDD Then
                             If RendFer < 100 And chkLimDed.Value = 1 Then
                                 vRedExt = RendFer
                             Else
                                 vRedExt = 100
                             End If
-                            vtDirfGlo(iEvento, 1) = vtDirfGlo(iEvento, 1) - vRedExt
+                            vtDirfGlo(indice, 1) = vtDirfGlo(indice, 1) - vRedExt
                             mesAntFerDD = iMesBE
                         End If
                     End If
-                    If vtDirf(iEvento, 1) > 0 And RendPL > 0 Then
+                    If vtDirf(indice, 1) > 0 And RendPL > 0 Then
                         If iMesBE <> mesAntPLDD Then
                             If RendPL < 100 And chkLimDed.Value = 1 Then
                                 vRedExt = RendPL
                             Else
                                 vRedExt = 100
                             End If
-                            vtDirfGlo(iEvento, 1) = vtDirfGlo(iEvento, 1) - vRedExt
+                            vtDirfGlo(indice, 1) = vtDirfGlo(indice, 1) - vRedExt
                             mesAntPLDD = iMesBE
                         End If
                     End If
                 End If
             End If
-            vtDirf(iEvento, 1) = 0
-            vtDirf(iEvento, 2) = 0
-            vtDirf(iEvento, 3) = 0
-            vtDirf(iEvento, 4) = 0
-            vtDirf(iEvento, 5) = 0
-            vtDirf(iEvento, 6) = 0
-            vtDirf(iEvento, 7) = 0
-            iEvento = iEvento + 1
-        Loop While iEvento <= 13
+            vtDirf(indice, 1) = 0
+            vtDirf(indice, 2) = 0
+            vtDirf(indice, 3) = 0
+            vtDirf(indice, 4) = 0
+            vtDirf(indice, 5) = 0
+            vtDirf(indice, 6) = 0
+            vtDirf(indice, 7) = 0
+            indice = indice + 1
+        Loop While indice <= 13
         RendSal = 0
         RendFer = 0
         RendPL = 0

@@ -193,7 +193,7 @@ TrataErro:
 	End Function
 	
 	Private Function fMontaProcUnif() As Short
-		Dim PAREmpTx As String
+		Dim sSql As String
 		Dim ie As Short
 		Dim ie1 As Short
 		Dim rsParEmp As ADODB.Recordset
@@ -201,14 +201,14 @@ TrataErro:
 		Dim sFilNome As String
 		Dim Err_Grava As Short
 		Dim vEmpUnif As New List(Of Object)
-		PAREmpTx = ""
+		sSql = ""
 		
 		On Error GoTo TrataErro
 		
-		PAREmpTx = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpCodEmpresa = ?"
-		PAREmpTx = PAREmpTx & " AND parEmpNroSequencial = 30"
-		PAREmpTx = PAREmpTx & " ORDER BY parEmpCodEmpresa ASC"
-		rsParEmp = fAbreConsulta(PAREmpTx, CR77LibLogin.HSIS.CodEmpresa)
+		sSql = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpCodEmpresa = ?"
+		sSql = sSql & " AND parEmpNroSequencial = 30"
+		sSql = sSql & " ORDER BY parEmpCodEmpresa ASC"
+		rsParEmp = fAbreConsulta(sSql, CR77LibLogin.HSIS.CodEmpresa)
 		
 		If Not (rsParEmp.EOF) Then
 			
@@ -240,11 +240,11 @@ TrataErro:
 		End If
 		
 		
-		PAREmpTx = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
-		PAREmpTx = PAREmpTx & " AND parEmpConteudoParam = ?"
+		sSql = "SELECT * FROM PARAMETRO_EMPRESA WHERE parEmpNroSequencial = 30"
+		sSql = sSql & " AND parEmpConteudoParam = ?"
 		rsParEmp.Close()
 		rsParEmp = Nothing
-		rsParEmp = fAbreConsulta(PAREmpTx, sCodEmpUnif)
+		rsParEmp = fAbreConsulta(sSql, sCodEmpUnif)
 		
 		ie1 = 0
 		Do While Not rsParEmp.EOF
@@ -265,23 +265,23 @@ TrataErro:
 		End If
 		
 		' Builds one "parFilCodEmpresa = ?" condition per company, ORed inside parentheses.
-		PAREmpTx = "SELECT * FROM PARAMETRO_FILIAL WHERE"
+		sSql = "SELECT * FROM PARAMETRO_FILIAL WHERE"
 		For ie = 1 To VB6ArrayMethods.UBound6(tbEmpUnif, 1)
 			If ie = 1 Then
-				PAREmpTx = PAREmpTx & " (parFilCodEmpresa = ?"
+				sSql = sSql & " (parFilCodEmpresa = ?"
 			Else
-				PAREmpTx = PAREmpTx & " OR parFilCodEmpresa = ?"
+				sSql = sSql & " OR parFilCodEmpresa = ?"
 			End If
 			vEmpUnif.Add(tbEmpUnif(ie))
 		Next 
-		PAREmpTx = PAREmpTx & ")"
-		PAREmpTx = PAREmpTx & " AND parFilNroSequencial = 39"
-		PAREmpTx = PAREmpTx & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+		sSql = sSql & ")"
+		sSql = sSql & " AND parFilNroSequencial = 39"
+		sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
 		' The array is passed to the ParamArray as it stands, so each company becomes one
 		' parameter.
 		rsParEmp.Close()
 		rsParEmp = Nothing
-		rsParEmp = fAbreConsulta(PAREmpTx, vEmpUnif.ToArray())
+		rsParEmp = fAbreConsulta(sSql, vEmpUnif.ToArray())
 		
 		If Not (rsParEmp.EOF) Then
 			
@@ -345,7 +345,7 @@ TrataErro:
 Exit_fMontaProcUnif: 
 		If Not rsParEmp Is Nothing Then rsParEmp.Close()
 		rsParEmp = Nothing
-		PAREmpTx = ""
+		sSql = ""
 		Exit Function
 		
 TrataErro: 
