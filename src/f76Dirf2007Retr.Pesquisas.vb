@@ -38,9 +38,9 @@ Partial Friend Class f76Dirf2007Retr
 		
 		Dim rsConsulta As ADODB.Recordset
 		
-		Dim MsgRetorno As Short, SqlCodeRet As Short
+		Dim MsgRetorno As Short, iCrErrMsgRet As Short
 		Dim sRet1 As String
-		Dim CtrlReg As Short
+		Dim nPosTraco As Short
 		Dim NumRegistros As Short
 		Dim tel As String
 		Dim sTelefone As String
@@ -114,24 +114,24 @@ TRATA_FILUNIF:
 		sTelefone = Trim(rsConsulta.Fields("filTelefone").Value)
 		' The phone must be "area-number" with digits on both sides of the dash. For example,
 		' "11-55551234" gives dddtelef "11" and Telefone "55551234".
-		CtrlReg = InStr(sTelefone, "-")
-		If CtrlReg = 0 Then
-			SqlCodeRet = oErr.CR_Msg(374, 16, "DIRF")
+		nPosTraco = InStr(sTelefone, "-")
+		If nPosTraco = 0 Then
+			iCrErrMsgRet = oErr.CR_Msg(374, 16, "DIRF")
 			fPesqFil = -1
 			GoTo SAIDA
 		Else
-			If Not IsNumeric6(Mid(sTelefone, 1, CtrlReg - 1)) Then
-				SqlCodeRet = oErr.CR_Msg(374, 16, "DIRf")
+			If Not IsNumeric6(Mid(sTelefone, 1, nPosTraco - 1)) Then
+				iCrErrMsgRet = oErr.CR_Msg(374, 16, "DIRf")
 				fPesqFil = -1
 				GoTo SAIDA
 			Else
-				If Not IsNumeric6(Mid(sTelefone, CtrlReg + 1, Len6(sTelefone))) Then
-					SqlCodeRet = oErr.CR_Msg(374, 16, "DIRF")
+				If Not IsNumeric6(Mid(sTelefone, nPosTraco + 1, Len6(sTelefone))) Then
+					iCrErrMsgRet = oErr.CR_Msg(374, 16, "DIRF")
 					fPesqFil = -1
 					GoTo SAIDA
 				Else
-					dddtelef = Mid(sTelefone, 1, CtrlReg - 1)
-					Telefone = Mid(sTelefone, CtrlReg + 1, Len6(sTelefone))
+					dddtelef = Mid(sTelefone, 1, nPosTraco - 1)
+					Telefone = Mid(sTelefone, nPosTraco + 1, Len6(sTelefone))
 				End If
 			End If
 		End If
@@ -140,27 +140,27 @@ TRATA_FILUNIF:
 		' format, but only the part after the dash is kept.
 		If Not IsDBNull(rsConsulta.Fields("filFax").Value) Then
 			sFax = Trim(rsConsulta.Fields("filFax").Value)
-			CtrlReg = InStr(sFax, "-")
+			nPosTraco = InStr(sFax, "-")
 			
-			If CtrlReg = 0 Then
-				SqlCodeRet = oErr.CR_Msg(375, 16, "DIRF")
+			If nPosTraco = 0 Then
+				iCrErrMsgRet = oErr.CR_Msg(375, 16, "DIRF")
 				fPesqFil = -1
 				GoTo SAIDA
 			End If
 			
-			If Not IsNumeric6(Mid(sFax, 1, CtrlReg - 1)) Then
-				SqlCodeRet = oErr.CR_Msg(375, 16, "DIRf")
+			If Not IsNumeric6(Mid(sFax, 1, nPosTraco - 1)) Then
+				iCrErrMsgRet = oErr.CR_Msg(375, 16, "DIRf")
 				fPesqFil = -1
 				GoTo SAIDA
 			End If
 			
-			If Not IsNumeric6(Mid(sFax, CtrlReg + 1, Len6(sFax))) Then
-				SqlCodeRet = oErr.CR_Msg(375, 16, "DIRF")
+			If Not IsNumeric6(Mid(sFax, nPosTraco + 1, Len6(sFax))) Then
+				iCrErrMsgRet = oErr.CR_Msg(375, 16, "DIRF")
 				fPesqFil = -1
 				GoTo SAIDA
 			End If
 			
-			Fax = Mid(sFax, CtrlReg + 1, Len6(sFax))
+			Fax = Mid(sFax, nPosTraco + 1, Len6(sFax))
 		Else
 			Fax = "0"
 		End If
@@ -176,8 +176,8 @@ SAIDA:
 		Exit Function
 		
 RotErro: 
-		SqlCodeRet = oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "PesquisaFilial: " & PNroFilial)
-		Select Case SqlCodeRet
+		iCrErrMsgRet = oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "PesquisaFilial: " & PNroFilial)
+		Select Case iCrErrMsgRet
 			Case 4
 				Resume
 			Case 5
@@ -195,7 +195,7 @@ RotErro:
 	Private Function fPesqPrDirfEmp() As Short
 		
 		Dim sSql As String
-		Dim MsgRetorno, CtrlReg, SqlCodeRet As Short
+		Dim MsgRetorno, CtrlReg, iCrErrMsgRet As Short
 		Dim rsConsulta As ADODB.Recordset
 		
 		On Error GoTo ROTERRO
@@ -218,7 +218,7 @@ RotErro:
 		
 		
 		If filial_resp = "" Then
-			SqlCodeRet = oErr.CR_Msg(376, 16, "DIRF")
+			iCrErrMsgRet = oErr.CR_Msg(376, 16, "DIRF")
 			fPesqPrDirfEmp = -1
 			GoTo SAIDA
 		End If
@@ -233,8 +233,8 @@ SAIDA:
 		sSql = ""
 		Exit Function
 ROTERRO: 
-		SqlCodeRet = oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "PesquisaParâmEmpresa")
-		Select Case SqlCodeRet
+		iCrErrMsgRet = oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "PesquisaParâmEmpresa")
+		Select Case iCrErrMsgRet
 			Case 4
 				Resume
 			Case 5
@@ -250,7 +250,7 @@ ROTERRO:
 	''' Returns -1 at the first branch with a missing or invalid parameter.
 	''' </summary>
 	Private Function fPesqPrDirfFil() As Short
-		Dim SqlCodeRet, MsgRetorno As Short
+		Dim iCrErrMsgRet, MsgRetorno As Short
 		Dim rsConsulta, rsConsulta2 As ADODB.Recordset
 		Dim CtrlReg As Short
 		Dim CtrlReolg As Short
@@ -293,7 +293,7 @@ ROTERRO:
 			ReDim vtRegRec(rsConsulta.Fields("M").Value)
 			ReDim vtSitEst(rsConsulta.Fields("M").Value)
 		Else
-			SqlCodeRet = oErr.CR_Msg(149, VB.vbCritical, "Crítica")
+			iCrErrMsgRet = oErr.CR_Msg(149, VB.vbCritical, "Crítica")
 			fPesqPrDirfFil = -1
 			GoTo SAIDA
 		End If
@@ -333,14 +333,14 @@ ROTERRO:
 			' Otherwise it jumps ahead and stores nothing for that branch.
 			If rsConsulta2.EOF Then
 				If opRegRec.Item(1).Value = True Then
-					SqlCodeRet = oErr.CR_Msg(295, VB.vbOKOnly + VB.vbInformation, "DIRF")
+					iCrErrMsgRet = oErr.CR_Msg(295, VB.vbOKOnly + VB.vbInformation, "DIRF")
 					fPesqPrDirfFil = -1
 					reg = 0
 					estado = 0
 					GoTo SAIDA
 				Else
 					If opSitEst.Item(3).Value = True Then
-						SqlCodeRet = oErr.CR_Msg(296, VB.vbOKOnly + VB.vbInformation, "DIRF")
+						iCrErrMsgRet = oErr.CR_Msg(296, VB.vbOKOnly + VB.vbInformation, "DIRF")
 						fPesqPrDirfFil = -1
 						reg = 0
 						estado = 0
@@ -393,10 +393,10 @@ TRATA_SITUEST:
 		' Shows one message for each kind of failure found.
 		If reg = -1 Or estado = -1 Then
 			If reg = -1 Then
-				SqlCodeRet = oErr.CR_Msg(295, VB.vbOKOnly + VB.vbInformation, "DIRF")
+				iCrErrMsgRet = oErr.CR_Msg(295, VB.vbOKOnly + VB.vbInformation, "DIRF")
 			End If
 			If estado = -1 Then
-				SqlCodeRet = oErr.CR_Msg(296, VB.vbOKOnly + VB.vbInformation, "DIRF")
+				iCrErrMsgRet = oErr.CR_Msg(296, VB.vbOKOnly + VB.vbInformation, "DIRF")
 			End If
 			fPesqPrDirfFil = -1
 		End If
@@ -411,8 +411,8 @@ SAIDA:
 		rsConsulta2 = Nothing
 		Exit Function
 ROTERRO: 
-		SqlCodeRet = oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "PesquisaParâmFilial")
-		Select Case SqlCodeRet
+		iCrErrMsgRet = oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "PesquisaParâmFilial")
+		Select Case iCrErrMsgRet
 			Case 4
 				Resume
 			Case 5
