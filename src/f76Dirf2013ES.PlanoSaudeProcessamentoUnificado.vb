@@ -154,22 +154,22 @@ TrataErro:
 	''' tbEmp, tbFil and tbFilUni arrays.
 	''' </summary>
 	Private Function fMontaProcUnif() As Short
-		Dim vSQLLog As String
-		Dim qy2 As ADODB.Recordset
-		Dim j, iErro, iResp As Short
+		Dim sSql As String
+		Dim rsParEmp As ADODB.Recordset
+		Dim j, i, iResp As Short
 		Dim vCNPJ, vNomeEmp As String
 		
 		On Error GoTo TrataErro
 		
 		'Identifica processamento unificado
-		vSQLLog = "SELECT * FROM PARAMETRO_EMPRESA " & "WHERE parEmpCodEmpresa = '" & Replace(HSIS.CodEmpresa, "'", "''") & "'"
-		vSQLLog = vSQLLog & " AND parEmpNroSequencial = 30"
-		vSQLLog = vSQLLog & " ORDER BY parEmpCodEmpresa ASC"
-		qy2 = HSIS.BDConexao.Execute(vSQLLog, , 0)
-		If Not qy2.EOF Then
-			If Not IsDBNull(qy2.Fields("parEmpConteudoParam").Value) Then
-				If Trim(qy2.Fields("parEmpConteudoParam").Value) <> "" Then
-					sCodEmpUnif = Trim(qy2.Fields("parEmpConteudoParam").Value)
+		sSql = "SELECT * FROM PARAMETRO_EMPRESA " & "WHERE parEmpCodEmpresa = '" & Replace(HSIS.CodEmpresa, "'", "''") & "'"
+		sSql = sSql & " AND parEmpNroSequencial = 30"
+		sSql = sSql & " ORDER BY parEmpCodEmpresa ASC"
+		rsParEmp = HSIS.BDConexao.Execute(sSql, , 0)
+		If Not rsParEmp.EOF Then
+			If Not IsDBNull(rsParEmp.Fields("parEmpConteudoParam").Value) Then
+				If Trim(rsParEmp.Fields("parEmpConteudoParam").Value) <> "" Then
+					sCodEmpUnif = Trim(rsParEmp.Fields("parEmpConteudoParam").Value)
 					vNomeEmp = oModObj.CR_fBuscaEmpNome(sCodEmpUnif)
 					If Trim(vNomeEmp) = "" Then
 						VB6Methods.MsgBox6("Empresa indicada pelo Parâmentro de Empresa 30 inexistente!", MsgBoxStyle.Critical, "Crítica")
@@ -193,19 +193,19 @@ TrataErro:
 		End If
 		
 		'Busca Empresas Unificadas
-		vSQLLog = "SELECT * FROM PARAMETRO_EMPRESA " & "WHERE parEmpNroSequencial = 30"
-		vSQLLog = vSQLLog & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
-		qy2.Close()
-		qy2 = Nothing
-		qy2 = HSIS.BDConexao.Execute(vSQLLog, , 0)
+		sSql = "SELECT * FROM PARAMETRO_EMPRESA " & "WHERE parEmpNroSequencial = 30"
+		sSql = sSql & " AND parEmpConteudoParam='" & Replace(sCodEmpUnif, "'", "''") & "'"
+		rsParEmp.Close()
+		rsParEmp = Nothing
+		rsParEmp = HSIS.BDConexao.Execute(sSql, , 0)
 		j = 0
-		Do While Not qy2.EOF
+		Do While Not rsParEmp.EOF
 			j = j + 1
 			' Arrays are 1-based with index 0 unused. Each call resizes them to this call's row
 			' count.
 			ReDim Preserve tbEmpUnif(j)
-			tbEmpUnif(j) = qy2.Fields("parEmpCodEmpresa").Value
-			qy2.MoveNext()
+			tbEmpUnif(j) = rsParEmp.Fields("parEmpCodEmpresa").Value
+			rsParEmp.MoveNext()
 		Loop 
 		If j = 0 Then
 			VB6Methods.MsgBox6("Parâmentro de Empresa 30 inexistente!", MsgBoxStyle.Critical, "Crítica")
@@ -214,36 +214,36 @@ TrataErro:
 		End If
 		
 		'Busca parametro de filial Rot. Anuais - nova codificação da parametrizão que indica se processa unificado
-		vSQLLog = "SELECT * FROM PARAMETRO_FILIAL WHERE"
-		' iErro is only a loop counter here. The parentheses keep the OR list apart from the AND
+		sSql = "SELECT * FROM PARAMETRO_FILIAL WHERE"
+		' i is only a loop counter here. The parentheses keep the OR list apart from the AND
 		' below, giving "(a OR b) AND parFilNroSequencial = 39". tbEmpUnif has at least one entry
 		' at this point.
-		For iErro = 1 To VB6ArrayMethods.UBound6(tbEmpUnif, 1)
-			If iErro = 1 Then
-				vSQLLog = vSQLLog & " (parFilCodEmpresa = '" & Replace(tbEmpUnif(iErro), "'", "''") & "'"
+		For i = 1 To VB6ArrayMethods.UBound6(tbEmpUnif, 1)
+			If i = 1 Then
+				sSql = sSql & " (parFilCodEmpresa = '" & Replace(tbEmpUnif(i), "'", "''") & "'"
 			Else
-				vSQLLog = vSQLLog & " OR parFilCodEmpresa = '" & Replace(tbEmpUnif(iErro), "'", "''") & "'"
+				sSql = sSql & " OR parFilCodEmpresa = '" & Replace(tbEmpUnif(i), "'", "''") & "'"
 			End If
-		Next iErro
-		vSQLLog = vSQLLog & ")"
-		vSQLLog = vSQLLog & " AND parFilNroSequencial = 39"
-		vSQLLog = vSQLLog & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
-		qy2.Close()
-		qy2 = Nothing
-		qy2 = HSIS.BDConexao.Execute(vSQLLog, , 0)
+		Next i
+		sSql = sSql & ")"
+		sSql = sSql & " AND parFilNroSequencial = 39"
+		sSql = sSql & " ORDER BY parFilCodEmpresa, parFilNroFilial ASC"
+		rsParEmp.Close()
+		rsParEmp = Nothing
+		rsParEmp = HSIS.BDConexao.Execute(sSql, , 0)
 		' A single branch row with a null or blank parameter 39 stops the whole setup; it is not
 		' skipped.
-		If Not qy2.EOF Then
+		If Not rsParEmp.EOF Then
 			j = 0
-			Do While Not qy2.EOF
-				If Not IsDBNull(qy2.Fields("parFilConteudoParam").Value) Then
-					If Trim(qy2.Fields("parFilConteudoParam").Value) <> "" Then
+			Do While Not rsParEmp.EOF
+				If Not IsDBNull(rsParEmp.Fields("parFilConteudoParam").Value) Then
+					If Trim(rsParEmp.Fields("parFilConteudoParam").Value) <> "" Then
 						' Only the branch number is passed to the name lookup, so the unified
 						' company that parameter 39 refers to is set first, and oModObj keeps it.
 						oModObj.CR_CodEmpresa = sCodEmpUnif
-						vNomeEmp = oModObj.CR_fGetNomeFilial(qy2.Fields("parFilConteudoParam").Value)
+						vNomeEmp = oModObj.CR_fGetNomeFilial(rsParEmp.Fields("parFilConteudoParam").Value)
 						If Trim(vNomeEmp) = "" Then
-							VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilNroFilial").Value & ")")
+							VB6Methods.MsgBox6("Filial indicada pelo Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilNroFilial").Value & ")")
 							fMontaProcUnif = -1
 							GoTo Final
 						End If
@@ -251,22 +251,22 @@ TrataErro:
 						ReDim Preserve tbEmp(j)
 						ReDim Preserve tbFil(j)
 						ReDim Preserve tbFilUni(j)
-						tbEmp(j) = qy2.Fields("parFilCodEmpresa").Value
-						tbFil(j) = qy2.Fields("parFilNroFilial").Value
+						tbEmp(j) = rsParEmp.Fields("parFilCodEmpresa").Value
+						tbFil(j) = rsParEmp.Fields("parFilNroFilial").Value
 						' Parameter 39 content goes into a Short, so non-numeric content raises an
 						' error to TrataErro.
-						tbFilUni(j) = qy2.Fields("parFilConteudoParam").Value
+						tbFilUni(j) = rsParEmp.Fields("parFilConteudoParam").Value
 					Else
-						VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilNroFilial").Value & ")")
+						VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilNroFilial").Value & ")")
 						fMontaProcUnif = -1
 						GoTo Final
 					End If
 				Else
-					VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & qy2.Fields("parFilCodEmpresa").Value & "'-" & qy2.Fields("parFilNroFilial").Value & ")")
+					VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica (" & "'" & rsParEmp.Fields("parFilCodEmpresa").Value & "'-" & rsParEmp.Fields("parFilNroFilial").Value & ")")
 					fMontaProcUnif = -1
 					GoTo Final
 				End If
-				qy2.MoveNext()
+				rsParEmp.MoveNext()
 			Loop 
 		Else
 			VB6Methods.MsgBox6("Parâmentro de Filial 39 inexistente!", MsgBoxStyle.Critical, "Crítica")
@@ -276,9 +276,9 @@ TrataErro:
 		fMontaProcUnif = 0
 ' Every exit path, including errors through Resume Final, closes the recordset here.
 Final: 
-		If Not qy2 Is Nothing Then qy2.Close()
-		qy2 = Nothing
-		vSQLLog = ""
+		If Not rsParEmp Is Nothing Then rsParEmp.Close()
+		rsParEmp = Nothing
+		sSql = ""
 		Exit Function
 TrataErro: 
 		iResp = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "MontaProcUnificado")
