@@ -28,7 +28,7 @@ Partial Class f76Dirf2010ES
         Dim i As Int16
         Dim qtd_linha As Int32
         Dim percent As Single
-        Dim sMsg1 As Int16
+        Dim iRet As Int16
         Dim indice_vetor, qtd_ocorr As Int16
         Dim valor As Double
         Dim indice_peq As Int16
@@ -294,15 +294,15 @@ L20:
         sfase = 4
         ' The dependent deduction table must be loaded before any family deduction is computed in
         ' phase 1.
-        sMsg1 = fCargaDedDep()
-        If sMsg1 = -1 Then
+        iRet = fCargaDedDep()
+        If iRet = -1 Then
             GoTo sai
         End If
 
         sfase = 5
         If chkProcUnif.Value = CheckBoxConstants.vbChecked Then
-            sMsg1 = fMontaProcUnif()
-            If sMsg1 = -1 Then
+            iRet = fMontaProcUnif()
+            If iRet = -1 Then
                 GoTo sai
             End If
         End If
@@ -341,15 +341,15 @@ L30:
 
         sfase = 8
         iRetorno = CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & sCodEmp, "", 0)
-        sMsg1 = fPesqPrDirfEmp()
-        If sMsg1 = -1 Then
+        iRet = fPesqPrDirfEmp()
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
 
         sfase = 9
-        sMsg1 = fPesqPrDirfFil()
-        If sMsg1 = -1 Then
+        iRet = fPesqPrDirfFil()
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -481,8 +481,8 @@ L30:
             ' Rows without a CPF are logged with fGravaOccor and left out of the file. The
             ' occurrence report is printed at the end only when lgOcorr is 1.
             If IsDBNull(dsethea.Fields("pfiCPFNumeroDigito").Value) OrElse Trim(dsethea.Fields("pfiCPFNumeroDigito").Value) = "" Then
-                sMsg1 = fGravaOccor(1)
-                If sMsg1 = -1 Then
+                iRet = fGravaOccor(1)
+                If iRet = -1 Then
                     CR_sResetProgresso()
                     GoTo sai
                 Else
@@ -621,8 +621,8 @@ L30:
             End If
 
             sfase = 26
-            sMsg1 = fGrvDirfCol(0, 1)
-            If sMsg1 = -1 Then
+            iRet = fGrvDirfCol(0, 1)
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
@@ -635,8 +635,8 @@ L41:
 
         ' The call with first argument 1 comes after the last row of the phase, separate from the
         ' per-row calls.
-        sMsg1 = fGrvDirfCol(1, 1)
-        If sMsg1 = -1 Then
+        iRet = fGrvDirfCol(1, 1)
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -731,8 +731,8 @@ L42:
         Do While Not dsethea.EOF
 
             If IsDBNull(dsethea.Fields("pjuCGCCompleto").Value) OrElse Trim(dsethea.Fields("pjuCGCCompleto").Value) = "" Then
-                sMsg1 = fGravaOccor(1)
-                If sMsg1 = -1 Then
+                iRet = fGravaOccor(1)
+                If iRet = -1 Then
                     CR_sResetProgresso()
                     GoTo sai
                 Else
@@ -792,8 +792,8 @@ L42:
                 End If
                 dsetdet.MoveNext()
             Loop
-            sMsg1 = fGrvDirfCol(0, 2)
-            If sMsg1 = -1 Then
+            iRet = fGrvDirfCol(0, 2)
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
@@ -803,8 +803,8 @@ L51:
             dsethea.MoveNext()
         Loop
 
-        sMsg1 = fGrvDirfCol(1, 2)
-        If sMsg1 = -1 Then
+        iRet = fGrvDirfCol(1, 2)
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -888,8 +888,8 @@ L52:
         Do While Not dsethea.EOF
 
             If IsDBNull(dsethea.Fields("behCPF").Value) OrElse Trim(dsethea.Fields("behCPF").Value) = "" Then
-                sMsg1 = fGravaOccor(2)
-                If sMsg1 = -1 Then
+                iRet = fGravaOccor(2)
+                If iRet = -1 Then
                     CR_sResetProgresso()
                     GoTo sai
                 Else
@@ -948,8 +948,8 @@ L52:
                 ' is not cleared between months, only per beneficiary.
                 If iMesBE <> dsetdet.Fields("bedMesRef").Value Then
 
-                    sMsg1 = fGrvDirfExt(0, 1)
-                    If sMsg1 = -1 Then
+                    iRet = fGrvDirfExt(0, 1)
+                    If iRet = -1 Then
                         CR_sResetProgresso()
                         GoTo sai
                     End If
@@ -1007,8 +1007,8 @@ L52:
                 dsetdet.MoveNext()
             Loop
 
-            sMsg1 = fGrvDirfExt(0, 1)
-            If sMsg1 = -1 Then
+            iRet = fGrvDirfExt(0, 1)
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
@@ -1019,8 +1019,8 @@ L53:
             DoEvents6()
         Loop
 
-        sMsg1 = fGrvDirfExt(1, 1)
-        If sMsg1 = -1 Then
+        iRet = fGrvDirfExt(1, 1)
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -1100,8 +1100,8 @@ L61:
         Do While Not dsethea.EOF
 
             If IsDBNull(dsethea.Fields("behCGC").Value) OrElse Trim(dsethea.Fields("behCGC").Value) = "" Then
-                sMsg1 = fGravaOccor(2)
-                If sMsg1 = -1 Then
+                iRet = fGravaOccor(2)
+                If iRet = -1 Then
                     CR_sResetProgresso()
                     GoTo sai
                 Else
@@ -1162,8 +1162,8 @@ L61:
                 DoEvents6()
             Loop
 
-            sMsg1 = fGrvDirfExt(0, 2)
-            If sMsg1 = -1 Then
+            iRet = fGrvDirfExt(0, 2)
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
@@ -1173,8 +1173,8 @@ L54:
             dsethea.MoveNext()
         Loop
 
-        sMsg1 = fGrvDirfExt(1, 2)
-        If sMsg1 = -1 Then
+        iRet = fGrvDirfExt(1, 2)
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -1242,18 +1242,18 @@ L80:
             cgcDecl = fPesqCgcCompl(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
             If Trim(cgcDecl) = "-1" Then GoTo sai
             filialCGCCompleto = cgcDecl
-            sMsg1 = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
-            If sMsg1 = -1 Then
+            iRet = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
-            sMsg1 = fGeraReg1()
-            If sMsg1 = -1 Then
+            iRet = fGeraReg1()
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
-            sMsg1 = fGeraRegCodReceita(oDrf.CodRetencao)
-            If sMsg1 = -1 Then
+            iRet = fGeraRegCodReceita(oDrf.CodRetencao)
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             Else
@@ -1264,16 +1264,16 @@ L80:
         ' A branch change closes the previous block with fGeraReg3. A change of retention code
         ' within the same branch does the same at L84, then starts a new revenue-code record.
         If oDrf.NroFilial <> filial_ant Then
-            sMsg1 = fGeraReg3()
-            If sMsg1 = -1 Then
+            iRet = fGeraReg3()
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
             ' With processing option 1, each branch gets its own file. The file is closed, the
             ' sequence number restarts at 0, and L82 writes the new branch's header records.
             If opTpProc(1).Value = True Then
-                sMsg1 = fGeraRegFimDirf()
-                If sMsg1 = -1 Then
+                iRet = fGeraRegFimDirf()
+                If iRet = -1 Then
                     CR_sResetProgresso()
                     GoTo sai
                 End If
@@ -1298,18 +1298,18 @@ L83:
         cgcDecl = fPesqCgcCompl(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
         If Trim(cgcDecl) = "-1" Then GoTo sai
         filialCGCCompleto = cgcDecl
-        sMsg1 = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
-        If sMsg1 = -1 Then
+        iRet = fPesqFil(VBLibrary.VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
-        sMsg1 = fGeraReg1()
-        If sMsg1 = -1 Then
+        iRet = fGeraReg1()
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
-        sMsg1 = fGeraRegCodReceita(oDrf.CodRetencao)
-        If sMsg1 = -1 Then
+        iRet = fGeraRegCodReceita(oDrf.CodRetencao)
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         Else
@@ -1318,13 +1318,13 @@ L83:
 
 L84:
         If oDrf.CodRetencao <> cdret_ant Then
-            sMsg1 = fGeraReg3()
-            If sMsg1 = -1 Then
+            iRet = fGeraReg3()
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
-            sMsg1 = fGeraRegCodReceita(oDrf.CodRetencao)
-            If sMsg1 = -1 Then
+            iRet = fGeraRegCodReceita(oDrf.CodRetencao)
+            If iRet = -1 Then
                 CR_sResetProgresso()
                 GoTo sai
             End If
@@ -1332,8 +1332,8 @@ L84:
         End If
 
 L85:
-        sMsg1 = fGeraReg2()
-        If sMsg1 = -1 Then
+        iRet = fGeraReg2()
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -1342,8 +1342,8 @@ L85:
             ' Once more than 1900 records have gone to the current file, the file is closed and
             ' output moves on. Destination option 0 never splits.
             If vrRegDisq > 1900 Then 'Quebra o arquivo
-                sMsg1 = fGeraRegFimDirf()
-                If sMsg1 = -1 Then
+                iRet = fGeraRegFimDirf()
+                If iRet = -1 Then
                     CR_sResetProgresso()
                     GoTo sai
                 End If
@@ -1373,8 +1373,8 @@ L81:
             GoTo L80
         End If
 
-        sMsg1 = fGeraReg3()
-        If sMsg1 = -1 Then
+        iRet = fGeraReg3()
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -1465,14 +1465,14 @@ L81:
 
         dsethea = HSIS.BDConexao.Execute(Sql)
 
-        sMsg1 = fGeraRegIndPagPlanoPrivAssMed()
-        If sMsg1 = -1 Then
+        iRet = fGeraRegIndPagPlanoPrivAssMed()
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
 
-        sMsg1 = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
-        If sMsg1 = -1 Then
+        iRet = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -1621,15 +1621,15 @@ L81:
                     End If
                 End If
             Else
-                sMsg1 = fGeraRegBenefAssMed()
-                If sMsg1 = -1 Then
+                iRet = fGeraRegBenefAssMed()
+                If iRet = -1 Then
                     CR_sResetProgresso()
                     GoTo sai
                 End If
                 cpfPlanoPrivAssMed = dsethea.Fields("finBenefCPFTitular").Value
                 If dsethea.Fields("prsCGCCompleto").Value <> cgcPlanoPrivAssMed Then
-                    sMsg1 = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
-                    If sMsg1 = -1 Then
+                    iRet = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
+                    If iRet = -1 Then
                         CR_sResetProgresso()
                         GoTo sai
                     End If
@@ -1647,8 +1647,8 @@ L81:
             dsethea.MoveNext()
         Loop
 
-        sMsg1 = fGeraRegBenefAssMed()
-        If sMsg1 = -1 Then
+        iRet = fGeraRegBenefAssMed()
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If
@@ -1659,8 +1659,8 @@ troca_empresa:
         End If
 
 troca_empresa1:
-        sMsg1 = fGeraRegFimDirf()
-        If sMsg1 = -1 Then
+        iRet = fGeraRegFimDirf()
+        If iRet = -1 Then
             CR_sResetProgresso()
             GoTo sai
         End If

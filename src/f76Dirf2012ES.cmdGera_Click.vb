@@ -13,7 +13,7 @@ Partial Friend Class f76Dirf2012ES
 		Dim vExiste, vNReg, vNArq, NErr, vi1 As Short
 		Dim nTotRegs As Integer
 		Dim pctProcess As Single
-		Dim i_ej, vi2 As Short
+		Dim iRet, vi2 As Short
 		Dim vrDedDep As Double
 		Dim vi3 As Short
 		Dim vsDrvDest As String = ""
@@ -265,8 +265,8 @@ L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 
 		MyBase.MousePointer = VBRUN.MousePointerConstants.vbHourglass
 		vbAux1 = 4
-		i_ej = fCargaDedDep()
-		If i_ej = -1 Then
+		iRet = fCargaDedDep()
+		If iRet = -1 Then
 			GoTo L13
 		End If
 
@@ -274,8 +274,8 @@ L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 		'-----------------------------
 		vbAux1 = 5
 		If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbChecked Then
-			i_ej = fMontaProcUnif()
-			If i_ej = -1 Then
+			iRet = fMontaProcUnif()
+			If iRet = -1 Then
 				GoTo L13
 			End If
 		End If
@@ -322,15 +322,15 @@ L3:
 		'*****************************************************************************************************************************
 
 		NErr = CR_fSetProgresso("Geração DIRF...", 2, "Inicializando..." & "Empresa " & sCodEmp, "", 0)
-		i_ej = fPesqPrDirfEmp()
-		If i_ej = -1 Then
+		iRet = fPesqPrDirfEmp()
+		If iRet = -1 Then
 			CR_sResetProgresso()
 			GoTo L13
 		End If
 
 		vbAux1 = 9
-		i_ej = fPesqPrDirfFil()
-		If i_ej = -1 Then
+		iRet = fPesqPrDirfFil()
+		If iRet = -1 Then
 			CR_sResetProgresso()
 			GoTo L13
 		End If
@@ -452,8 +452,8 @@ L3:
 			' advances the progress bar at L4.
 			If IsDBNull(dsethea.Fields("pfiCPFNumeroDigito").Value) OrElse Trim(dsethea.Fields("pfiCPFNumeroDigito").Value) = "" Then
 				'Gera ocorrência de CPF inválido
-				i_ej = fGravaOccor(1)
-				If i_ej = -1 Then
+				iRet = fGravaOccor(1)
+				If iRet = -1 Then
 					CR_sResetProgresso()
 					GoTo L13
 				End If
@@ -613,8 +613,8 @@ L3:
 			vbAux1 = 26
 			' Mode 0 writes the current row. Mode 1 after the loop writes the last
 			' collaborator, and the second argument selects natural (1) or legal (2) persons.
-			i_ej = fGrvDirfCol(0, 1)
-			If i_ej = -1 Then
+			iRet = fGrvDirfCol(0, 1)
+			If iRet = -1 Then
 				CR_sResetProgresso()
 				GoTo L13
 			End If
@@ -628,8 +628,8 @@ L4:
 
 		'Finaliza o último colaborador
 		'-----------------------------
-		i_ej = fGrvDirfCol(1, 1)
-		If i_ej = -1 Then
+		iRet = fGrvDirfCol(1, 1)
+		If iRet = -1 Then
 			CR_sResetProgresso()
 			GoTo L13
 		End If
@@ -721,8 +721,8 @@ L12:
 		Do Until dsethea.EOF
 			If IsDBNull(dsethea.Fields("pjuCGCCompleto").Value) OrElse Trim(dsethea.Fields("pjuCGCCompleto").Value) = "" Then
 				'Gera ocorrência de CGC inválido
-				i_ej = fGravaOccor(1)
-				If i_ej = -1 Then
+				iRet = fGravaOccor(1)
+				If iRet = -1 Then
 					CR_sResetProgresso()
 					GoTo L13
 				End If
@@ -791,8 +791,8 @@ L12:
 			Loop
 
 			' Finaliza a empresa FICHAFINANC_HEADER
-			i_ej = fGrvDirfCol(0, 2)
-			If i_ej = -1 Then
+			iRet = fGrvDirfCol(0, 2)
+			If iRet = -1 Then
 				CR_sResetProgresso()
 				GoTo L13
 			End If
@@ -803,8 +803,8 @@ S1:
 			dsethea.MoveNext()
 		Loop
 
-		i_ej = fGrvDirfCol(1, 2)
-		If i_ej = -1 Then
+		iRet = fGrvDirfCol(1, 2)
+		If iRet = -1 Then
 			CR_sResetProgresso()
 			GoTo L13
 		End If
@@ -892,8 +892,8 @@ S5:
 		Do While dsethea.EOF = False
 			If IsDBNull(dsethea.Fields("behCPF").Value) OrElse Trim(dsethea.Fields("behCPF").Value) = "" Then
 				'Gera ocorrência de CPF inválido
-				i_ej = fGravaOccor(2)
-				If i_ej = -1 Then
+				iRet = fGravaOccor(2)
+				If iRet = -1 Then
 					CR_sResetProgresso()
 					GoTo L13
 				End If
@@ -953,8 +953,8 @@ S5:
 			Do While dsetdet.EOF = False
 				If iMesBE <> dsetdet.Fields("bedMesRef").Value Then
 
-					i_ej = fGrvDirfExt(0, 1)
-					If i_ej = -1 Then
+					iRet = fGrvDirfExt(0, 1)
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
@@ -1033,8 +1033,8 @@ S5:
 			Loop
 			' Finaliza a empresa BENEF_EXT
 
-			i_ej = fGrvDirfExt(0, 1)
-			If i_ej = -1 Then
+			iRet = fGrvDirfExt(0, 1)
+			If iRet = -1 Then
 				CR_sResetProgresso()
 				GoTo L13
 			End If
@@ -1049,8 +1049,8 @@ S2:
 		Loop
 
 		' Finaliza o último colaborador
-		i_ej = fGrvDirfExt(1, 1)
-		If i_ej = -1 Then
+		iRet = fGrvDirfExt(1, 1)
+		If iRet = -1 Then
 			CR_sResetProgresso()
 			GoTo L13
 		End If
@@ -1134,8 +1134,8 @@ S10:
 		Do While dsethea.EOF = False
 			If IsDBNull(dsethea.Fields("behCGC").Value) OrElse Trim(dsethea.Fields("behCGC").Value) = "" Then
 				'Gera ocorrência de CGC inválido
-				i_ej = fGravaOccor(2)
-				If i_ej = -1 Then
+				iRet = fGravaOccor(2)
+				If iRet = -1 Then
 					CR_sResetProgresso()
 					GoTo L13
 				End If
@@ -1213,8 +1213,8 @@ S10:
 
 			' Finaliza a empresa BENEF_EXT
 
-			i_ej = fGrvDirfExt(0, 2)
-			If i_ej = -1 Then
+			iRet = fGrvDirfExt(0, 2)
+			If iRet = -1 Then
 				CR_sResetProgresso()
 				GoTo L13
 			End If
@@ -1227,8 +1227,8 @@ S3:
 		Loop
 
 		' Finaliza o último colaborador
-		i_ej = fGrvDirfExt(1, 2)
-		If i_ej = -1 Then
+		iRet = fGrvDirfExt(1, 2)
+		If iRet = -1 Then
 			CR_sResetProgresso()
 			GoTo L13
 		End If
@@ -1284,18 +1284,18 @@ S9:
 					cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
 					If Trim(cgcDecl) = "-1" Then GoTo L13
 					filialCGCCompleto = cgcDecl
-					i_ej = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
-					If i_ej = -1 Then
+					iRet = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
-					i_ej = fGeraReg1()
-					If i_ej = -1 Then
+					iRet = fGeraReg1()
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
-					i_ej = fGeraRegCodReceita(oDrf.CodRetencao)
-					If i_ej = -1 Then
+					iRet = fGeraRegCodReceita(oDrf.CodRetencao)
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
@@ -1303,15 +1303,15 @@ S9:
 				End If
 				' Quebra de filial
 				If oDrf.NroFilial <> filial_ant Then
-					i_ej = fGeraReg3()
-					If i_ej = -1 Then
+					iRet = fGeraReg3()
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
 					' Gera Reg6
 					If Me.opTpProc(1).Value = True Then
-						i_ej = fGeraRegFimDirf()
-						If i_ej = -1 Then
+						iRet = fGeraRegFimDirf()
+						If iRet = -1 Then
 							CR_sResetProgresso()
 							GoTo L13
 						End If
@@ -1326,18 +1326,18 @@ S9:
 					cgcDecl = fPesqCgcCompl(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
 					If Trim(cgcDecl) = "-1" Then GoTo L13
 					filialCGCCompleto = cgcDecl
-					i_ej = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
-					If i_ej = -1 Then
+					iRet = fPesqFil(VB6SpecialMethods.ByVal6(oDrf.NroFilial))
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
-					i_ej = fGeraReg1()
-					If i_ej = -1 Then
+					iRet = fGeraReg1()
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
-					i_ej = fGeraRegCodReceita(oDrf.CodRetencao)
-					If i_ej = -1 Then
+					iRet = fGeraRegCodReceita(oDrf.CodRetencao)
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
@@ -1345,21 +1345,21 @@ S9:
 				End If
 				' Quebra de codigo de receita
 				If oDrf.CodRetencao <> cdret_ant Then
-					i_ej = fGeraReg3()
-					If i_ej = -1 Then
+					iRet = fGeraReg3()
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
-					i_ej = fGeraRegCodReceita(oDrf.CodRetencao)
-					If i_ej = -1 Then
+					iRet = fGeraRegCodReceita(oDrf.CodRetencao)
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
 					cdret_ant = oDrf.CodRetencao
 				End If
 S11:
-				i_ej = fGeraReg2()
-				If i_ej = -1 Then
+				iRet = fGeraReg2()
+				If iRet = -1 Then
 					CR_sResetProgresso()
 					GoTo L13
 				End If
@@ -1367,8 +1367,8 @@ S11:
 					' Unless opMgDest(0) is selected, the output is ended and moved to the
 					' next file once vrRegDisq passes 1900.
 					If vrRegDisq > 1900 Then
-						i_ej = fGeraRegFimDirf()
-						If i_ej = -1 Then
+						iRet = fGeraRegFimDirf()
+						If iRet = -1 Then
 							CR_sResetProgresso()
 							GoTo L13
 						End If
@@ -1389,8 +1389,8 @@ S11:
 			Loop
 
 			' This closes the last retention-code block.
-			i_ej = fGeraReg3()
-			If i_ej = -1 Then
+			iRet = fGeraReg3()
+			If iRet = -1 Then
 
 				CR_sResetProgresso()
 				GoTo L13
@@ -1473,13 +1473,13 @@ S11:
 
 			' The health-plan indicator record is written once, followed by the operator
 			' record for the first provider.
-			i_ej = fGeraRegIndPagPlanoPrivAssMed()
-			If i_ej = -1 Then
+			iRet = fGeraRegIndPagPlanoPrivAssMed()
+			If iRet = -1 Then
 				CR_sResetProgresso()
 				GoTo L13
 			End If
-			i_ej = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
-			If i_ej = -1 Then
+			iRet = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
+			If iRet = -1 Then
 				CR_sResetProgresso()
 				GoTo L13
 			End If
@@ -1624,8 +1624,8 @@ S11:
 						vtRegBenef(1).Nome = oModObj.CR_fGetNomePessoa((dsethea.Fields("finCodPessoa").Value))
 					End If
 				Else
-					i_ej = fGeraRegBenefAssMed()
-					If i_ej = -1 Then
+					iRet = fGeraRegBenefAssMed()
+					If iRet = -1 Then
 						CR_sResetProgresso()
 						GoTo L13
 					End If
@@ -1635,8 +1635,8 @@ S11:
 					If dsethea.Fields("prsCGCCompleto").Value <> vsCGCfornec Then
 
 
-						i_ej = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
-						If i_ej = -1 Then
+						iRet = fGeraRegInfOperPlanoPrivAssMed(dsethea.Fields("finCodFornecedor").Value)
+						If iRet = -1 Then
 							CR_sResetProgresso()
 							GoTo L13
 						End If
@@ -1661,8 +1661,8 @@ S11:
 			Loop
 			' This writes the last holder group, which no key change inside the loop can
 			' flush.
-			i_ej = fGeraRegBenefAssMed()
-			If i_ej = -1 Then
+			iRet = fGeraRegBenefAssMed()
+			If iRet = -1 Then
 				CR_sResetProgresso()
 				GoTo L13
 			End If
@@ -1678,8 +1678,8 @@ L10:
 
 
 		' The trailer is written once, after all companies.
-		i_ej = fGeraRegFimDirf()
-		If i_ej = -1 Then
+		iRet = fGeraRegFimDirf()
+		If iRet = -1 Then
 			CR_sResetProgresso()
 			GoTo L13
 		End If
