@@ -16,9 +16,9 @@ Partial Friend Class f76Dirf2007ES
         Dim wAux As Double
 		
 		With oDrf
-			.CodEmpresa = CStr(sCodEmp)
+			.CodEmpresa = sCodEmp
 			.NroFilial = CShort(filialAnt)
-			.CodRetencao = CStr(codRetAnt)
+			.CodRetencao = codRetAnt
 			' A pTpPess of 1 prefixes "000" to the identification. The write sets the same key
 			' again, so both places must build it the same way.
 			If pTpPess = 1 Then 
@@ -145,9 +145,9 @@ Partial Friend Class f76Dirf2007ES
 			
 			' The key and beneficiary fields are assigned again after the delete, and TipoPessoa
 			' only here, so the saved record carries the key used for the lookup.
-			.CodEmpresa = CStr(sCodEmp)
+			.CodEmpresa = sCodEmp
 			.NroFilial = CShort(filialAnt)
-			.CodRetencao = CStr(codRetAnt)
+			.CodRetencao = codRetAnt
 			.TipoPessoa = CShort(pTpPess)
 			If pTpPess = 1 Then 
 				.Identificacao = "000" & identifAnt

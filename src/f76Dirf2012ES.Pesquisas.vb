@@ -493,7 +493,7 @@ TrataErro:
 		If KeyCode = 13 Then
 			st = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCPF))
 			If Len6(st) = 11 Then
-				If Not oLib.CR_fCalcDgCPF(CStr(st)) Then
+				If Not oLib.CR_fCalcDgCPF(st) Then
 					Dim Erro As Short
 					Erro = oErr.CR_Msg(275, vbInformation + vbOKOnly, "Crítica")
 					txeCPF.SetFocus()
@@ -518,7 +518,7 @@ TrataErro:
 		If KeyCode = 13 Then
 			st = CStr(CRLib80.CRBiblioteca.GetTextBoxValue(txeCpfRespEst))
 			If Len6(st) = 11 Then
-				If Not oLib.CR_fCalcDgCPF(CStr(st)) Then
+				If Not oLib.CR_fCalcDgCPF(st) Then
 					Dim Erro As Short
 					Erro = oErr.CR_Msg(275, vbInformation + vbOKOnly, "Crítica")
 					txeCpfRespEst.SetFocus()
