@@ -17,7 +17,7 @@ Partial Friend Class f76Dirf2007ES
 		
 		With oDrf
 			.CodEmpresa = sCodEmp
-			.NroFilial = CShort(filialAnt)
+			.NroFilial = filialAnt
 			.CodRetencao = codRetAnt
 			' A pTpPess of 1 prefixes "000" to the identification. The write sets the same key
 			' again, so both places must build it the same way.
@@ -146,9 +146,9 @@ Partial Friend Class f76Dirf2007ES
 			' The key and beneficiary fields are assigned again after the delete, and TipoPessoa
 			' only here, so the saved record carries the key used for the lookup.
 			.CodEmpresa = sCodEmp
-			.NroFilial = CShort(filialAnt)
+			.NroFilial = filialAnt
 			.CodRetencao = codRetAnt
-			.TipoPessoa = CShort(pTpPess)
+			.TipoPessoa = pTpPess
 			If pTpPess = 1 Then 
 				.Identificacao = "000" & identifAnt
 			Else
@@ -156,7 +156,7 @@ Partial Friend Class f76Dirf2007ES
 			End If
 			.CodPessoa = codPesAnt
 			.NomeBenef = nomeAnt
-			.NroMatrExterno = CInt(matrExtAnt)
+			.NroMatrExterno = matrExtAnt
 			
 			' Unchecked takes income from vtDirfGlo column 1, checked from column 11. The stored
 			' value always comes from vtDirfAux column 1. For example, Glo(3,11) = 1000 and
