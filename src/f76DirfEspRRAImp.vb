@@ -168,10 +168,8 @@ Friend Class f76DirfEspRRAImp
 		If txCdRetIR.Text = "1889" Then
 			Report1.ReportFileName = CR77Lib.CR_f76MontaNomeExterno("rresrr", False, 0)
 		Else
-			Dim VB6CtrlArrayFinalN As Short
-			VB6CtrlArrayFinalN = optRel.Count - 1
 			' If no option is checked, iResposta stays 0 and case 0 is used.
-			For iJ = 0 To VB6CtrlArrayFinalN
+			For iJ = 0 To optRel.Count - 1
 				If optRel(iJ).Value Then
 					iResposta = iJ
 					Exit For
