@@ -10,7 +10,7 @@ Partial Friend Class f76Dirf2007ES
 	''' </summary>
 	Function fGravaRegDirf(pTpPess As Short) As Boolean
 		
-		On Error GoTo Erro_Renamed
+		On Error GoTo TrataErro
 	
         Dim wcntL As Short
         Dim wAux As Double
@@ -355,7 +355,7 @@ Partial Friend Class f76Dirf2007ES
 		
 ' Reports the failure with the branch and external registration number held in oDrf at that
 ' moment, then returns False.
-Erro_Renamed: 
+TrataErro: 
 		Call oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação do Reg. da DIRF - Filial: " & oDrf.NroFilial & " Matr.: " & oDrf.NroMatrExterno)
 		fGravaRegDirf = False
 		Exit Function

@@ -20,7 +20,7 @@ Friend Class f76DirfEspImp
     ' Finalidade : Envia para impressao
     '=========================================================================
     Private Sub sImprime()
-        On Error GoTo Error_Renamed
+        On Error GoTo TrataErro
 
         Dim c As Short
         Dim sFiltro As String = ""
@@ -156,7 +156,7 @@ LabelSai:
         Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbDefault
         Exit Sub
         '
-Error_Renamed:
+TrataErro:
         iResp = CShort(oErr.CR_ExibeErros(Err.Number, Err.Description, vbCritical, "Impressão", 0))
         Resume LabelSai
     End Sub
@@ -183,7 +183,7 @@ Error_Renamed:
     ' Finalidade : Tratamento de ToolBar
     '=========================================================================
     Private Sub CRTBAR1_Clicado(ByVal button As VBLibrary.VB6Button) Handles CRTBAR1.Clicado
-        On Error GoTo Error_Renamed
+        On Error GoTo TrataErro
 
         Select Case button.Key
             Case "SAI" : VBLibrary.VB6Methods.Unload6(Me)
@@ -191,7 +191,7 @@ Error_Renamed:
         End Select
         Exit Sub
 
-Error_Renamed:
+TrataErro:
         Dim iResp As Short
         iResp = CShort(oErr.CR_ExibeErros(Err.Number, Err.Description, vbCritical, "Operação", 0))
     End Sub
