@@ -12,7 +12,7 @@ Partial Friend Class f76Dirf2007
 	''' gives False.
 	''' </summary>
 	Public Function fGravaRegDirf(ByVal pTpPess As Short) As Boolean
-		On Error GoTo L0
+		On Error GoTo TrataErro
 		
 		With oDrf
 			.CodEmpresa = sCodEmp
@@ -267,7 +267,7 @@ Partial Friend Class f76Dirf2007
 		fGravaRegDirf = True
 		Exit Function
 		
-L0: 
+TrataErro: 
 		' The message shows whatever branch and registration oDrf holds when the error is raised.
 		CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação do Reg. da DIRF - Filial: " & CStr(oDrf.NroFilial) & " Matr.: " & CStr(oDrf.NroMatrExterno))
 		fGravaRegDirf = False

@@ -50,7 +50,7 @@ Partial Friend Class f76Dirf2007Retr
 		Dim rsDedDep As ADODB.Recordset
 		'10/12/2005 - Dedução por dependente
 		sMsg = ""
-		On Error GoTo L1
+		On Error GoTo TrataErro
 		
 		'09/12/2005 - Dedução por dependente
 		
@@ -112,7 +112,7 @@ L0:
 		
 		Exit Function
 		
-L1: 
+TrataErro: 
 		iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Carga Dedução por Dependente")
 		' A handler result of 4 retries the failing statement and 5 skips it. Anything else
 		' returns -1 and still closes the recordset at L0.
@@ -130,7 +130,7 @@ L1:
 	Private Function fGeraReg1() As Short
 		Dim iRetorno As Short
 		
-		On Error GoTo L0
+		On Error GoTo TrataErro
 		'
 		vrRegDisq = vrRegDisq + 1
 		vrNrSeq = vrNrSeq + 1
@@ -325,7 +325,7 @@ L1:
 		'-----------------------------
 		Exit Function
 		
-L0: 
+TrataErro: 
 		iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg1 -" & filialCGCCompleto)
 		Select Case iRetorno
 			Case 4

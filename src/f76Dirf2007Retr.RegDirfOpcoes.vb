@@ -14,7 +14,7 @@ Partial Friend Class f76Dirf2007Retr
     ''' </summary>
     Public Function fGravaRegDirf(ByVal pTpPess As Short) As Boolean
 
-        On Error GoTo L0
+        On Error GoTo TrataErro
 
         Dim pasta As Short
         Dim sum14 As Double
@@ -285,7 +285,7 @@ Partial Friend Class f76Dirf2007Retr
         fGravaRegDirf = True
         Exit Function
 
-L0:
+TrataErro:
         ' The message names the branch and external registration being written. The function still
         ' returns False because the assignment to True is never reached.
         Call oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação do Reg. da DIRF - Filial: " & oDrf.NroFilial & " Matr.: " & oDrf.NroMatrExterno)

@@ -13,8 +13,8 @@ Partial Friend Class f76Dirf2010ES
         ' ignored. RegDirf02 and RegDirf02Tx are declared outside this function and are rebuilt
         ' for every line, so their contents after a call belong to whichever line was built last.
         ' From here on every runtime error, including one raised inside a called routine, goes to
-        ' L0.
-        On Error GoTo L0
+        ' TrataErro.
+        On Error GoTo TrataErro
 
         ' When opSitEst(3) is selected and vtSitEst holds "E" at oDrf.NroFilial, the beneficiary
         ' is skipped before anything is written. The result has not been assigned yet, so the
@@ -774,7 +774,7 @@ Partial Friend Class f76Dirf2010ES
         fGeraReg2 = 0
         ' Keeps the normal path from falling into the handler below.
         Exit Function
-L0:
+TrataErro:
         ' CR_TrataErros receives the error plus a context text built from filialCGCCompleto and
         ' oDrf.NroMatrExterno, so the message points at the beneficiary being exported. Its answer
         ' decides the flow. 4 runs the failing statement again, 5 continues with the statement

@@ -12,7 +12,7 @@ Partial Class f76Dirf2010ES
 	''' reading the current row. Returns -1 on a write failure or error.
 	''' </summary>
 	Private Function fGrvDirfCol(ByRef pPtGrv As Short, ByRef pTpPess As Short) As Short
-		On Error GoTo L2
+		On Error GoTo TrataErro
 		
 		Dim i, j As Short
 		
@@ -508,7 +508,7 @@ L0:
 L1: 
 		Exit Function
 		
-L2: 
+TrataErro: 
 		CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & CStr(matrExtAnt))
 		
 		fGrvDirfCol = -1

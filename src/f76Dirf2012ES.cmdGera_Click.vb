@@ -34,7 +34,7 @@ Partial Friend Class f76Dirf2012ES
 
 		' vbAux1 is updated as steps complete so the error handler can report which stage
 		' failed.
-		On Error GoTo L15
+		On Error GoTo TrataErro
 		vbAux1 = 0
 
 		'INTEGRAÇÃO COM O MÓDULO DE FOLHA DE PAGAMENTO A PARTIR DO ANO DE 2010
@@ -1714,7 +1714,7 @@ L13:
 		MyBase.MousePointer = VBRUN.MousePointerConstants.vbDefault
 		Exit Sub
 
-L15:		' Erros...
+TrataErro:		' Erros...
 
 		' 32755 comes from the cancelled dialog, before any file is opened.
 		If Err.Number = 32755 Then

@@ -11,9 +11,9 @@ Partial Friend Class f76Dirf2012ES
     Private Function fGeraReg2() As Short
         ' Holds the action code returned by CR_TrataErros and is used only in the handler.
         Dim d As Short
-        ' The handler also covers the branch filter, so a failing vtSitEst index ends in L0
+        ' The handler also covers the branch filter, so a failing vtSitEst index ends in TrataErro
         ' instead of leaving the function.
-        On Error GoTo L0
+        On Error GoTo TrataErro
 
         ' And evaluates both operands, so vtSitEst is indexed with oDrf.NroFilial even when option
         ' 3 is not selected. A skipped beneficiary leaves with the default result 0, so the caller
@@ -656,7 +656,7 @@ Partial Friend Class f76Dirf2012ES
 
         ' Keeps the success path out of the handler, so the result stays at its default 0.
         Exit Function
-L0:
+TrataErro:
         ' The result of CR_TrataErros decides what happens next. 4 retries the failing statement,
         ' 5 carries on with the statement after it, and any other result returns -1. The message
         ' includes filialCGCCompleto and oDrf.NroMatrExterno so the failing record can be found.

@@ -17,9 +17,9 @@ Inherits VBLibrary.VB6Form
 		Dim dSomaDed14 As Double
 		Dim oDirf As oDirf2011
 		
-		' Any runtime error from here on, including errors inside the oDirf calls, jumps to L0.
+		' Any runtime error from here on, including errors inside the oDirf calls, jumps to TrataErro.
 		' The assignments already made on oDirf are then abandoned.
-		On Error GoTo L0
+		On Error GoTo TrataErro
 		
 		oDirf = oDrf
 		' The lookup key is company, branch, retention code and identification only. TipoPessoa
@@ -264,7 +264,7 @@ Inherits VBLibrary.VB6Form
 			vtDirfAux(13, 30) = oDirf.VoluntarioFifa13
 			vtDirfAux(14, 30) = oDirf.VoluntarioFifa14
 			' From Exclui until Salva, the stored record exists only in vtDirfAux. A runtime error
-			' in between jumps to L0 and returns False without writing anything back.
+			' in between jumps to TrataErro and returns False without writing anything back.
 			oDirf.FechaSetDirf()
 			oDirf.Exclui(1)
 		End If
@@ -604,14 +604,14 @@ Inherits VBLibrary.VB6Form
 		i = oDirf.BuscaChave
 		oDirf.Salva(1)
 		oDirf = Nothing
-		' Success is reported only after Salva completes without an error reaching L0.
+		' Success is reported only after Salva completes without an error reaching TrataErro.
 		fGravaRegDirf = True
 		Exit Function
 		
 ' The error message takes the branch and external registration from oDrf, not from the local
 ' fields filled above. The function returns False instead of raising, so the caller must check the
 ' result.
-L0: 
+TrataErro: 
 		CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação do Reg. da DIRF - Filial: " & oDrf.NroFilial & " Matr.: " & CStr(oDrf.NroMatrExterno))
 		fGravaRegDirf = False
 		

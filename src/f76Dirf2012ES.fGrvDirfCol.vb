@@ -17,7 +17,7 @@ Partial Friend Class f76Dirf2012ES
 	''' </summary>
 	Private Function fGrvDirfCol(ByRef pPtGrv As Short, ByRef pTpPess As Short) As Short
 		
-		On Error GoTo L2
+		On Error GoTo TrataErro
 		
 		Dim iCol, iLin As Short
 		
@@ -557,7 +557,7 @@ L0:
 L1: 
 		Return fGrvDirfCol
 		
-L2: 
+TrataErro: 
 		' Any runtime error is reported with the last saved identifier and external registration,
 		' and Resume L1 returns the -1 set below.
 		CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)

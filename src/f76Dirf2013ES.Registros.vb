@@ -10,7 +10,7 @@ Partial Friend Class f76Dirf2013ES
         Dim lRet As Short
         Dim col As Short
 
-        On Error GoTo L2
+        On Error GoTo TrataErro
 
         vr_Tp2_Tot = 0
 
@@ -24,7 +24,7 @@ Partial Friend Class f76Dirf2013ES
         Next lRet
         Return 0
 
-L2:
+TrataErro:
         ' A return of 4 from CR_TrataErros retries the failing statement and 5 skips it. Any other
         ' value makes the function return -1.
         Select Case oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg3 - " & cgcDecl)
@@ -38,7 +38,7 @@ L2:
 
     Private Function fGeraReg9() As Short
 
-        On Error GoTo L0
+        On Error GoTo TrataErro
 
         ' The closing record is only the filler field of RegDirf99, built from the character "9".
         RegDirf99.Dir99Fill01 = String6(730, "9")
@@ -52,7 +52,7 @@ L2:
         End If
         Exit Function
 
-L0:
+TrataErro:
         Dim xx As Short
         xx = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg9")
         Select Case xx
@@ -65,7 +65,7 @@ L0:
     End Function
     Private Function fGeraRegCodReceita(ByVal pCodRetencao As String) As Short
 
-        On Error GoTo L0
+        On Error GoTo TrataErro
 
         ' The retention code is padded to four digits, so "561" gives the line "IDREC|0561|".
         RegDirf01Tx = "IDREC|" & Format6(pCodRetencao, "0000", 0, 0) & "|"
@@ -78,7 +78,7 @@ L0:
         End If
         Exit Function
 
-L0:
+TrataErro:
         Dim xx As Short
         xx = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - CódigoReceita")
         Select Case xx
@@ -91,7 +91,7 @@ L0:
     End Function
     Private Function fGeraRegFimDirf() As Short
 
-        On Error GoTo L0
+        On Error GoTo TrataErro
 
         RegDirf01Tx = "FIMDirf|"
 
@@ -103,7 +103,7 @@ L0:
         End If
         Exit Function
 
-L0:
+TrataErro:
         Dim xx As Short
         xx = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Registro Final")
         Select Case xx
@@ -116,7 +116,7 @@ L0:
     End Function
     Private Function fGeraRegIndPagPlanoPrivAssMed() As Short
 
-        On Error GoTo L0
+        On Error GoTo TrataErro
 
         RegDirf01Tx = "PSE|"
 
@@ -128,7 +128,7 @@ L0:
         End If
         Exit Function
 
-L0:
+TrataErro:
         Dim xx As Short
         xx = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Ind. Pagto Plano Privado Ass. Médica")
         Select Case xx
@@ -144,7 +144,7 @@ L0:
         Dim k As Short
         Dim sLinhaArqTx As String = ""
 
-        On Error GoTo L1
+        On Error GoTo TrataErro
 
         ' Leading and trailing blanks are trimmed, so padded record text is written without them.
         sLinhaArqTx = Trim(pRegDirfTx)
@@ -154,7 +154,7 @@ L0:
         fGravaDirf = 0
 L0:
         Exit Function
-L1:
+TrataErro:
         k = oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF")
         Select Case k
             Case 4
@@ -172,7 +172,7 @@ L1:
 
         Dim vOcor As oDirfOcorrencia
 
-        On Error GoTo L1
+        On Error GoTo TrataErro
     
         ' Key fields are filled in first because BuscaChave looks up an existing occurrence by
         ' them.
@@ -236,7 +236,7 @@ L1:
         fGravaOccor = 0
 L0:
         Exit Function
-L1:
+TrataErro:
         k = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Ocorrências DIRF")
         Select Case k
             Case 4

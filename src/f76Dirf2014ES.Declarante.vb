@@ -84,7 +84,7 @@ Partial Friend Class f76Dirf2014ES
         Dim iRetorno As Short
         Dim X As Short, I As Short
         Dim j As Short
-        On Error GoTo L1
+        On Error GoTo TrataErro
         ReDim vtDedDep(12)
         For j = 1 To 12
             vtDedDep(j) = 0
@@ -136,7 +136,7 @@ L0:
         End If
         RdoRub = Nothing
         Exit Function
-L1:
+TrataErro:
         iRetorno = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Carga Dedução por Dependente")
         ' 4 retries the failing statement and 5 skips it. Any other answer returns -1 and goes
         ' through L0 to close the recordset.
@@ -155,7 +155,7 @@ L1:
     ''' </summary>
     Private Function fGeraReg1() As Short
         Dim X As Short
-        On Error GoTo L0
+        On Error GoTo TrataErro
         RegDirf01.Dir01Cgc = filialCGCCompleto
         RegDirf01.Dir01AnoRet = CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef)
         If opSitEst(0).Value = True Then  'Situação Especial - Inexistente
@@ -356,7 +356,7 @@ L1:
             Exit Function
         End If
         Exit Function
-L0:
+TrataErro:
         ' --- Trata possíveis erros na execução da function ---------------------------------------
         X = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Reg1 -" & filialCGCCompleto)
         Select Case X

@@ -414,7 +414,7 @@ TrataErro:
 
     Private Function fFmtVlr13x2(ByVal pValor As String) As String
 
-        On Error GoTo neg
+        On Error GoTo TrataErro
 
         Dim i As Short
         Dim parteEsq, parteDir As String
@@ -448,7 +448,7 @@ TrataErro:
 
         fFmtVlr13x2 = fFmtVlr13x2 & parteDir
         Exit Function
-neg:
+TrataErro:
         fFmtVlr13x2 = ""
 
     End Function

@@ -23,7 +23,7 @@ Partial Friend Class f76Dirf2014ES
 		Dim oObjClass As oDirf2011
 		' This handler covers every step, including the deletes and saves. This function undoes
 		' nothing already done when a later step fails.
-		on error goto L0
+		on error goto TrataErro
         Dim dAcum As Double
         Dim i1 as short,j1 as short
 		
@@ -255,7 +255,7 @@ Partial Friend Class f76Dirf2014ES
             vtDirfAux(13, 30) = oObjClass.VoluntarioFifa13
             vtDirfAux(14, 30) = oObjClass.VoluntarioFifa14
             oObjClass.FechaSetDirf()
-            ' If a runtime error occurs after this delete and before Salva(1), control goes to L0.
+            ' If a runtime error occurs after this delete and before Salva(1), control goes to TrataErro.
             ' The stored record then stays deleted, and the function returns False.
             oObjClass.Exclui(1)
         End If
@@ -726,7 +726,7 @@ Partial Friend Class f76Dirf2014ES
             vtDirfAux(14, 37) = oObjClass.DedPrevPriv14
             oObjClass.FechaSetDirf()
             ' Same rule as for the first record: if a runtime error occurs after this delete and
-            ' before the save below, control goes to L0, the stored 3562 record stays deleted, and
+            ' before the save below, control goes to TrataErro, the stored 3562 record stays deleted, and
             ' False is returned.
             oObjClass.Exclui(1)
         End If
@@ -1016,13 +1016,13 @@ Partial Friend Class f76Dirf2014ES
         End If
 
         ' This releases only the local name. oDrf still refers to the object, and the error
-        ' message at L0 reads from it.
+        ' message at TrataErro reads from it.
         oObjClass = Nothing
 		
 		Return True
 		
-L0: 
-		' This label is reached only through On Error GoTo L0, because the normal path returns
+TrataErro: 
+		' This label is reached only through On Error GoTo TrataErro, because the normal path returns
 		' True above it. Branch and registration in the message come from oDrf, which still holds
 		' the record being handled when the error occurred.
 		oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação do Reg. da DIRF - Filial: " & oDrf.NroFilial & " Matr.: " & oDrf.NroMatrExterno)
