@@ -104,7 +104,7 @@ Partial Friend Class f76Dirf2007Retr
 		Next iCont
 		
 		
-L0: 
+Libera: 
 		If Not rsDedDep Is Nothing Then
 			rsDedDep.Close()
 		End If
@@ -115,7 +115,7 @@ L0:
 TrataErro: 
 		iRetorno = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Carga Dedução por Dependente")
 		' A handler result of 4 retries the failing statement and 5 skips it. Anything else
-		' returns -1 and still closes the recordset at L0.
+		' returns -1 and still closes the recordset at Libera.
 		Select Case iRetorno
 			Case 4
 				Resume 
@@ -123,7 +123,7 @@ TrataErro:
 				Resume Next
 		End Select
 		fCargaDedDep = -1
-		Resume L0
+		Resume Libera
 	End Function
 	
 	

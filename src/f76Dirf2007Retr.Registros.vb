@@ -254,13 +254,13 @@ erro_fGeraReg9:
         VB6FileMethods.FilePrintLine6(ArqMagto, vrLinhaTx.Value)
     End Select
 
-L0:
+Saida:
     Exit Function
 
 erro_fGravaDirf:
 
     ' Answer 4 retries the failing statement and 5 continues after it. Any other answer returns -1
-    ' through L0. A successful write returns 0, the default.
+    ' through Saida. A successful write returns 0, the default.
     Dim Resp As Short = CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF")
     Select Case Resp
       Case 4  '-Retry
@@ -270,7 +270,7 @@ erro_fGravaDirf:
     End Select
 
     fGravaDirf = -1
-    Resume L0
+    Resume Saida
 
   End Function
 
@@ -342,7 +342,7 @@ erro_fGravaDirf:
 
     lgOcorr = 1
 
-L0:
+Saida:
     Exit Function
 
 erro_fGravaOccor:
@@ -356,7 +356,7 @@ erro_fGravaOccor:
     End Select
 
     fGravaOccor = -1
-    Resume L0
+    Resume Saida
 
   End Function
 

@@ -505,13 +505,13 @@ L0:
 		RendPL = 0
         fGrvDirfCol = 0
         Exit Function
-L1: 
+Saida: 
 		Exit Function
 		
 TrataErro: 
 		CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & filialAnt & " Matr.: " & CStr(matrExtAnt))
 		
 		fGrvDirfCol = -1
-		Resume L1
+		Resume Saida
 	End Function
 End Class

@@ -554,15 +554,15 @@ L0:
 		RendFer = 0
 		RendPL = 0
 		Return 0
-L1: 
+Saida: 
 		Return fGrvDirfCol
 		
 TrataErro: 
 		' Any runtime error is reported with the last saved identifier and external registration,
-		' and Resume L1 returns the -1 set below.
+		' and Resume Saida returns the -1 set below.
 		CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & matrExtAnt)
 		fGrvDirfCol = -1
-		Resume L1
+		Resume Saida
 		
 	End Function
 End Class

@@ -152,7 +152,7 @@ TrataErro:
         FilePrintLine6(ArqMagto, sLinhaArqTx)
 
         fGravaDirf = 0
-L0:
+Saida:
         Exit Function
 TrataErro:
         k = oErr.CR_TrataErros(Err.Number, Err.Description, 0, "Gravação DIRF")
@@ -163,8 +163,8 @@ TrataErro:
                 Resume Next
         End Select
         fGravaDirf = -1
-        ' Resume L0 leaves the handler so the error is cleared before the function returns -1.
-        Resume L0
+        ' Resume Saida leaves the handler so the error is cleared before the function returns -1.
+        Resume Saida
     End Function
 
     Private Function fGravaOccor(ByRef pTpOrg As Short) As Short
@@ -234,7 +234,7 @@ TrataErro:
         vOcor = Nothing
         lgOcorr = 1
         fGravaOccor = 0
-L0:
+Saida:
         Exit Function
 TrataErro:
         k = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Ocorrências DIRF")
@@ -245,6 +245,6 @@ TrataErro:
                 Resume Next
         End Select
         fGravaOccor = -1
-        Resume L0
+        Resume Saida
     End Function
 End Class

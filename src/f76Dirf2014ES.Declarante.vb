@@ -130,7 +130,7 @@ Partial Friend Class f76Dirf2014ES
                 Exit For
             End If
         Next j
-L0:
+Libera:
         If Not RdoRub Is Nothing Then
             RdoRub.Close()
         End If
@@ -139,7 +139,7 @@ L0:
 TrataErro:
         iRetorno = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Carga Dedução por Dependente")
         ' 4 retries the failing statement and 5 skips it. Any other answer returns -1 and goes
-        ' through L0 to close the recordset.
+        ' through Libera to close the recordset.
         Select Case iRetorno
             Case 4
                 Resume
@@ -147,7 +147,7 @@ TrataErro:
                 Resume Next
         End Select
         fCargaDedDep = -1
-        Resume L0
+        Resume Libera
     End Function
     ''' <summary>
     ''' Writes the header, responsible-person and declarant records in that order. Returns -1 as
