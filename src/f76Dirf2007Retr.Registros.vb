@@ -10,10 +10,10 @@ Partial Friend Class f76Dirf2007Retr
 
     ' No type 3 record is written when option 2 is selected. None is written either when option 3
     ' is selected and the branch in filial_ant has situation "E". The totals are still cleared at
-    ' L0 in both cases.
+    ' zeraAcum in both cases.
     If opSitEst(2).Value Or _
        (opSitEst(3).Value And vtSitEst(filial_ant) = "E") Then
-      GoTo L0
+      GoTo zeraAcum
     End If
 
     With RegDirf03
@@ -25,7 +25,7 @@ Partial Friend Class f76Dirf2007Retr
       .Dir03Tipo.Value = "3"
       .Dir03Cgc.Value = VB6Methods.Format6(cgcDecl, "00000000000000", 0, 0)
       .Dir03CodRet.Value = VB6Methods.Format6(cdret_ant, "0000", 0, 0)
-      ' vr_Tp2_Tot holds the type 2 lines written by fGravaDirf since the last reset at L0.
+      ' vr_Tp2_Tot holds the type 2 lines written by fGravaDirf since the last reset at zeraAcum.
       .Dir03TotReg02.Value = VB6Methods.Format6(vr_Tp2_Tot, "00000000", 0, 0)
       .Dir03Fill02.Value = Space(67)
 
@@ -164,7 +164,7 @@ Partial Friend Class f76Dirf2007Retr
 
 ' This point is reached both after writing and when the record is skipped, so the totals and the
 ' type 2 count are always cleared before the next group is accumulated.
-L0:
+zeraAcum:
 
     vr_Tp2_Tot = 0
 

@@ -133,7 +133,7 @@ Partial Friend Class f76Dirf2014ES
         empresa = sCodEmp
         linha = 0
 
-Repluga:
+ProximaEmpresa:
         ' The first pass always searches the logged-in company. Other companies are searched only
         ' when the unified-processing box is checked.
         Sql = "SELECT * FROM FILIAL WHERE filCodEmpresa = '" & Replace(empresa, "'", "''") & "' and  filNroFilial = " & PNroFilial
@@ -154,7 +154,7 @@ Repluga:
                     empresa = tbEmpUnif(linha)
                     rstem.Close()
                     rstem = Nothing
-                    GoTo Repluga
+                    GoTo ProximaEmpresa
                 Next
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & empresa & "-" & PNroFilial, vbCritical, "Crítica")
                 fPesqCgcCompl = "-1"
@@ -237,7 +237,7 @@ TrataErro:
         empresa = sCodEmp
         linha = 0
 
-Repluga:
+ProximaEmpresa:
         Sql = "SELECT * FROM FILIAL WHERE filCodEmpresa = '" & Replace(empresa, "'", "''") & "'"
         Sql = Sql & " AND filNroFilial = " & PNroFilial
         rstem = CR77LibLogin.HSIS.BDConexao.Execute(Sql)
@@ -254,7 +254,7 @@ Repluga:
                     empresa = tbEmpUnif(linha)
                     rstem.Close()
                     rstem = Nothing
-                    GoTo Repluga
+                    GoTo ProximaEmpresa
                 Next
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & empresa & "-" & PNroFilial, vbCritical, "Crítica")
                 fPesqFil = -1
