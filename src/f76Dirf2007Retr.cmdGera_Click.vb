@@ -22,7 +22,7 @@ Partial Friend Class f76Dirf2007Retr
         Dim vNumTrab As Integer
         Dim vPc As Single
         Dim vRet, vResp2 As Short
-        Dim vNumDep As Double
+        Dim vrDedDep As Double
         Dim vResp3 As Short
         Dim filtro As String = ""
         Dim vNumAtu, vPrim As Short
@@ -516,7 +516,7 @@ ProcEmpGlobal2:
                 Next vResp2
             Next vResp
 
-            vNumDep = 0
+            vrDedDep = 0
             DedTotINSS = 0
             DedParcINSS = 0
 
@@ -530,7 +530,7 @@ ProcEmpGlobal2:
                 vVal = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
 
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                    vNumDep = vVal
+                    vrDedDep = vVal
 
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 102 Then
                     DedTotINSS = vVal
@@ -602,21 +602,21 @@ ProcEmpGlobal2:
             ' If no subgroup 101 came back, the deduction is the dependent count times that
             ' month's per-dependent value from fCargaDedDep. For example, 2 dependents at 100 give
             ' 200.
-            If vNumDep = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
-                vNumDep = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
+            If vrDedDep = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
+                vrDedDep = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
             End If
 
             ' vResp is still the payment month from above. The dependent deduction is stored in
             ' column 4 only on rows that have a value in column 1.
             If vtDirf(vResp, 1) > 0 Then
 
-                vtDirf(vResp, 4) = vNumDep
+                vtDirf(vResp, 4) = vrDedDep
 
             End If
 
             If vtDirf(13, 1) > 0 Then
 
-                vtDirf(13, 4) = vNumDep
+                vtDirf(13, 4) = vrDedDep
 
             End If
 
@@ -972,7 +972,7 @@ ProcBenefExtFis:
                 Next vResp2
             Next vResp
 
-            vNumDep = 0
+            vrDedDep = 0
 
             vNumAtu = 0
 
@@ -1006,7 +1006,7 @@ ProcBenefExtFis:
 
                 ' The dependent value applies only within its own month.
                 If dsetdet.Fields("bedMesRef").Value <> vNumAtu Then
-                    vNumDep = 0
+                    vrDedDep = 0
                 End If
 
                 vResp = dsetdet.Fields("bedMesRef").Value
@@ -1016,7 +1016,7 @@ ProcBenefExtFis:
                 vVal = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
 
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                    vNumDep = vVal
+                    vrDedDep = vVal
 
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 104 Then
                     RendSal = If(vVal > 0, vVal, 0)
@@ -1049,11 +1049,11 @@ ProcBenefExtFis:
                     vResp = vNumAtu
 
                     If vtDirf(vResp, 1) > 0 Then
-                        vtDirf(vResp, 4) = vNumDep
+                        vtDirf(vResp, 4) = vrDedDep
                     End If
 
                     If vtDirf(13, 1) > 0 Then
-                        vtDirf(13, 4) = vNumDep
+                        vtDirf(13, 4) = vrDedDep
                     End If
 
                 End If

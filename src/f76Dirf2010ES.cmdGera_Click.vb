@@ -32,7 +32,7 @@ Partial Class f76Dirf2010ES
         Dim indice_vetor, qtd_ocorr As Int16
         Dim valor As Double
         Dim indice_peq As Int16
-        Dim saldo_familia As Double
+        Dim vrDedDep As Double
         Dim StringNomeArquivo As String = ""
         Const NomeArquivo As String = "DIRF.TXT"
         Dim mes_ant As Int16
@@ -527,7 +527,7 @@ L30:
                 Next indice_vetor
             Next i
 
-            saldo_familia = 0
+            vrDedDep = 0
             DedTotINSS = 0
             DedParcINSS = 0
 
@@ -543,7 +543,7 @@ L30:
                 ' Subgroups 101 to 106 are kept in scalars and never reach the row/column mapping.
                 ' Negative rendimento values for 104 to 106 are stored as 0.
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                    saldo_familia = valor
+                    vrDedDep = valor
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 102 Then
                     DedTotINSS = valor
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 103 Then
@@ -584,7 +584,7 @@ L30:
             sfase = 23
             ' For folha type 4 the month's values in columns 1, 2, 3, 5, 6 and 7 are moved onto
             ' row 13 and cleared from the month. Column 4 is left out because it is assigned from
-            ' saldo_familia just below.
+            ' vrDedDep just below.
             If dsethea.Fields("tflTipoFolha").Value = 4 Then
                 vtDirf(13, 1) = vtDirf(13, 1) + vtDirf(i, 1)
                 vtDirf(13, 2) = vtDirf(13, 2) + vtDirf(i, 2)
@@ -607,17 +607,17 @@ L30:
             ' When no 101 subgroup value was found, the family deduction is the number of
             ' dependents times that month's deduction from vtDedDep. For example, 2 dependents at
             ' 189.59 give 379.18. vtDedDep must already be loaded by fCargaDedDep.
-            If saldo_familia = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
-                saldo_familia = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
+            If vrDedDep = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
+                vrDedDep = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
             End If
 
             sfase = 25
             ' The deduction is only placed on a row that has a positive value in column 1.
             If vtDirf(i, 1) > 0 Then
-                vtDirf(i, 4) = saldo_familia
+                vtDirf(i, 4) = vrDedDep
             End If
             If vtDirf(13, 1) > 0 Then
-                vtDirf(13, 4) = saldo_familia
+                vtDirf(13, 4) = vrDedDep
             End If
 
             sfase = 26
@@ -930,7 +930,7 @@ L52:
                 Next indice_vetor
             Next i
 
-            saldo_familia = 0
+            vrDedDep = 0
             mes_ant = 0
             RendSal = 0
             RendFer = 0
@@ -960,7 +960,7 @@ L52:
 
                 ' The family deduction applies per month, so it is reset when the month changes.
                 If dsetdet.Fields("bedMesRef").Value <> mes_ant Then
-                    saldo_familia = 0
+                    vrDedDep = 0
                 End If
 
                 i = CShort(dsetdet.Fields("bedMesRef").Value)
@@ -969,7 +969,7 @@ L52:
                 valor = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
 
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                    saldo_familia = valor
+                    vrDedDep = valor
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 104 Then
                     RendSal = If(valor > 0, valor, 0)
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 105 Then
@@ -995,11 +995,11 @@ L52:
                     i = mes_ant
 
                     If vtDirf(i, 1) > 0 Then
-                        vtDirf(i, 4) = saldo_familia
+                        vtDirf(i, 4) = vrDedDep
                     End If
 
                     If vtDirf(13, 1) > 0 Then
-                        vtDirf(13, 4) = saldo_familia
+                        vtDirf(13, 4) = vrDedDep
                     End If
 
                 End If

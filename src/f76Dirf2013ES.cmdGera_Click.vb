@@ -12,10 +12,10 @@ Partial Class f76Dirf2013ES
         Dim NumReg As Integer
         Dim pctReg As Single
         Dim Retorno As Short, coluna As Short
-        Dim Vlr As Double
+        Dim DepIR As Double
         Dim tp2 As Short
         Dim dirfTxtDesc As String = ""
-        Dim vrMonetar As Double
+        Dim DepINSS As Double
         Dim mes As Short, cont_reg As Short
         Dim Contador As Integer
         Dim cpftit As String = ""
@@ -476,8 +476,8 @@ Proxima_Empresa:
                     vtDirf(ind, coluna) = 0
                 Next coluna
             Next ind
-            Vlr = 0
-            vrMonetar = 0
+            DepIR = 0
+            DepINSS = 0
             DedTotINSS = 0
             DedParcINSS = 0
             RendSal = 0
@@ -486,7 +486,7 @@ Proxima_Empresa:
 20:             Do While Not dsetdet.EOF
                 dirfVal = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then    'Imposto Retido
-                    Vlr = dirfVal
+                    DepIR = dirfVal
                 Else
                     If dsetdet.Fields("grrCodSubGrupo").Value = 102 Then
                         DedTotINSS = dirfVal
@@ -512,7 +512,7 @@ Proxima_Empresa:
                                         End If
                                     Else
                                         If dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                                            vrMonetar = dirfVal
+                                            DepINSS = dirfVal
                                         Else
                                             ' The month of the payment date (1-12) is the row
                                             ' index. Row 13 collects type 3 and the 13th salary.
@@ -574,24 +574,24 @@ Proxima_Empresa:
                 RendFer = 0
                 RendPL = 0
             End If
-24:             If Vlr = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
-                ' With no subgroup 101 value and dependants on the header, Vlr becomes the
+24:             If DepIR = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
+                ' With no subgroup 101 value and dependants on the header, DepIR becomes the
                 ' dependant count times the month's entry in vtDedDep. Example: 2 dependants
                 ' at 100.00 give 200.00.
-                Vlr = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(CDate(dsethea.Fields("fihDataPagto").Value)))
+                DepIR = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(CDate(dsethea.Fields("fihDataPagto").Value)))
             End If
-            ' vrMonetar is filled the same way, but only when subgroup 108 exists.
-            If vrMonetar = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 And Trim(sExSG108) <> "" Then
-                vrMonetar = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(CDate(dsethea.Fields("fihDataPagto").Value)))
+            ' DepINSS is filled the same way, but only when subgroup 108 exists.
+            If DepINSS = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 And Trim(sExSG108) <> "" Then
+                DepINSS = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(CDate(dsethea.Fields("fihDataPagto").Value)))
             End If
 25:             If vtDirf(ind, 1) > 0 Then
-                vtDirf(ind, 4) = Vlr
+                vtDirf(ind, 4) = DepIR
             End If
             If vtDirf(13, 1) > 0 Then
-                vtDirf(13, 4) = Vlr
+                vtDirf(13, 4) = DepIR
             End If
             If vtDirf(ind, 31) > 0 Then
-                vtDirf(ind, 34) = vrMonetar
+                vtDirf(ind, 34) = DepINSS
             End If
 26:             Retorno = fGrvDirfCol(0, 1)
             If Retorno = -1 Then
@@ -883,8 +883,8 @@ Gera_Pagto_Autonomo_Unica_Fonte:
                     vtDirf(ind, coluna) = 0
                 Next coluna
             Next ind
-            Vlr = 0
-            vrMonetar = 0
+            DepIR = 0
+            DepINSS = 0
             mes = 0
             RendSal = 0
             RendFer = 0
@@ -908,14 +908,14 @@ Gera_Pagto_Autonomo_Unica_Fonte:
                     End If
                     iMesBE = dsetdet.Fields("bedMesRef").Value
                 End If
-                ' Vlr and vrMonetar are cleared on a month change so that one month's values are
+                ' DepIR and DepINSS are cleared on a month change so that one month's values are
                 ' not copied into column 4 or 34 of the next month.
-                If dsetdet.Fields("bedMesRef").Value <> mes Then Vlr = 0 : vrMonetar = 0
+                If dsetdet.Fields("bedMesRef").Value <> mes Then DepIR = 0 : DepINSS = 0
                 ind = dsetdet.Fields("bedMesRef").Value
                 mes = ind
                 dirfVal = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then    'Imposto Retido
-                    Vlr = dirfVal
+                    DepIR = dirfVal
                 Else
                     If dsetdet.Fields("grrCodSubGrupo").Value = 104 Then
                         RendSal = IIf(dirfVal > 0, dirfVal, 0)
@@ -931,7 +931,7 @@ Gera_Pagto_Autonomo_Unica_Fonte:
                                 End If
                             Else
                                 If dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                                    vrMonetar = dirfVal
+                                    DepINSS = dirfVal
                                 Else
                                     coluna = CShort(Strings.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2))
                                     tp2 = CShort(Strings.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
@@ -959,13 +959,13 @@ Gera_Pagto_Autonomo_Unica_Fonte:
                 If mes <> 0 Then
                     ind = mes
                     If vtDirf(ind, 1) > 0 Then
-                        vtDirf(ind, 4) = Vlr
+                        vtDirf(ind, 4) = DepIR
                     End If
                     If vtDirf(13, 1) > 0 Then
-                        vtDirf(13, 4) = Vlr
+                        vtDirf(13, 4) = DepIR
                     End If
                     If vtDirf(ind, 31) > 0 Then
-                        vtDirf(ind, 34) = vrMonetar
+                        vtDirf(ind, 34) = DepINSS
                     End If
                 End If
                 dsetdet.MoveNext()
