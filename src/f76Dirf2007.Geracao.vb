@@ -29,7 +29,7 @@ Partial Friend Class f76Dirf2007
             Exit Sub
         End If
         ' chkSubDD and chkLimDed are accepted only for base year 2004.
-        If CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) <> 2004 And (chkSubDD.Value = 1 Or chkLimDed.Value = 1) Then
+        If CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) <> 2004 And (chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked Or chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked) Then
             MsgBox6("Assinalamento indevido para ano base (calendário) diferente de 2004!", MsgBoxStyle.Information, "Crítica")
             SSTab1.Tab = 0
             Exit Sub
@@ -128,7 +128,7 @@ INICIO:
         MousePointer = 11
         msgRet = fCargaDedDep()
         If msgRet = -1 Then GoTo FIMTRAT
-        If chkProcUnif.Value = 1 Then
+        If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbChecked Then
             msgRet = fMontaProcUnif()
             If msgRet = -1 Then GoTo FIMTRAT
         End If
@@ -168,7 +168,7 @@ PROXEMP:
         End If
         ' The companies read: this one, or with unified processing every company in tbEmpUnif.
         vEmp = New List(Of Object)
-        If chkProcUnif.Value = 0 Then
+        If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             vEmp.Add(sCodEmp)
         Else
             For i = 1 To UBound6(tbEmpUnif, 1)

@@ -100,7 +100,7 @@ Rotina_Erro:
 
 		' Unchecked means only the current company's branches are read. Checked means every
 		' company in tbEmpUnif is read.
-		If chkProcUnif.Value = 0 Then
+		If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
 			Sql = Sql & "  filCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
 		Else
 			' Companies are read from index 1, so tbEmpUnif(0) is never included in the filter.
@@ -130,7 +130,7 @@ Rotina_Erro:
 		Sql = "SELECT *"
 		Sql = Sql & " FROM FILIAL WHERE"
 
-		If chkProcUnif.Value = 0 Then
+		If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
 			Sql = Sql & "  filCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
 		Else
 			For i = 1 To VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)

@@ -57,7 +57,7 @@ Partial Friend Class f76Dirf2007
                         vtDirfGlo(i, j) = vtDirfGlo(i, j) + vtDirf(i, j)
                     Next j
                     If i < 13 Then
-                        If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
+                        If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
                             
                             If (i >= 8 And i <= 12) Then
                                 ' Monthly deduction, capped at 100 per payment month per income
@@ -207,7 +207,7 @@ Partial Friend Class f76Dirf2007
                             vtDirfGlo(i, 4) = vtDirf(i, 4)
                         End If
                         
-                        If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
+                        If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
                             ' The row 13 deduction happens once per group, guarded by mes13SalDD,
                             ' and only for payments in months 8 to 12. It is min(value, 100), or a
                             ' flat 100 when the limit box is unchecked.
@@ -384,7 +384,7 @@ err_fGrvDirfCol_a:
                 vtDirfGlo(i, j) = vtDirfGlo(i, j) + vtDirf(i, j)
             Next j
             If i < 13 Then
-                If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
+                If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
                     If (i >= 8 And i <= 12) Then
                         If vtDirf(i, 1) > 0 And RendSal > 0 Then
                             If Month(dsethea.Fields("fihDataPagto").Value) <> mesAntSalDD Then
@@ -500,7 +500,7 @@ err_fGrvDirfCol_a:
                 If vtDirf(i, 4) > 0 Then
                     vtDirfGlo(i, 4) = vtDirf(i, 4)
                 End If
-                If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
+                If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
                     If Month(dsethea.Fields("fihDataPagto").Value) >= 8 And Month(dsethea.Fields("fihDataPagto").Value) <= 12 And mes13SalDD = 0 Then
                         If vtDirf(i, 1) > 0 Then
                             If vtDirf(i, 1) < 100 Then

@@ -63,7 +63,7 @@ Partial Friend Class f76Dirf2007ES
                             'INICIO 27/01/2008 - DD
                             'mudanca para 2007 - codigo 0561-09
                             '''ALTERACAO NAO SERA++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-                            If (chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004) And pTpPess = 1 And codRetAnt = "0561" Then
+                            If (chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004) And pTpPess = 1 And codRetAnt = "0561" Then
                                 ' Dependants' deduction applies only with chkSubDD checked,
                                 ' reference year 2004, a CPF beneficiary and code 0561, and only
                                 ' to rows 8 to 12. Each of salary, vacation and profit-sharing
@@ -77,7 +77,7 @@ Partial Friend Class f76Dirf2007ES
                                         ' iMesBE, however many rows of that month are merged into
                                         ' the group.
                                         If iMesBE <> mesAntSalDD Then
-                                            If RendSal < 100 And chkLimDed.Value = 1 Then
+                                            If RendSal < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                                 vRedExt = RendSal
                                             Else
                                                 vRedExt = 100
@@ -88,7 +88,7 @@ Partial Friend Class f76Dirf2007ES
                                     End If
                                     If vtDirf(indice, 1) > 0 And RendFer > 0 Then
                                         If iMesBE <> mesAntFerDD Then
-                                            If RendFer < 100 And chkLimDed.Value = 1 Then
+                                            If RendFer < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                                 vRedExt = RendFer
                                             Else
                                                 vRedExt = 100
@@ -99,7 +99,7 @@ Partial Friend Class f76Dirf2007ES
                                     End If
                                     If vtDirf(indice, 1) > 0 And RendPL > 0 Then
                                         If iMesBE <> mesAntPLDD Then
-                                            If RendPL < 100 And chkLimDed.Value = 1 Then
+                                            If RendPL < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                                 vRedExt = RendPL
                                             Else
                                                 vRedExt = 100
@@ -291,12 +291,12 @@ vaiGrava:
             'INICIO 27/01/2008 - DD
             'mudanca para 2007 - codigo 0561-09
             '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-            If (chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004) And pTpPess = 1 And codRetAnt = "0561" Then
+            If (chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004) And pTpPess = 1 And codRetAnt = "0561" Then
                 If indice >= 8 And indice <= 12 Then
                     '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
                     If vtDirf(indice, 1) > 0 And RendSal > 0 Then
                         If iMesBE <> mesAntSalDD Then
-                            If RendSal < 100 And chkLimDed.Value = 1 Then
+                            If RendSal < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                 vRedExt = RendSal
                             Else
                                 vRedExt = 100
@@ -307,7 +307,7 @@ vaiGrava:
                     End If
                     If vtDirf(indice, 1) > 0 And RendFer > 0 Then
                         If iMesBE <> mesAntFerDD Then
-                            If RendFer < 100 And chkLimDed.Value = 1 Then
+                            If RendFer < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                 vRedExt = RendFer
                             Else
                                 vRedExt = 100
@@ -318,7 +318,7 @@ vaiGrava:
                     End If
                     If vtDirf(indice, 1) > 0 And RendPL > 0 Then
                         If iMesBE <> mesAntPLDD Then
-                            If RendPL < 100 And chkLimDed.Value = 1 Then
+                            If RendPL < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                 vRedExt = RendPL
                             Else
                                 vRedExt = 100
@@ -496,7 +496,7 @@ IniRet:
         RecFil = cmdFil.Execute()
 
         If RecFil.EOF Then
-            If chkProcUnif.Value = 0 Then
+            If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                 VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sEmpresa & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
                 fPesqCgcCompl = "-1"
             Else

@@ -57,7 +57,7 @@ Partial Class f76Dirf2007ES
         Else
             ' The chkSubDD and chkLimDed options are accepted only for base year 2004.
             If CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) <> 2004 Then
-                If chkSubDD.Value = 1 Or chkLimDed.Value = 1 Then
+                If chkSubDD.Value = VBLibrary.VBRUN.CheckBoxConstants.vbChecked Or chkLimDed.Value = VBLibrary.VBRUN.CheckBoxConstants.vbChecked Then
                     VBLibrary.VB6Methods.MsgBox6("Assinalamento indevido para ano base (calendário) diferente de 2004!", MsgBoxStyle.Information, "Crítica")
                     SSTab1.Tab = 0
                     Exit Sub
@@ -255,7 +255,7 @@ INICIO:
         If msgRet = -1 Then
             GoTo FIMTRAT
         End If
-        If chkProcUnif.Value = 1 Then
+        If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbChecked Then
             msgRet = fMontaProcUnif()
             If msgRet = -1 Then
                 GoTo FIMTRAT
@@ -314,7 +314,7 @@ PROXEMP:
 
         Sql = " FROM FICHAFINANC_HEADER, TIPO_PESSOA, TIPOFOLHA,"
         Sql = Sql & " MATRICULA_EXTERNA, PESSOA_FISICA, PESSOA_PESS, PESSOA_FUNC"
-        If chkProcUnif.Value = 0 Then
+        If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
             ' Single quotes are doubled so a company code cannot end the SQL string literal.
             Sql = Sql & " WHERE fihCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
         Else
@@ -565,7 +565,7 @@ B: 'sócios supress/azação 04/08/2000
 
         Sql = " FROM FICHAFINANC_HEADER, TIPO_PESSOA, PESSOA_FUNC,"
         Sql = Sql & " MATRICULA_EXTERNA, PESSOA_JURIDICA, PESSOA_PESS"
-        If chkProcUnif.Value = 0 Then
+        If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " WHERE fihCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
         Else
             pos6 = VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
@@ -719,7 +719,7 @@ C:
 D: ''''''''beneficiários externos 04/08/2000 (1.dp)
 
         Sql = " FROM BENEF_EXT_HEADER"
-        If chkProcUnif.Value = 0 Then
+        If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " WHERE behCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
         Else
             vRetorno = VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)
@@ -911,7 +911,7 @@ E:
 F: ''''''''beneficiários externos 04/08/2000 (2.dp)
 
         Sql = " FROM BENEF_EXT_HEADER"
-        If chkProcUnif.Value = 0 Then
+        If chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " WHERE behCodEmpresa = '" & Replace(sCodEmp, "'", "''") & "'"
         Else
             vRetorno = VBLibrary.VB6ArrayMethods.UBound6(tbEmpUnif, 1)

@@ -53,7 +53,7 @@ Partial Friend Class f76Dirf2007ES
 					vtDirfGlo(IndL, 16) = vtDirfGlo(IndL, 16) + vtDirf(IndL, 16)
 					If IndL < 13 Then
 						' para Deduzir da base de emprestimos os valores de Salário, 13 Sal e Féria
-						If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And (pTpPess = 1) And (codRetAnt = "0561") Then
+						If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And (pTpPess = 1) And (codRetAnt = "0561") Then
 							If (IndL >= 8 And IndL <= 12) Then
 								If (vtDirf(IndL, 1) > 0 And RendSal > 0) Then
 									' The first payment in a new month deducts up to 100. Later
@@ -192,7 +192,7 @@ Partial Friend Class f76Dirf2007ES
 							vtDirfGlo(IndL, 4) = vtDirf(IndL, 4)
 						End If
 						' para Deduzir da base de emprestimos os valores de Salário, 13 Sal e Féria
-						If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And (pTpPess = 1) And (codRetAnt = "0561") Then
+						If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And (pTpPess = 1) And (codRetAnt = "0561") Then
 							If (Month(dsethea.Fields("fihDataPagto").Value) >= 8 And Month(dsethea.Fields("fihDataPagto").Value) <= 12) Then
 								' The row 13 deduction is taken once per group, only for payments
 								' dated August to December. It is capped at the amount itself or
@@ -458,7 +458,7 @@ GravaReg:
 			vtDirfGlo(IndL, 16) = vtDirfGlo(IndL, 16) + vtDirf(IndL, 16)
 			If IndL < 13 Then
 				' para Deduzir da base de emprestimos os valores de Salário, 13 Sal e Féria
-				If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And (pTpPess = 1) And (codRetAnt = "0561") Then
+				If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And (pTpPess = 1) And (codRetAnt = "0561") Then
 					If (IndL >= 8 And IndL <= 12) Then
 						If (vtDirf(IndL, 1) > 0 And RendSal > 0) Then
 							If Month(dsethea.Fields("fihDataPagto").Value) <> mesAntSalDD Then
@@ -578,7 +578,7 @@ GravaReg:
 					vtDirfGlo(IndL, 4) = vtDirf(IndL, 4)
 				End If
 				' para Deduzir da base de emprestimos os valores de Salário, 13 Sal e Féria
-				If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And (pTpPess = 1) And (codRetAnt = "0561") Then
+				If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And (pTpPess = 1) And (codRetAnt = "0561") Then
 					If (Month(dsethea.Fields("fihDataPagto").Value) >= 8 And Month(dsethea.Fields("fihDataPagto").Value) <= 12) Then
 						If mes13SalDD = 0 Then
 							If vtDirf(IndL, 1) > 0 Then

@@ -66,7 +66,7 @@ Partial Friend Class f76Dirf2007Retr
                             ' The dependent deduction applies only when the box is ticked, the
                             ' reference year is 2004, the beneficiary is a person and the code is
                             ' 0561, and only to rows 8 to 12.
-                            If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
+                            If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
                                 If indice >= 8 And indice <= 12 Then
                                     If vtDirf(indice, 1) > 0 And RendSal > 0 Then
                                         ' Each of salary, vacation and profit sharing is deducted
@@ -75,7 +75,7 @@ Partial Friend Class f76Dirf2007Retr
                                         ' limit box is ticked and the income is under 100. RendSal
                                         ' 60 with the limit takes off 60; without it, 100.
                                         If iMesBE <> mesAntSalDD Then
-                                            If RendSal < 100 And chkLimDed.Value = 1 Then
+                                            If RendSal < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                                 vRedExt = RendSal
                                             Else
                                                 vRedExt = 100
@@ -86,7 +86,7 @@ Partial Friend Class f76Dirf2007Retr
                                     End If
                                     If vtDirf(indice, 1) > 0 And RendFer > 0 Then
                                         If iMesBE <> mesAntFerDD Then
-                                            If RendFer < 100 And chkLimDed.Value = 1 Then
+                                            If RendFer < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                                 vRedExt = RendFer
                                             Else
                                                 vRedExt = 100
@@ -97,7 +97,7 @@ Partial Friend Class f76Dirf2007Retr
                                     End If
                                     If vtDirf(indice, 1) > 0 And RendPL > 0 Then
                                         If iMesBE <> mesAntPLDD Then
-                                            If RendPL < 100 And chkLimDed.Value = 1 Then
+                                            If RendPL < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                                 vRedExt = RendPL
                                             Else
                                                 vRedExt = 100
@@ -253,11 +253,11 @@ MudaFilial:
             For j = 1 To 7
                 vtDirfGlo(indice, j) = vtDirfGlo(indice, j) + vtDirf(indice, j)
             Next
-            If chkSubDD.Value = 1 And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
+            If chkSubDD.Value = VBRUN.CheckBoxConstants.vbChecked And CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef) = 2004 And pTpPess = 1 And codRetAnt = "0561" Then
                 If indice >= 8 And indice <= 12 Then
                     If vtDirf(indice, 1) > 0 And RendSal > 0 Then
                         If iMesBE <> mesAntSalDD Then
-                            If RendSal < 100 And chkLimDed.Value = 1 Then
+                            If RendSal < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                 vRedExt = RendSal
                             Else
                                 vRedExt = 100
@@ -268,7 +268,7 @@ MudaFilial:
                     End If
                     If vtDirf(indice, 1) > 0 And RendFer > 0 Then
                         If iMesBE <> mesAntFerDD Then
-                            If RendFer < 100 And chkLimDed.Value = 1 Then
+                            If RendFer < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                 vRedExt = RendFer
                             Else
                                 vRedExt = 100
@@ -279,7 +279,7 @@ MudaFilial:
                     End If
                     If vtDirf(indice, 1) > 0 And RendPL > 0 Then
                         If iMesBE <> mesAntPLDD Then
-                            If RendPL < 100 And chkLimDed.Value = 1 Then
+                            If RendPL < 100 And chkLimDed.Value = VBRUN.CheckBoxConstants.vbChecked Then
                                 vRedExt = RendPL
                             Else
                                 vRedExt = 100
@@ -429,7 +429,7 @@ LabelPesquisa:
         cmdPesq.Parameters.Append(cmdPesq.CreateParameter("pNroFilial", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , PNroFilial))
         rrAux = cmdPesq.Execute()
         If rrAux.EOF Then
-            If chkProcUnif.Value = 0 Then
+            If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                 Call VBLibrary.VB6Methods.MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sCodEmpUnif & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
                 fPesqCgcCompl = "-1"
             Else

@@ -69,7 +69,7 @@ Partial Friend Class f76Dirf2007Retr
                                         ' With the limit option unchecked, the income is forced to
                                         ' 100, so the full 100 is deducted whatever the real
                                         ' amount is.
-                                        If chkLimDed.Value = 0 Then
+                                        If chkLimDed.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                                             RendSal = 100
                                         End If
                                         ' First record of a payment month. If income is 100 or
@@ -108,7 +108,7 @@ Partial Friend Class f76Dirf2007Retr
 
                                 If (vtDirf(i, 1) > 0) And (RendFer > 0) Then
                                     If Month(dsethea.Fields("fihDataPagto").Value) <> mesAntFerDD Then
-                                        If chkLimDed.Value = 0 Then
+                                        If chkLimDed.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                                             RendFer = 100
                                         End If
                                         If RendFer < 100 Then
@@ -138,7 +138,7 @@ Partial Friend Class f76Dirf2007Retr
 
                                 If (vtDirf(i, 1) > 0) And (RendPL > 0) Then
                                     If Month(dsethea.Fields("fihDataPagto").Value) <> mesAntPLDD Then
-                                        If chkLimDed.Value = 0 Then
+                                        If chkLimDed.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                                             RendPL = 100
                                         End If
                                         If RendPL < 100 Then
@@ -214,7 +214,7 @@ Partial Friend Class f76Dirf2007Retr
                                         Else
                                             vRed13 = 100
                                         End If
-                                        If chkLimDed.Value = 0 Then
+                                        If chkLimDed.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                                             vRed13 = 100
                                         End If
                                         vtDirfGlo(i, 1) = vtDirfGlo(i, 1) - vRed13
@@ -418,7 +418,7 @@ GrvDirfColContinua:
                     If (i >= 8 And i <= 12) Then 'final de ano
                         If (vtDirf(i, 1) > 0) And (RendSal > 0) Then
                             If Month(dsethea.Fields("fihDataPagto").Value) <> mesAntSalDD Then
-                                If chkLimDed.Value = 0 Then
+                                If chkLimDed.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                                     RendSal = 100
                                 End If
                                 If RendSal < 100 Then
@@ -448,7 +448,7 @@ GrvDirfColContinua:
 
                         If (vtDirf(i, 1) > 0) And (RendFer > 0) Then
                             If Month(dsethea.Fields("fihDataPagto").Value) <> mesAntFerDD Then
-                                If chkLimDed.Value = 0 Then
+                                If chkLimDed.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                                     RendFer = 100
                                 End If
                                 If RendFer < 100 Then
@@ -478,7 +478,7 @@ GrvDirfColContinua:
 
                         If (vtDirf(i, 1) > 0) And (RendPL > 0) Then
                             If Month(dsethea.Fields("fihDataPagto").Value) <> mesAntPLDD Then
-                                If chkLimDed.Value = 0 Then
+                                If chkLimDed.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                                     RendPL = 100
                                 End If
                                 If RendPL < 100 Then
@@ -546,7 +546,7 @@ GrvDirfColContinua:
                                 Else
                                     vRed13 = 100
                                 End If
-                                If chkLimDed.Value = 0 Then
+                                If chkLimDed.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                                     vRed13 = 100
                                 End If
                                 vtDirfGlo(i, 1) = vtDirfGlo(i, 1) - vRed13

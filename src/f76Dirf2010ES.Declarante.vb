@@ -196,7 +196,7 @@ On Error GoTo l_Erro
     ' For example, 2010 gives "2011".
     RegDirf01.Dir01AnoRef = VBLibrary.VB6Methods.Format6(CStr(Val(CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef)) + 1), "0000", 0, 0)
 
-    If chkIdSocioOstensivo.Value = 0 Then 'Check box indicador socio ostensivo esta desmarcado
+    If chkIdSocioOstensivo.Value = VBRUN.CheckBoxConstants.vbUnchecked Then 'Check box indicador socio ostensivo esta desmarcado
         RegDirf01.Dir01IdSocioOst = "0"
     Else
         RegDirf01.Dir01IdSocioOst = "1"
@@ -264,12 +264,12 @@ On Error GoTo l_Erro
 
     If RegDirf01.Dir01TpDecl = "1" Then
         RegDirf01Tx = "DECPF" & "|" & RegDirf01.Dir01Cgc & "|" & RegDirf01.Dir01NomEmp & "|" & "N"
-        If chkIdTitServNotasRegistros.Value = 1 Then
+        If chkIdTitServNotasRegistros.Value = VBRUN.CheckBoxConstants.vbChecked Then
             RegDirf01Tx = RegDirf01Tx & "|" & "S"
         Else
             RegDirf01Tx = RegDirf01Tx & "|" & "N"
         End If
-        If chkIdPlanoPrivAssistSaude.Value = 1 Then
+        If chkIdPlanoPrivAssistSaude.Value = VBRUN.CheckBoxConstants.vbChecked Then
             RegDirf01Tx = RegDirf01Tx & "|" & "S"
         Else
             RegDirf01Tx = RegDirf01Tx & "|" & "N"
@@ -301,7 +301,7 @@ On Error GoTo l_Erro
         RegDirf01Tx = RegDirf01Tx & "|" & RegDirf01.Dir01IdOrgaoFederal
         RegDirf01Tx = RegDirf01Tx & "|" & RegDirf01.Dir01CpfRespEst
 
-        If chkIdSocioOstensivo.Value = 1 Then
+        If chkIdSocioOstensivo.Value = VBRUN.CheckBoxConstants.vbChecked Then
             RegDirf01Tx = RegDirf01Tx & "|" & "S"
         Else
             RegDirf01Tx = RegDirf01Tx & "|" & "N"
@@ -312,7 +312,7 @@ On Error GoTo l_Erro
         RegDirf01Tx = RegDirf01Tx & "|" & "N"
         RegDirf01Tx = RegDirf01Tx & "|" & "N"
 
-        If chkIdPlanoPrivAssistSaude.Value = 1 Then
+        If chkIdPlanoPrivAssistSaude.Value = VBRUN.CheckBoxConstants.vbChecked Then
             RegDirf01Tx = RegDirf01Tx & "|" & "S"
         Else
             RegDirf01Tx = RegDirf01Tx & "|" & "N"

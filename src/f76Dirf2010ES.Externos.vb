@@ -257,7 +257,7 @@ Partial Friend Class f76Dirf2010ES
                     If vtDirfGlo(14, 1) >= CDbl(txValAnualMinimo.Text) Then
                         GoTo 900
                     Else
-                        If chkTratamAbono.Value = 1 Then
+                        If chkTratamAbono.Value = VBRUN.CheckBoxConstants.vbChecked Then
                             ' With abono handling on, exempt income made up only of column 23 does
                             ' not qualify. Example: a total of 400 with 400 in column 23 is not
                             ' written, but 400 with 300 in column 23 is.

@@ -100,7 +100,7 @@ Partial Friend Class f76Dirf2010ES
             ' for 14 separators in all. The text is joined over several statements. Each statement
             ' must keep a "|" between neighbouring months, or every later month shifts one
             ' position.
-            RegDirf02Tx = If(chkExigSusp.Value = 0, "RTRT", "ESRT") & "|" & _
+            RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTRT", "ESRT") & "|" & _
                           RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                           RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & _
@@ -164,7 +164,7 @@ Partial Friend Class f76Dirf2010ES
             RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-            RegDirf02Tx = If(chkExigSusp.Value = 0, "RTPO", "ESPO") & "|" & _
+            RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPO", "ESPO") & "|" & _
                           RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                           RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & _
@@ -225,7 +225,7 @@ Partial Friend Class f76Dirf2010ES
             RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-            RegDirf02Tx = If(chkExigSusp.Value = 0, "RTPP", "ESPP") & "|" & _
+            RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPP", "ESPP") & "|" & _
                           RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                           RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & _
@@ -285,7 +285,7 @@ Partial Friend Class f76Dirf2010ES
             RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-            RegDirf02Tx = If(chkExigSusp.Value = 0, "RTDP", "ESDP") & "|" & _
+            RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTDP", "ESDP") & "|" & _
                           RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                           RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & _
@@ -346,7 +346,7 @@ Partial Friend Class f76Dirf2010ES
             RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-            RegDirf02Tx = If(chkExigSusp.Value = 0, "RTPA", "ESPA") & "|" & _
+            RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPA", "ESPA") & "|" & _
                           RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                           RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & _
@@ -408,7 +408,7 @@ Partial Friend Class f76Dirf2010ES
             RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-            RegDirf02Tx = If(chkExigSusp.Value = 0, "RTIRF", "ESIR") & "|" & _
+            RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTIRF", "ESIR") & "|" & _
                           RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                           RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & _

@@ -231,7 +231,7 @@ SAI_ROTINA:
         ' The second year field is the typed year plus one. For example, "2012" gives "2013".
         RegDirf01.Dir01AnoRef = Format6(CStr(Val(CRLib80.CRBiblioteca.GetTextBoxValue(txeAnoRef)) + 1), "0000")
 
-        If chkIdSocioOstensivo.Value = 0 Then
+        If chkIdSocioOstensivo.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             RegDirf01.Dir01IdSocioOst = "0"
         Else
             RegDirf01.Dir01IdSocioOst = "1"
@@ -298,12 +298,12 @@ SAI_ROTINA:
         ' the DECPF record. Every other case produces DECPJ.
         If RegDirf01.Dir01TpDecl = "1" Then
             RegDirf01Tx = "DECPF|" & RegDirf01.Dir01Cgc & "|" & RegDirf01.Dir01NomEmp & "|" & "N"
-            If Me.chkIdTitServNotasRegistros.Value = 1 Then
+            If Me.chkIdTitServNotasRegistros.Value = VBRUN.CheckBoxConstants.vbChecked Then
                 RegDirf01Tx &= "|S"
             Else
                 RegDirf01Tx &= "|N"
             End If
-            If Me.chkIdPlanoPrivAssistSaude.Value = 1 Then
+            If Me.chkIdPlanoPrivAssistSaude.Value = VBRUN.CheckBoxConstants.vbChecked Then
                 RegDirf01Tx &= "|S"
             Else
                 RegDirf01Tx &= "|N"
@@ -334,7 +334,7 @@ SAI_ROTINA:
             RegDirf01Tx = "DECPJ|" & RegDirf01.Dir01Cgc & "|" & RegDirf01.Dir01NomEmp
             RegDirf01Tx &= "|" & RegDirf01.Dir01IdOrgaoFederal
             RegDirf01Tx &= "|" & RegDirf01.Dir01CpfRespEst
-            If chkIdSocioOstensivo.Value = 1 Then
+            If chkIdSocioOstensivo.Value = VBRUN.CheckBoxConstants.vbChecked Then
                 RegDirf01Tx &= "|S"
             Else
                 RegDirf01Tx &= "|N"
@@ -343,12 +343,12 @@ SAI_ROTINA:
             RegDirf01Tx &= "|N"
             RegDirf01Tx &= "|N"
             RegDirf01Tx &= "|N"
-            If Me.chkIdPlanoPrivAssistSaude.Value = 1 Then
+            If Me.chkIdPlanoPrivAssistSaude.Value = VBRUN.CheckBoxConstants.vbChecked Then
                 RegDirf01Tx &= "|S"
             Else
                 RegDirf01Tx &= "|N"
             End If
-            If Me.chkIdPagtosRefCopa.Value = 1 Then
+            If Me.chkIdPagtosRefCopa.Value = VBRUN.CheckBoxConstants.vbChecked Then
                 RegDirf01Tx &= "|S"
             Else
                 RegDirf01Tx &= "|N"

@@ -81,7 +81,7 @@ Partial Friend Class f76Dirf2012ES
             ' chkExigSusp.Value 0 selects the RT tag. Any other value selects the ES tag, not only
             ' the checked state. The line holds the tag and thirteen values, each followed by a
             ' pipe.
-            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = 0, "RTRT", "ESRT")) & "|" & _
+            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTRT", "ESRT")) & "|" & _
                       RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                       RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
@@ -132,7 +132,7 @@ Partial Friend Class f76Dirf2012ES
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
 
-            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = 0, "RTPO", "ESPO")) & "|" & _
+            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPO", "ESPO")) & "|" & _
                       RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                       RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
@@ -174,7 +174,7 @@ Partial Friend Class f76Dirf2012ES
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
 
-            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = 0, "RTPP", "ESPP")) & "|" & _
+            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPP", "ESPP")) & "|" & _
                       RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                       RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
@@ -216,7 +216,7 @@ Partial Friend Class f76Dirf2012ES
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
 
-            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = 0, "RTDP", "ESDP")) & "|" & _
+            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTDP", "ESDP")) & "|" & _
                       RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                       RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
@@ -258,7 +258,7 @@ Partial Friend Class f76Dirf2012ES
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
 
-            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = 0, "RTPA", "ESPA")) & "|" & _
+            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPA", "ESPA")) & "|" & _
                       RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                       RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
@@ -300,7 +300,7 @@ Partial Friend Class f76Dirf2012ES
             RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
             RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
 
-            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = 0, "RTIRF", "ESIR")) & "|" & _
+            RegDirf02Tx = CStr(IIf(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTIRF", "ESIR")) & "|" & _
                       RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & _
                       RegDirf02.Dir02Rend03
             RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05

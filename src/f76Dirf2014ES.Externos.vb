@@ -372,10 +372,10 @@ Partial Class f76Dirf2014ES
         If codRetAnt = "0561" Then
             If vtDirfGlo(14, 3) > 0 Then
                 GoTo Grava
-            ElseIf chkExigSusp.Value = 0 Then
+            ElseIf chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                 If vtDirfGlo(14, 1) >= CDbl(txValAnualMinimo.Text) Then
                     GoTo Grava
-                ElseIf chkTratamAbono.Value = 1 Then
+                ElseIf chkTratamAbono.Value = VBRUN.CheckBoxConstants.vbChecked Then
                     ' All columns are non-negative by now, so TotRendIsentos <= column 23 means
                     ' column 23 is the only exempt amount. For example, 500 in column 23 and
                     ' nothing else gives 500 <= 500, and the group is not written.
@@ -403,7 +403,7 @@ Partial Class f76Dirf2014ES
         ElseIf codRetAnt = "0588" Or codRetAnt = "3208" Then
             If vtDirfGlo(14, 3) > 0 Then
                 GoTo Grava
-            ElseIf chkExigSusp.Value = 0 Then
+            ElseIf chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
                 ' These codes compare against txVal with a strict greater-than, while 0561 uses >=
                 ' against txValAnualMinimo. A column 1 total exactly equal to txVal therefore
                 ' falls through to the exempt-amount check.
@@ -435,7 +435,7 @@ Partial Class f76Dirf2014ES
 Grava:
         'TutorIR2010.30.3199.10151 - Início
         'TutorIR2010.30.3199.10157 - Início
-        If chkExigSusp.Value = 1 Then
+        If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbChecked Then
             For I = 1 To 13
                 vtDirfGlo(I, 1) = 0
                 vtDirfGlo(I, 2) = 0

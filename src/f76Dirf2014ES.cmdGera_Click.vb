@@ -199,7 +199,7 @@ Partial Friend Class f76Dirf2014ES
 
         iLn = 1
 
-        If Me.chkTratamAbono.Value = 1 Then
+        If Me.chkTratamAbono.Value = VBRUN.CheckBoxConstants.vbChecked Then
             sMsg = "O Abono Pecuniário somente será declarado para os colaboradores que se enquadrarem nos"
             sMsg = sMsg & " limites e exigências estabelecidos para declaração na DIRF."
             sMsg = sMsg & " Você confirma a escolha?"
@@ -222,7 +222,7 @@ Partial Friend Class f76Dirf2014ES
 
         sExSG108 = oModObj.CR_fGetNomeSubGrupo(P_EmpRubrica, vrCodGrupo, 108)
 
-        If Me.chkGlobal.Value = 1 Then
+        If Me.chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
             sListaEmp = oSegMgr.CR_GetStrRestricao("", 0, CRSegMgr80.crEnumTipoRestricao.crRestEmpresa)
             ' The trailing comma lets InStr find the end of the last code. For 001,002 the
             ' codes are read as 001 at positions 1-3 and 002 at 5-7; then InStr from position
@@ -300,13 +300,13 @@ SalvaArq:
         If iRet = -1 Then GoTo FimProc
 
         iLn = 5
-        If Me.chkProcUnif.Value = 1 Then
+        If Me.chkProcUnif.Value = VBRUN.CheckBoxConstants.vbChecked Then
             iRet = fMontaProcUnif()
             If iRet = -1 Then GoTo FimProc
         End If
 
         iLn = 6
-        If Me.chkGlobal.Value = 1 Then
+        If Me.chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
             ' Global runs clear occurrences and DIRF rows of all companies once, before the
             ' first company. Single runs clear only their own at 335.
             oDrfOcor.ExcluiGeral()
@@ -323,7 +323,7 @@ SalvaArq:
 
         iLn = 7
 AnaliseEmpresa:
-        If Me.chkGlobal.Value = 1 Then
+        If Me.chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
             'pesquisando a próxima empresa da lista
             iIndEmp = iIndEmp + 1
             i = InStr(iIndEmp, sListaEmp, ",")
@@ -357,7 +357,7 @@ AnaliseEmpresa:
 
         iLn = 10
         'Inicializa ocorrências antes do processamento
-        If Me.chkGlobal.Value = 0 Then
+        If Me.chkGlobal.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             oDrfOcor.CodEmpresa = sCodEmp
             oDrfOcor.Exclui()
             oDrf.CodEmpresa = sCodEmp
@@ -371,7 +371,7 @@ AnaliseEmpresa:
         ' same rows, keeping the progress percentage consistent.
         Sql = " FROM FICHAFINANC_HEADER, TIPO_PESSOA, TIPOFOLHA,"
         Sql = Sql & " MATRICULA_EXTERNA, PESSOA_FISICA, PESSOA_PESS, PESSOA_FUNC"
-        If Me.chkProcUnif.Value = 0 Then
+        If Me.chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " WHERE fihCodEmpresa = '" & sCodEmp & "'"
         Else
             ' tbEmpUnif is read from index 1. All unified company codes are ORed inside one
@@ -687,7 +687,7 @@ DirfEsp:
         'pessoa jurídica
         Sql = " FROM FICHAFINANC_HEADER, TIPO_PESSOA, PESSOA_FUNC,"
         Sql = Sql & " MATRICULA_EXTERNA, PESSOA_JURIDICA, PESSOA_PESS"
-        If Me.chkProcUnif.Value = 0 Then
+        If Me.chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " WHERE fihCodEmpresa = '" & sCodEmp & "'"
         Else
             'Montando a instrução SELECT com todos os códigos da unificação
@@ -854,7 +854,7 @@ Proxima2:
 fim_prc2:
         Sql = " FROM BENEF_EXT_HEADER"
 
-        If Me.chkProcUnif.Value = 0 Then
+        If Me.chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " WHERE behCodEmpresa = '" & sCodEmp & "'"
         Else
             For i = 1 To UBound6(tbEmpUnif, 1)
@@ -1098,7 +1098,7 @@ Proxima3:
 NoBenef_ext_cgc:
         Sql = " FROM BENEF_EXT_HEADER"
 
-        If Me.chkProcUnif.Value = 0 Then
+        If Me.chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " WHERE behCodEmpresa = '" & sCodEmp & "'"
         Else
             'Montando a instrução SELECT com todos os códigos da unificação
@@ -1281,7 +1281,7 @@ Fim_prc_Benef_ext:
 
         ' In single-company runs the record counters restart per company. In global runs they
         ' continue across companies into the same file.
-        If Me.chkGlobal.Value = 0 Then
+        If Me.chkGlobal.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             vrRegDisq = 0
             iFim = 0
             vrNrSeq = 0
@@ -1470,7 +1470,7 @@ RetTroca2:
         'É POSSIVEL INCLUIR MÚLTIPLOS VALORES DA MESMA RUBRICA NA DECLARAÇÃO DE IMPOSTO DE RENDA, A DIFERENÇA PARA O DEMONSTRATIVO FICA À CARGO
         'DE RUBRICA ESPECIAL CADASTRADA PARA EXIBIÇÃO NO MATRIX O RESUMO DOS VALORES
         'ASSIM FACULTAMOS AO USUÁRIO OPTAR POR INCLUIR OU NÃO, O(S) BENEFICIÁRIOS ASS.MÉDICA NA DIRF
-        If Me.chkIdPlanoPrivAssistSaude.Value = 0 Then
+        If Me.chkIdPlanoPrivAssistSaude.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             ' The health-plan section is optional. Skipping it still goes through
             ' ChecaContinuacao, so the next company or the end record is handled.
             GoTo ChecaContinuacao
@@ -1481,13 +1481,13 @@ RetTroca2:
         Sql = "SELECT prsCGCCompleto, finCodFornecedor, finBenefCPFTitular, finBenefCPF,"
         Sql = Sql & " finBenefDataNascimento, finCodPessoa, finNroDependente, sum(finValorMonetario) AS VLR"
         Sql = Sql & " FROM FICHAFINANC_HEADER, TIPO_PESSOA, PRESTADOR_BENEFICIO,"
-        If Me.chkDeclPlanoSaudeGeral.Value = 0 Then
+        If Me.chkDeclPlanoSaudeGeral.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " FICHAFINANC_DETALHE_BENEF,PESSOA_FUNC, DIRF"
         Else
             Sql = Sql & " FICHAFINANC_DETALHE_BENEF,PESSOA_FUNC"
         End If
 
-        If Me.chkProcUnif.Value = 0 Then
+        If Me.chkProcUnif.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " WHERE fihCodEmpresa = '" & sCodEmp & "'"
         Else
             'Montando a instrução SELECT com todos os códigos da unificação
@@ -1524,7 +1524,7 @@ RetTroca2:
         ' With chkDeclPlanoSaudeGeral off, only holders already present in DIRF under
         ' retention code 0561 for this company are taken. With it on, every 0561 holder with
         ' plan expenses is included.
-        If Me.chkDeclPlanoSaudeGeral.Value = 0 Then
+        If Me.chkDeclPlanoSaudeGeral.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & " AND drfCodEmpresa = '" & sCodEmp & "'"
             Sql = Sql & " AND finBenefCPFTitular = drfIdentificacao"
             Sql = Sql & " AND drfCodRetencao = '0561'"
@@ -1805,7 +1805,7 @@ RetTroca2:
 ChecaContinuacao:
         ' Global mode goes back for the next company in sListaEmp. The end record is written
         ' only once, after the list is exhausted.
-        If Me.chkGlobal.Value = 1 Then GoTo AnaliseEmpresa
+        If Me.chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then GoTo AnaliseEmpresa
 Continua:
         iRet = fGeraRegFimDirf()
         If iRet = -1 Then
@@ -1822,7 +1822,7 @@ Final:
         If lgOcorr = 1 Then
             Report1.LogOnServer(CR77Lib.CR_oRegConexao.FonteDados, CR77Lib.CR_oRegConexao.UserID, CR77Lib.CR_oRegConexao.UserPWD)
 
-            If Me.chkGlobal.Value = 1 Then
+            If Me.chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
                 Report1.SelectionFormula = ""
             Else
                 Report1.SelectionFormula = "{DIRF_OCORR.dfoCodEmpresa} = '" & sCodEmp & "'"

@@ -88,7 +88,7 @@ Partial Friend Class f76Dirf2014ES
                 RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
                 ' A chkExigSusp value of 0 gives the RT identifier, and any other value gives ES.
                 ' The thirteen amounts are the same in both cases; only the identifier changes.
-                RegDirf02Tx = If(chkExigSusp.Value = 0, "RTRT", "ESRT")
+                RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTRT", "ESRT")
                 ' Line layout: the identifier, then thirteen values each preceded by a pipe, then
                 ' a closing pipe, giving 14 pipes in all. Example:
                 ' "RTRT|0000000123450|...|0000000000000|".
@@ -139,7 +139,7 @@ Partial Friend Class f76Dirf2014ES
                 RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
                 RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
                 RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-                RegDirf02Tx = If(chkExigSusp.Value = 0, "RTPO", "ESPO")
+                RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPO", "ESPO")
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07
@@ -182,7 +182,7 @@ Partial Friend Class f76Dirf2014ES
                 RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
                 RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
                 RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-                RegDirf02Tx = If(chkExigSusp.Value = 0, "RTPP", "ESPP")
+                RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPP", "ESPP")
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07
@@ -224,7 +224,7 @@ Partial Friend Class f76Dirf2014ES
                 RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
                 RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
                 RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-                RegDirf02Tx = If(chkExigSusp.Value = 0, "RTDP", "ESDP")
+                RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTDP", "ESDP")
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07
@@ -267,7 +267,7 @@ Partial Friend Class f76Dirf2014ES
                 RegDirf02.Dir02Rend11 = fFmtVlr13x2(RegDirf02.Dir02Rend11)
                 RegDirf02.Dir02Rend12 = fFmtVlr13x2(RegDirf02.Dir02Rend12)
                 RegDirf02.Dir02Rend13 = fFmtVlr13x2(RegDirf02.Dir02Rend13)
-                RegDirf02Tx = If(chkExigSusp.Value = 0, "RTPA", "ESPA")
+                RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTPA", "ESPA")
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07
@@ -313,7 +313,7 @@ Partial Friend Class f76Dirf2014ES
                 ' This pair does not follow the pattern of the others. RTIRF has five letters and
                 ' ESIR has four, so the ES identifier cannot be derived from the RT one by
                 ' swapping the prefix.
-                RegDirf02Tx = If(chkExigSusp.Value = 0, "RTIRF", "ESIR")
+                RegDirf02Tx = If(chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked, "RTIRF", "ESIR")
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend01 & "|" & RegDirf02.Dir02Rend02 & "|" & RegDirf02.Dir02Rend03
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend04 & "|" & RegDirf02.Dir02Rend05
                 RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend06 & "|" & RegDirf02.Dir02Rend07

@@ -272,7 +272,7 @@ Partial Friend Class f76Dirf2014ES
 		oDrf01.NomeBenef = nomeAnt 
 		oDrf01.NroMatrExterno = matrExtAnt
         ' Suspesão Rendimentos Judiciais
-        If chkExigSusp.Value = 0 Then
+        If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             ' Unchecked: new income comes from column 1 and is added to the stored amount, month
             ' by month and for row 14.
             oDrf01.Rend01 = vtDirfGlo(1, 1) + vtDirfAux(1, 1)
@@ -340,7 +340,7 @@ Partial Friend Class f76Dirf2014ES
 		oDrf01.IR12 = vtDirfGlo(12, 3) + vtDirfAux(12, 3)
 		oDrf01.IR13 = vtDirfGlo(13, 3) + vtDirfAux(13, 3)
 		oDrf01.IR14 = vtDirfGlo(14, 3) + vtDirfAux(14, 3)
-        If chkExigSusp.Value = 0 Then
+        If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             ' Dependent deductions are not added like the other columns. A new amount other than
             ' exactly 0 replaces the stored one, and a new 0 keeps the stored one. Example: stored
             ' 189.59 and new 379.18 give 379.18, not 568.77; stored 189.59 and new 0 give 189.59.
@@ -418,7 +418,7 @@ Partial Friend Class f76Dirf2014ES
 		oDrf01.DedPrevOfic13 = vtDirfGlo(13, 5) + vtDirfAux(13, 5)
 		oDrf01.DedPrevOfic14 = vtDirfGlo(14, 5) + vtDirfAux(14, 5)
 		
-        If chkExigSusp.Value = 0 Then
+        If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
             ' Unchecked: alimony is stored plus new from column 6, row by row including row 14.
             oDrf01.DedPensaoAl01 = vtDirfGlo(1, 6) + vtDirfAux(1, 6)
             oDrf01.DedPensaoAl02 = vtDirfGlo(2, 6) + vtDirfAux(2, 6)

@@ -305,9 +305,9 @@ Partial Class f76Dirf2014ES
       ' Each GoTo Voltar drops the group without writing it. A positive annual column 3 never
       ' drops the group here.
       If vtDirfGlo(14, 3) <= 0 Then
-        If chkExigSusp.Value = 0 Then
+        If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
           If vtDirfGlo(14, 1) < CDbl(txValAnualMinimo.Text) Then
-            If chkTratamAbono.Value = 1 Then
+            If chkTratamAbono.Value = VBRUN.CheckBoxConstants.vbChecked Then
               ' Under these conditions, with chkTratamAbono checked, the group is kept only when
               ' exempt income exceeds column 23. For example, exempt income of 800.00 with column
               ' 23 at 800.00 is dropped.
@@ -330,7 +330,7 @@ Partial Class f76Dirf2014ES
       End If
     ElseIf codRetAnt = "0588" Or codRetAnt = "3208" Then 'TAE/TseF
       If vtDirfGlo(14, 3) <= 0 Then
-        If chkExigSusp.Value = 0 Then
+        If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
           ' These codes compare with txVal and also drop totals equal to it, unlike the strict
           ' comparison with the annual minimum above.
           If vtDirfGlo(14, 1) <= CDbl(txVal.Text) And TotRendIsentos = 0 Then
@@ -350,7 +350,7 @@ Partial Class f76Dirf2014ES
 
     
     'zera rendimentos com retenção se não tiver retenção
-    If chkExigSusp.Value = 1 Then
+    If chkExigSusp.Value = VBRUN.CheckBoxConstants.vbChecked Then
       ' Only rows 1–13 are cleared; row 14 and columns 11, 14 and 16 keep their values.
       For I = 1 To 13
         vtDirfGlo(I, 1) = 0: vtDirfGlo(I, 2) = 0: vtDirfGlo(I, 3) = 0: vtDirfGlo(I, 4) = 0
