@@ -394,27 +394,27 @@ ErrInsert1:
     ''' </summary>
     Public Function fElimEsp(ByRef ptexto) As String
         Dim X As Short
-        Dim ctexto, branco, TratarSemAcentuacao As String
+        Dim ctexto, vbuftxt, vcarac As String
 
         X = 1
         ctexto = Trim(ptexto)
-        branco = ""
-        TratarSemAcentuacao = ""
+        vbuftxt = ""
+        vcarac = ""
         ' Mid returns an empty string past the end of the text, which ends the loop.
         Do While Mid(ctexto, X, 1) <> ""
-            TratarSemAcentuacao = Mid(ctexto, X, 1)
-            Select Case TratarSemAcentuacao
+            vcarac = Mid(ctexto, X, 1)
+            Select Case vcarac
                 Case ",", ".", ";", ":", "?", "<", ">", "/", "|", "\", "!", "@", "#", "$", "%", "&", "*", "(", ")", "-", "_", "+", "=", "§", "[", "]", "{", "}"
-                    branco &= " "
+                    vbuftxt &= " "
                     GoTo Proximo
                 Case Else
-                    branco &= TratarSemAcentuacao
+                    vbuftxt &= vcarac
             End Select
 Proximo:
             X = X + 1
         Loop
 
-        fElimEsp = branco
+        fElimEsp = vbuftxt
 
     End Function
 End Class

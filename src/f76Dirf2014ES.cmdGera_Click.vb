@@ -11,7 +11,7 @@ Partial Friend Class f76Dirf2014ES
 
         ' Holds return codes for the FimAux block. Every GoTo FimAux must push first, or
         ' OutroLoop has nowhere to return.
-        Dim PilhaCDet As New Stack(Of Integer)
+        Dim pilhaRetorno As New Stack(Of Integer)
         Dim sArquivo As String = ""
         Dim iArqAberto, iFim, iDisq, Ret, i As Short
         Dim Qtd As Integer
@@ -1372,7 +1372,7 @@ Fim_prc_Benef_ext:
                             GoTo FimProc
                         End If
                         vrNrSeq = 0
-                        PilhaCDet.Push(1)
+                        pilhaRetorno.Push(1)
                         GoTo FimAux
 RetTroca1:
                         If iFim = -1 Then GoTo Final
@@ -1446,7 +1446,7 @@ RetTroca1:
                         CR_sResetProgresso()
                         GoTo FimProc
                     End If
-                    PilhaCDet.Push(2)
+                    pilhaRetorno.Push(2)
                     GoTo FimAux
 RetTroca2:
                     If iFim = -1 Then GoTo Final
@@ -1936,14 +1936,14 @@ FimAux:
 ' Reached directly on cancel, skipping the new file.
 OutroLoop:
 
-        ' PilhaCDet acts as a return-address stack for the jump to FimAux. A 1 resumes at
+        ' pilhaRetorno acts as a return-address stack for the jump to FimAux. A 1 resumes at
         ' RetTroca1 (branch change) and a 2 at RetTroca2 (record limit). Arriving here with an
         ' empty stack raises error 3, which TratErro handles.
-        If PilhaCDet.Count = 0 Then
+        If pilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case PilhaCDet.Pop
+        Select Case pilhaRetorno.Pop
             Case 1
                 GoTo RetTroca1
             Case 2
