@@ -30,12 +30,12 @@ Partial Friend Class f76Dirf2012ES
 		Dim lgIgual As Boolean
 		Dim vsNomeTmp As String = ""
 		Dim vdCampoAux As String = ""
-		Dim vbAux1 As Short
+		Dim iLn As Short
 
-		' vbAux1 is updated as steps complete so the error handler can report which stage
+		' iLn is updated as steps complete so the error handler can report which stage
 		' failed.
 		On Error GoTo TrataErro
-		vbAux1 = 0
+		iLn = 0
 
 		'INTEGRAÇÃO COM O MÓDULO DE FOLHA DE PAGAMENTO A PARTIR DO ANO DE 2010
 		'***********************************************************************
@@ -185,7 +185,7 @@ Partial Friend Class f76Dirf2012ES
 			Exit Sub
 		End If
 
-		vbAux1 = 1
+		iLn = 1
 		If chkTratamAbono.Value = VBRUN.CheckBoxConstants.vbChecked Then
 			vdCampoAux = "O Abono Pecuniário somente será declarado para os colaboradores que se enquadrarem nos"
 			vdCampoAux = vdCampoAux & " limites e exigências estabelecidos para declaração na DIRF."
@@ -215,7 +215,7 @@ Partial Friend Class f76Dirf2012ES
 			sListaEmp = sListaEmp & ","
 		End If
 
-		vbAux1 = 2
+		iLn = 2
 L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 		vExiste = 0
 		oCmDialog.DialogTitle = "Salva arquivo DIRF como"
@@ -245,7 +245,7 @@ L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 			End If
 		End If
 
-		vbAux1 = 3
+		iLn = 3
 		If vsNomeArq = "" Then
 			Exit Sub
 		End If
@@ -264,7 +264,7 @@ L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 		vExiste = -1
 
 		MyBase.MousePointer = VBRUN.MousePointerConstants.vbHourglass
-		vbAux1 = 4
+		iLn = 4
 		iRet = fCargaDedDep()
 		If iRet = -1 Then
 			GoTo L13
@@ -272,7 +272,7 @@ L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 
 		'Monta processamento unificado
 		'-----------------------------
-		vbAux1 = 5
+		iLn = 5
 		If chkProcUnif.Value = VBRUN.CheckBoxConstants.vbChecked Then
 			iRet = fMontaProcUnif()
 			If iRet = -1 Then
@@ -281,7 +281,7 @@ L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 		End If
 
 		'*****************************************************************************************************************************
-		vbAux1 = 6
+		iLn = 6
 		' Global mode clears occurrence and DIRF rows for all companies once here.
 		' Single-company mode clears only sCodEmp below.
 		If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
@@ -298,7 +298,7 @@ L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 
 		'Trata empresas para processamento global
 		'----------------------------------------
-		vbAux1 = 7
+		iLn = 7
 L3:
 		If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
 			' iIndEmp sits on the comma left by the previous pass, so +1 moves it to the start
@@ -318,7 +318,7 @@ L3:
 			iNrEmpProc = iNrEmpProc + 1
 			sCodEmp = HSIS.CodEmpresa
 		End If
-		vbAux1 = 8
+		iLn = 8
 		'*****************************************************************************************************************************
 
 		NErr = CR_fSetProgresso("Geração DIRF...", 2, "Inicializando..." & "Empresa " & sCodEmp, "", 0)
@@ -328,14 +328,14 @@ L3:
 			GoTo L13
 		End If
 
-		vbAux1 = 9
+		iLn = 9
 		iRet = fPesqPrDirfFil()
 		If iRet = -1 Then
 			CR_sResetProgresso()
 			GoTo L13
 		End If
 
-		vbAux1 = 10
+		iLn = 10
 		If chkGlobal.Value = VBRUN.CheckBoxConstants.vbUnchecked Then
 			oDrfOcor.CodEmpresa = sCodEmp
 			oDrfOcor.Exclui()
@@ -344,7 +344,7 @@ L3:
 			lgOcorr = 0
 		End If
 
-		vbAux1 = 11
+		iLn = 11
 		'
 		Sql = " FROM FICHAFINANC_HEADER, TIPO_PESSOA, TIPOFOLHA,"
 		Sql = Sql & " MATRICULA_EXTERNA, PESSOA_FISICA, PESSOA_PESS, PESSOA_FUNC"
@@ -380,7 +380,7 @@ L3:
 		' set skips the section.
 		vsSelect = "SELECT Count(*) AS C" & Sql
 		dsethea = HSIS.BDConexao.Execute(vsSelect)
-		vbAux1 = 12
+		iLn = 12
 		If Not (dsethea.EOF) Then
 			nTotRegs = 0 & dsethea.Fields("c").Value
 		End If
@@ -388,7 +388,7 @@ L3:
 			GoTo L12
 		End If
 
-		vbAux1 = 13
+		iLn = 13
 		' For example, 400 rows gives 0.25 percent per row.
 		pctProcess = 100 / nTotRegs
 		nRegs = 0
@@ -402,9 +402,9 @@ L3:
 		vsSelect = vsSelect & " fihCodPessoa, fihDataPagto ASC"
 		dsethea = HSIS.BDConexao.Execute(vsSelect)
 		'-------------------------------------------------------------------------------------------------------------
-		vbAux1 = 14
+		iLn = 14
 		NErr = CR_fSetProgresso("Geração DIRF...", 2, "Inicializando..." & "Empresa " & sCodEmp, "", 0)
-		vbAux1 = 15
+		iLn = 15
 		' With option 0 the row's own branch is used; otherwise the branch is mapped through
 		' vtRegRec.
 		If opRegRec(0).Value = True Then
@@ -412,7 +412,7 @@ L3:
 		Else
 			filialAtu = vtRegRec(dsethea.Fields("fihNroFilial").Value)
 		End If
-		vbAux1 = 16
+		iLn = 16
 		filialAnt = filialAtu
 		codRetAnt = dsethea.Fields("tppCodRetencao").Value
 		codPesAnt = dsethea.Fields("fihCodPessoa").Value
@@ -446,7 +446,7 @@ L3:
 		mesAntPLDD = 0
 		mes13SalDD = 0
 
-		vbAux1 = 17
+		iLn = 17
 		Do Until dsethea.EOF
 			' A row without a CPF is logged as an occurrence and skipped, but it still
 			' advances the progress bar at L4.
@@ -461,7 +461,7 @@ L3:
 			End If
 
 			'Define se empresa é processada em função da situação do estabelecimento
-			vbAux1 = 18
+			iLn = 18
 			' With opSitEst(3), branches marked "N" in vtSitEst are skipped.
 			If opSitEst(3).Value Then
 				If vtSitEst(dsethea.Fields("fihNroFilial").Value) = "N" Then
@@ -469,7 +469,7 @@ L3:
 				End If
 			End If
 
-			vbAux1 = 19
+			iLn = 19
 			Sql = "SELECT grrCodSubGrupo,"
 			' With BDClasse 4 the value is cast to double before the factors are applied.
 			If HSIS.BDClasse = 4 Then
@@ -504,7 +504,7 @@ L3:
 			RendFer = 0
 			RendPL = 0
 
-			vbAux1 = 20
+			iLn = 20
 			Do While dsetdet.EOF = False
 				' "0 &" turns a Null sum into 0.
 				vrVlr1 = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
@@ -568,13 +568,13 @@ L3:
 						End If
 					End If
 				End If
-				vbAux1 = 21
+				iLn = 21
 				dsetdet.MoveNext()
 			Loop
 			' Finaliza a empresa FICHAFINANC_HEADER
-			vbAux1 = 22
+			iLn = 22
 			vi1 = Month(dsethea.Fields("fihDataPagto").Value)
-			vbAux1 = 23
+			iLn = 23
 			' For payroll type 4, columns 1, 2, 3, 5, 6 and 7 move from the payment month into
 			' row 13, and the month's income totals are cleared. Column 4 is left alone
 			' because it is filled below only where column 1 is positive, so the deduction
@@ -596,21 +596,21 @@ L3:
 				RendFer = 0
 				RendPL = 0
 			End If
-			vbAux1 = 24
+			iLn = 24
 			' When no subgroup 101 amount exists, the deduction is estimated as the dependant
 			' count times the monthly value in vtDedDep. For example, 2 dependants × 150.00 =
 			' 300.00.
 			If (vrDedDep = 0) And (dsethea.Fields("fihDepIRRF").Value <> 0) Then
 				vrDedDep = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
 			End If
-			vbAux1 = 25
+			iLn = 25
 			If vtDirf(vi1, 1) > 0 Then
 				vtDirf(vi1, 4) = vrDedDep
 			End If
 			If vtDirf(13, 1) > 0 Then
 				vtDirf(13, 4) = vrDedDep
 			End If
-			vbAux1 = 26
+			iLn = 26
 			' Mode 0 writes the current row. Mode 1 after the loop writes the last
 			' collaborator, and the second argument selects natural (1) or legal (2) persons.
 			iRet = fGrvDirfCol(0, 1)
@@ -622,7 +622,7 @@ L4:
 			'Atualiza a barra de progresso
 			nRegs = nRegs + 1
 			NErr = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/6", CShort(nRegs * pctProcess))
-			vbAux1 = 27
+			iLn = 27
 			dsethea.MoveNext()
 		Loop
 
@@ -1746,9 +1746,9 @@ TrataErro:		' Erros...
 					Resume L2
 				End If
 			End If
-			' Other errors show the vbAux1 stage number. A result of 4 retries the failing
+			' Other errors show the iLn stage number. A result of 4 retries the failing
 			' line, 5 skips it, and anything else ends at L13.
-			NErr = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF Ln.: " & vbAux1)
+			NErr = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF Ln.: " & iLn)
 			Select Case NErr
 				Case 4
 					Resume
