@@ -10,7 +10,7 @@ Partial Friend Class f76Dirf2007
     ''' </summary>
     Private Sub cmdGera_Click() Handles cmdGera.Click
         ' Return points after FIMMUDA has opened the next file: 1 a branch break, 2 the record limit.
-        Dim ultChave As New Stack(Of Integer)
+        Dim pilhaRetorno As New Stack(Of Integer)
         Dim Arquivo As String = ""
         Dim vsCpf As String = ""
         Dim sIn As String = ""
@@ -380,7 +380,7 @@ PROXREG:
             If opTpProc(1).Value Then
                 If fGeraReg9() = -1 Then GoTo FIMTRAT
                 vrNrSeq = 0
-                ultChave.Push(1)
+                pilhaRetorno.Push(1)
                 GoTo FIMMUDA
             End If
             GoTo NOVAFIL
@@ -403,7 +403,7 @@ REG2:
         ' Other than to a single file (opMgDest(0)), a file holds at most 1900 records.
         If Not opMgDest(0).Value And vrRegDisq > 1900 Then
             If fGeraReg9() = -1 Then GoTo FIMTRAT
-            ultChave.Push(2)
+            pilhaRetorno.Push(2)
             GoTo FIMMUDA
         End If
         GoTo PROXIMO
@@ -485,7 +485,7 @@ FIMMUDA:
         JaAcessou = -1
         vrRegDisq = 0
 VOLTA:
-        If ultChave.Pop() = 1 Then GoTo VOLTA1
+        If pilhaRetorno.Pop() = 1 Then GoTo VOLTA1
         GoTo VOLTA2
     End Sub
 

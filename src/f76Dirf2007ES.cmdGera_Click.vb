@@ -21,11 +21,11 @@ Partial Class f76Dirf2007ES
 
 
         Dim Arquivo As String
-        ' ultChave records where to resume after FIMMUDA has opened the next output file. The
+        ' pilhaRetorno records where to resume after FIMMUDA has opened the next output file. The
         ' value 1 means a branch break in per-CGC mode, which resumes at 8. The value 2 means the
         ' per-file record limit was hit, which resumes at 9. Every GoTo FIMMUDA must push exactly
         ' one value first.
-        Dim ultChave As Stack(Of Integer) = New Stack(Of Integer)()
+        Dim pilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)()
 
         Dim vnSequencial2, vnQtdLin As Integer
         Dim vnSequencial6, vRetorno As Short
@@ -1152,7 +1152,7 @@ H:
                         GoTo FIMTRAT
                     End If
                     vrNrSeq = 0
-                    ultChave.Push(1)
+                    pilhaRetorno.Push(1)
                     GoTo FIMMUDA
                 End If
                 GoTo 3
@@ -1208,7 +1208,7 @@ H:
                     CR_sResetProgresso()
                     GoTo FIMTRAT
                 End If
-                ultChave.Push(2)
+                pilhaRetorno.Push(2)
                 GoTo FIMMUDA
             End If
         End If
@@ -1363,8 +1363,8 @@ FIMMUDA:
         ' The stack is popped once per FIMMUDA pass. Reaching here with an empty stack raises
         ' error 3, which goes to TratErro instead of falling into End Sub with the file state
         ' unknown.
-        If ultChave.Count = 0 Then Err.Raise(3)
-        Select Case ultChave.Pop
+        If pilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case pilhaRetorno.Pop
             Case 1
                 GoTo 8
             Case 2

@@ -32,7 +32,7 @@ Partial Friend Class f76Dirf2014ES
         Dim CPFBenef As String = ""
         Dim vrDtNasc As Object = Nothing
         Dim bNovoBenef As Boolean
-        Dim sNomeBenKid As String = ""
+        Dim nomeDepend As String = ""
         Dim sMsg As String = ""
         Dim iLn As Short
 
@@ -1637,8 +1637,8 @@ RetTroca2:
                             For i = 2 To UBound6(vtRegBenef, 1)
                                 CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
                                 vrDtNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
-                                sNomeBenKid = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
-                                If CPFBenef = vtRegBenef(i).CPF And vrDtNasc = vtRegBenef(i).DataNasc And sNomeBenKid = vtRegBenef(i).Nome Then
+                                nomeDepend = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                                If CPFBenef = vtRegBenef(i).CPF And vrDtNasc = vtRegBenef(i).DataNasc And nomeDepend = vtRegBenef(i).Nome Then
                                     iBenef = i
                                     bNovoBenef = True
                                     Exit For
@@ -1672,8 +1672,8 @@ RetTroca2:
                             For i = 2 To UBound6(vtRegBenef, 1)
                                 CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
                                 vrDtNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
-                                sNomeBenKid = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
-                                If CPFBenef = vtRegBenef(i).CPF And vrDtNasc = vtRegBenef(i).DataNasc And sNomeBenKid = vtRegBenef(i).Nome Then
+                                nomeDepend = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                                If CPFBenef = vtRegBenef(i).CPF And vrDtNasc = vtRegBenef(i).DataNasc And nomeDepend = vtRegBenef(i).Nome Then
                                     iBenef = i
                                     bNovoBenef = True
                                     Exit For
@@ -1715,8 +1715,8 @@ RetTroca2:
                         For i = 2 To UBound6(vtRegBenef, 1)
                             CPFBenef = "" & dsethea.Fields("finBenefCPF").Value
                             vrDtNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
-                            sNomeBenKid = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
-                            If CPFBenef = vtRegBenef(i).CPF And vrDtNasc = vtRegBenef(i).DataNasc And sNomeBenKid = vtRegBenef(i).Nome Then
+                            nomeDepend = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
+                            If CPFBenef = vtRegBenef(i).CPF And vrDtNasc = vtRegBenef(i).DataNasc And nomeDepend = vtRegBenef(i).Nome Then
                                 iBenef = i
                                 bNovoBenef = True
                                 Exit For
