@@ -671,10 +671,10 @@ Fase2_Loop:
 					' phase 1.
 					.NroFilial = dset.Fields("hmvNroFilial").Value
 					.CodPessoa = dset.Fields("hmvCodPessoa").Value
-					' RegaExiste stops phase 2 from duplicating a person already staged in phase 1
+					' RegJaExiste stops phase 2 from duplicating a person already staged in phase 1
 					' or by an earlier history row. Only people not yet staged are saved, with
 					' origin "H".
-					If Not .RegaExiste() Then
+					If Not .RegJaExiste() Then
 						.Origem = "H"
 						.Salva()
 						If .Retorno <> 0 Then GoTo Fecha_Arquivo

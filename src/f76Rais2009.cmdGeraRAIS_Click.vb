@@ -637,9 +637,9 @@ L5:
                 ' hmvNroFilial is stored as it is, without the tbFilUni mapping used in phase 1.
                 .NroFilial = dset.Fields("hmvNroFilial").Value
                 .CodPessoa = dset.Fields("hmvCodPessoa").Value
-                ' When RegaExiste is True nothing is saved, so a person already stored keeps their
+                ' When RegJaExiste is True nothing is saved, so a person already stored keeps their
                 ' first Origem.
-                If .RegaExiste() = False Then
+                If .RegJaExiste() = False Then
                     .Origem = "H"
                     .Salva()
                     If .Retorno <> 0 Then

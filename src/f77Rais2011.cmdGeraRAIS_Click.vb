@@ -688,7 +688,7 @@ EmpFilPesq1:
 					.CodPessoa = dset.Fields("hmvCodPessoa").Value
 					' A person already recorded in the first phase keeps that row and its origin
 					' "C". The history only adds people not yet present.
-					If .RegaExiste() = False Then 
+					If .RegJaExiste() = False Then 
 						.Origem = "H"
 						.Salva()
 						If .Retorno <> 0 Then 

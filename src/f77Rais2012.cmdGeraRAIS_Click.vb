@@ -643,7 +643,7 @@ LabProx: ' Próx. registro
 12440:     .CodEmpresa = sCodEmp
 12445:     .NroFilial = dset.Fields.Item("hmvNroFilial").Value
 12450:     .CodPessoa = CInt(dset.Fields.Item("hmvCodPessoa").Value)
-12455:     If Not .RegaExiste() Then
+12455:     If Not .RegJaExiste() Then
 12460:       .Origem = "H"
 12465:       .Salva()
 12470:       If .Retorno <> 0 Then

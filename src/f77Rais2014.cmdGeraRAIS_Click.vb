@@ -596,7 +596,7 @@ L40:
 12485:          .CodEmpresa = sCodEmp
 12490:          .NroFilial = dset.Fields("hmvNroFilial").Value
 12495:          .CodPessoa = dset.Fields("hmvCodPessoa").Value
-12500:          If .RegaExiste() = False Then
+12500:          If .RegJaExiste() = False Then
 12505:              .Origem = "H"
 12510:              .Salva()
 12515:              If .Retorno <> 0 Then

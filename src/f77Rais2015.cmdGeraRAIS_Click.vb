@@ -666,7 +666,7 @@ ProxMeses:
                 .CodPessoa = dset.Fields("hmvCodPessoa").Value
                 ' A person already added in phase 1 for this branch is not added again, keeping
                 ' RAIS_TRAB to one row per person and branch.
-                If .RegaExiste() = False Then
+                If .RegJaExiste() = False Then
                     .Origem = "H"
                     .Salva()
                     If .Retorno Then GoTo Fim

@@ -775,7 +775,7 @@ ProxRegra:
 
                 ' Workers already stored by the register pass (Origem "C") are not stored again;
                 ' this pass adds only the missing ones, as Origem "H".
-                If Not .RegaExiste Then
+                If Not .RegJaExiste Then
 
                     .Origem = "H"
                     .Salva()

@@ -763,7 +763,7 @@ L42:
 12700:          .CodEmpresa = sCodEmp
 12705:          .NroFilial = dset.Fields("hmvNroFilial").Value
 12710:          .CodPessoa = dset.Fields("hmvCodPessoa").Value
-12715:          If Not .RegaExiste() Then
+12715:          If Not .RegJaExiste() Then
 12720:              .Origem = "H"
 12725:              Call .Salva()
 12730:              If .Retorno Then

@@ -1172,7 +1172,7 @@ SEG_PESS:
 12715:
 				' A worker already stored by phase 1 for the same branch is not added again. Only
 				' new rows are stored, with Origem "H".
-				If Not .RegaExiste() Then
+				If Not .RegJaExiste() Then
 12720:
 					.Origem = "H"
 12725:

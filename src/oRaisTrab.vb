@@ -23,7 +23,7 @@ Friend Class oRaisTrab
 	Private mvarTotalSet As Boolean
 	Private mvarOrdemSet As Short
 	''' <summary>
-	''' The value -1 means the database type was not given. MontaSet and RegaExiste refuse to run
+	''' The value -1 means the database type was not given. MontaSet and RegJaExiste refuse to run
 	''' while it stays -1.
 	''' </summary>
 	Private mvarTipoBanco As Short = -1
@@ -175,7 +175,7 @@ Trata_Erro:
 	''' Returns False when no row matches, but also when TipoBanco is unset or the query fails.
 	''' False alone does not prove the row is absent.
 	''' </summary>
-	Public Function RegaExiste() As Boolean
+	Public Function RegJaExiste() As Boolean
 		
 		On Error GoTo Trata_Erro
 		Dim odbcSQL As String
@@ -200,11 +200,11 @@ Trata_Erro:
 		' se a instrução SQL produzir erros, então sai
 		If dset.EOF Then
 			' não existem dados
-			RegaExiste = False
+			RegJaExiste = False
 			dset.Close()
 			Exit Function
 		Else
-			RegaExiste = True
+			RegJaExiste = True
 		End If
 		dset.Close()
 		
@@ -212,7 +212,7 @@ Trata_Erro:
 		
 Trata_Erro: 
 		CR77Lib.oErr.CR_TrataErros(VB.Err.Number, VB.Err.Description, 0, "Método: RegJaExiste")
-		RegaExiste = False
+		RegJaExiste = False
 		Resume Trata_Sai
 Trata_Sai: 
 		Exit Function
@@ -225,7 +225,7 @@ Trata_Sai:
 		Dim odbcSQL As String
 		
 		' An existing row is left untouched, and Retorno keeps its previous value in that case.
-		If RegaExiste() Then Exit Sub
+		If RegJaExiste() Then Exit Sub
 		
 		' montando SQL
 		odbcSQL = "INSERT INTO RAIS_TRAB("
