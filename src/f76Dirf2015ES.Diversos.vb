@@ -67,7 +67,7 @@ Partial Friend Class f76Dirf2015ES
 		
 		rsDedDep = HSIS.BDConexao.Execute(Sql, , 0)
 		
-		Dim vATranferir As Short
+		Dim iMesIni As Short
 		Dim J As Short
 		
 		If Not rsDedDep.EOF Then
@@ -78,15 +78,15 @@ Partial Friend Class f76Dirf2015ES
 				' same way as comparing the dates. A value that started before dtInicio applies
 				' from January.
 				If Format6(rsDedDep.Fields("rfxDtInicioVigencia").Value, "yyyy/mm/dd") < Format6(dtInicio, "yyyy/mm/dd") Then
-					vATranferir = 1
+					iMesIni = 1
 				Else
-					vATranferir = Month(rsDedDep.Fields("rfxDtInicioVigencia").Value)
+					iMesIni = Month(rsDedDep.Fields("rfxDtInicioVigencia").Value)
 				End If
 				
 				' Fills from December back to the start month. Example: a value starting in March
 				' is loaded first and fills months 3 to 12. A value from an earlier year then
 				' fills only months 1 and 2.
-				For J = 12 To vATranferir Step -1
+				For J = 12 To iMesIni Step -1
 					If vtDedDep(J) = 0 Then
 						vtDedDep(J) = oLib.CR_fFormataValor(rsDedDep.Fields("rfxValor").Value)
 					End If
@@ -362,20 +362,20 @@ L0:
 	Public Function fElimEsp(ByRef ptexto As Object) As String
 		
         Dim i As Short
-		Dim Caracter As String
+		Dim TextoAux As String
 		Dim Texto As String
 		
 		i = 1
 		
-		Caracter = Trim(ptexto)
+		TextoAux = Trim(ptexto)
 		
 		Texto = ""
 		
         Dim Letra As String
 		
 		' Mid returns "" past the end of the text, which ends the loop.
-		While Mid(Caracter, i, 1) <> ""
-            Letra = Mid(Caracter, i, 1)
+		While Mid(TextoAux, i, 1) <> ""
+            Letra = Mid(TextoAux, i, 1)
 			Select Case Letra
                 Case ",", ".", ";", ":", "?", "<", ">", "/", "|", "\", "!", "@", "#", "$", "%", "&", "*", "(", ")", "-", "_", "+", "=", "§", "[", "]", "{", "}"
                     Texto = Texto & " "

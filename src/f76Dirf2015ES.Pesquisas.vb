@@ -351,17 +351,17 @@ TrataErro:
 
         Dim ResErr As Short
 
-        Dim vFilTodaas As Short
-        Dim vFilTodasEstDecl As Short
-        Dim vFilCodEmp As String = ""
-        Dim vFilNroFilial As String = ""
+        Dim vRegRec As Short
+        Dim vSitEst As Short
+        Dim vtSitEstAux As String = ""
+        Dim vtRegRecAux As String = ""
 
         On Error GoTo TrataErro
 
-        vFilTodaas = 0
-        vFilTodasEstDecl = 0
-        vFilCodEmp = ""
-        vFilNroFilial = ""
+        vRegRec = 0
+        vSitEst = 0
+        vtSitEstAux = ""
+        vtRegRecAux = ""
         ' The highest branch number sizes both arrays, so a branch number can be used directly as
         ' an index. Under unified processing, branches of all listed companies share these arrays
         ' by number alone.
@@ -432,15 +432,15 @@ TrataErro:
                     If Me.opRegRec(1).Value = True Then
                         ResErr = oErr.CR_Msg(295, 64, "DIRF  Empresa: " & dsetfilt.Fields("FilCodEmpresa").Value & " Filial: " & dsetfilt.Fields("FilNroFilial").Value)
                         fPesqPrDirfFil = -1
-                        vFilTodaas = 0
-                        vFilTodasEstDecl = 0
+                        vRegRec = 0
+                        vSitEst = 0
                         GoTo SaidaOk
                     Else
                         If Me.opSitEst(3).Value = True Then
                             ResErr = oErr.CR_Msg(296, 64, "DIRF  Empresa: " & dsetfilt.Fields("FilCodEmpresa").Value & " Filial: " & dsetfilt.Fields("FilNroFilial").Value)
                             fPesqPrDirfFil = -1
-                            vFilTodaas = 0
-                            vFilTodasEstDecl = 0
+                            vRegRec = 0
+                            vSitEst = 0
                             GoTo SaidaOk
                         End If
                     End If
@@ -449,9 +449,9 @@ TrataErro:
                     While Not dsetcertif.EOF
                         Select Case dsetcertif.Fields("parFilNroSequencial").Value
                             Case 14
-                                vFilNroFilial = Trim(dsetcertif.Fields("parFilConteudoParam").Value)
+                                vtRegRecAux = Trim(dsetcertif.Fields("parFilConteudoParam").Value)
                             Case 15
-                                vFilCodEmp = Trim(dsetcertif.Fields("parFilConteudoParam").Value)
+                                vtSitEstAux = Trim(dsetcertif.Fields("parFilConteudoParam").Value)
                         End Select
                         dsetcertif.MoveNext()
                         DoEvents6()
@@ -460,40 +460,40 @@ TrataErro:
                 ' With opRegRec(1), parameter 14 must be present and numeric. The first invalid
                 ' branch stops the scan and message 295 is shown after the loop.
                 If Me.opRegRec(1).Value = True Then
-                    If vFilNroFilial = "" Or IsNumeric6(vFilNroFilial) = False Then
-                        vFilTodaas = -1
+                    If vtRegRecAux = "" Or IsNumeric6(vtRegRecAux) = False Then
+                        vRegRec = -1
                         Exit While
                     End If
-                    Me.vtRegRec(dsetfilt.Fields("FilNroFilial").Value) = Val(vFilNroFilial)
+                    Me.vtRegRec(dsetfilt.Fields("FilNroFilial").Value) = Val(vtRegRecAux)
                 End If
                 ' With opSitEst(3), parameter 15 must be O, R, E or N. "E" is stored as "R". The
                 ' first invalid branch stops the scan and message 296 is shown after the loop.
                 If Me.opSitEst(3).Value = True Then
-                    If vFilCodEmp <> "O" And vFilCodEmp <> "R" And vFilCodEmp <> "E" And vFilCodEmp <> "N" Then
-                        vFilTodasEstDecl = -1
+                    If vtSitEstAux <> "O" And vtSitEstAux <> "R" And vtSitEstAux <> "E" And vtSitEstAux <> "N" Then
+                        vSitEst = -1
                         Exit While
                     Else
-                        If vFilCodEmp = "E" Then
+                        If vtSitEstAux = "E" Then
                             Me.vtSitEst(dsetfilt.Fields("FilNroFilial").Value) = "R"
                         Else
-                            Me.vtSitEst(dsetfilt.Fields("FilNroFilial").Value) = vFilCodEmp
+                            Me.vtSitEst(dsetfilt.Fields("FilNroFilial").Value) = vtSitEstAux
                         End If
                     End If
                 End If
                 ' The reset keeps one branch's parameters from carrying over to the next. The skip
                 ' to Proximo bypasses it only when nothing was read, so both values are already
                 ' empty.
-                vFilNroFilial = ""
-                vFilCodEmp = ""
+                vtRegRecAux = ""
+                vtSitEstAux = ""
 Proximo:
                 dsetfilt.MoveNext()
                 DoEvents6()
             End While
-            If vFilTodaas = -1 Or vFilTodasEstDecl = -1 Then
-                If vFilTodaas = -1 Then
+            If vRegRec = -1 Or vSitEst = -1 Then
+                If vRegRec = -1 Then
                     ResErr = oErr.CR_Msg(295, 64, "DIRF")
                 End If
-                If vFilTodasEstDecl = -1 Then
+                If vSitEst = -1 Then
                     ResErr = oErr.CR_Msg(296, 64, "DIRF")
                 End If
                 fPesqPrDirfFil = -1

@@ -163,14 +163,14 @@ Trata_Erro:
     '*******************************************************************************************
     Private Function fGeraRegCodReceita(ByVal pCodRetencao As String) As Short
         On Error GoTo Trata_Erro
-        Dim sure As Short
+        Dim lResult As Short
 
         ' The "0000" format left-pads a numeric code to four digits, e.g. "561" gives
         ' "IDREC|0561|".
         RegDirf01Tx = "IDREC" & "|" & VB6Methods.Format6(pCodRetencao, "0000", 0, 0) & "|"
 
-        sure = fGravaDirf(RegDirf01Tx)
-        If sure = -1 Then
+        lResult = fGravaDirf(RegDirf01Tx)
+        If lResult = -1 Then
             fGeraRegCodReceita = -1
             Exit Function
         End If
@@ -179,9 +179,9 @@ Exit_OKGeraReg01:
         fGeraRegCodReceita = 0
         Exit Function
 Trata_Erro:
-        Dim tRet As Short
-        tRet = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - CódigoReceita")
-        Select Case tRet
+        Dim aw_ret As Short
+        aw_ret = oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - CódigoReceita")
+        Select Case aw_ret
             Case 4
                 Resume 'Retry
             Case 5

@@ -18,13 +18,13 @@ Partial Friend Class f76Dirf2015ES
     Private Sub cmdGera_Click() Handles cmdGera.Click
         Dim dds As New Stack(Of Integer)
         Dim wArquivo As String = ""
-        Dim errf, Tam_Folha, crc, iCodRet, I As Short
+        Dim errf, Tam_Folha, iNroArq, iCodRet, I As Short
         Dim X As Integer
         Dim vrincrem As Single
         Dim P, mes As Short
         Dim VlrDepenIRRf As Double
-        Dim wTx As Short
-        Dim category As String = ""
+        Dim iGrupRub As Short
+        Dim Unid_Disk As String = ""
         Dim VlrDed106 As Double
         Dim iMesAnt, iPrim As Short
         Dim vr_M As Integer
@@ -249,19 +249,19 @@ L2:
 
         wArquivo = oCmDialog.FileName
 
-        category = VB.Left(wArquivo, 1)
+        Unid_Disk = VB.Left(wArquivo, 1)
 
         ' The drive letter decides the medium. opMgDest(0) and (1) refuse drives A and B;
         ' opMgDest(2) requires one of them.
         If opMgDest(0).Value = True Or opMgDest(1).Value = True Then
-            If category = "A" Or category = "B" Then
+            If Unid_Disk = "A" Or Unid_Disk = "B" Then
                 iCodRet = oErr.CR_Msg(279, 64, "Crítica")
                 Exit Sub
             End If
         End If
 
         If opMgDest(2).Value = True Then
-            If category <> "A" And category <> "B" Then
+            If Unid_Disk <> "A" And Unid_Disk <> "B" Then
                 iCodRet = oErr.CR_Msg(279, 64, "Crítica")
                 Exit Sub
             End If
@@ -276,8 +276,8 @@ L2:
             wArquivo = wArquivo & ".001"
         End If
 
-        ' crc counts output files, starting at 1 for the first.
-        crc = 1
+        ' iNroArq counts output files, starting at 1 for the first.
+        iNroArq = 1
 
         ArqMagto = VB6FileMethods.FreeFile6(0)
 
@@ -630,15 +630,15 @@ L3:
                         ' 401 and 511 both land in column 31. Block 1 codes other than 101 to
                         ' 106 and 108 reach here, match no block and are dropped.
                         mes = CShort(VB.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2))
-                        wTx = CShort(VB.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
+                        iGrupRub = CShort(VB.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
 
-                        If wTx = 2 Then
+                        If iGrupRub = 2 Then
                             vtDirf(I, mes) = vl_total
-                        ElseIf wTx = 3 Then
+                        ElseIf iGrupRub = 3 Then
                             vtDirf(13, mes) = vl_total
-                        ElseIf wTx = 4 Then
+                        ElseIf iGrupRub = 4 Then
                             vtDirf(I, mes + 30) = vl_total
-                        ElseIf wTx = 5 Then
+                        ElseIf iGrupRub = 5 Then
                             vtDirf(I, mes + 20) = vl_total
                         End If
 
@@ -881,20 +881,20 @@ L4:
 
                     I = Month(dsethea.Fields("fihDataPagto").Value)
                     mes = CShort(VB.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2))
-                    wTx = CShort(VB.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
+                    iGrupRub = CShort(VB.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
 
                     ' Here only block-2 columns 1 and 3 are kept. Other block-2 codes are
                     ' dropped, and there is no 101 to 108 handling and no row 13.
-                    If wTx = 2 Then
+                    If iGrupRub = 2 Then
                         If mes = 1 Then
                             vtDirf(I, mes) = vl_total
                         ElseIf mes = 3 Then
                             'gera só TOTAL de INSS, Deduções não solicitadas...
                             vtDirf(I, mes) = vl_total
                         End If
-                    ElseIf wTx = 4 Then
+                    ElseIf iGrupRub = 4 Then
                         vtDirf(I, mes + 30) = vl_total
-                    ElseIf wTx = 5 Then
+                    ElseIf iGrupRub = 5 Then
                         vtDirf(I, mes + 20) = vl_total
                     End If
 
@@ -1126,15 +1126,15 @@ L5:
                     Else
 
                         mes = CShort(VB.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2))
-                        wTx = CShort(VB.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
+                        iGrupRub = CShort(VB.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
 
-                        If wTx = 2 Then
+                        If iGrupRub = 2 Then
                             vtDirf(I, mes) = vl_total
-                        ElseIf wTx = 3 Then
+                        ElseIf iGrupRub = 3 Then
                             vtDirf(13, mes) = vl_total
-                        ElseIf wTx = 4 Then
+                        ElseIf iGrupRub = 4 Then
                             vtDirf(I, mes + 30) = vl_total
-                        ElseIf wTx = 5 Then
+                        ElseIf iGrupRub = 5 Then
                             vtDirf(I, mes + 20) = vl_total
                         End If
 
@@ -1325,19 +1325,19 @@ L6:
 
                     I = dsetdet.Fields("bedMesRef").Value
                     mes = CShort(VB.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 2))
-                    wTx = CShort(VB.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
+                    iGrupRub = CShort(VB.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000", 0, 0), 1))
 
                     ' As in the second payroll phase, only block-2 columns 1 and 3 are kept.
-                    If wTx = 2 Then
+                    If iGrupRub = 2 Then
                         If mes = 1 Then
                             vtDirf(I, mes) = vl_total
                         ElseIf mes = 3 Then
                             'gera só TOTAL de INSS, Deduções não solicitadas...
                             vtDirf(I, mes) = vl_total
                         End If
-                    ElseIf wTx = 4 Then
+                    ElseIf iGrupRub = 4 Then
                         vtDirf(I, mes + 30) = vl_total
-                    ElseIf wTx = 5 Then
+                    ElseIf iGrupRub = 5 Then
                         vtDirf(I, mes + 20) = vl_total
                     End If
 
@@ -2068,7 +2068,7 @@ L23:
 
         ' Drive-not-ready (71) and path (76) errors while only the first file exists go back
         ' to L2 to choose the file again. Once later parts exist, the run ends at L21 instead.
-        If crc > 1 Then
+        If iNroArq > 1 Then
             If Err.Number = 71 Then
                 VB6Methods.MsgBox6("Unidade não preparada!", MsgBoxStyle.Critical, "Geração DIRF")
                 GoTo L21
@@ -2117,13 +2117,13 @@ L26:
             Tam_Folha = 0
         End If
 
-        ' crc also tells the error handler whether later parts already exist.
-        crc = crc + 1
+        ' iNroArq also tells the error handler whether later parts already exist.
+        iNroArq = iNroArq + 1
         If opMgDest(1).Value = True Or opTpProc(1).Value = True Then
-            ' Parts end in a three-digit number: DIRF.TXT.001 becomes DIRF.TXT.002 when crc is
+            ' Parts end in a three-digit number: DIRF.TXT.001 becomes DIRF.TXT.002 when iNroArq is
             ' 2. On diskette the name is kept, and the same path is opened on the new disk.
             wArquivo = Mid(wArquivo, 1, VB6Methods.Len6(wArquivo) - 3)
-            wArquivo = wArquivo & VB6Methods.Format6(crc, "000", 0, 0)
+            wArquivo = wArquivo & VB6Methods.Format6(iNroArq, "000", 0, 0)
         End If
         ArqMagto = VB6FileMethods.FreeFile6(0)
         VB6FileMethods.FileOpen6(ArqMagto, wArquivo, OpenMode.Output, OpenAccess.Default, OpenShare.Default, 730)
