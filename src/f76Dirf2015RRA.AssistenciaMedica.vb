@@ -34,7 +34,7 @@ Partial Friend Class f76Dirf2015RRA
         Dim sValor As String = ""
         Dim RsFun As Short
         Dim lConta As Short
-        Dim fimArq As Short
+        Dim iErro As Short
         Dim i As Short
         Dim col As New Stack(Of Integer)
 
@@ -82,8 +82,8 @@ Partial Friend Class f76Dirf2015RRA
         Next lConta
         Exit Function
 L0:
-        fimArq = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Inf. Beneficiários Plano Privado Ass. Médica")
-        Select Case fimArq
+        iErro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Inf. Beneficiários Plano Privado Ass. Médica")
+        Select Case iErro
             Case 4 'retry (repetir acesso)
                 Resume
             Case 5 'ignore (ignorar erro)
@@ -162,7 +162,7 @@ L0:
 
 
         Dim RsFun As Short
-        Dim fimArq As Short
+        Dim iErro As Short
         RsFun = fGravaDirf((RegDirf01Tx))
         If RsFun = -1 Then
             fGeraRegInfOperPlanoPrivAssMed = -1
@@ -172,8 +172,8 @@ L0:
         fGeraRegInfOperPlanoPrivAssMed = 0
         Exit Function
 L0:
-        fimArq = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Inf. Operadora Plano Privado Ass. Médica")
-        Select Case fimArq
+        iErro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString(), 0, "Geração DIRF - Inf. Operadora Plano Privado Ass. Médica")
+        Select Case iErro
             Case 4 'retry (repetir acesso)
                 Resume
             Case 5 'ignore (ignorar erro)

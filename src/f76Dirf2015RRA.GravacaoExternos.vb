@@ -26,7 +26,7 @@ Partial Friend Class f76Dirf2015RRA
 		' Accumulates one record into the beneficiary totals, or closes the previous beneficiary
 		' when the key changes. pPtGrv = 1 closes without loading a next record. Returns 0 on
 		' success and -1 on failure.
-		Dim iCont, iErro, iTrataErro As Short
+		Dim iCont, j, iTrataErro As Short
 		
 		On Error GoTo L3
 		
@@ -62,15 +62,15 @@ Partial Friend Class f76Dirf2015RRA
 				If dsethea.Fields("behCodRetencao").Value = codRetAnt Then
 					If identifAtu = identifAnt Then
 						For iCont = 1 To 13
-							For iErro = 1 To 7
-								vtDirfGlo(iCont, iErro) = vtDirfGlo(iCont, iErro) + vtDirf(iCont, iErro)
-							Next iErro
-							For iErro = 21 To 30
-								vtDirfGlo(iCont, iErro) = vtDirfGlo(iCont, iErro) + vtDirf(iCont, iErro)
-							Next iErro
-							For iErro = 31 To 40
-								vtDirfGlo(iCont, iErro) = vtDirfGlo(iCont, iErro) + vtDirf(iCont, iErro)
-							Next iErro
+							For j = 1 To 7
+								vtDirfGlo(iCont, j) = vtDirfGlo(iCont, j) + vtDirf(iCont, j)
+							Next j
+							For j = 21 To 30
+								vtDirfGlo(iCont, j) = vtDirfGlo(iCont, j) + vtDirf(iCont, j)
+							Next j
+							For j = 31 To 40
+								vtDirfGlo(iCont, j) = vtDirfGlo(iCont, j) + vtDirf(iCont, j)
+							Next j
 							If vtDirf(iCont, 4) > 0 Then
 								vtDirfGlo(iCont, 4) = vtDirf(iCont, 4)
 							End If
@@ -108,9 +108,9 @@ Partial Friend Class f76Dirf2015RRA
 							vtDirf(iCont, 38) = 0
 							vtDirf(iCont, 39) = 0
 							vtDirf(iCont, 40) = 0
-							For iErro = 41 To 120
-								vtDirf(iCont, iErro) = 0
-							Next iErro
+							For j = 41 To 120
+								vtDirf(iCont, j) = 0
+							Next j
 						Next iCont
 						RendSal = 0
 						RendFer = 0
@@ -303,9 +303,9 @@ Partial Friend Class f76Dirf2015RRA
 		End If
 		
 		For iCont = 1 To 13
-			For iErro = 1 To 7
-				vtDirfGlo(14, iErro) = vtDirfGlo(14, iErro) + vtDirfGlo(iCont, iErro)
-			Next iErro
+			For j = 1 To 7
+				vtDirfGlo(14, j) = vtDirfGlo(14, j) + vtDirfGlo(iCont, j)
+			Next j
 			vtDirfGlo(14, 21) = vtDirfGlo(14, 21) + vtDirfGlo(iCont, 21)
 			vtDirfGlo(14, 22) = vtDirfGlo(14, 22) + vtDirfGlo(iCont, 22)
 			vtDirfGlo(14, 23) = vtDirfGlo(14, 23) + vtDirfGlo(iCont, 23)
@@ -457,9 +457,9 @@ GravDirfGlob:
 				vtDirfGlo(iCont, 38) = 0
 				vtDirfGlo(iCont, 39) = 0
 				vtDirfGlo(iCont, 40) = 0
-				For iErro = 41 To 120
-					vtDirfGlo(iCont, iErro) = 0
-				Next iErro
+				For j = 41 To 120
+					vtDirfGlo(iCont, j) = 0
+				Next j
 			Next iCont
 		End If
 		' A beneficiary with a null or blank identifier is never written. This also covers the
@@ -469,9 +469,9 @@ GravDirfGlob:
 		Else
 			' vtDirfAux is cleared before every write so that fGravaRegDirf starts from zero.
 			For iCont = 1 To 14
-				For iErro = 1 To 120
-					vtDirfAux(iCont, iErro) = 0
-				Next iErro
+				For j = 1 To 120
+					vtDirfAux(iCont, j) = 0
+				Next j
 			Next iCont
 			' A zero return from fGravaRegDirf is treated as failure and stops the run with -1.
 			If fGravaRegDirf(pTpPess) = 0 Then
@@ -514,31 +514,31 @@ NaoGravDirfGlob:
 			identifAtu = identifAnt
 			' All 120 columns of all 14 rows are cleared, including the annual totals in row 14.
 			For iCont = 1 To 14
-				For iErro = 1 To 120
-					vtDirfGlo(iCont, iErro) = 0
-				Next iErro
+				For j = 1 To 120
+					vtDirfGlo(iCont, j) = 0
+				Next j
 			Next iCont
 			' Entries 0 to 9 of vtDirfRRA are cleared for the new beneficiary.
-			For iErro = 0 To 9
-				vtDirfRRA(iErro).CodRetencao = ""
-				vtDirfRRA(iErro).DeclPagador = ""
-				vtDirfRRA(iErro).IdTpAdv = ""
-				vtDirfRRA(iErro).InscrAdv = ""
-				vtDirfRRA(iErro).NomeAdv = ""
-				vtDirfRRA(iErro).NroProcesso = ""
-			Next iErro
+			For j = 0 To 9
+				vtDirfRRA(j).CodRetencao = ""
+				vtDirfRRA(j).DeclPagador = ""
+				vtDirfRRA(j).IdTpAdv = ""
+				vtDirfRRA(j).InscrAdv = ""
+				vtDirfRRA(j).NomeAdv = ""
+				vtDirfRRA(j).NroProcesso = ""
+			Next j
 			' This seeds the new beneficiary with the record that triggered the change. vtDirfGlo
 			' was just zeroed, so adding here amounts to copying.
 			For iCont = 1 To 13
-				For iErro = 1 To 7
-					vtDirfGlo(iCont, iErro) = vtDirfGlo(iCont, iErro) + vtDirf(iCont, iErro)
-				Next iErro
-				For iErro = 21 To 30
-					vtDirfGlo(iCont, iErro) = vtDirfGlo(iCont, iErro) + vtDirf(iCont, iErro)
-				Next iErro
-				For iErro = 31 To 40
-					vtDirfGlo(iCont, iErro) = vtDirfGlo(iCont, iErro) + vtDirf(iCont, iErro)
-				Next iErro
+				For j = 1 To 7
+					vtDirfGlo(iCont, j) = vtDirfGlo(iCont, j) + vtDirf(iCont, j)
+				Next j
+				For j = 21 To 30
+					vtDirfGlo(iCont, j) = vtDirfGlo(iCont, j) + vtDirf(iCont, j)
+				Next j
+				For j = 31 To 40
+					vtDirfGlo(iCont, j) = vtDirfGlo(iCont, j) + vtDirf(iCont, j)
+				Next j
 				vtDirf(iCont, 1) = 0
 				vtDirf(iCont, 2) = 0
 				vtDirf(iCont, 3) = 0
@@ -566,9 +566,9 @@ NaoGravDirfGlob:
 				vtDirf(iCont, 38) = 0
 				vtDirf(iCont, 39) = 0
 				vtDirf(iCont, 40) = 0
-				For iErro = 41 To 120
-					vtDirf(iCont, iErro) = 0
-				Next iErro
+				For j = 41 To 120
+					vtDirf(iCont, j) = 0
+				Next j
 			Next iCont
 			RendSal = 0
 			RendFer = 0

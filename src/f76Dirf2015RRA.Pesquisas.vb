@@ -205,7 +205,7 @@ TrataErro:
 		Dim Sql As String
 		Dim nParte As Short
 		Dim sCodEmpUnif As String
-		Dim complemento As String
+		Dim sTelef As String
 		
 		On Error GoTo TrataErro
 		
@@ -271,54 +271,54 @@ PesquisaFilial_1:
 			cep = dsefil.Fields("filEndCEP").Value
 			cidade = dsefil.Fields("filEndCidade").Value
 			estado = dsefil.Fields("filEndEstado").Value
-			complemento = Trim(dsefil.Fields("filTelefone").Value)
+			sTelef = Trim(dsefil.Fields("filTelefone").Value)
 			
 			Dim nInStr As Short
 			
 			' The phone must be stored as "area-number" with both parts numeric. For example,
 			' "11-32345678" gives dddtelef "11" and Telefone "32345678". If the hyphen is missing,
 			' message 374 is shown.
-			nInStr = InStr(complemento, "-")
+			nInStr = InStr(sTelef, "-")
 			If nInStr = 0 Then
 				Call CR77Lib.oErr.CR_Msg(374, 16, "DIRF")
 				fPesqFil = -1
 				GoTo PesquisaFilial_Sai
 			End If
 			
-			If Not VBLibrary.VB6Methods.IsNumeric6(Mid(complemento, 1, nInStr - 1)) Then
+			If Not VBLibrary.VB6Methods.IsNumeric6(Mid(sTelef, 1, nInStr - 1)) Then
 				Call CR77Lib.oErr.CR_Msg(374, 16, "DIRf")
 				fPesqFil = -1
 				GoTo PesquisaFilial_Sai
 			End If
 			
-			If Not VBLibrary.VB6Methods.IsNumeric6(Mid(complemento, nInStr + 1, VBLibrary.VB6Methods.Len6(complemento))) Then
+			If Not VBLibrary.VB6Methods.IsNumeric6(Mid(sTelef, nInStr + 1, VBLibrary.VB6Methods.Len6(sTelef))) Then
 				Call CR77Lib.oErr.CR_Msg(374, 16, "DIRF")
 				fPesqFil = -1
 				GoTo PesquisaFilial_Sai
 			End If
 			
-			dddtelef = Mid(complemento, 1, nInStr - 1)
-			Telefone = Mid(complemento, nInStr + 1, VBLibrary.VB6Methods.Len6(complemento))
+			dddtelef = Mid(sTelef, 1, nInStr - 1)
+			Telefone = Mid(sTelef, nInStr + 1, VBLibrary.VB6Methods.Len6(sTelef))
 			
 			' A null fax leaves Fax at "0". A non-null fax must use the same "area-number" form as
 			' the phone, or message 375 is shown.
 			If Not IsDBNull(dsefil.Fields("filFax").Value) Then
 				
-				complemento = Trim(dsefil.Fields("filFax").Value)
-				nInStr = InStr(complemento, "-")
+				sTelef = Trim(dsefil.Fields("filFax").Value)
+				nInStr = InStr(sTelef, "-")
 				If nInStr = 0 Then
 					Call CR77Lib.oErr.CR_Msg(375, 16, "DIRF")
 					fPesqFil = -1
 					GoTo PesquisaFilial_Sai
 				End If
 				
-				If Not VBLibrary.VB6Methods.IsNumeric6(Mid(complemento, 1, nInStr - 1)) Then
+				If Not VBLibrary.VB6Methods.IsNumeric6(Mid(sTelef, 1, nInStr - 1)) Then
 					Call CR77Lib.oErr.CR_Msg(375, 16, "DIRf")
 					fPesqFil = -1
 					GoTo PesquisaFilial_Sai
 				End If
 				
-				If Not VBLibrary.VB6Methods.IsNumeric6(Mid(complemento, nInStr + 1, VBLibrary.VB6Methods.Len6(complemento))) Then
+				If Not VBLibrary.VB6Methods.IsNumeric6(Mid(sTelef, nInStr + 1, VBLibrary.VB6Methods.Len6(sTelef))) Then
 					Call CR77Lib.oErr.CR_Msg(375, 16, "DIRF")
 					fPesqFil = -1
 					GoTo PesquisaFilial_Sai
@@ -326,7 +326,7 @@ PesquisaFilial_1:
 				
 				' Only the part after the hyphen is kept. The fax area code is checked but not
 				' stored.
-				Fax = Mid(complemento, nInStr + 1, VBLibrary.VB6Methods.Len6(complemento))
+				Fax = Mid(sTelef, nInStr + 1, VBLibrary.VB6Methods.Len6(sTelef))
 			Else
 				Fax = "0"
 			End If

@@ -23,7 +23,7 @@ Partial Friend Class f76Dirf2015RRA
         Dim vbVal1 As Double
         Dim vbVal2 As Double
 
-        Dim tTitNome As String
+        Dim GrupoRRA As String
 
         Dim tCodCPF As String
 
@@ -36,7 +36,7 @@ Partial Friend Class f76Dirf2015RRA
         Dim iResp As Short
 
         Dim vrCPF1 As String
-        Dim vrCPFCont As Object
+        Dim vrDtNasc As Object
 
         Dim Nome As String
 
@@ -45,7 +45,7 @@ Partial Friend Class f76Dirf2015RRA
         Dim Unid_Disk As String
         Dim Ln_Proc As Short
         Dim tam As Integer
-        Dim fProcRegistro As Single
+        Dim vrincrem As Single
         Dim vrReg As Integer
         Dim iPrimeiro As Short
         Dim vrIniExpr As Short
@@ -53,7 +53,7 @@ Partial Friend Class f76Dirf2015RRA
         Dim cnpjPrestAnt As String
         Dim cpfTitularAnt As String
         Dim x_record As Short
-        Dim vlValTmp As Short
+        Dim iIdade As Short
         Dim Flag As Boolean
 
         ' Ln_Proc marks the step reached, so the error handler can report where a failure
@@ -442,7 +442,7 @@ L3:
 
         ' Progress step per row. With tam = 400 each row adds 0.25, so the bar reaches 100 on the
         ' last row.
-        fProcRegistro = 100 / tam
+        vrincrem = 100 / tam
         vrReg = 0
 
         vSql = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
@@ -631,27 +631,27 @@ L3:
                         ' registration, lawyer name and nature. The last field takes the rest of
                         ' the string. The expression needs six "#" separators.
                         If iPos < 10 Then
-                            tTitNome = oModObj.CR_f77GetExprGrupamento("000", vrCodGrupo, dsetdet.Fields("grrCodSubGrupo").Value)
+                            GrupoRRA = oModObj.CR_f77GetExprGrupamento("000", vrCodGrupo, dsetdet.Fields("grrCodSubGrupo").Value)
                             vrIniExpr = 1
-                            vrPos1 = InStr(vrIniExpr, tTitNome, "#")
-                            vtDirfRRA(iPos).CodRetencao = Mid(tTitNome, vrIniExpr, vrPos1 - vrIniExpr)
+                            vrPos1 = InStr(vrIniExpr, GrupoRRA, "#")
+                            vtDirfRRA(iPos).CodRetencao = Mid(GrupoRRA, vrIniExpr, vrPos1 - vrIniExpr)
                             vrIniExpr = vrPos1 + 1
-                            vrPos1 = InStr(vrIniExpr, tTitNome, "#")
-                            vtDirfRRA(iPos).DeclPagador = Mid(tTitNome, vrIniExpr, vrPos1 - vrIniExpr)
+                            vrPos1 = InStr(vrIniExpr, GrupoRRA, "#")
+                            vtDirfRRA(iPos).DeclPagador = Mid(GrupoRRA, vrIniExpr, vrPos1 - vrIniExpr)
                             vrIniExpr = vrPos1 + 1
-                            vrPos1 = InStr(vrIniExpr, tTitNome, "#")
-                            vtDirfRRA(iPos).NroProcesso = Mid(tTitNome, vrIniExpr, vrPos1 - vrIniExpr)
+                            vrPos1 = InStr(vrIniExpr, GrupoRRA, "#")
+                            vtDirfRRA(iPos).NroProcesso = Mid(GrupoRRA, vrIniExpr, vrPos1 - vrIniExpr)
                             vrIniExpr = vrPos1 + 1
-                            vrPos1 = InStr(vrIniExpr, tTitNome, "#")
-                            vtDirfRRA(iPos).IdTpAdv = Mid(tTitNome, vrIniExpr, vrPos1 - vrIniExpr)
+                            vrPos1 = InStr(vrIniExpr, GrupoRRA, "#")
+                            vtDirfRRA(iPos).IdTpAdv = Mid(GrupoRRA, vrIniExpr, vrPos1 - vrIniExpr)
                             vrIniExpr = vrPos1 + 1
-                            vrPos1 = InStr(vrIniExpr, tTitNome, "#")
-                            vtDirfRRA(iPos).InscrAdv = Mid(tTitNome, vrIniExpr, vrPos1 - vrIniExpr)
+                            vrPos1 = InStr(vrIniExpr, GrupoRRA, "#")
+                            vtDirfRRA(iPos).InscrAdv = Mid(GrupoRRA, vrIniExpr, vrPos1 - vrIniExpr)
                             vrIniExpr = vrPos1 + 1
-                            vrPos1 = InStr(vrIniExpr, tTitNome, "#")
-                            vtDirfRRA(iPos).NomeAdv = Mid(tTitNome, vrIniExpr, vrPos1 - vrIniExpr)
+                            vrPos1 = InStr(vrIniExpr, GrupoRRA, "#")
+                            vtDirfRRA(iPos).NomeAdv = Mid(GrupoRRA, vrIniExpr, vrPos1 - vrIniExpr)
                             vrIniExpr = vrPos1 + 1
-                            vtDirfRRA(iPos).Natureza = Mid(tTitNome, vrIniExpr)
+                            vtDirfRRA(iPos).Natureza = Mid(GrupoRRA, vrIniExpr)
                         End If
                     End If
                 End If
@@ -719,7 +719,7 @@ L3:
             End If
 L4:
             vrReg = vrReg + 1
-            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/7", vrReg * fProcRegistro)
+            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/7", vrReg * vrincrem)
 
             Ln_Proc = 27
             dsethea.MoveNext()
@@ -770,7 +770,7 @@ L5:
             GoTo L7
         End If
 
-        fProcRegistro = 100 / tam
+        vrincrem = 100 / tam
 
         vrReg = 0
 
@@ -899,7 +899,7 @@ L5:
             End If
 L6:
             vrReg = vrReg + 1
-            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 2/7", vrReg * fProcRegistro)
+            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 2/7", vrReg * vrincrem)
             dsethea.MoveNext()
 
         Loop
@@ -937,7 +937,7 @@ L7:
             GoTo L11
         End If
 
-        fProcRegistro = 100 / tam
+        vrincrem = 100 / tam
 
         vrReg = 0
         vSql = "SELECT * "
@@ -1126,7 +1126,7 @@ L7:
             End If
 L8:
             vrReg = vrReg + 1
-            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 3/7", vrReg * fProcRegistro)
+            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 3/7", vrReg * vrincrem)
             dsethea.MoveNext()
             DoEvents6()
         Loop
@@ -1166,7 +1166,7 @@ L11:
             GoTo L12
         End If
 
-        fProcRegistro = 100 / tam
+        vrincrem = 100 / tam
 
         vrReg = 0
         vSql = "SELECT * "
@@ -1279,7 +1279,7 @@ L11:
             End If
 L10:
             vrReg = vrReg + 1
-            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 4/7", vrReg * fProcRegistro)
+            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 4/7", vrReg * vrincrem)
             dsethea.MoveNext()
         Loop
 
@@ -1338,7 +1338,7 @@ L12:
             GoTo L18
         End If
 
-        fProcRegistro = 100 / tam
+        vrincrem = 100 / tam
 
         vrReg = 0
 
@@ -1453,7 +1453,7 @@ L13:
 L14:
             If vrCliProc = -1 Then GoTo L20
             vrReg = vrReg + 1
-            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 5/7", vrReg * fProcRegistro)
+            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 5/7", vrReg * vrincrem)
             oDrf.LeProximo()
         Loop
 
@@ -1470,7 +1470,7 @@ L14:
         tam = oDrfRRA.CalcNroRegs()
         If tam = 0 Then GoTo L21
 
-        fProcRegistro = 100 / tam
+        vrincrem = 100 / tam
 
         vrReg = 0
         oDrfRRA.MontaSet()
@@ -1519,7 +1519,7 @@ L14:
                 GoTo L22
             End If
             vrReg = vrReg + 1
-            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 5/7", vrReg * fProcRegistro)
+            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 5/7", vrReg * vrincrem)
             oDrfRRA.LeProximo()
         Loop
 
@@ -1610,7 +1610,7 @@ L21:
         Loop
 
         ' tam is at least 1 here, because an empty result already left through L18.
-        fProcRegistro = 100 / tam
+        vrincrem = 100 / tam
         vrReg = 0
 
         ' A recordset from Connection.Execute is forward-only, so after the count it sits at EOF
@@ -1667,17 +1667,17 @@ L21:
                         MsgBox6("Display 3 CodPessoa:" & dsethea.Fields("finCodPessoa").Value & " CPF:" & dsethea.Fields("finBenefCPFTitular").Value & "/" & cpfTitularAnt & " Cnpj Prest." & dsethea.Fields("prsCGCCompleto").Value & "/" & cnpjPrestAnt, vbCritical, "Monitoramento")
                     End If
                     ' quando o beneficiario do plano é um dependente, obtem a idade do dependente
-                    vlValTmp = DateDiff6("yyyy", dsethea.Fields("finBenefDataNascimento").Value, DtFinal)
+                    iIdade = DateDiff6("yyyy", dsethea.Fields("finBenefDataNascimento").Value, DtFinal)
                     ' Both dates are formatted as "yyyy/mm/dd", so comparing the strings gives the
                     ' same order as comparing the dates.
-                    If Format6(DateAdd6("yyyy", vlValTmp, dsethea.Fields("finBenefDataNascimento").Value), "yyyy/mm/dd") > Format6(DtFinal, "yyyy/mm/dd") Then
-                        vlValTmp = vlValTmp - 1
+                    If Format6(DateAdd6("yyyy", iIdade, dsethea.Fields("finBenefDataNascimento").Value), "yyyy/mm/dd") > Format6(DtFinal, "yyyy/mm/dd") Then
+                        iIdade = iIdade - 1
                     End If
-                    If vlValTmp < 0 Then vlValTmp = 0
+                    If iIdade < 0 Then iIdade = 0
                     ' A dependent under 16 gets an own slot even without a CPF. From 16 on, the
                     ' dependent needs a non-blank CPF (the ElseIf below). Without one, the amount
                     ' is added to the titular in slot 1.
-                    If vlValTmp < 16 Then
+                    If iIdade < 16 Then
                         If x_record < 2 Then
                             x_record = 2
                             ReDim Preserve vtRegBenef(x_record)
@@ -1689,9 +1689,9 @@ L21:
                             Flag = False
                             For iPos = 2 To UBound6(vtRegBenef)
                                 vrCPF1 = "" & dsethea.Fields("finBenefCPF").Value
-                                vrCPFCont = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                vrDtNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
                                 Nome = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
-                                If vrCPF1 = vtRegBenef(iPos).CPF And vrCPFCont = vtRegBenef(iPos).DataNasc And Nome = vtRegBenef(iPos).Nome Then
+                                If vrCPF1 = vtRegBenef(iPos).CPF And vrDtNasc = vtRegBenef(iPos).DataNasc And Nome = vtRegBenef(iPos).Nome Then
                                     x_record = iPos
                                     Flag = True
                                     Exit For
@@ -1722,9 +1722,9 @@ L21:
                             Flag = False
                             For iPos = 2 To UBound6(vtRegBenef)
                                 vrCPF1 = "" & dsethea.Fields("finBenefCPF").Value
-                                vrCPFCont = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                vrDtNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
                                 Nome = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
-                                If vrCPF1 = vtRegBenef(iPos).CPF And vrCPFCont = vtRegBenef(iPos).DataNasc And Nome = vtRegBenef(iPos).Nome Then
+                                If vrCPF1 = vtRegBenef(iPos).CPF And vrDtNasc = vtRegBenef(iPos).DataNasc And Nome = vtRegBenef(iPos).Nome Then
                                     x_record = iPos
                                     Flag = True
                                     Exit For
@@ -1763,9 +1763,9 @@ L21:
                         Flag = False
                         For iPos = 2 To UBound6(vtRegBenef)
                             vrCPF1 = "" & dsethea.Fields("finBenefCPF").Value
-                            vrCPFCont = "" & dsethea.Fields("finBenefDataNascimento").Value
+                            vrDtNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
                             Nome = oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
-                            If vrCPF1 = vtRegBenef(iPos).CPF And vrCPFCont = vtRegBenef(iPos).DataNasc And Nome = vtRegBenef(iPos).Nome Then
+                            If vrCPF1 = vtRegBenef(iPos).CPF And vrDtNasc = vtRegBenef(iPos).DataNasc And Nome = vtRegBenef(iPos).Nome Then
                                 x_record = iPos
                                 Flag = True
                                 Exit For
@@ -1831,7 +1831,7 @@ L21:
                 Continue Do
             End If
             vrReg = vrReg + 1
-            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 7/7 Reg.: " & vrReg, vrReg * fProcRegistro)
+            RetCodigo = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 7/7 Reg.: " & vrReg, vrReg * vrincrem)
             dsethea.MoveNext()
         Loop
         RetCodigo = fGeraRegBenefAssMed()
