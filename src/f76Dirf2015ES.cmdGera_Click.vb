@@ -16,7 +16,7 @@ Partial Friend Class f76Dirf2015ES
     ''' file split.
     ''' </summary>
     Private Sub cmdGera_Click() Handles cmdGera.Click
-        Dim dds As New Stack(Of Integer)
+        Dim pilhaRetorno As New Stack(Of Integer)
         Dim wArquivo As String = ""
         Dim errf, Tam_Folha, iNroArq, iCodRet, I As Short
         Dim X As Integer
@@ -1484,7 +1484,7 @@ L8:
                     GoTo L21
                 End If
                 vrNrSeq = 0
-                dds.Push(1)
+                pilhaRetorno.Push(1)
                 GoTo L26
             Else
                 GoTo L10
@@ -1554,7 +1554,7 @@ L12:
                     CR_sResetProgresso()
                     GoTo L21
                 End If
-                dds.Push(2)
+                pilhaRetorno.Push(2)
                 GoTo L26
             End If
         End If
@@ -2131,10 +2131,10 @@ L26:
         errf = -1
         vrRegDisq = 0
 L27:
-        ' dds holds where to go back to: 1 goes to L9, 2 goes to L14. An empty stack means L26
+        ' pilhaRetorno holds where to go back to: 1 goes to L9, 2 goes to L14. An empty stack means L26
         ' was reached without a return point, and that is raised as an error.
-        If dds.Count = 0 Then Err.Raise(3)
-        Select Case dds.Pop()
+        If pilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case pilhaRetorno.Pop()
             Case 1 : GoTo L9
             Case 2 : GoTo L14
         End Select

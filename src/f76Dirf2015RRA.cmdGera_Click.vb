@@ -31,7 +31,7 @@ Partial Friend Class f76Dirf2015RRA
         Dim N_Disc As Short
         Dim vr_CliProc As Short
         Dim vrCliProc As Short
-        Dim reg As New Stack(Of Integer)
+        Dim pilhaRetorno As New Stack(Of Integer)
 
         Dim iResp As Short
 
@@ -1391,7 +1391,7 @@ L12:
                         GoTo L22
                     End If
                     vrNrSeq = 0
-                    reg.Push(1)
+                    pilhaRetorno.Push(1)
                     GoTo L27
                 End If
 L9:
@@ -1446,7 +1446,7 @@ L13:
                         Call CR_sResetProgresso()
                         GoTo L22
                     End If
-                    reg.Push(2)
+                    pilhaRetorno.Push(2)
                     GoTo L27
                 End If
             End If
@@ -1966,17 +1966,17 @@ L27:
         vrRegDisq = 0
 
 L28:
-        ' reg acts as a GoSub return stack. Every jump to L27 first pushes the place to come back
+        ' pilhaRetorno acts as a GoSub return stack. Every jump to L27 first pushes the place to come back
         ' to. With an empty stack the code raises error 3, the runtime's "Return without GoSub"
         ' error, which goes to the L24 handler.
-        If reg.Count = 0 Then Err.Raise(3)
+        If pilhaRetorno.Count = 0 Then Err.Raise(3)
 
 
         ' 1 resumes at L9, which writes the header of the new branch into the freshly opened file.
         ' 2 resumes at L14, which goes on with the next declaration row. Both places test
         ' vrCliProc first, so a cancelled diskette swap ends generation at L20 without writing
         ' anything more.
-        Select Case reg.Pop()
+        Select Case pilhaRetorno.Pop()
             Case 1
                 GoTo L9
             Case 2
