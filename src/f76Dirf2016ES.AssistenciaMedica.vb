@@ -34,8 +34,8 @@ Partial Friend Class f76Dirf2016ES
 		
 		Dim i As Short
 		Dim j As Short
-		Dim iTipo As Short
 		Dim iErro As Short
+		Dim RsFun As Short
 		
 		Dim vlValor As String = ""
 		
@@ -52,15 +52,15 @@ Partial Friend Class f76Dirf2016ES
 		RegDirf01Tx = RegDirf01Tx & fElimEsp(vtRegBenef(1).Nome) & "|"
 		RegDirf01Tx = RegDirf01Tx & vlValor & "|"
 		
-		iErro = fGravaDirf(RegDirf01Tx)
+		RsFun = fGravaDirf(RegDirf01Tx)
 		
-		If iErro = -1 Then
+		If RsFun = -1 Then
 			fGeraRegBenefAssMed = -1
 			Exit Function
 		End If
 		
 		' Busca as faturas exclusivas do titular
-		iErro = fBuscaReembolsos(1, vtRegBenef(1).PrestadorCNPJ, vtRegBenef(1).CPFTitular, vtRegBenef(1).CPF, vtRegBenef(1).Nome, vtRegBenef(1).DataNasc)
+		RsFun = fBuscaReembolsos(1, vtRegBenef(1).PrestadorCNPJ, vtRegBenef(1).CPFTitular, vtRegBenef(1).CPF, vtRegBenef(1).Nome, vtRegBenef(1).DataNasc)
 		
 		' Two passes: dependants with a blank CPF are written first, then those with a CPF, each
 		' pass in array order.
@@ -70,12 +70,12 @@ Partial Friend Class f76Dirf2016ES
 				If j = 1 And Trim(vtRegBenef(i).CPF) = "" Then
 					' vlValor is overwritten with this dependant's amount, which is harmless
 					' because the holder's line is already written.
-					If GeraDependente(i, vlValor, iErro) = -1 Then
+					If GeraDependente(i, vlValor, RsFun) = -1 Then
 						fGeraRegBenefAssMed = -1
 						Exit Function
 					End If
 				ElseIf j = 2 And Trim(vtRegBenef(i).CPF) <> "" Then 
-					If GeraDependente(i, vlValor, iErro) = -1 Then
+					If GeraDependente(i, vlValor, RsFun) = -1 Then
 						fGeraRegBenefAssMed = -1
 						Exit Function
 					End If
@@ -87,8 +87,8 @@ Partial Friend Class f76Dirf2016ES
 		Exit Function
 		
 TrataErro: 
-		iTipo = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração DIRF - Inf. Beneficiários Plano Privado Ass. Médica")
-		Select Case iTipo
+		iErro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração DIRF - Inf. Beneficiários Plano Privado Ass. Médica")
+		Select Case iErro
 			Case 4 'retomar no comando que ocasionou erro
 				Resume 
 			Case 5 'retomar no comando seguinte ao que ocasionou o erro
@@ -139,7 +139,7 @@ TrataErro:
 	Private Function fGeraRegInfOperPlanoPrivAssMed(ByVal pCodFornecedor As String) As Short
 		'====================================================
 		' Objetivo: gerar o registro da operadora com a sequencia 64- OPSE
-		Dim iTipo As Short
+		Dim iErro As Short
 		
 		On Error GoTo TrataErro
 		
@@ -160,9 +160,9 @@ TrataErro:
 			RegDirf01Tx = RegDirf01Tx & CR77Lib.oModObj.CR_fGetRegistroANSFornecedor(CR77Lib.P_EmpPrest, pCodFornecedor) & "|"
 		End If
 		
-		Dim iErro As Short
-		iErro = fGravaDirf(RegDirf01Tx)
-		If iErro = -1 Then
+		Dim RsFun As Short
+		RsFun = fGravaDirf(RegDirf01Tx)
+		If RsFun = -1 Then
 			fGeraRegInfOperPlanoPrivAssMed = -1
 			Exit Function
 		End If
@@ -170,8 +170,8 @@ TrataErro:
 		fGeraRegInfOperPlanoPrivAssMed = 0
 		Exit Function
 TrataErro: 
-		iTipo = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração DIRF - Inf. Operadora Plano Privado Ass. Médica")
-		Select Case iTipo
+		iErro = CR77Lib.oErr.CR_TrataErros(Err.Number, ErrorToString, 0, "Geração DIRF - Inf. Operadora Plano Privado Ass. Médica")
+		Select Case iErro
 			Case 4 'retomar no comando que ocasionou erro
 				Resume 
 			Case 5 'retomar no comando seguinte ao que ocasionou o erro

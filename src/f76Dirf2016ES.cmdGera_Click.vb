@@ -12,10 +12,10 @@ Partial Friend Class f76Dirf2016ES
         Dim iNroRegs As Integer
         Dim CPerc As Single
         Dim m As Short
-        Dim RendSai13 As Double
+        Dim vrDepIRRF As Double
         Dim iGrupRub As Short
         Dim sUnid As String = ""
-        Dim RendSai As Double
+        Dim vrDepIRRFFer As Double
         Dim iMesRef, VarCont As Short
         Dim iCont As Integer
         Dim sCPF As String = ""
@@ -26,7 +26,7 @@ Partial Friend Class f76Dirf2016ES
         Dim iNrBens As Short
         Dim iMesIncide, iTrab As Short
         Dim li As Integer
-        Dim dMaiorNasc As Object = Nothing
+        Dim wDataNasc As Object = Nothing
         Dim bAchou As Boolean
         Dim sNomeDep As String = ""
         Dim sMenAviso As String = ""
@@ -506,8 +506,8 @@ GoTo_Carga_GLOBAL:
                 Next
             Next
 
-            RendSai13 = 0
-            RendSai = 0
+            vrDepIRRF = 0
+            vrDepIRRFFer = 0
 
             DedTotINSS = 0
             DedParcINSS = 0
@@ -521,7 +521,7 @@ GoTo_Carga_GLOBAL:
                 vValor = CR77Lib.oLib.CR_fFormataValor("0" & dsetdet.Fields("VLR").Value)
 
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                    RendSai13 = vValor
+                    vrDepIRRF = vValor
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 102 Then
                     DedTotINSS = vValor
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 103 Then
@@ -537,7 +537,7 @@ GoTo_Carga_GLOBAL:
                         RendPL = 0
                     End If
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                    RendSai = vValor
+                    vrDepIRRFFer = vValor
                 Else
                     iMesIncide = Month(dsethea.Fields("fihDataPagto").Value)
 
@@ -598,19 +598,19 @@ GoTo_Carga_GLOBAL:
             iContLin = 24
 
             'Dep. IRRF
-            If RendSai13 = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
-                RendSai13 = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
+            If vrDepIRRF = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
+                vrDepIRRF = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
             End If
 
-            If RendSai = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 And Trim(sExSG108) <> "" Then
-                RendSai = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
+            If vrDepIRRFFer = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 And Trim(sExSG108) <> "" Then
+                vrDepIRRFFer = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
             End If
 
             iContLin = 25
 
-            If vtDirf(iMesIncide, 1) > 0 Then vtDirf(iMesIncide, 4) = RendSai13
-            If vtDirf(13, 1) > 0 Then vtDirf(13, 4) = RendSai13
-            If vtDirf(iMesIncide, 31) > 0 Then vtDirf(iMesIncide, 34) = RendSai
+            If vtDirf(iMesIncide, 1) > 0 Then vtDirf(iMesIncide, 4) = vrDepIRRF
+            If vtDirf(13, 1) > 0 Then vtDirf(13, 4) = vrDepIRRF
+            If vtDirf(iMesIncide, 31) > 0 Then vtDirf(iMesIncide, 34) = vrDepIRRFFer
 
             iContLin = 26
             Erro = fGrvDirfCol(0, 1) : If Erro = -1 Then CR77Lib.CR_sResetProgresso() : GoTo Erro_Geracao
@@ -935,8 +935,8 @@ Proximo_Dset2:
                 Next
             Next
 
-            RendSai13 = 0
-            RendSai = 0
+            vrDepIRRF = 0
+            vrDepIRRFFer = 0
 
             iMesRef = 0
             RendSal = 0
@@ -953,7 +953,7 @@ Proximo_Dset2:
                 End If
 
 
-                If dsetdet.Fields("bedMesRef").Value <> iMesRef Then RendSai13 = 0
+                If dsetdet.Fields("bedMesRef").Value <> iMesRef Then vrDepIRRF = 0
 
                 i = dsetdet.Fields("bedMesRef").Value
                 iMesRef = i
@@ -961,7 +961,7 @@ Proximo_Dset2:
                 vValor = CR77Lib.oLib.CR_fFormataValor("0" & dsetdet.Fields("VLR").Value)
 
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                    RendSai13 = vValor
+                    vrDepIRRF = vValor
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 104 Then
                     RendSal = IIf(vValor > 0, vValor, 0)
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 105 Then
@@ -973,7 +973,7 @@ Proximo_Dset2:
                         RendPL = 0
                     End If
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                    RendSai = vValor
+                    vrDepIRRFFer = vValor
                 Else
                     m = Strings.Right(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
                     iGrupRub = Strings.Left(VB6Methods.Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
@@ -992,9 +992,9 @@ Proximo_Dset2:
 
                 If iMesRef <> 0 Then
                     i = iMesRef
-                    If vtDirf(i, 1) > 0 Then vtDirf(i, 4) = RendSai13
-                    If vtDirf(13, 1) > 0 Then vtDirf(13, 4) = RendSai13
-                    If vtDirf(i, 31) > 0 Then vtDirf(i, 34) = RendSai
+                    If vtDirf(i, 1) > 0 Then vtDirf(i, 4) = vrDepIRRF
+                    If vtDirf(13, 1) > 0 Then vtDirf(13, 4) = vrDepIRRF
+                    If vtDirf(i, 31) > 0 Then vtDirf(i, 34) = vrDepIRRFFer
                 End If
 
                 dsetdet.MoveNext()
@@ -1479,10 +1479,10 @@ Testa_Proximo_Registro:
                             For li = 2 To VB6ArrayMethods.UBound6(vtRegBenef)
 
                                 sCPF = "" & dsethea.Fields("finBenefCPF").Value
-                                dMaiorNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                wDataNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
                                 sNomeDep = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
-                                If sCPF = vtRegBenef(li).CPF And dMaiorNasc = vtRegBenef(li).DataNasc And sNomeDep = vtRegBenef(li).Nome Then
+                                If sCPF = vtRegBenef(li).CPF And wDataNasc = vtRegBenef(li).DataNasc And sNomeDep = vtRegBenef(li).Nome Then
                                     iNrBens = li
                                     bAchou = True
                                     Exit For
@@ -1522,10 +1522,10 @@ Testa_Proximo_Registro:
                             For li = 2 To VB6ArrayMethods.UBound6(vtRegBenef)
 
                                 sCPF = "" & dsethea.Fields("finBenefCPF").Value
-                                dMaiorNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
+                                wDataNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
                                 sNomeDep = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
-                                If sCPF = vtRegBenef(li).CPF And dMaiorNasc = vtRegBenef(li).DataNasc And sNomeDep = vtRegBenef(li).Nome Then
+                                If sCPF = vtRegBenef(li).CPF And wDataNasc = vtRegBenef(li).DataNasc And sNomeDep = vtRegBenef(li).Nome Then
                                     iNrBens = li
                                     bAchou = True
                                     Exit For
@@ -1573,10 +1573,10 @@ Testa_Proximo_Registro:
                         For li = 2 To VB6ArrayMethods.UBound6(vtRegBenef)
 
                             sCPF = "" & dsethea.Fields("finBenefCPF").Value
-                            dMaiorNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
+                            wDataNasc = "" & dsethea.Fields("finBenefDataNascimento").Value
                             sNomeDep = CR77Lib.oModObj.CR_fGetNomeDependente(dsethea.Fields("finCodPessoa").Value, dsethea.Fields("finNroDependente").Value)
 
-                            If sCPF = vtRegBenef(li).CPF And dMaiorNasc = vtRegBenef(li).DataNasc And sNomeDep = vtRegBenef(li).Nome Then
+                            If sCPF = vtRegBenef(li).CPF And wDataNasc = vtRegBenef(li).DataNasc And sNomeDep = vtRegBenef(li).Nome Then
                                 iNrBens = li
                                 bAchou = True
                                 Exit For

@@ -4,29 +4,29 @@ Partial Friend Class f76Dirf2016ES
 	Function fElimEsp(ByRef ptexto As Object) As String
 		Dim nPosic As Short
 		Dim vPalabra As String
-		Dim vNuevaPalInv As String
-		Dim vOcho As String
+		Dim vTexto As String
+		Dim vCaracter As String
 
 		'---------------------------------------------------------
 		' Reemplaza los signos de puntuacion por espacios en el parametro ingresado
 		'---------------------------------------------------------
 
 		nPosic = 1
-		vNuevaPalInv = Trim(ptexto)
+		vTexto = Trim(ptexto)
 		vPalabra = ""
-		vOcho = ""
+		vCaracter = ""
 		' Mid returns "" past the end, ending the loop; nPosic is Short, so text over 32767
 		' characters overflows.
-		Do While Mid(vNuevaPalInv, nPosic, 1) <> ""
-			vOcho = Mid(vNuevaPalInv, nPosic, 1)
-			Select Case vOcho
+		Do While Mid(vTexto, nPosic, 1) <> ""
+			vCaracter = Mid(vTexto, nPosic, 1)
+			Select Case vCaracter
 				' Each listed character becomes one space, so the output keeps the trimmed length.
 				Case ",", ".", ";", ":", "?", "<", ">", "/", "|", "\", "!", "@", "#", "$", "%", "&", "*"
 					vPalabra = vPalabra & " "
 				Case "(", ")", "-", "_", "+", "=", "§", "[", "]", "{", "}"
 					vPalabra = vPalabra & " "
 				Case Else
-					vPalabra = vPalabra & vOcho
+					vPalabra = vPalabra & vCaracter
 			End Select
 			nPosic = nPosic + 1
 		Loop
