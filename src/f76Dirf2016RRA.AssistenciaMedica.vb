@@ -33,30 +33,30 @@ Partial Friend Class f76Dirf2016RRA
 		
 		Dim iAux As Short
 		Dim iAtz As Short
-		Dim iIdx As Short
-		Dim RLinhaBen As String = ""
+		Dim RsFun As Short
+		Dim sValor As String = ""
 		Dim RegraTratErro As Short
 		Dim DepStack As New Stack(Of Integer)
 
 		On Error GoTo fGeraRegBenefAssMed_Err
 		
-		RLinhaBen = VB6Methods.Format6(vtRegBenef(1).Valor, "00000000000.00", 0, 0)
+		sValor = VB6Methods.Format6(vtRegBenef(1).Valor, "00000000000.00", 0, 0)
 		' Dropping the decimal separator leaves 13 digits with two implied decimals. For example,
 		' 1234.5 is formatted as "00000001234.50" and becomes "0000000123450".
-		RLinhaBen = Microsoft.VisualBasic.Left(RLinhaBen, 11) & Microsoft.VisualBasic.Right(RLinhaBen, 2)
-		RLinhaBen = fFmtVlr13x2(RLinhaBen)
+		sValor = Microsoft.VisualBasic.Left(sValor, 11) & Microsoft.VisualBasic.Right(sValor, 2)
+		sValor = fFmtVlr13x2(sValor)
 		
 		RegDirf01Tx = "TPSE|"
 		RegDirf01Tx = RegDirf01Tx & vtRegBenef(1).CPF & "|"
 		RegDirf01Tx = RegDirf01Tx & fElimEsp(vtRegBenef(1).Nome) & "|"
-		RegDirf01Tx = RegDirf01Tx & RLinhaBen & "|"
+		RegDirf01Tx = RegDirf01Tx & sValor & "|"
 		
 		If fGravaDirf(RegDirf01Tx) = -1 Then
 			fGeraRegBenefAssMed = -1
 			Exit Function
 		End If
 		
-		iIdx = fBuscaReembolsos(1, vtRegBenef(1).PrestadorCNPJ, vtRegBenef(1).CPFTitular, vtRegBenef(1).CPF, vtRegBenef(1).Nome, CStr(vtRegBenef(1).DataNasc))
+		RsFun = fBuscaReembolsos(1, vtRegBenef(1).PrestadorCNPJ, vtRegBenef(1).CPFTitular, vtRegBenef(1).CPF, vtRegBenef(1).Nome, CStr(vtRegBenef(1).DataNasc))
 		
 		' Two passes over the dependants: those with a blank CPF are written first, then those
 		' with a CPF. Within each pass the array order is kept. Element 1 is the holder, so the
@@ -64,12 +64,12 @@ Partial Friend Class f76Dirf2016RRA
 		For iAtz = 1 To 2
 			For iAux = 2 To VB6ArrayMethods.UBound6(vtRegBenef, 1)
 				If iAtz = 1 And Trim(vtRegBenef(iAux).CPF) = "" Then
-					If GeraDependente(iAux, RLinhaBen, iIdx) = -1 Then
+					If GeraDependente(iAux, sValor, RsFun) = -1 Then
 						fGeraRegBenefAssMed = -1
 						Exit Function
 					End If
 				ElseIf iAtz = 2 And Trim(vtRegBenef(iAux).CPF) <> "" Then
-					If GeraDependente(iAux, RLinhaBen, iIdx) = -1 Then
+					If GeraDependente(iAux, sValor, RsFun) = -1 Then
 						fGeraRegBenefAssMed = -1
 						Exit Function
 					End If
@@ -96,7 +96,7 @@ fGeraRegBenefAssMed_Err:
 	
 	''' <summary>
 	''' This has no error handler of its own, so a runtime error here goes to the caller's handler.
-	''' i, sValor and RsFun are ByRef, so the caller's RLinhaBen and iIdx are overwritten. The
+	''' i, sValor and RsFun are ByRef, so the caller's sValor and RsFun are overwritten. The
 	''' holder's line has already been written by then.
 	''' </summary>
 	Private Function GeraDependente(ByRef i As Short, ByRef sValor As String, ByRef RsFun As Short) As Short

@@ -369,20 +369,20 @@ Erro:
     Function fElimEsp(ByRef ptexto As Object) As String
 
         Dim i As Short
-        Dim Linha, entrar As String
+        Dim Linha, caracter As String
 
         i = 1
         Linha = VB.Trim(ptexto)
-        entrar = ""
+        caracter = ""
         fElimEsp = ""
         ' Mid returns "" past the end of the text, which ends the loop.
         While Mid(Linha, i, 1) <> ""
-            entrar = Mid(Linha, i, 1)
-            Select Case entrar
+            caracter = Mid(Linha, i, 1)
+            Select Case caracter
                 Case ",", ".", ";", ":", "?", "<", ">", "/", "|", "\", "!", "@", "#", "$", "%", "&", "*", "(", ")", "-", "_", "+", "=", "§", "[", "]", "{", "}"
                     fElimEsp = fElimEsp & " "
                 Case Else
-                    fElimEsp = fElimEsp & entrar
+                    fElimEsp = fElimEsp & caracter
             End Select
             i = i + 1
         End While

@@ -10,7 +10,7 @@ Partial Friend Class f76Dirf2016RRA
 
     Private Sub cmdGera_Click() Handles cmdGera.Click
         Dim i As Short
-        Dim vnd_dependentes As New Stack(Of Integer)
+        Dim pilhaRetorno As New Stack(Of Integer)
 
         Dim ArqDest As String = ""
         Dim pos As Short
@@ -21,17 +21,17 @@ Partial Friend Class f76Dirf2016RRA
 
         Dim DirfTrue As Short
 
-        Dim mskVrTotal As Single
+        Dim CPerc As Single
         Dim mes As Short
         Dim mesRef As Short
         Dim vrDepIRRF As Double
         Dim vrDepIRRFFer As Double
         Dim vrMS1 As Double
-        Dim NomeArq As Short
+        Dim iNroArq As Short
         Dim testeNrReg As Integer
         Dim StrigErro As String = ""
         Dim j As Integer
-        Dim fator As Double
+        Dim vValor As Double
         Dim X As Short
         Dim iFase As Short
         Dim NrRRAant As Short
@@ -42,7 +42,7 @@ Partial Friend Class f76Dirf2016RRA
         Dim cpftitularant As String = ""
         Dim i_Dep As Short
         Dim dif_Ano As Short
-        Dim sgVt As String = ""
+        Dim GrupoRRA As String = ""
         Dim xCPF As String = ""
         Dim xNasc As Object = Nothing
         Dim UltimoRegBenef As Boolean
@@ -294,7 +294,7 @@ ProximaGeracao:
         If opMgDest(1).Value Or opTpProc(1).Value Then
             ArqDest = ArqDest & ".001"
         End If
-        NomeArq = 1
+        iNroArq = 1
 
         ArqMagto = FreeFile6(0)
 
@@ -463,7 +463,7 @@ LeNovaEmp:
         ErrorNumber = 13
         ' Gives the percent per record for the progress bar; e.g. 400 rows give 0.25, so row 200
         ' shows 50. This line is reached only when the count is above zero.
-        mskVrTotal = 100 / j
+        CPerc = 100 / j
         testeNrReg = 0
         Sql6 = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
         Sql6 &= " TIPO_PESSOA.*, TIPOFOLHA.*, MATRICULA_EXTERNA.*,"
@@ -605,26 +605,26 @@ LeNovaEmp:
                 ErrorNumber = 20
                 Do While Not dsetdet.EOF
                     ' The same "0" prefix makes a Null sum count as zero.
-                    fator = oLib.CR_fFormataValor(0 & dsetdet("VLR").Value)
+                    vValor = oLib.CR_fFormataValor(0 & dsetdet("VLR").Value)
                     If dsetdet("grrCodSubGrupo").Value = 101 Then
-                        vrDepIRRF = fator
+                        vrDepIRRF = vValor
                     ElseIf dsetdet("grrCodSubGrupo").Value = 102 Then '102 - Dedução do INSS
-                        DedTotINSS = fator
+                        DedTotINSS = vValor
                     ElseIf dsetdet("grrCodSubGrupo").Value = 103 Then '103 - Dedução do INSS parc
-                        DedParcINSS = fator
+                        DedParcINSS = vValor
                     ElseIf dsetdet("grrCodSubGrupo").Value = 104 Then
                         ' Negative salary, vacation and pro-labore totals are stored as zero.
-                        RendSal = If(fator > 0, fator, 0)
+                        RendSal = If(vValor > 0, vValor, 0)
                     ElseIf dsetdet("grrCodSubGrupo").Value = 105 Then
-                        RendFer = If(fator > 0, fator, 0)
+                        RendFer = If(vValor > 0, vValor, 0)
                     ElseIf dsetdet("grrCodSubGrupo").Value = 106 Then '106-12 Pro-labore
                         If Val(txeAnoRef.Text) < 2013 Then ' Lei 12832/2013 - Art.I Acresce o Art.10B a Lei.9.250/1995
-                            RendPL = If(fator > 0, fator, 0)
+                            RendPL = If(vValor > 0, vValor, 0)
                         Else
                             RendPL = 0
                         End If
                     ElseIf dsetdet("grrCodSubGrupo").Value = 108 Then
-                        vrDepIRRFFer = fator
+                        vrDepIRRFFer = vValor
                     Else
                         ' siga contabilizando as rubricas
                         i = Month(dsethea("fihDataPagto").Value)
@@ -637,9 +637,9 @@ LeNovaEmp:
                         X = CShort(Strings.Left(Format6(dsetdet("grrCodSubGrupo").Value, "000", 0, 0), 1))
 
                         If X = 2 Then
-                            vtDirf(i, mes) = fator
+                            vtDirf(i, mes) = vValor
                         ElseIf X = 3 Then
-                            vtDirf(13, mes) = fator
+                            vtDirf(13, mes) = vValor
                         ElseIf X = 4 Then
                             ' Subgroups 451 to 480 map to columns from 131: 451 gives mes 51 and
                             ' column 51 - 50 + 130 = 131. The listed dependent codes go to row 13,
@@ -648,21 +648,21 @@ LeNovaEmp:
                             If dsetdet("grrCodSubGrupo").Value >= 451 And dsetdet("grrCodSubGrupo").Value <= 480 Then '451 a 480
                                 Select Case dsetdet("grrCodSubGrupo").Value
                                     Case 452, 455, 458, 461, 464, 467, 470, 473, 476, 479 'Férias Dependentes
-                                        vtDirf(13, mes - 1 - 50 + 130) = fator
+                                        vtDirf(13, mes - 1 - 50 + 130) = vValor
                                     Case Else 'Férias
-                                        vtDirf(i, mes - 50 + 130) = fator
+                                        vtDirf(i, mes - 50 + 130) = vValor
                                 End Select
                             Else
                                 ' Other 4xx subgroups sit 30 columns after their 2xx counterpart,
                                 ' e.g. 401 in column 31. That is the column tested for the
                                 ' vacation dependent deduction below.
-                                vtDirf(i, mes + 30) = fator
+                                vtDirf(i, mes + 30) = vValor
                             End If
 
                         ElseIf X = 5 Then
-                            vtDirf(i, mes + 20) = fator
+                            vtDirf(i, mes + 20) = vValor
                         ElseIf X = 8 Then
-                            vtDirf(i, mes + 50) = fator
+                            vtDirf(i, mes + 50) = vValor
 
                             ' Only subgroups 800 to 809 carry court-case data, because vtDirfRRA
                             ' is indexed 0 to 9 by the last two digits.
@@ -672,52 +672,52 @@ LeNovaEmp:
                                 ' id type, lawyer registration, lawyer name, nature, and an
                                 ' optional lawyer payment. The first six fields must each end with
                                 ' '#'.
-                                sgVt = oModObj.CR_f77GetExprGrupamento("000", vrCodGrupo, dsetdet("grrCodSubGrupo").Value)
+                                GrupoRRA = oModObj.CR_f77GetExprGrupamento("000", vrCodGrupo, dsetdet("grrCodSubGrupo").Value)
                                 pos = 1
-                                Bpos = InStr(pos, sgVt, "#", vbBinaryCompare)
+                                Bpos = InStr(pos, GrupoRRA, "#", vbBinaryCompare)
 
-                                vtDirfRRA(mes).CodRetencao = Mid(sgVt, pos, Bpos - pos)
-
-                                pos = Bpos + 1
-                                Bpos = InStr(pos, sgVt, "#", vbBinaryCompare)
-                                vtDirfRRA(mes).DeclPagador = Mid(sgVt, pos, Bpos - pos)
+                                vtDirfRRA(mes).CodRetencao = Mid(GrupoRRA, pos, Bpos - pos)
 
                                 pos = Bpos + 1
-                                Bpos = InStr(pos, sgVt, "#", vbBinaryCompare)
-                                vtDirfRRA(mes).NroProcesso = Mid(sgVt, pos, Bpos - pos)
+                                Bpos = InStr(pos, GrupoRRA, "#", vbBinaryCompare)
+                                vtDirfRRA(mes).DeclPagador = Mid(GrupoRRA, pos, Bpos - pos)
 
                                 pos = Bpos + 1
-                                Bpos = InStr(pos, sgVt, "#", vbBinaryCompare)
-                                vtDirfRRA(mes).IdTpAdv = Mid(sgVt, pos, Bpos - pos)
+                                Bpos = InStr(pos, GrupoRRA, "#", vbBinaryCompare)
+                                vtDirfRRA(mes).NroProcesso = Mid(GrupoRRA, pos, Bpos - pos)
 
                                 pos = Bpos + 1
-                                Bpos = InStr(pos, sgVt, "#", vbBinaryCompare)
-                                vtDirfRRA(mes).InscrAdv = Mid(sgVt, pos, Bpos - pos)
+                                Bpos = InStr(pos, GrupoRRA, "#", vbBinaryCompare)
+                                vtDirfRRA(mes).IdTpAdv = Mid(GrupoRRA, pos, Bpos - pos)
 
                                 pos = Bpos + 1
-                                Bpos = InStr(pos, sgVt, "#", vbBinaryCompare)
-                                vtDirfRRA(mes).NomeAdv = Mid(sgVt, pos, Bpos - pos)
+                                Bpos = InStr(pos, GrupoRRA, "#", vbBinaryCompare)
+                                vtDirfRRA(mes).InscrAdv = Mid(GrupoRRA, pos, Bpos - pos)
 
                                 pos = Bpos + 1
-                                Bpos = InStr(pos, sgVt, "#", vbBinaryCompare)
+                                Bpos = InStr(pos, GrupoRRA, "#", vbBinaryCompare)
+                                vtDirfRRA(mes).NomeAdv = Mid(GrupoRRA, pos, Bpos - pos)
+
+                                pos = Bpos + 1
+                                Bpos = InStr(pos, GrupoRRA, "#", vbBinaryCompare)
                                 ' Seven fields means there is no lawyer payment, and VrPgAdv
                                 ' becomes "0". With eight, e.g. "a#b#c#d#e#f#g#150", Natureza is
                                 ' "g" and VrPgAdv is "150". CDbl raises an error if that last
                                 ' field is not numeric.
                                 If Bpos = 0 Then
-                                    vtDirfRRA(mes).Natureza = Mid(sgVt, pos)
+                                    vtDirfRRA(mes).Natureza = Mid(GrupoRRA, pos)
                                     vtDirfRRA(mes).VrPgAdv = "0"
                                 Else
-                                    vtDirfRRA(mes).Natureza = Mid(sgVt, pos, Bpos - pos)
+                                    vtDirfRRA(mes).Natureza = Mid(GrupoRRA, pos, Bpos - pos)
 
                                     pos = Bpos + 1
-                                    vrMS1 = CDbl(Mid(sgVt, pos))
-                                    vtDirfRRA(mes).VrPgAdv = Mid(sgVt, pos)
+                                    vrMS1 = CDbl(Mid(GrupoRRA, pos))
+                                    vtDirfRRA(mes).VrPgAdv = Mid(GrupoRRA, pos)
                                 End If
 
                             End If
                         ElseIf X = 9 Then
-                            vtDirf(i, mes + 170) = fator
+                            vtDirf(i, mes + 170) = vValor
                         End If
                     End If
                     ErrorNumber = 21
@@ -783,7 +783,7 @@ LeNovaEmp:
             End If
 proximo_reg5:
             testeNrReg = testeNrReg + 1
-            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/7", CShort(testeNrReg * mskVrTotal))
+            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 1/7", CShort(testeNrReg * CPerc))
 
             ErrorNumber = 27
             dsethea.MoveNext()
@@ -841,7 +841,7 @@ ProcEmpFil:
             GoTo FlhBenefExt
         End If
 
-        mskVrTotal = 100 / j
+        CPerc = 100 / j
         testeNrReg = 0
         Sql6 = "SELECT FICHAFINANC_HEADER.*, PESSOA_PESS.*,"
         Sql6 &= " TIPO_PESSOA.*, MATRICULA_EXTERNA.*,"
@@ -942,7 +942,7 @@ ProcEmpFil:
                     Next mes
                 Next i
                 Do While Not dsetdet.EOF
-                    fator = oLib.CR_fFormataValor(0 & dsetdet("VLR").Value)
+                    vValor = oLib.CR_fFormataValor(0 & dsetdet("VLR").Value)
                     'pega mes ref do grupamento
                     i = Month(dsethea("fihDataPagto").Value)
                     mes = CShort(Strings.Right(Format6(dsetdet("grrCodSubGrupo").Value, "000", 0, 0), 2))
@@ -951,14 +951,14 @@ ProcEmpFil:
                     ' 5xx blocks, are kept. Row 13 and the dependent deductions are not used here.
                     If X = 2 Then
                         If mes = 1 Then
-                            vtDirf(i, mes) = fator
+                            vtDirf(i, mes) = vValor
                         ElseIf mes = 3 Then
-                            vtDirf(i, mes) = fator
+                            vtDirf(i, mes) = vValor
                         End If
                     ElseIf X = 4 Then
-                        vtDirf(i, mes + 30) = fator
+                        vtDirf(i, mes + 30) = vValor
                     ElseIf X = 5 Then
-                        vtDirf(i, mes + 20) = fator
+                        vtDirf(i, mes + 20) = vValor
                     End If
 
                     dsetdet.MoveNext()
@@ -971,7 +971,7 @@ ProcEmpFil:
             End If
 proximo_reg6:
             testeNrReg = testeNrReg + 1
-            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 2/7", CShort(testeNrReg * mskVrTotal))
+            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 2/7", CShort(testeNrReg * CPerc))
             dsethea.MoveNext()
 
         Loop
@@ -1011,7 +1011,7 @@ FlhBenefExt:
         If j = 0 Then
             GoTo FlhBenefPjuExt
         End If
-        mskVrTotal = 100 / j
+        CPerc = 100 / j
         testeNrReg = 0
         Sql6 = "SELECT * "
 
@@ -1156,34 +1156,34 @@ FlhBenefExt:
                 End If
                 i = CShort(dsetdet("bedMesRef").Value)
                 mesRef = i
-                fator = oLib.CR_fFormataValor(0 & dsetdet("VLR").Value)
+                vValor = oLib.CR_fFormataValor(0 & dsetdet("VLR").Value)
                 'pega mes ref do grupamento
                 If dsetdet("grrCodSubGrupo").Value = 101 Then
-                    vrDepIRRF = fator
+                    vrDepIRRF = vValor
                 ElseIf dsetdet("grrCodSubGrupo").Value = 104 Then
-                    RendSal = If(fator > 0, fator, 0)
+                    RendSal = If(vValor > 0, vValor, 0)
                 ElseIf dsetdet("grrCodSubGrupo").Value = 105 Then
-                    RendFer = If(fator > 0, fator, 0)
+                    RendFer = If(vValor > 0, vValor, 0)
                 ElseIf dsetdet("grrCodSubGrupo").Value = 106 Then '106-12 Pro-labore
                     If Val(txeAnoRef.Text) < 2013 Then ' Lei 12832/2013 - Art.I Acresce o Art.10B a Lei.9.250/1995
-                        RendPL = If(fator > 0, fator, 0)
+                        RendPL = If(vValor > 0, vValor, 0)
                     Else
                         RendPL = 0
                     End If
                 ElseIf dsetdet("grrCodSubGrupo").Value = 108 Then
-                    vrDepIRRFFer = fator
+                    vrDepIRRFFer = vValor
                 Else
                     mes = CShort(Strings.Right(Format6(dsetdet("grrCodSubGrupo").Value, "000", 0, 0), 2))
                     X = CShort(Strings.Left(Format6(dsetdet("grrCodSubGrupo").Value, "000", 0, 0), 1))
 
                     If X = 2 Then
-                        vtDirf(i, mes) = fator
+                        vtDirf(i, mes) = vValor
                     ElseIf X = 3 Then
-                        vtDirf(13, mes) = fator
+                        vtDirf(13, mes) = vValor
                     ElseIf X = 4 Then
-                        vtDirf(i, mes + 30) = fator
+                        vtDirf(i, mes + 30) = vValor
                     ElseIf X = 5 Then
-                        vtDirf(i, mes + 20) = fator
+                        vtDirf(i, mes + 20) = vValor
                     End If
                 End If
                 ' Runs after every detail row, so the deduction columns always hold the latest
@@ -1213,7 +1213,7 @@ FlhBenefExt:
             End If
 proximo_reg7:
             testeNrReg = testeNrReg + 1
-            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 3/7", CShort(testeNrReg * mskVrTotal))
+            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 3/7", CShort(testeNrReg * CPerc))
             dsethea.MoveNext()
             DoEvents6()
         Loop
@@ -1252,7 +1252,7 @@ FlhBenefPjuExt:
         If j = 0 Then
             GoTo FimFil
         End If
-        mskVrTotal = 100 / j
+        CPerc = 100 / j
         testeNrReg = 0
         Sql6 = "SELECT * "
         Sql6 &= Sql
@@ -1342,7 +1342,7 @@ FlhBenefPjuExt:
             Next i
             Do While Not dsetdet.EOF
 
-                fator = oLib.CR_fFormataValor(0 & dsetdet("VLR").Value)
+                vValor = oLib.CR_fFormataValor(0 & dsetdet("VLR").Value)
                 i = CShort(dsetdet("bedMesRef").Value)
 
                 'pega mes ref do grupamento
@@ -1351,14 +1351,14 @@ FlhBenefPjuExt:
                 X = CShort(Strings.Left(Format6(dsetdet("grrCodSubGrupo").Value, "000", 0, 0), 1))
                 If X = 2 Then
                     If mes = 1 Then
-                        vtDirf(i, mes) = fator
+                        vtDirf(i, mes) = vValor
                     ElseIf mes = 3 Then
-                        vtDirf(i, mes) = fator
+                        vtDirf(i, mes) = vValor
                     End If
                 ElseIf X = 4 Then
-                    vtDirf(i, mes + 30) = fator
+                    vtDirf(i, mes + 30) = vValor
                 ElseIf X = 5 Then
-                    vtDirf(i, mes + 20) = fator
+                    vtDirf(i, mes + 20) = vValor
                 End If
                 dsetdet.MoveNext()
                 DoEvents6()
@@ -1371,7 +1371,7 @@ FlhBenefPjuExt:
             End If
 proximo_reg8:
             testeNrReg = testeNrReg + 1
-            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 4/7", CShort(testeNrReg * mskVrTotal))
+            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & sCodEmp, "Fase 4/7", CShort(testeNrReg * CPerc))
             dsethea.MoveNext()
 
         Loop
@@ -1425,7 +1425,7 @@ FimFil:
             erro = oErr.CR_Msg(289, vbCritical + vbOKOnly, "Crítica")
             GoTo FimTitTmpDep
         End If
-        mskVrTotal = 100 / j
+        CPerc = 100 / j
         testeNrReg = 0
         xDirf3.MontaSet()
         erro = CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & oDrf.CodEmpresa, "", 0)
@@ -1485,7 +1485,7 @@ FimFil:
                         vrNrSeq = 0
                         ' Pushed just before the jump, so posicao comes back to RetornoNovoArq.
                         ' The Push and the GoTo must stay paired.
-                        vnd_dependentes.Push(1)
+                        pilhaRetorno.Push(1)
                         GoTo FimArquivo
 RetornoNovoArq:
                         ' DirfTrue is -1 only when the user cancelled the disk swap in FimArquivo.
@@ -1551,7 +1551,7 @@ RetornoNovoArq:
                     errors = fGeraRegFimDirf()
                     ' Token 2 brings control back to RetornoNovoDisq once the next file is open.
                     ' The same pairing with the GoTo applies.
-                    vnd_dependentes.Push(2)
+                    pilhaRetorno.Push(2)
                     GoTo FimArquivo
 RetornoNovoDisq:
                     If DirfTrue = -1 Then
@@ -1561,7 +1561,7 @@ RetornoNovoDisq:
             End If
 
             testeNrReg = testeNrReg + 1
-            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 5/7", CShort(testeNrReg * mskVrTotal))
+            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 5/7", CShort(testeNrReg * CPerc))
 
             oDrf.LeProximo()
         Loop
@@ -1584,7 +1584,7 @@ RetornoNovoDisq:
         If j = 0 Then
             GoTo FimRRA
         End If
-        mskVrTotal = 100 / j
+        CPerc = 100 / j
         testeNrReg = 0
         xDirf2RRA.MontaSet()
         erro = CR_fSetProgresso("Geração DIRF...", 2, "Inicializando...Empresa " & oDrfRRA.CodEmpresa, "", 0)
@@ -1640,7 +1640,7 @@ RetornoNovoDisq:
                 GoTo FimProg
             End If
             testeNrReg = testeNrReg + 1
-            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 5/7", CShort(testeNrReg * mskVrTotal))
+            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 5/7", CShort(testeNrReg * CPerc))
             xDirf2RRA.LeProximo()
         Loop
         xDirf2RRA = Nothing
@@ -1743,7 +1743,7 @@ FimRRA:
             j = j + 1
             dsethea.MoveNext()
         Loop
-        mskVrTotal = 100 / j
+        CPerc = 100 / j
 
         testeNrReg = 0
 
@@ -2037,7 +2037,7 @@ FimRRA:
 
             testeNrReg = testeNrReg + 1
 
-            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 7/7 Reg.: " & testeNrReg, CShort(testeNrReg * mskVrTotal))
+            erro = CR_fSetProgresso("Geração DIRF...", 1, "Processando...Empresa " & oDrf.CodEmpresa, "Fase 7/7 Reg.: " & testeNrReg, CShort(testeNrReg * CPerc))
 
             dsethea.MoveNext()
         Loop
@@ -2105,10 +2105,10 @@ trataerro:
             Exit Sub
         End If
 
-        ' NomeArq above 1 means a continuation file was being opened, so drive-not-ready and
+        ' iNroArq above 1 means a continuation file was being opened, so drive-not-ready and
         ' missing-path errors end the run. On the first file the same errors go back to
         ' ProximaGeracao to ask for another name.
-        If NomeArq > 1 Then
+        If iNroArq > 1 Then
             If Err.Number = 71 Then
                 MsgBox6("Unidade não preparada!", vbCritical, "Geração DIRF")
                 GoTo FimProg
@@ -2159,15 +2159,15 @@ FimArquivo:
             DirfTrue = 0
         End If
 
-        NomeArq = NomeArq + 1
+        iNroArq = iNroArq + 1
 
         If opMgDest(1).Value Or opTpProc(1).Value Then
             ' Swaps the three-digit suffix for the new sequence number. For example,
-            ' "C:\DIRF.TXT.001" becomes "C:\DIRF.TXT.002" when NomeArq is 2. The condition is the
+            ' "C:\DIRF.TXT.001" becomes "C:\DIRF.TXT.002" when iNroArq is 2. The condition is the
             ' same one that appended ".001", so the last three characters are always that suffix.
             ' With only the diskette option set, the same name is written again on the new disk.
             ArqDest = Mid(ArqDest, 1, Len6(ArqDest) - 3)
-            ArqDest = ArqDest & Format6(NomeArq, "000", 0, 0)
+            ArqDest = ArqDest & Format6(iNroArq, "000", 0, 0)
         End If
 
         ArqMagto = FreeFile6(0)
@@ -2183,10 +2183,10 @@ posicao:
         ' RetornoNovoArq) or 2 (record limit reached, back to RetornoNovoDisq) and then jump to
         ' FimArquivo. Reaching here with nothing pushed raises error 3, which goes to trataerro
         ' instead of falling into an arbitrary label.
-        If vnd_dependentes.Count = 0 Then
+        If pilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        Select Case vnd_dependentes.Pop()
+        Select Case pilhaRetorno.Pop()
             Case 1
                 GoTo RetornoNovoArq
             Case 2
