@@ -612,7 +612,7 @@ Saida:
 		
 Grava_Erro: 
 		
-        Erro_Descr = "Gravação DIRF Colab. - Filial: " & CStr(identifAnt) & " Matr.: " & CStr(matrExtAnt)
+        Erro_Descr = "Gravação DIRF Colab. - Filial: " & identifAnt & " Matr.: " & CStr(matrExtAnt)
         ' A handler result of 4 retries the failing statement and 5 continues with the next one.
         ' Any other result returns -1.
         ErrCode = CR77Lib.oErr.CR_TrataErros(Err.Number, Err.Description, 0, Erro_Descr)

@@ -109,7 +109,7 @@ Partial Friend Class f76Dirf2016ES
 		Do While Not rsReembolsos.EOF
 			'verifica benef
 			If pCPFBenef <> "" Then
-				If CStr(pCPFBenef) = rsReembolsos.Fields("finBenefCPF").Value Then
+				If pCPFBenef = rsReembolsos.Fields("finBenefCPF").Value Then
 				Else
 					GoTo NaoFazNada
 				End If

@@ -298,7 +298,7 @@ Exit_:
 			oOcor.CodTipoPessoa = ""
 			oOcor.CodAgrupMatr = ""
 			oOcor.NroMatrExterno = CInt(matrExtAnt)
-			oOcor.NomeBenef = CStr(nomeAnt)
+			oOcor.NomeBenef = nomeAnt
 			oOcor.CodEmpresaAtu = sCodEmp
 			oOcor.NroFilialAtu = CShort(filialAnt)
 			oOcor.CodTipoPessoaAtu = ""
