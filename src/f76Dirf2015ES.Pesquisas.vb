@@ -55,7 +55,7 @@ Begin:
 
         If dsetfilial.EOF Then
 
-            If Me.chkProcUnif.Value = 0 Then
+            If Me.chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
                 MsgBox6("Filial inexistente no Cadastro de Filiais! " & "PesquisaFilial " & Empresa & "-" & PNroFilial, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Crítica")
                 fPesqCgcCompl = "-1"
             Else
@@ -156,7 +156,7 @@ Begin:
             dsetfilial = .Execute(Sql, , 0)
         End With
         If dsetfilial.EOF Then
-            If Me.chkProcUnif.Value = 0 Then
+            If Me.chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
                 MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & Empresa & "-" & PNroFilial, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Crítica")
                 fPesqFil = -1
             Else
@@ -370,7 +370,7 @@ TrataErro:
         '--Verifica quantidade de filiais existentes ns empresa
         Sql = "SELECT Max(filNroFilial) AS M"
         Sql = Sql & " FROM FILIAL WHERE"
-        If Me.chkProcUnif.Value = 0 Then
+        If Me.chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
             Sql = Sql & "  filCodEmpresa = '" & Replace(Me.sCodEmp, "'", "''") & "'"
         Else
             For s = 1 To UBound6(Me.tbEmpUnif, 1)
@@ -398,7 +398,7 @@ TrataErro:
 
             Sql = "SELECT *"
             Sql = Sql & " FROM FILIAL WHERE"
-            If Me.chkProcUnif.Value = 0 Then
+            If Me.chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
                 Sql = Sql & "  filCodEmpresa = '" & Replace(Me.sCodEmp, "'", "''") & "'"
             Else
                 For s = 1 To UBound6(Me.tbEmpUnif, 1)

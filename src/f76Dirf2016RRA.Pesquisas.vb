@@ -114,7 +114,7 @@ L0:
 
 30:     If dseT.EOF = True Then
 
-40:         If Me.chkProcUnif.Value = 0 Then
+40:         If Me.chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
 50:             MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sEmp & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
 60:             fPesqCgcCompl = "-1"
 70:             GoTo L2
@@ -218,7 +218,7 @@ L0:
 
 40:     If dseT.EOF = True Then
 
-50:         If Me.chkProcUnif.Value = 0 Then
+50:         If Me.chkProcUnif.Value = VBLibrary.VBRUN.CheckBoxConstants.vbUnchecked Then
 60:             MsgBox6("Filial inexistente no Cadastro de Filiais! PesquisaFilial " & sEmp & "-" & PNroFilial, MsgBoxStyle.Critical, "Crítica")
 70:             fPesqFil = -1
 80:             GoTo L2
