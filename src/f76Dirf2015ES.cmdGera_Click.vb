@@ -25,7 +25,7 @@ Partial Friend Class f76Dirf2015ES
         Dim VlrDepenIRRf As Double
         Dim iGrupRub As Short
         Dim Unid_Disk As String = ""
-        Dim VlrDed106 As Double
+        Dim VlrDed108 As Double
         Dim iMesAnt, iPrim As Short
         Dim vr_M As Integer
         Dim wCPF As String = ""
@@ -216,7 +216,7 @@ Partial Friend Class f76Dirf2015ES
         sDenomOutrRend = oModObj.CR_fGetNomeSubGrupo(P_EmpRubrica, vrCodGrupo, 508)
 
         ' Subgroup 508 must exist even without rubrics. Subgroup 108 is optional; an empty
-        ' name switches off the fallback for VlrDed106.
+        ' name switches off the fallback for VlrDed108.
         If Trim(sDenomOutrRend) = "" Then
             VB6Methods.MsgBox6("O Subgrupo 508 (Outros Rendimentos Isentos) precisa ser criado, mesmo que não haja rubricas vinculadas!", MsgBoxStyle.Critical, "Geração DIRF")
             Exit Sub
@@ -565,7 +565,7 @@ L3:
                 ' These are per-payroll values. Clearing them for every header row keeps one
                 ' payroll's figures out of the next.
                 VlrDepenIRRf = 0
-                VlrDed106 = 0
+                VlrDed108 = 0
                 DedTotINSS = 0
                 DedParcINSS = 0
                 RendSal = 0
@@ -612,7 +612,7 @@ L3:
                         End If
 
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                        VlrDed106 = vl_total
+                        VlrDed108 = vl_total
 
                     Else
 
@@ -685,10 +685,10 @@ L3:
                     VlrDepenIRRf = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
                 End If
 
-                ' The same fallback fills VlrDed106 only when subgroup 108 exists, that is,
+                ' The same fallback fills VlrDed108 only when subgroup 108 exists, that is,
                 ' when sExSG108 is not empty.
-                If VlrDed106 = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 And Trim(sExSG108) <> "" Then
-                    VlrDed106 = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
+                If VlrDed108 = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 And Trim(sExSG108) <> "" Then
+                    VlrDed108 = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
                 End If
 
                 w_cod_erro = 25
@@ -704,7 +704,7 @@ L3:
                 'Para gerar Rend Aposentado
                 If vtDirf(I, 31) > 0 Then
                     ' Column 31 comes from subgroup 401 or 511.
-                    vtDirf(I, 34) = VlrDed106
+                    vtDirf(I, 34) = VlrDed108
                 End If
 
                 w_cod_erro = 26
@@ -1061,7 +1061,7 @@ L5:
                 Next I
 
                 VlrDepenIRRf = 0
-                VlrDed106 = 0
+                VlrDed108 = 0
                 iMesAnt = 0
                 RendSal = 0
                 RendFer = 0
@@ -1121,7 +1121,7 @@ L5:
                         End If
 
                     ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                        VlrDed106 = vl_total
+                        VlrDed108 = vl_total
 
                     Else
 
@@ -1156,7 +1156,7 @@ L5:
 
                         'Para gerar Rend Aposentado
                         If vtDirf(I, 31) > 0 Then
-                            vtDirf(I, 34) = VlrDed106
+                            vtDirf(I, 34) = VlrDed108
                         End If
 
                     End If

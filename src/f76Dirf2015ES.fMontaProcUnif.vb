@@ -16,7 +16,7 @@ Partial Friend Class f76Dirf2015ES
         Dim sSql As String = ""
         Dim tb As ADODB.Recordset
         Dim i, t As Short
-        Dim nCodUnif As String = ""
+        Dim sNomEmp As String = ""
         Dim sNomFilUnif As String = ""
 
         On Error GoTo Erro_fMontaProcUnif
@@ -32,8 +32,8 @@ Partial Friend Class f76Dirf2015ES
             If Not IsDBNull(tb.Fields("parEmpConteudoParam").Value) Then
                 If Trim(CType(tb.Fields("parEmpConteudoParam").Value, String)) <> "" Then
                     sCodEmpUnif = Trim(CType(tb.Fields("parEmpConteudoParam").Value, String))
-                    nCodUnif = oModObj.CR_fBuscaEmpNome(sCodEmpUnif)
-                    If Trim(nCodUnif) = "" Then
+                    sNomEmp = oModObj.CR_fBuscaEmpNome(sCodEmpUnif)
+                    If Trim(sNomEmp) = "" Then
                         VB6Methods.MsgBox6("Empresa indicada pelo Parâmentro de Empresa 30 inexistente!", MsgBoxStyle.Critical, "Crítica")
                         fMontaProcUnif = -1
                         GoTo Final_fMontaProcUnif

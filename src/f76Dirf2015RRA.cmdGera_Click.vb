@@ -20,8 +20,8 @@ Partial Friend Class f76Dirf2015RRA
 
         Dim iMesRef As Short
         Dim iPos As Short
-        Dim vbVal1 As Double
-        Dim vbVal2 As Double
+        Dim vrDepIRRF As Double
+        Dim vrDepIRRFFer As Double
 
         Dim GrupoRRA As String
 
@@ -40,7 +40,7 @@ Partial Friend Class f76Dirf2015RRA
 
         Dim Nome As String
 
-        Dim iPos2 As Short
+        Dim iGrupRub As Short
         Dim iMesAnt As Short
         Dim Unid_Disk As String
         Dim Ln_Proc As Short
@@ -575,8 +575,8 @@ L3:
                     vtDirf(iMesRef, iPos) = 0
                 Next iPos
             Next iMesRef
-            vbVal1 = 0
-            vbVal2 = 0
+            vrDepIRRF = 0
+            vrDepIRRFFer = 0
             DedTotINSS = 0
             DedParcINSS = 0
             RendSal = 0
@@ -589,7 +589,7 @@ L3:
                 ' Subgroups 101 to 108 are not placed in columns directly. Each is kept in its own
                 ' variable. Negative values of 104, 105 and 106 are dropped to 0.
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                    vbVal1 = vlConteudo
+                    vrDepIRRF = vlConteudo
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 102 Then
                     DedTotINSS = vlConteudo
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 103 Then
@@ -606,7 +606,7 @@ L3:
                         RendPL = 0
                     End If
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                    vbVal2 = vlConteudo
+                    vrDepIRRFFer = vlConteudo
                 Else
                     iMesRef = Month(dsethea.Fields("fihDataPagto").Value)
                     ' The three-digit subgroup gives the family (first digit) and the column (last
@@ -614,16 +614,16 @@ L3:
                     ' vtDirf(3, 32), 807 to vtDirf(3, 57), and 305 to vtDirf(13, 5). Other
                     ' families are ignored.
                     iPos = VB.Right(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
-                    iPos2 = VB.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
-                    If iPos2 = 2 Then
+                    iGrupRub = VB.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
+                    If iGrupRub = 2 Then
                         vtDirf(iMesRef, iPos) = vlConteudo
-                    ElseIf iPos2 = 3 Then
+                    ElseIf iGrupRub = 3 Then
                         vtDirf(13, iPos) = vlConteudo
-                    ElseIf iPos2 = 4 Then
+                    ElseIf iGrupRub = 4 Then
                         vtDirf(iMesRef, iPos + 30) = vlConteudo
-                    ElseIf iPos2 = 5 Then
+                    ElseIf iGrupRub = 5 Then
                         vtDirf(iMesRef, iPos + 20) = vlConteudo
-                    ElseIf iPos2 = 8 Then
+                    ElseIf iGrupRub = 8 Then
                         vtDirf(iMesRef, iPos + 50) = vlConteudo
                         ' Only subgroups 800 to 809 carry RRA details, which match vtDirfRRA(0 To
                         ' 9). The grouping expression is split on "#" into, in order: retention
@@ -688,27 +688,27 @@ L3:
             ' Without subgroup 101, the deduction is the number of dependents times vtDedDep of
             ' the payment month, as loaded by fCargaDedDep. For example, 2 dependents at 100.00
             ' give 200.00.
-            If vbVal1 = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
-                vbVal1 = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
+            If vrDepIRRF = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 Then
+                vrDepIRRF = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
             End If
 
             ' The same fallback fills subgroup 108 only when that subgroup exists for the
             ' grouping.
-            If vbVal2 = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 And VB.Trim(sExSG108) <> "" Then
-                vbVal2 = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
+            If vrDepIRRFFer = 0 And dsethea.Fields("fihDepIRRF").Value <> 0 And VB.Trim(sExSG108) <> "" Then
+                vrDepIRRFFer = dsethea.Fields("fihDepIRRF").Value * vtDedDep(Month(dsethea.Fields("fihDataPagto").Value))
             End If
 
             Ln_Proc = 25
             ' The deduction is stored only beside a positive amount: column 4 next to column 1,
             ' and column 34 next to column 31 (subgroup 401).
             If vtDirf(iMesRef, 1) > 0 Then
-                vtDirf(iMesRef, 4) = vbVal1
+                vtDirf(iMesRef, 4) = vrDepIRRF
             End If
             If vtDirf(13, 1) > 0 Then
-                vtDirf(13, 4) = vbVal1
+                vtDirf(13, 4) = vrDepIRRF
             End If
             If vtDirf(iMesRef, 31) > 0 Then
-                vtDirf(iMesRef, 34) = vbVal2
+                vtDirf(iMesRef, 34) = vrDepIRRFFer
             End If
 
             Ln_Proc = 26
@@ -877,15 +877,15 @@ L5:
                 vlConteudo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
                 iMesRef = Month(dsethea.Fields("fihDataPagto").Value)
                 iPos = VB.Right(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
-                iPos2 = VB.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
+                iGrupRub = VB.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
                 ' Legal entities only use columns 1 and 3 of the 2xx family, plus the 4xx and 5xx
                 ' families. Subgroups 1xx and 3xx are ignored here.
-                If iPos2 = 2 Then
+                If iGrupRub = 2 Then
                     If iPos = 1 Then vtDirf(iMesRef, iPos) = vlConteudo
                     If iPos = 3 Then vtDirf(iMesRef, iPos) = vlConteudo
-                ElseIf iPos2 = 4 Then
+                ElseIf iGrupRub = 4 Then
                     vtDirf(iMesRef, iPos + 30) = vlConteudo
-                ElseIf iPos2 = 5 Then
+                ElseIf iGrupRub = 5 Then
                     vtDirf(iMesRef, iPos + 20) = vlConteudo
                 End If
 
@@ -1038,8 +1038,8 @@ L7:
                     vtDirf(iMesRef, iPos) = 0
                 Next iPos
             Next iMesRef
-            vbVal1 = 0
-            vbVal2 = 0
+            vrDepIRRF = 0
+            vrDepIRRFFer = 0
             ' Details come grouped by bedMesRef. The month filled so far is handed to fGrvDirfExt
             ' before a new month is read, and once more after the last detail row.
             iMesAnt = 0
@@ -1068,14 +1068,14 @@ L7:
                 ' 101 or 108 does not keep the value of the month before. External beneficiaries get no
                 ' fallback from a dependent count.
                 If dsetdet.Fields("bedMesRef").Value <> iMesAnt Then
-                    vbVal1 = 0
-                    vbVal2 = 0
+                    vrDepIRRF = 0
+                    vrDepIRRFFer = 0
                 End If
                 iMesRef = dsetdet.Fields("bedMesRef").Value
                 iMesAnt = iMesRef
                 vlConteudo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
                 If dsetdet.Fields("grrCodSubGrupo").Value = 101 Then
-                    vbVal1 = vlConteudo
+                    vrDepIRRF = vlConteudo
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 104 Then
                     RendSal = If(vlConteudo > 0, vlConteudo, 0)
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 105 Then
@@ -1087,17 +1087,17 @@ L7:
                         RendPL = 0
                     End If
                 ElseIf dsetdet.Fields("grrCodSubGrupo").Value = 108 Then
-                    vbVal2 = vlConteudo
+                    vrDepIRRFFer = vlConteudo
                 Else
                     iPos = VB.Right(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
-                    iPos2 = VB.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
-                    If iPos2 = 2 Then
+                    iGrupRub = VB.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
+                    If iGrupRub = 2 Then
                         vtDirf(iMesRef, iPos) = vlConteudo
-                    ElseIf iPos2 = 3 Then
+                    ElseIf iGrupRub = 3 Then
                         vtDirf(13, iPos) = vlConteudo
-                    ElseIf iPos2 = 4 Then
+                    ElseIf iGrupRub = 4 Then
                         vtDirf(iMesRef, iPos + 30) = vlConteudo
-                    ElseIf iPos2 = 5 Then
+                    ElseIf iGrupRub = 5 Then
                         vtDirf(iMesRef, iPos + 20) = vlConteudo
                     End If
                 End If
@@ -1107,13 +1107,13 @@ L7:
                 If iMesAnt <> 0 Then
                     iMesRef = iMesAnt
                     If vtDirf(iMesRef, 1) > 0 Then
-                        vtDirf(iMesRef, 4) = vbVal1
+                        vtDirf(iMesRef, 4) = vrDepIRRF
                     End If
                     If vtDirf(13, 1) > 0 Then
-                        vtDirf(13, 4) = vbVal1
+                        vtDirf(13, 4) = vrDepIRRF
                     End If
                     If vtDirf(iMesRef, 31) > 0 Then
-                        vtDirf(iMesRef, 34) = vbVal2
+                        vtDirf(iMesRef, 34) = vrDepIRRFFer
                     End If
                 End If
                 dsetdet.MoveNext()
@@ -1259,13 +1259,13 @@ L11:
                 vlConteudo = oLib.CR_fFormataValor(0 & dsetdet.Fields("VLR").Value)
                 iMesRef = dsetdet.Fields("bedMesRef").Value
                 iPos = VB.Right(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 2)
-                iPos2 = VB.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
-                If iPos2 = 2 Then
+                iGrupRub = VB.Left(Format6(dsetdet.Fields("grrCodSubGrupo").Value, "000"), 1)
+                If iGrupRub = 2 Then
                     If iPos = 1 Then vtDirf(iMesRef, iPos) = vlConteudo
                     If iPos = 3 Then vtDirf(iMesRef, iPos) = vlConteudo
-                ElseIf iPos2 = 4 Then
+                ElseIf iGrupRub = 4 Then
                     vtDirf(iMesRef, iPos + 30) = vlConteudo
-                ElseIf iPos2 = 5 Then
+                ElseIf iGrupRub = 5 Then
                     vtDirf(iMesRef, iPos + 20) = vlConteudo
                 End If
                 dsetdet.MoveNext()
