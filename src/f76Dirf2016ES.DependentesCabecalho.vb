@@ -176,7 +176,7 @@ Partial Friend Class f76Dirf2016ES
         On Error GoTo eGeraReg1
         ' Grava cabecalho
         RegDirf01.Dir01Cgc = filialCGCCompleto
-        RegDirf01.Dir01AnoRet = CStr(GetTextBoxValue(txeAnoRef))
+        RegDirf01.Dir01AnoRet = GetTextBoxValue(txeAnoRef)
         If opSitEst(0).Value Then
             RegDirf01.Dir01SEI = "N"
         ElseIf opSitEst(1).Value Then
@@ -239,7 +239,7 @@ Partial Friend Class f76Dirf2016ES
             RegDirf01.Dir01NomEmp = VB.Left(nomeFilial, 60)
         End If
         If opTpProc(0).Value Then
-            RegDirf01.Dir01CpfRespEst = CStr(GetTextBoxValue(txeCpfRespEst))
+            RegDirf01.Dir01CpfRespEst = GetTextBoxValue(txeCpfRespEst)
         Else
             ' Only a branch of type "1" carries a responsible CPF, formatted with an 11-zero mask.
             ' Other branches get 11 blanks so the field width is kept.
@@ -255,17 +255,17 @@ Partial Friend Class f76Dirf2016ES
             RegDirf01.Dir01DataEvento = Space(8)
             RegDirf01.Dir01TipoEvento = Space(1)
         ElseIf opSitDecl(1).Value Then
-            RegDirf01.Dir01DataEvento = CStr(GetTextBoxValue(txeDataEvento))
+            RegDirf01.Dir01DataEvento = GetTextBoxValue(txeDataEvento)
             RegDirf01.Dir01TipoEvento = Space(1)
         ElseIf opSitDecl(2).Value Then
-            RegDirf01.Dir01DataEvento = CStr(GetTextBoxValue(txeDataEvento))
+            RegDirf01.Dir01DataEvento = GetTextBoxValue(txeDataEvento)
             RegDirf01.Dir01TipoEvento = "1"
         ElseIf opSitDecl(3).Value Then
-            RegDirf01.Dir01DataEvento = CStr(GetTextBoxValue(txeDataEvento))
+            RegDirf01.Dir01DataEvento = GetTextBoxValue(txeDataEvento)
             RegDirf01.Dir01TipoEvento = "2"
         End If
         RegDirf01.Dir01NroRecibo = txNroRecibo.Text
-        RegDirf01.Dir01CpfResp = CStr(GetTextBoxValue(txeCPF))
+        RegDirf01.Dir01CpfResp = GetTextBoxValue(txeCPF)
         ' Each value is cut to the width of its field. Shorter values are passed on without
         ' padding.
         RegDirf01.Dir01NomeResp = VB.Left(txNomeResp.Text, 60)

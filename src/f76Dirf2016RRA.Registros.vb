@@ -156,7 +156,7 @@ ErrorHandler:
 		' Drops the decimal separator by keeping the 11 integer digits and the 2 decimal digits,
 		' so 1234.5 gives "00000001234" & "50" = "0000000123450". This works whichever separator
 		' the culture uses.
-		lCpl_Tmp = CStr(Strings.Left(Format6(oDrfRRA.VrPgAdv, "00000000000.00"), 11)) & CStr(Strings.Right(Format6(oDrfRRA.VrPgAdv, "00000000000.00"), 2))
+		lCpl_Tmp = Strings.Left(Format6(oDrfRRA.VrPgAdv, "00000000000.00"), 11) & Strings.Right(Format6(oDrfRRA.VrPgAdv, "00000000000.00"), 2)
 		lCpl_Tmp = fFmtVlr13x2(lCpl_Tmp)
 		RegDirf01Tx = RegDirf01Tx & lCpl_Tmp & "|"
 		
