@@ -12,8 +12,8 @@ Partial Friend Class f76Dirf2016ES
 
     Private Function fGeraReg3() As Short
         Dim vr_exist_trb_ant As Double
-        Dim f As Short
-        Dim c As Short
+        Dim j As Short
+        Dim i As Short
         Dim erro As Short
 
         On Error GoTo Rotina_Erro
@@ -31,11 +31,11 @@ Partial Friend Class f76Dirf2016ES
 
         ' Clears rows 1 to 13 and columns 1 to 40 so the next group starts from zero. Index 0 of
         ' either dimension is left untouched.
-        For c = 1 To 13
-            For f = 1 To 40
-                vtDirf(c, f) = 0
-            Next f
-        Next c
+        For i = 1 To 13
+            For j = 1 To 40
+                vtDirf(i, j) = 0
+            Next j
+        Next i
 
         Exit Function
 

@@ -8,7 +8,7 @@ Partial Friend Class f76Dirf2016ES
 
         Dim pilhaRetorno As New Stack(Of Integer)()
         Dim sNome As String = ""
-        Dim nr, iCancela, iNroArq, Erro, i As Short
+        Dim ArqAberto, iCancela, iNroArq, Erro, i As Short
         Dim iNroRegs As Integer
         Dim CPerc As Single
         Dim m As Short
@@ -215,8 +215,8 @@ Partial Friend Class f76Dirf2016ES
 
 Gera_Novo_Disquete:
 
-        If nr = -1 Then nr = 0 : VB6FileMethods.FileClose6(ArqMagto)
-        nr = 0
+        If ArqAberto = -1 Then ArqAberto = 0 : VB6FileMethods.FileClose6(ArqMagto)
+        ArqAberto = 0
 
         oCmDialog.DialogTitle = "Salva arquivo DIRF como"
         oCmDialog.Filter = "DIRF.TXT"
@@ -253,7 +253,7 @@ Gera_Novo_Disquete:
         iNroArq = 1
         ArqMagto = VB6FileMethods.FreeFile6()
         VB6FileMethods.FileOpen6(ArqMagto, sNome, OpenMode.Output, , , 1000)
-        nr = -1
+        ArqAberto = -1
 
         Me.MousePointer = VBRUN.MousePointerConstants.vbHourglass
 
@@ -1683,7 +1683,7 @@ Erro_Geracao:
         CR77Lib.CR_sResetProgresso()
         Me.Refresh()
 
-        If nr = -1 Then
+        If ArqAberto = -1 Then
             VB6FileMethods.FileClose6(ArqMagto)
         End If
 
@@ -1733,9 +1733,9 @@ Tratar_Erro:
 
 Define_Disquete:
 
-        If nr = -1 Then VB6FileMethods.FileClose6(ArqMagto)
+        If ArqAberto = -1 Then VB6FileMethods.FileClose6(ArqMagto)
 
-        nr = 0
+        ArqAberto = 0
 
 
         If opMgDest(2).Value Then
@@ -1762,7 +1762,7 @@ Define_Disquete:
         ArqMagto = VB6FileMethods.FreeFile6()
         VB6FileMethods.FileOpen6(ArqMagto, sNome, OpenMode.Output, , , 730)
 
-        nr = -1
+        ArqAberto = -1
 
         vrRegDisq = 0
 
