@@ -30,7 +30,7 @@ Partial Friend Class f76Dirf2015ES
             fGeraReg2 = 0
             Exit Function
         End If
-        Dim i As Short
+        Dim iRet As Short
         If oDrf.Rend14 <> 0 Or oDrf.DedPrevOfic14 <> 0 Or oDrf.DedPrevPriv14 <> 0 Or oDrf.DedDp14 <> 0 Or oDrf.DedPensaoAl14 <> 0 Or oDrf.IR14 <> 0 _
             Or oDrf.ParcIsentaAposent14 <> 0 Or oDrf.DiariasAjudaCusto14 <> 0 Or oDrf.IndenRescContrTrab14 <> 0 Or oDrf.AbonoPecuniario14 <> 0 _
             Or oDrf.PensaoAposRefor14 <> 0 Or oDrf.VoluntarioFifa14 <> 0 Or oDrf.MedicoResidente14 <> 0 Or oDrf.LucrosDividPagos1996 <> 0 _
@@ -50,8 +50,8 @@ Partial Friend Class f76Dirf2015ES
             ' fGravaDirf signals failure only with -1, and any other return counts as success. The
             ' same check follows every write below, so the first failed line stops the whole
             ' beneficiary.
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -110,8 +110,8 @@ Partial Friend Class f76Dirf2015ES
 
             ' RegDirf02Tx holds the complete line only after all six concatenation steps. Writing
             ' it any earlier would send a partial line.
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -159,8 +159,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
             ' A failure here returns -1 after the header and any earlier lines were already
             ' written.
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -203,8 +203,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -247,8 +247,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -291,8 +291,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -338,8 +338,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -385,8 +385,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -429,8 +429,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -473,8 +473,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -517,8 +517,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -560,8 +560,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -604,8 +604,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend08 & "|" & RegDirf02.Dir02Rend09
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -649,8 +649,8 @@ Partial Friend Class f76Dirf2015ES
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             Me.RegDirf02Tx = RegDirf02Tx & "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -666,8 +666,8 @@ Partial Friend Class f76Dirf2015ES
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
             ' The line has two fields only: RIL96 and the value, with a closing "|".
             Me.RegDirf02Tx = "RIL96|" & RegDirf02.Dir02Rend01 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -684,8 +684,8 @@ Partial Friend Class f76Dirf2015ES
             RegDirf02.Dir02Rend01 = fFmtVlr13x2(RegDirf02.Dir02Rend01)
             ' The line has two fields only: RIPTS and the value, with a closing "|".
             Me.RegDirf02Tx = "RIPTS|" & RegDirf02.Dir02Rend01 & "|"
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -704,8 +704,8 @@ Partial Friend Class f76Dirf2015ES
             ' closing "|".
             Me.RegDirf02Tx = "RIO|" & RegDirf02.Dir02Rend01 & "|" & VB.Left(oDrf.OutrRendIsentosDenom, 60) & "|"
 
-            i = fGravaDirf(RegDirf02Tx)
-            If i = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 fGeraReg2 = -1
                 Exit Function
             End If
@@ -726,7 +726,7 @@ TrataErro:
                 Resume
             Case 5 'Retorna ao ponto seguinte
                 ' Resume Next skips the failed statement and carries on. If that statement was an
-                ' i = fGravaDirf(...) assignment, i keeps its previous value. The -1 test that
+                ' iRet = fGravaDirf(...) assignment, iRet keeps its previous value. The -1 test that
                 ' follows then sees the older result.
                 Resume Next
             Case Else

@@ -21,7 +21,7 @@ Partial Class f76Dirf2015RRA
         ' chooses to resume.
         On Error GoTo TrataErro
 
-        Dim BTotPessoas As Short
+        Dim iRet As Short
 
         ' This exit writes nothing and returns 0, the same value as a full run. The caller cannot
         ' tell a skipped beneficiary from one that was written.
@@ -42,10 +42,10 @@ Partial Class f76Dirf2015RRA
                 RegDirf02Tx = "BPJDEC|" & oDrf.Identificacao & "|" & VB.Left(fElimEsp(VB6SpecialMethods.ByVal6(oDrf.NomeBenef)), 150) & "|"
             End If
 
-            ' BTotPessoas is used only to detect -1. Any other value returned by fGravaDirf is
+            ' iRet is used only to detect -1. Any other value returned by fGravaDirf is
             ' ignored.
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 ' A -1 from fGravaDirf jumps to TrataErro without raising a runtime error, so
                 ' Err.Number is 0 when CR_TrataErros is called on this path. Lines written by
                 ' earlier calls stay in the output.
@@ -107,8 +107,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
         End If
@@ -156,8 +156,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
         End If
@@ -203,8 +203,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -249,8 +249,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -297,8 +297,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -346,8 +346,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -396,8 +396,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -442,8 +442,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -489,8 +489,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -535,8 +535,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -583,8 +583,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend10 & "|" & RegDirf02.Dir02Rend11
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -631,8 +631,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -680,8 +680,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx += "|" & RegDirf02.Dir02Rend12 & "|" & RegDirf02.Dir02Rend13 & "|"
 
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -704,8 +704,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx = "RIL96" & "|" & RegDirf02.Dir02Rend01 & "|"
 
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -723,8 +723,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx = "RIPTS" & "|" & RegDirf02.Dir02Rend01 & "|"
 
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
@@ -745,8 +745,8 @@ Partial Class f76Dirf2015RRA
             RegDirf02Tx = "RIO|" & RegDirf02.Dir02Rend01 & "|" & VB.Left(oDrf.OutrRendIsentosDenom, 60) & "|"
 
 
-            BTotPessoas = fGravaDirf(RegDirf02Tx)
-            If BTotPessoas = -1 Then
+            iRet = fGravaDirf(RegDirf02Tx)
+            If iRet = -1 Then
                 GoTo TrataErro
             End If
 
