@@ -135,7 +135,7 @@ INICIO:
         ' Global mode clears every company's rows once; a single company only its own, below.
         If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
             oDrfOcor.ExcluiGeral()
-            oDrf.ExcuiGeral()
+            oDrf.ExcluiGeral()
         End If
         iIndEmp = 0
         iNrEmpProc = 0

@@ -268,7 +268,7 @@ INICIO:
             ' In global mode all occurrence and DIRF rows are deleted once before the company
             ' loop. A single company has only its own rows deleted at 285.
             oDrfOcor.ExcluiGeral()
-            oDrf.ExcuiGeral()
+            oDrf.ExcluiGeral()
         End If
         ' These are zeroed once per run, before the first company is processed.
         iIndEmp = 0

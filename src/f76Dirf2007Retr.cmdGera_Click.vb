@@ -278,7 +278,7 @@ Inicio:
             ' Global mode clears every company's occurrences and work records once up front. A
             ' single-company run clears only that company, inside the loop.
             oDrfOcor.ExcluiGeral()
-            oDrf.ExcuiGeral()
+            oDrf.ExcluiGeral()
         End If
 
         ' These counters are reset once, before the company loop. In global mode the record and

@@ -311,7 +311,7 @@ L20:
         sfase = 6
         If chkGlobal.Value = CheckBoxConstants.vbChecked Then
             Call oDrfOcor.ExcluiGeral()
-            Call oDrf.ExcuiGeral()
+            Call oDrf.ExcluiGeral()
         End If
 
         iIndEmp = 0

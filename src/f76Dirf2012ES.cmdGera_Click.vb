@@ -286,7 +286,7 @@ L2:			' Abre caixa de diálogo para salvar arquivo de saída...
 		' Single-company mode clears only sCodEmp below.
 		If chkGlobal.Value = VBRUN.CheckBoxConstants.vbChecked Then
 			oDrfOcor.ExcluiGeral()
-			oDrf.ExcuiGeral()
+			oDrf.ExcluiGeral()
 		End If
 		' These counters are reset once per run, not per company.
 		iIndEmp = 0

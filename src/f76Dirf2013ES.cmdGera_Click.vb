@@ -268,7 +268,7 @@ Partial Class f76Dirf2013ES
                 .ExcluiGeral()
             End With
             With oDrf
-                .ExcuiGeral()
+                .ExcluiGeral()
             End With
         End If
         ' These counters are set once per run.

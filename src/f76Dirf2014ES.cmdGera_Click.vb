@@ -310,7 +310,7 @@ SalvaArq:
             ' Global runs clear occurrences and DIRF rows of all companies once, before the
             ' first company. Single runs clear only their own at 335.
             oDrfOcor.ExcluiGeral()
-            oDrf.ExcuiGeral()
+            oDrf.ExcluiGeral()
         End If
 
         ' These counters are set once per run; in global mode they carry across companies.

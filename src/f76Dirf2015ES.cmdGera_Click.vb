@@ -307,7 +307,7 @@ L2:
                 .ExcluiGeral()
             End With
             With oDrf
-                .ExcuiGeral()
+                .ExcluiGeral()
             End With
         End If
 

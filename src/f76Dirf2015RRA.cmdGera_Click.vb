@@ -322,7 +322,7 @@ L2:
             tpDirf.ExcluiGeral()
             tpDirf = Nothing
             Dim tpDirf2015 As oDirf2011 = oDrf
-            tpDirf2015.ExcuiGeral()
+            tpDirf2015.ExcluiGeral()
             tpDirf2015 = Nothing
             Dim tp2015OcorrRRA As o77DirfRRA = oDrfRRA
             tp2015OcorrRRA.ExcluiGeral()

@@ -276,7 +276,7 @@ Gera_Novo_Disquete:
             End With
 
             With oDrf
-                .ExcuiGeral()
+                .ExcluiGeral()
             End With
 
             With oDrfDet

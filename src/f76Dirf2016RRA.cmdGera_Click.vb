@@ -328,7 +328,7 @@ ProximaGeracao:
             xDrfOcor = Nothing
 
             Dim xDrf As oDirf2011 = oDrf
-            xDrf.ExcuiGeral()
+            xDrf.ExcluiGeral()
             xDrf = Nothing
 
             Dim xDrfRRA As o77DirfRRA = oDrfRRA

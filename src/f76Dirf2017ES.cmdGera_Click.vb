@@ -312,7 +312,7 @@ LbReStart: 'Para recomeço do arquivo
 				.ExcluiGeral()
 			End With
 			With oDrf
-				.ExcuiGeral()
+				.ExcluiGeral()
 			End With
 			With oDrfDet
 				.ExcluiGeral()

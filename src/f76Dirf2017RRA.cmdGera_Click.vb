@@ -307,7 +307,7 @@ PrepPathDirf:
                 .ExcluiGeral()
             End With
             With oDrf
-                .ExcuiGeral()
+                .ExcluiGeral()
             End With
             With oDrfRRA
                 .ExcluiGeral()

@@ -347,7 +347,7 @@ L3:
                     .ExcluiGeral()
                 End With
                 With oDrf
-                    .ExcuiGeral()
+                    .ExcluiGeral()
                 End With
                 With oDrfDet
                     .ExcluiGeral()

@@ -357,7 +357,7 @@ Partial Friend Class f76Dirf2018RRA
                 .ExcluiGeral()
             End With
             With oDrf
-                .ExcuiGeral()
+                .ExcluiGeral()
             End With
             With oDrfRRA
                 .ExcluiGeral()

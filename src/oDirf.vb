@@ -106,7 +106,7 @@ Friend Class oDirf
     ''' Deletes every row of DIRF for all companies, with no filter. Retorno is 0 on success and 2
     ''' on error.
     ''' </summary>
-    Public Sub ExcuiGeral()
+    Public Sub ExcluiGeral()
         Dim vSql As String = ""
 
         On Error GoTo TrataErro

@@ -561,7 +561,7 @@ Friend Class oDirf2007
 	''' clause. It does not check the connection first: if BD was never set, the call fails into the
 	''' handler and Retorno becomes 2.
 	''' </summary>
-	Public Sub ExcuiGeral()
+	Public Sub ExcluiGeral()
 		
 		Dim mvarTrabSQL As String
 		

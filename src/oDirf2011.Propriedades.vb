@@ -216,7 +216,7 @@ Partial Friend Class oDirf2011
             mdrfCodEmpresa = Value
         End Set
     End Property
-    Public Sub ExcuiGeral()
+    Public Sub ExcluiGeral()
         Dim SQL As String = ""
         On Error GoTo Trata_Erro
         ' There is no WHERE clause, so this removes every row of the DIRF table for all companies
