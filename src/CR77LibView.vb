@@ -126,7 +126,7 @@ TrataErro:
     'Seta imagem de fundo
     Dim psParamImg As String
     oFAD.CR_fGetParamGEF(0, 0, 0, 6, psParamImg)
-    CR_s76SetaImgFundo(IIf(Trim(psParamImg) <> "", "_" & psParamImg, ""))
+    CR_s76SetaImgFundo(IIf(Trim(psParamImg) <> "", psParamImg, ""))
 
   End Sub
 
