@@ -372,6 +372,7 @@ f77BuscaTRNCursoExternoDenom_Erro:
         Dim SQL As String
         Dim v As String
         Dim TMPFAD As ADODB.Recordset
+        Dim cmd As New ADODB.Command
 
         On Error GoTo f77BuscaTRNFornecedorExternoDenom_Erro
 
@@ -379,10 +380,14 @@ f77BuscaTRNCursoExternoDenom_Erro:
 
         SQL = "SELECT * FROM TRN_FORNECEDOR"
         SQL = SQL & " WHERE "
-        ' Returns frnRazaoSocial from the first row for the company in P_EmpPrest.
+        ' Returns frnRazaoSocial of the provider pCodPrestador for the company in P_EmpPrest.
         SQL = SQL & " frnCodEmpresa = '" & Replace(P_EmpPrest, "'", "''") & "'"
+        SQL = SQL & " AND frnCodPrestador = ?"
 
-        TMPFAD = HSIS.BDConexao.Execute(SQL, , 0)
+        cmd.ActiveConnection = HSIS.BDConexao
+        cmd.CommandText = SQL
+        CR_sAddParam(cmd, pCodPrestador)
+        TMPFAD = cmd.Execute()
 
         If Not TMPFAD.EOF Then
             v = "" & TMPFAD.Fields("frnRazaoSocial").Value

@@ -151,4 +151,19 @@ Public Class BibliotecasTests
         Assert.Equal(Sessao.Empresa, P_EmpRubrica)
     End Sub
 
+    ' Training look-ups: the supplier's name is that of the provider asked for.
+    <Fact>
+    Public Sub BuscasDeTreinamentoPeloCodigoPedido()
+        Executa("CREATE TEMP TABLE TRN_FORNECEDOR (frnCodEmpresa VARCHAR, frnCodPrestador VARCHAR, frnRazaoSocial VARCHAR)",
+                "INSERT INTO TRN_FORNECEDOR VALUES ('" & P_EmpPrest & "', 'F1', 'PRIMEIRO'), ('" & P_EmpPrest & "', 'F2', 'SEGUNDO')")
+        Try
+            Using d As New Dialogos
+                Assert.Equal({"SEGUNDO", "PRIMEIRO"}, {f77BuscaTRNFornecedorExternoDenom("F2"), f77BuscaTRNFornecedorExternoDenom("F1")})
+                Assert.Empty(d.Vistas)
+            End Using
+        Finally
+            Executa("DROP TABLE TRN_FORNECEDOR")
+        End Try
+    End Sub
+
 End Class
