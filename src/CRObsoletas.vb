@@ -427,7 +427,7 @@ CR_Erro:
 
   End Sub
 
-  Function CR_TRN_fGetConceito(ByVal pAprov As String, Optional ByVal pCat As Short = 0) As String
+  Function CR_TRN_fGetConceito(ByVal pAprov As String, Optional ByVal pCat As Short? = Nothing) As String
     On Error GoTo CR_Erro
 
     Dim sSql As String = ""

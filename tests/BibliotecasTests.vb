@@ -151,18 +151,22 @@ Public Class BibliotecasTests
         Assert.Equal(Sessao.Empresa, P_EmpRubrica)
     End Sub
 
-    ' Training look-ups: the supplier's name is that of the provider asked for.
+    ' Training look-ups: the supplier's name is that of the provider asked for, and a concept asked for without a
+    ' category is found in any category.
     <Fact>
     Public Sub BuscasDeTreinamentoPeloCodigoPedido()
         Executa("CREATE TEMP TABLE TRN_FORNECEDOR (frnCodEmpresa VARCHAR, frnCodPrestador VARCHAR, frnRazaoSocial VARCHAR)",
-                "INSERT INTO TRN_FORNECEDOR VALUES ('" & P_EmpPrest & "', 'F1', 'PRIMEIRO'), ('" & P_EmpPrest & "', 'F2', 'SEGUNDO')")
+                "INSERT INTO TRN_FORNECEDOR VALUES ('" & P_EmpPrest & "', 'F1', 'PRIMEIRO'), ('" & P_EmpPrest & "', 'F2', 'SEGUNDO')",
+                "CREATE TEMP TABLE TRN_CONCEITO (conCodConceito VARCHAR, conCategoria SMALLINT, conDenominacao VARCHAR)",
+                "INSERT INTO TRN_CONCEITO VALUES ('A', 2, 'ÓTIMO')")
         Try
             Using d As New Dialogos
                 Assert.Equal({"SEGUNDO", "PRIMEIRO"}, {f77BuscaTRNFornecedorExternoDenom("F2"), f77BuscaTRNFornecedorExternoDenom("F1")})
+                Assert.Equal({"ÓTIMO", "ÓTIMO", ""}, {CR_TRN_fGetConceito("A"), CR_TRN_fGetConceito("A", 2), CR_TRN_fGetConceito("A", 0)})
                 Assert.Empty(d.Vistas)
             End Using
         Finally
-            Executa("DROP TABLE TRN_FORNECEDOR")
+            Executa("DROP TABLE TRN_FORNECEDOR", "DROP TABLE TRN_CONCEITO")
         End Try
     End Sub
 
