@@ -447,9 +447,9 @@ Fim_Busca_Config:
 Err_Config:
 
         CR_s77ExibeMsg(Err, "Busca Configurações")
-        ' After the error is shown, execution resumes at Fim_Busca_Config, so the function
-        ' returns True.
-        Resume Fim_Busca_Config
+        ' After the error is shown, execution resumes at Erro_Busca_Config, so the function
+        ' returns False.
+        Resume Erro_Busca_Config
 
 Erro_Busca_Config:
         Exit Function

@@ -151,6 +151,27 @@ Public Class BibliotecasTests
         Assert.Equal(Sessao.Empresa, P_EmpRubrica)
     End Sub
 
+    ' The start's settings: without the settings file (error 1005) CR_f77BuscaConfiguracao shows its message and
+    ' fails, so the start stops there.
+    <Fact>
+    Public Sub ConfiguracaoSemArquivoDeConfiguracaoFalha()
+        Dim arq = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CRCfg80.ini")
+        Dim tipo = GetType(CRCfgMgr80.CRGerenciadorConfiguracao)
+        Dim cache = tipo.Assembly.GetType(tipo.Namespace & ".Configuracao").GetField("mValores", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim lidos = cache.GetValue(Nothing)
+        File.Move(arq, arq & ".fora")
+        cache.SetValue(Nothing, Nothing)
+        Try
+            Using d As New Dialogos
+                Assert.False(CR77LibConfig.CR_f77BuscaConfiguracao())
+                Assert.Single(d.Vistas)
+            End Using
+        Finally
+            File.Move(arq & ".fora", arq)
+            cache.SetValue(Nothing, lidos)
+        End Try
+    End Sub
+
     ' Training look-ups: the supplier's name is that of the provider asked for, and a concept asked for without a
     ' category is found in any category.
     <Fact>
