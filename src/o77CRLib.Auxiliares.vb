@@ -196,23 +196,17 @@ End Class
 
 Public Class Simple3Des
     Implements ISimple3Des
-    Private TripleDes As New TripleDESCryptoServiceProvider
-    Private Function TruncateHash(ByVal key As String, ByVal length As Integer) As Byte()
+    Private Cifra As Aes = Aes.Create()
+    Private Chave As String
+    Private Function TruncateHash(ByVal key As String, ByVal salt() As Byte, ByVal length As Integer) As Byte()
 
-        Dim sha1 As New SHA1CryptoServiceProvider
-
-        ' Hash the key 
-        Dim keyBytes() As Byte = Encoding.Unicode.GetBytes(key)
-        Dim hash() As Byte = sha1.ComputeHash(keyBytes)
-
-        ' Truncate or pad the hash 
-        ReDim Preserve hash(length - 1)
-        Return hash
+        ' Derive the key from the text key and the salt (PBKDF2 with SHA-256)
+        Dim kdf As New Rfc2898DeriveBytes(key, salt, 100000, HashAlgorithmName.SHA256)
+        Return kdf.GetBytes(length)
     End Function
     Sub New(ByVal key As String)
-        ' Initialisze the crypto provider.
-        TripleDes.Key = TruncateHash(key, TripleDes.KeySize \ 8)
-        TripleDes.IV = TruncateHash("", TripleDes.BlockSize \ 8)
+        ' Keep the key: each text gets its own salt and IV.
+        Chave = key
     End Sub
 
     Public Function Cifrar(ByVal plaintext As String) As String Implements ISimple3Des.Cifrar
@@ -220,10 +214,20 @@ Public Class Simple3Des
         ' Convert the plaintext string to a byte array.  
         Dim plaintextBytes() As Byte = Encoding.Unicode.GetBytes(plaintext)
 
+        ' A random salt and IV for this text, written in front of it for Decifrar.
+        Dim salt(15) As Byte
+        Using rng As New RNGCryptoServiceProvider
+            rng.GetBytes(salt)
+        End Using
+        Cifra.Key = TruncateHash(Chave, salt, Cifra.KeySize \ 8)
+        Cifra.GenerateIV()
+
         ' Create the stream.
         Dim ms As New System.IO.MemoryStream
+        ms.Write(salt, 0, salt.Length)
+        ms.Write(Cifra.IV, 0, Cifra.IV.Length)
         ' Create the encoder to write to the stream.
-        Dim encStream As New CryptoStream(ms, TripleDes.CreateEncryptor(), System.Security.Cryptography.CryptoStreamMode.Write)
+        Dim encStream As New CryptoStream(ms, Cifra.CreateEncryptor(), System.Security.Cryptography.CryptoStreamMode.Write)
 
         ' Use the crypto stream to write the byte array to the stream.
         encStream.Write(plaintextBytes, 0, plaintextBytes.Length)
@@ -242,14 +246,21 @@ Public Class Simple3Des
             'Convert the encrypted text string to a byte array.
             Dim encryptedBytes() As Byte = Convert.FromBase64String(encryptedtext)
 
+            ' The salt and the IV that Cifrar wrote in front of the encrypted bytes.
+            Dim salt(15) As Byte, iv(15) As Byte
+            Array.Copy(encryptedBytes, 0, salt, 0, 16)
+            Array.Copy(encryptedBytes, 16, iv, 0, 16)
+            Cifra.Key = TruncateHash(Chave, salt, Cifra.KeySize \ 8)
+            Cifra.IV = iv
+
             ' Create the stream.
             Dim ms As New System.IO.MemoryStream
 
             ' Create the decoder to write to the stream.
-            Dim decStream As New CryptoStream(ms, TripleDes.CreateDecryptor(), System.Security.Cryptography.CryptoStreamMode.Write)
+            Dim decStream As New CryptoStream(ms, Cifra.CreateDecryptor(), System.Security.Cryptography.CryptoStreamMode.Write)
 
             ' Use the crypto stream to write the byte array to the stream.
-            decStream.Write(encryptedBytes, 0, encryptedBytes.Length)
+            decStream.Write(encryptedBytes, 32, encryptedBytes.Length - 32)
 
             ' Flush the buffer.
             decStream.FlushFinalBlock()
