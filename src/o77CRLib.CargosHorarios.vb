@@ -1076,7 +1076,7 @@ CR_Err:
                               "WHERE ( " & vbCrLf &
                               "RGL_GRUPO.CodEmpresa=RGL_HORARIO.CodEmpresa AND " & vbCrLf &
                               "RGL_GRUPO.CodGrupo=RGL_HORARIO.CodGrupo ) " & vbCrLf
-                    strSql = strSql & " and RGL_HORARIO.CodEmpresa='" & Replace("" & tbPrinc.Fields("pffCodHorario").Value, "'", "''") & "'"
+                    strSql = strSql & " and RGL_HORARIO.CodEmpresa='" & Replace(mvarCodEmpresa, "'", "''") & "'"
                     strSql = strSql & " AND RGL_HORARIO.CodHorario='" & Replace("" & tbPrinc.Fields("pffCodHorario").Value, "'", "''") & "'"
                     tbPrinc.Close()
                     tbPrinc = Nothing
