@@ -207,6 +207,7 @@ Trata_Erro:
         Dim vSql As String
         vSql = ""
         Dim vQuantos As Integer
+        Dim vCmd As New Command
         '----------------------------------------------------------------------------------------
         On Error GoTo Trata_Erro
         '----------------------------------------------------------------------------------------
@@ -220,8 +221,13 @@ Trata_Erro:
         vSql = vSql & " AND pfuCodLotacao = '" & Replace(pCodLotacao, "'", "''") & "'"
         ' People whose last situation is 3 are left out of the count.
         vSql = vSql & " AND mteUltSituacao <> '3'"
+        vSql = vSql & " AND mteCodEmpresa = ? AND mteNroFilial = ?"
 
-        vTabTim = CR77LibLogin.HSIS.BDConexao.Execute(vSql)
+        vCmd.ActiveConnection = CR77LibLogin.HSIS.BDConexao
+        vCmd.CommandText = vSql
+        vCmd.Parameters.Append(vCmd.CreateParameter("pCodEmp", DataTypeEnum.adVarChar, ParameterDirectionEnum.adParamInput, 255, pCodEmp))
+        vCmd.Parameters.Append(vCmd.CreateParameter("pNroFilial", DataTypeEnum.adSmallInt, ParameterDirectionEnum.adParamInput, , pNroFilial))
+        vTabTim = vCmd.Execute()
 
         If Not vTabTim.EOF Then
             vQuantos = 0
