@@ -380,10 +380,10 @@ L3:
       Dim rs2 As ADODB.Recordset
       Dim lSql As String = "SELECT * FROM SITUACAO_PESSOA WHERE"
       lSql = lSql & " sitCodPessoa=" & pCodPessoa
-      ' With no valid end date, only records ending on or after pDtIni match. A NULL sitDataFim
-      ' does not satisfy this comparison, so records with no end date are not matched here.
+      ' With no valid end date, records ending on or after pDtIni, or with no end date, match.
       If Not VBLibrary.VB6Methods.IsDate6(pDtFim) Then
-         lSql = lSql & " AND sitDataFim >=" & oLib.CR_FormatData(pDtIni, HSIS.BDClasse)
+         lSql = lSql & " AND (sitDataFim >=" & oLib.CR_FormatData(pDtIni, HSIS.BDClasse)
+         lSql = lSql & " OR sitDataFim is Null)"
       Else
          ' Overlap test: the record starts on or before pDtFim and ends on or after pDtIni, or has
          ' no end date.
