@@ -173,9 +173,9 @@ Trata_Erro:
         SSQL = SSQL & " AND tafIndEstabilidade = 9"
         SSQL = SSQL & " ORDER BY hafDataInicioAfast ASC"
         rs = HSIS.BDConexao.Execute(SSQL)
-        ' Only the first row, the earliest leave, is marked, because the recordset is not
-        ' advanced. Its days past pDataF are appended after the last filled slot.
-        If Not rs.EOF Then
+        ' Every leave is marked, earliest first. Its days past pDataF are appended after the last
+        ' filled slot.
+        Do While Not rs.EOF
             If VB6VariantMethods.DateDiff6("d", pDataI, rs.Fields("hafDataInicioAfast").Value, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1) < 0 Then
                 DI = pDataI
             Else
@@ -207,7 +207,8 @@ Trata_Erro:
                 If CStr(XDATA) = CStr(DF) Then Exit Do
                 XDATA = VB6VariantMethods.DateAdd6("d", 1, XDATA)
             Loop
-        End If
+            rs.MoveNext()
+        Loop
 
         DI = pDataI
         DA = VB6VariantMethods.DateAdd6("m", 1, DI)
@@ -224,10 +225,14 @@ Trata_Erro:
                 If VetorFerias(nInd1).NrGeral = 0 Then Exit Do
                 If VetorFerias(nInd1).status = 1 Then
                     ' Index 0 is never filled, so the first day compares against an empty slot. A
-                    ' status 1 day right after a status 2 day means the stability leave has ended.
-                    ' The scan stops there, and the remaining months are counted from that day
-                    ' below.
-                    If VetorFerias(nInd1 - 1).status = 2 Then
+                    ' status 1 day right after a status 2 day means a stability leave has ended.
+                    ' When another leave follows, the month windows start again on that day (the
+                    ' window cut by the leave is lost). After the last leave the scan stops there,
+                    ' and the remaining months are counted from that day below.
+                    If VetorFerias(nInd1 - 1).status = 2 AndAlso Array.FindIndex(VetorFerias, nInd1, Function(v) v.status = 2) > 0 Then
+                        NrDeb = 1
+                        DA = VB6VariantMethods.DateAdd6("d", -1, VB6VariantMethods.DateAdd6("m", 1, VetorFerias(nInd1).Data))
+                    ElseIf VetorFerias(nInd1 - 1).status = 2 Then
                         Fechou = True
                         Exit Do
                     Else
