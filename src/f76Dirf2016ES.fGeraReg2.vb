@@ -302,6 +302,9 @@ Partial Friend Class f76Dirf2016ES
             sConteudo = Mid(sDado, iStart, CShort(iPosSep - iStart))
             iStart = iPosSep + 1
             mVal = Mid(sDado, iStart)
+            ' A type other than 1 to 4 has no tag, so neither line can be written. It raises the
+            ' error a malformed sDado raises, so tratarErro names the beneficiary.
+            If Val(sTipo) <> 1 And Val(sTipo) <> 2 And Val(sTipo) <> 3 And Val(sTipo) <> 4 Then Err.Raise(5)
 
             ' The INFPC line must come before the amounts line it describes. Both come from a
             ' single lookup, so this block writes exactly one INFPC line and one amounts line per

@@ -66,7 +66,8 @@ Public Class DirfTests
         Next
         Sessao.Executa("DELETE FROM EMPRESA WHERE empCodEmpresa = '972'", "DELETE FROM FILIAL WHERE filCodEmpresa = '972' OR filCodEmpresa = '" & Emp & "' AND filNroFilial = 2",
             "UPDATE EMPRESA SET empTipoEmpresa = NULL WHERE empCodEmpresa = '" & Emp & "'",
-            "UPDATE FILIAL SET filTelefone = NULL WHERE filCodEmpresa = '" & Emp & "'",
+            "UPDATE FILIAL SET filTelefone = NULL, filCPFNumero = NULL, filEndRua = NULL, filEndNumero = NULL, filEndComplem = NULL, filEndBairro = NULL, " &
+                "filEndCEP = NULL, filEndCidade = NULL, filEndEstado = NULL WHERE filCodEmpresa = '" & Emp & "'",
             "DELETE FROM PARAMETRO_EMPRESA WHERE parEmpCodEmpresa IN ('" & Emp & "', '972') AND parEmpNroSequencial IN (25, 30)",
             "DELETE FROM PARAMETRO_FILIAL WHERE parFilCodEmpresa IN ('" & Emp & "', '972') AND parFilNroSequencial IN (14, 39)",
             "DELETE FROM MASCARA_EDICAO WHERE masCampoDesemp = 'global'",
@@ -121,8 +122,14 @@ Public Class DirfTests
 
     ' Opens the form from the menu and fills the fields the generation needs.
     Private Function Abre() As f76Dirf2018ES
-        Dim f = RotAnu.My.MyProject.Forms.f76Dirf2018ES
         CR77LibView.FMDI.mnuRAOpc(2).PerformClick()
+        Return Preenche(RotAnu.My.MyProject.Forms.f76Dirf2018ES)
+    End Function
+
+    ' Shows the form (also an earlier year's, which nothing in the program opens) and fills the fields the
+    ' generation needs.
+    Private Function Preenche(f As Object) As Object
+        f.Show()
         Digita(f.txeAnoRef, "2023")
         Digita(f.txValAnualMinimo, "28559,70")
         Digita(f.txVal, "6000")
@@ -135,7 +142,7 @@ Public Class DirfTests
     End Function
 
     ' Gerar, saving the file as Arq; the file's lines (Nothing when none was written).
-    Private Function Gera(f As f76Dirf2018ES) As String()
+    Private Function Gera(f As Object) As String()
         d.Arquivo = Arq
         f.cmdGera.PerformClick()
         Return If(File.Exists(Arq), File.ReadAllLines(Arq), Nothing)
@@ -388,14 +395,17 @@ Public Class DirfTests
     End Sub
 
     ' A private-pension nature other than 1 to 4 (grouping 207) has no record code: the generation stops
-    ' with the error naming the beneficiary instead of writing a malformed line.
-    <Fact>
-    Public Sub PrevidenciaPrivadaDeNaturezaSemCodigoParaAGeracao()
-        Sessao.Executa("INSERT INTO GRUPAMENTO VALUES ('" & Emp & "', 7, 207, '207', 'PREVIDENCIA PRIVADA', '5#045#PLANO X')",
+    ' with the error naming the beneficiary instead of writing a malformed line; so does the 2016 form's
+    ' (which reads the branch's address too).
+    <Theory, InlineData(2016), InlineData(2018)>
+    Public Sub PrevidenciaPrivadaDeNaturezaSemCodigoParaAGeracao(ano As Integer)
+        Sessao.Executa("UPDATE FILIAL SET filCPFNumero = '', filEndRua = 'RUA A', filEndNumero = '10', filEndComplem = '', filEndBairro = 'CENTRO', " &
+                "filEndCEP = '01001000', filEndCidade = 'SAO PAULO', filEndEstado = 'SP' WHERE filCodEmpresa = '" & Emp & "'",
+            "INSERT INTO GRUPAMENTO VALUES ('" & Emp & "', 7, 207, '207', 'PREVIDENCIA PRIVADA', '5#045#PLANO X')",
             "INSERT INTO GRUPAMENTO_RUBRICA VALUES (207, 1, 1, '" & Emp & "', 7, 7)",
             "INSERT INTO FICHAFINANC_DETALHE VALUES (100, 90201, 202301, '01', 'DF01', '2023-01-01', 1, 7, 0)")
         d.Resposta = DialogResult.Abort
-        Dim l = Gera(Abre())
+        Dim l = Gera(If(ano = 2016, Preenche(New f76Dirf2016ES), Abre()))
         Assert.DoesNotContain(l, Function(x) x.StartsWith("INFPC|045|PLANO X||"))
         Assert.StartsWith("Geração DIRF - Reg2 -11222333000181 Matr.: 201: Erro nº 5", d.Vistas.Single())
     End Sub
