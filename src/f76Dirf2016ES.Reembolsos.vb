@@ -208,6 +208,7 @@ NaoFazNada:
 				GoTo Saida
 			End If
 		End If
+		fBuscaReembolsos = True
 		
 Saida: 
 		' The recordset is Nothing when the error happened before Execute, so it is closed only if
