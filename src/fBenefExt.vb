@@ -433,9 +433,9 @@ On Error GoTo Control_Err
             txeCPF.Text = ""
             cmdPLst(0).Enabled = True
             txNroMatric.SetFocus()
-            lfLoading = True
-            lfLoadCPF = True
-            lfLoadCGC = True
+            lfLoading = False
+            lfLoadCPF = False
+            lfLoadCGC = False
 
             Me.MousePointer = MousePointerConstants.vbDefault
 
@@ -868,9 +868,9 @@ On Error GoTo Control_Err
             txeCPF.Text = ""
             cmdPLst(0).Enabled = True
             txNroMatric.SetFocus()
-            lfLoading = True
-            lfLoadCPF = True
-            lfLoadCGC = True
+            lfLoading = False
+            lfLoadCPF = False
+            lfLoadCGC = False
 
             Me.MousePointer = MousePointerConstants.vbDefault
 

@@ -64,6 +64,11 @@ Public Class BenefExtTests
             Clica(f.CRTBAR1, "SALVA")
             Assert.Equal("FULANO DE TAL|1|52998224725|", Valor("SELECT behNomeBenef || '|' || behTipoPessoa || '|' || behCPF || '|' || behCGC FROM BENEF_EXT_HEADER" &
                 " WHERE behCodEmpresa = '901' AND behAnoRef = 2023 AND behNroFilial = 1 AND behCodRetencao = '0588' AND behCodBenefExt = 7"))
+            ' After the insert is saved, a change of the name is an edit: save turns on, and cancel brings back the saved name.
+            f.txNomeBenef.Text = "FULANO"
+            Assert.True(CType(f.CRTBAR1.Controls(0), ToolStrip).Items("SALVA").Enabled)
+            Clica(f.CRTBAR1, "CANCELA")
+            Assert.Equal("FULANO DE TAL", f.txNomeBenef.Text)
 
             f.txMesRef.Text = "3" : f.txRub.Text = "10" : f.txVal.Text = "1.234,56" : f.cmdGrava.PerformClick()
             f.txMesRef.Text = "4" : f.txRub.Text = "20" : f.txVal.Text = "100" : f.cmdGrava.PerformClick()
