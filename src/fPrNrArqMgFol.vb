@@ -591,6 +591,7 @@ Leu_Ficha_Novamente:
             End While
             vrNrSeqH = vrNrSeqH + 1
             vrArqGrav = oModObj.CR_fGetTipoFolha(P_EmpTpFolha, dsethd.Fields("fihTipoFolhaSecund").Value)
+            vrTpFolhaAnt = ""
             If vrArqGrav = 1 Then
                 RegPRFlHed.PrNorFlTpFol.Value = "1"
             ElseIf vrArqGrav = 2 Then

@@ -283,6 +283,21 @@ Public Class In86Tests
         Assert.Empty(d.Vistas)
     End Sub
 
+    ' A payroll with no items (BRUNO's FERIAS, between two MENSAL ones) leaves the type of the next MENSAL items as it is.
+    <Fact>
+    Public Sub FolhaSemItensDaPortaria42NaoMudaOTipoDosItensSeguintes()
+        Sessao.Executa("INSERT INTO FICHAFINANC_HEADER (fihCodEmpresa, fihTipoFolhaSecund, fihCodPessoa, fihDataPagto, fihDataCompet, fihTipoFolha, fihDtInicVigencia, " &
+            "fihDtFimVigencia, fihCaracFolha, fihNroFilial, fihNroMatrExterno, fihCodCargo, fihDepIRRF, fihDepSalFamilia) VALUES " &
+            "('901', '0201', 86002, '2023-01-20', 202301, '02', '2023-01-16', '2023-01-31', 0, 1, 12, 'C1', 0, 0)")
+        CR77LibView.FMDI.mnuPrGAMOpc(0).PerformClick()
+        Dim f = RotAnu.My.MyProject.Forms.fPrNrArqMgFol
+        Periodo(f, "01/01/2023", "31/01/2023")
+        f.cmdSelTodos.PerformClick()
+        Assert.Equal({"386001       1601202300100000000000150000PSS", "186001       0101202300100000000000300000PSS",
+                      "186001       0101202350000000000000033000DSN", "186002       0101202300100000000000200050PSS"}, Gera(f.cmdGeraAMFol, "FOLPGHED", "FOLPGDET")(1))
+        Assert.Empty(d.Vistas)
+    End Sub
+
     ' One record per person, and one more only when the dismissal or the GFIP category changes.
     <Fact>
     Public Sub CadastroETabelasPortaria42()
