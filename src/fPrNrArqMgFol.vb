@@ -194,6 +194,9 @@ Friend Class fPrNrArqMgFol
             If (opMgDest(0).Value Or opMgDest(1).Value) Then
                 If Letra = "A" Or Letra = "B" Then
                     RetMens = oErr.CR_Msg(279, vbInformation, "Crítica")
+                    If MGeraA = True Then
+                        VB6FileMethods.FileClose6(ArqMagtoH)
+                    End If
                     Exit Sub
                 End If
             End If
@@ -690,6 +693,9 @@ Fim1:
         Exit Sub
 Sai:
         If Err.Number = 32755 Then
+            If MGeraA = True Then
+                VB6FileMethods.FileClose6(ArqMagtoH)
+            End If
             Me.MousePointer = VBLibrary.VBRUN.MousePointerConstants.vbDefault
             Exit Sub
         End If

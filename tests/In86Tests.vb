@@ -298,6 +298,20 @@ Public Class In86Tests
         Assert.Empty(d.Vistas)
     End Sub
 
+    ' Cancelling the items file once the master file is chosen leaves no file open, and the next run writes both.
+    <Fact>
+    Public Sub ItensCanceladosDaPortaria42NaoPrendemOArquivoMestre()
+        CR77LibView.FMDI.mnuPrGAMOpc(0).PerformClick()
+        Dim f = RotAnu.My.MyProject.Forms.fPrNrArqMgFol
+        Periodo(f, "01/01/2023", "31/01/2023")
+        f.cmdSelTodos.PerformClick()
+        d.Arquivos.Enqueue(Temp & "FOLPGHED") : d.Arquivos.Enqueue(Nothing)
+        f.cmdGeraAMFol.PerformClick()
+        Dim a = Gera(f.cmdGeraAMFol, "FOLPGHED", "FOLPGDET")
+        Assert.Empty(d.Vistas)
+        Assert.Equal({3, 4}, a.Select(Function(x) x.Length))
+    End Sub
+
     ' One record per person, and one more only when the dismissal or the GFIP category changes.
     <Fact>
     Public Sub CadastroETabelasPortaria42()
