@@ -37,10 +37,10 @@ Partial Class f76Dirf2015RRA
         '       no territorio nacional (tabela 17)
 
 
-        If oDrfRRA.RTRT14 <> 0 Then
-            ' The beneficiary line is tied to RTRT14 alone, so it is written only when the RTRT
-            ' total is non-zero. Name and nature pass through fElimEsp and are then cut to 60 and
-            ' 50 characters. The trailing "||" leaves one empty field before the closing
+        If oDrfRRA.RTRT14 <> 0 Or oDrfRRA.RTPO14 <> 0 Or oDrfRRA.RTIRF14 <> 0 Or oDrfRRA.RTPA14 <> 0 Or oDrfRRA.RIMOG14 <> 0 Or oDrfRRA.DAJUD14 <> 0 Or oDrfRRA.QTMESES14 <> 0 Then
+            ' The beneficiary line is written when any total of the lines below is non-zero, so
+            ' none of them comes without it. Name and nature pass through fElimEsp and are then
+            ' cut to 60 and 50 characters. The trailing "||" leaves one empty field before the closing
             ' separator.
             RegDirf02Tx = "BPFRRA|" & oDrfRRA.Identificacao & "|" & Strings.Left(fElimEsp(VBLibrary.VB6SpecialMethods.ByVal6(Of String)(oDrfRRA.NomeBenef)), 60) _
                 & "|" & Strings.Left(fElimEsp(VBLibrary.VB6SpecialMethods.ByVal6(Of String)(oDrfRRA.Natureza)), 50) & "||"

@@ -26,9 +26,9 @@ Partial Class f76Dirf2016RRA
         End If
 
         With oDrfRRA
-            ' The header uses the same RTRT14 test as the RTRT block below, so BPFRRA and RTRT
-            ' always appear together. Change both conditions or neither.
-            If .RTRT14 <> 0 Then
+            ' The header is written when any of the amount lines below or the month count is
+            ' non-zero, so no line of this beneficiary comes without it.
+            If .RTRT14 <> 0 Or .RTPO14 <> 0 Or .RTIRF14 <> 0 Or .RTPA14 <> 0 Or .RIMOG14 <> 0 Or .DAJUD14 <> 0 Or .QTMESES14 <> 0 Then
 
                 'Cabeçalho dos Rendimentos de Trabalho
                 Me.RegDirf02Tx = "BPFRRA|" & .Identificacao & "|" & Strings.Left(fElimEsp(VB6SpecialMethods.ByVal6(Of String)(.NomeBenef)), 60) & "|" & Strings.Left(fElimEsp(VB6SpecialMethods.ByVal6(Of String)(.Natureza)), 50) & "||"
@@ -104,8 +104,7 @@ Partial Class f76Dirf2016RRA
 
             'Rendimentos Trabalho Previdência Oficial
             If .RTPO14 <> 0 Then
-                ' Same layout as RTRT but gated only on RTPO14, so this line can be written when
-                ' no BPFRRA header was.
+                ' Same layout as RTRT but gated only on RTPO14.
                 RegDirf02.Dir02Rend01 = Strings.Left(VB6Methods.Format6(.RTPO01, "00000000000.00", 0, 0), 11) & Strings.Right(VB6Methods.Format6(.RTPO01, "00000000000.00", 0, 0), 2)
                 RegDirf02.Dir02Rend02 = Strings.Left(VB6Methods.Format6(.RTPO02, "00000000000.00", 0, 0), 11) & Strings.Right(VB6Methods.Format6(.RTPO02, "00000000000.00", 0, 0), 2)
                 RegDirf02.Dir02Rend03 = Strings.Left(VB6Methods.Format6(.RTPO03, "00000000000.00", 0, 0), 11) & Strings.Right(VB6Methods.Format6(.RTPO03, "00000000000.00", 0, 0), 2)

@@ -257,6 +257,20 @@ Public Class DirfRRATests
         Assert.Equal("RIO|3000000|OUTROS ISENTOS|", linhas(Array.IndexOf(linhas, "BPFDEC|86288366757|ANA ISENTA||") + 1))
     End Sub
 
+    ' Every year's form: an RRA paid free of tax for a serious illness (subgroup 851, no taxable part) still
+    ' gets its beneficiary header before its lines.
+    <Theory, InlineData(2015), InlineData(2016), InlineData(2017), InlineData(2018)>
+    Public Sub RRAIsentoPorMolestiaGraveTemCabecalho(ano As Integer)
+        Sessao.Executa("UPDATE FICHAFINANC_DETALHE SET finCodigoRubrica = 851 WHERE finCodigoRubrica = 811",
+                       "DELETE FROM FICHAFINANC_DETALHE WHERE finCodigoRubrica = 841",
+                       "INSERT INTO GRUPAMENTO_RUBRICA VALUES (851, 1, 1, '901', 7, 851)")
+        Dim f As Object = If(ano = 2015, CObj(New f76Dirf2015RRA), If(ano = 2016, CObj(New f76Dirf2016RRA), If(ano = 2017, CObj(New f76Dirf2017RRA), New f76Dirf2018RRA)))
+        f.SSTab1.Tab = 0 ' (the 2017 form opens on its second tab)
+        Dim linhas = GeraAnoAnterior(f)
+        Assert.Contains("RIMOG||||||3000000||||||||", linhas)
+        Assert.StartsWith("BPFRRA|39053344705|MARIA RECLAMANTE|", linhas(Array.IndexOf(linhas, "IDREC|1889|") + 1))
+    End Sub
+
     ' A payee whose only income is exempt (a resident doctor's grant, subgroup 509) is declared
     ' under its own header.
     <Fact>
