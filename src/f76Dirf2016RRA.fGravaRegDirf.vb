@@ -1318,8 +1318,12 @@ Partial Friend Class f76Dirf2016RRA
 			vtDirfAux(14, 110 + oDrfRRA.NrRRA) = oDrfRRA.DAJUD14
 			' Exclui RRA da maior tabela.
 			oDrfRRA.Exclui(1)
-			' This Exclui uses TpDet 3 together with whatever other key fields oDrfDet already
-			' holds from the sections above; only TpDet is set here.
+			' Exclui(1) deletes by company, branch, retention code and identification, so these
+			' are set for this beneficiary's 1889 details before the delete.
+			oDrfDet.CodEmpresa = sCodEmp
+			oDrfDet.NroFilial = filialAnt
+			oDrfDet.CodRetencao = "1889"
+			oDrfDet.Identificacao = identifAnt
 			oDrfDet.TpDet = 3 'RRA
 			oDrfDet.Exclui(1)
 			oDrfRRA.LeProximo()

@@ -60,7 +60,7 @@ Public Class DirfRRATests
             "DELETE FROM RUBRICA_FIXA WHERE rfxCodEmpresa = '901'",
             "DELETE FROM GRUPAMENTO WHERE gsgCodGrupo = 7 AND gsgCodEmpresa IN ('000', '901')",
             "DELETE FROM GRUPAMENTO_RUBRICA WHERE grrCodEmpresa = '901'",
-            "DELETE FROM TIPO_PESSOA WHERE tppCodTipoPessoa = '01'",
+            "DELETE FROM TIPO_PESSOA WHERE tppCodTipoPessoa IN ('01', '02')",
             "DELETE FROM TIPOFOLHA WHERE tflCodEmpresa = '901'",
             "DELETE FROM DEPENDENTE WHERE depCodPessoa IN (9101, 9102)",
             "DELETE FROM PRESTADOR_BENEFICIO WHERE prsCodEmpresa = '901'",
@@ -269,6 +269,20 @@ Public Class DirfRRATests
         Dim linhas = GeraAnoAnterior(f)
         Assert.Contains("RIMOG||||||3000000||||||||", linhas)
         Assert.StartsWith("BPFRRA|39053344705|MARIA RECLAMANTE|", linhas(Array.IndexOf(linhas, "IDREC|1889|") + 1))
+    End Sub
+
+    ' The 2016 form: MARIA, after her RRA, is also paid under code 0588 with alimony to her son (subgroup 206);
+    ' that alimony detail stays stored next to the RRA's own.
+    <Fact>
+    Public Sub PensaoEmOutroCodigoAposRRAFicaGravada2016()
+        Sessao.Executa("INSERT INTO TIPO_PESSOA (tppCodTipoPessoa, tppCodRetencao, tppTipoFisJur) VALUES ('02', '0588', 1)",
+            "INSERT INTO GRUPAMENTO_RUBRICA VALUES (206, 1, 1, '901', 7, 206)",
+            "INSERT INTO FICHAFINANC_HEADER (fihCodEmpresa, fihTipoPessoa, fihTipoFolhaSecund, fihCodPessoa, fihDataPagto, fihDataCompet, fihTipoFolha, fihDtInicVigencia, fihCaracFolha, fihNroFilial, fihDepIRRF) " &
+            "VALUES ('901', '02', '0001', 9102, DATE '2018-07-20', 201807, '1', DATE '2018-01-01', 1, 1, 0)",
+            "INSERT INTO FICHAFINANC_DETALHE (finCodPessoa, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finCodigoRubrica, finValorMonetario) " &
+            "SELECT 9102, 201807, '1', '0001', DATE '2018-01-01', 1, r, v FROM (VALUES (201, 5000.00), (203, 100.00), (206, 500.00)) x(r, v)")
+        GeraAnoAnterior(New f76Dirf2016RRA)
+        Assert.Equal("0588/1/500|1889/3/1000", Linha("SELECT string_agg(drfCodRetencao || '/' || drfTpDet || '/' || drfRTPA14::float8, '|' ORDER BY drfCodRetencao) FROM DIRF_DETALHE"))
     End Sub
 
     ' A payee whose only income is exempt (a resident doctor's grant, subgroup 509) is declared
