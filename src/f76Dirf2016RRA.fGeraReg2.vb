@@ -353,6 +353,9 @@ Partial Friend Class f76Dirf2016RRA
       sCodRubrica = Mid(sRegraGrupo, nInd, nFim - nInd)
       nInd = nFim + 1
       sObservacao = Mid(sRegraGrupo, nInd)
+      ' A type other than 1 to 4 has no record name, so neither line can be written. It raises the
+      ' error a malformed rule raises, so EXIT_FUNCTION names the beneficiary.
+      If Val(sTipoRubrica) <> 1 And Val(sTipoRubrica) <> 2 And Val(sTipoRubrica) <> 3 And Val(sTipoRubrica) <> 4 Then Err.Raise(5)
 
       ' INFPC goes out before the value record it belongs to. A -1 from this write stops the run
       ' before the value record is written.

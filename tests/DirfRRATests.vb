@@ -285,6 +285,17 @@ Public Class DirfRRATests
         Assert.Equal("0588/1/500|1889/3/1000", Linha("SELECT string_agg(drfCodRetencao || '/' || drfTpDet || '/' || drfRTPA14::float8, '|' ORDER BY drfCodRetencao) FROM DIRF_DETALHE"))
     End Sub
 
+    ' The 2016 form: a private-pension type other than 1 to 4 (subgroup 207) has no record name, so the
+    ' generation stops with the error naming the beneficiary instead of writing a malformed line.
+    <Fact>
+    Public Sub PrevidenciaPrivadaDeTipoSemCodigoParaAGeracao2016()
+        Sessao.Executa("INSERT INTO GRUPAMENTO VALUES ('901', 7, 207, '207', 'PREVIDENCIA PRIVADA', '5#045#PLANO X')",
+            "INSERT INTO GRUPAMENTO_RUBRICA VALUES (207, 1, 1, '901', 7, 207)",
+            "INSERT INTO FICHAFINANC_DETALHE (finCodPessoa, finDataCompet, finTipoFolha, finTipoFolhaSecund, finDtInicVigencia, finCaracFolha, finCodigoRubrica, finValorMonetario) " &
+            "VALUES (9101, 201801, '1', '0001', DATE '2018-01-01', 1, 207, 100.00)")
+        Assert.DoesNotContain(GeraAnoAnterior(New f76Dirf2016RRA), Function(l) l.StartsWith("INFPC|045|PLANO X||"))
+    End Sub
+
     ' A payee whose only income is exempt (a resident doctor's grant, subgroup 509) is declared
     ' under its own header.
     <Fact>
