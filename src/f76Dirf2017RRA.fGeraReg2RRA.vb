@@ -25,8 +25,8 @@ Partial Friend Class f76Dirf2017RRA
         If oDrfRRA.RTRT14 <> 0 Or oDrfRRA.RTPO14 <> 0 Or oDrfRRA.RTIRF14 <> 0 Or oDrfRRA.RTPA14 <> 0 Or oDrfRRA.RIMOG14 <> 0 Or oDrfRRA.DAJUD14 <> 0 Or oDrfRRA.QTMESES14 <> 0 Then 'Inc Rendimentos Tributáveis Recebidos de PJ
             ' Header line for the beneficiary, written when any total of the lines below is set,
             ' so none of them comes without it. The name is cut to 60 characters and the nature
-            ' to 50 after fElimEsp. The field after the nature stays
-            ' empty, and the next line adds a fixed S field.
+            ' to 50 after fElimEsp. The field after the nature stays empty, and the next line adds
+            ' a fixed S field.
             RegDirf02Tx = "BPFRRA|" & oDrfRRA.Identificacao & "|" & VB.Left(fElimEsp((oDrfRRA.NomeBenef)), 60) & "|" & VB.Left(fElimEsp((oDrfRRA.Natureza)), 50) & "||"
             RegDirf02Tx = RegDirf02Tx & "S|"
             ' When fGravaDirf reports -1 the function ends at once with -1, so no later line for

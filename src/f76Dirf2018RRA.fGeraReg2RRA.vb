@@ -28,8 +28,7 @@ Partial Friend Class f76Dirf2018RRA
 
         ' The BPFRRA header is written when any total of the lines below is set, so none of
         ' them comes without it. After fElimEsp the name is cut to 60 characters and the nature
-        ' to 50. The double pipe keeps an empty field between the
-        ' nature and the S.
+        ' to 50. The double pipe keeps an empty field between the nature and the S.
         If oDrfRRA.RTRT14 <> 0 Or oDrfRRA.RTPO14 <> 0 Or oDrfRRA.RTIRF14 <> 0 Or oDrfRRA.RTPA14 <> 0 Or oDrfRRA.RIMOG14 <> 0 Or oDrfRRA.DAJUD14 <> 0 Or oDrfRRA.QTMESES14 <> 0 Then
             'Rendtos Informados como Exigibilidade Suspensa devem ir para os totais no Informe
             RegDirf02Tx = "BPFRRA|" & oDrfRRA.Identificacao & "|" & VB.Left(fElimEsp(VB6SpecialMethods.ByVal6(oDrfRRA.NomeBenef)), 60) & "|" & VB.Left(fElimEsp(VB6SpecialMethods.ByVal6(oDrfRRA.Natureza)), 50) & "||" : RegDirf02Tx = RegDirf02Tx & "S|" 'Dir.02

@@ -1,4 +1,4 @@
-' The payroll library module (o77CRLib) as the program's own code uses it.
+' The payroll library module (o77CRLib).
 Public Class FolhaBibliotecaTests
 
     Public Sub New()
